@@ -1,0 +1,4 @@
+Partial Class clsFrame
+    Inherits System.Windows.Forms.UserControl
+
+End Class

@@ -1,0 +1,65 @@
+Partial Class clsFrame
+    Inherits System.Windows.Forms.UserControl
+
+    Friend WithEvents BtEscape As System.Windows.Forms.Button
+    Friend WithEvents btDraw As System.Windows.Forms.Button
+    Friend WithEvents ComboBox1 As System.Windows.Forms.ComboBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
+    Friend WithEvents btPic1 As System.Windows.Forms.Button
+    Friend WithEvents btPic4 As System.Windows.Forms.Button
+    Friend WithEvents btPic7 As System.Windows.Forms.Button
+    Friend WithEvents btPic2 As System.Windows.Forms.Button
+    Friend WithEvents btPic5 As System.Windows.Forms.Button
+    Friend WithEvents btPic8 As System.Windows.Forms.Button
+    Friend WithEvents btPic3 As System.Windows.Forms.Button
+    Friend WithEvents btPic6 As System.Windows.Forms.Button
+    Friend WithEvents btPic9 As System.Windows.Forms.Button
+    Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
+    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+    Friend WithEvents txtTeilungH As System.Windows.Forms.TextBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents txtMassH As System.Windows.Forms.TextBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents txtBreite As System.Windows.Forms.TextBox
+    Friend WithEvents txtMassV As System.Windows.Forms.TextBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents txtTeilungV As System.Windows.Forms.TextBox
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents txtHoehe As System.Windows.Forms.TextBox
+    Friend WithEvents txtOb1 As System.Windows.Forms.TextBox
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents txtLi1 As System.Windows.Forms.TextBox
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents txtRe1 As System.Windows.Forms.TextBox
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents txtUn1 As System.Windows.Forms.TextBox
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents txtHo1 As System.Windows.Forms.TextBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents txtVe1 As System.Windows.Forms.TextBox
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents btOb As System.Windows.Forms.Button
+    Friend WithEvents btLi As System.Windows.Forms.Button
+    Friend WithEvents btRe As System.Windows.Forms.Button
+    Friend WithEvents btUn As System.Windows.Forms.Button
+    Friend WithEvents btHo As System.Windows.Forms.Button
+    Friend WithEvents btVe As System.Windows.Forms.Button
+    Friend WithEvents RadioButton1 As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButton2 As System.Windows.Forms.RadioButton
+    Friend WithEvents ComboBox2 As System.Windows.Forms.ComboBox
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents btObS As System.Windows.Forms.Button
+    Friend WithEvents btLiS As System.Windows.Forms.Button
+    Friend WithEvents btReS As System.Windows.Forms.Button
+    Friend WithEvents btUnS As System.Windows.Forms.Button
+    Friend WithEvents btHoS As System.Windows.Forms.Button
+    Friend WithEvents btVeS As System.Windows.Forms.Button
+    Friend WithEvents txtTrans1 As System.Windows.Forms.TextBox
+    Friend WithEvents txtTrans2 As System.Windows.Forms.TextBox
+    Friend WithEvents txtOb2 As System.Windows.Forms.TextBox
+    Friend WithEvents txtLi2 As System.Windows.Forms.TextBox
+
+End Class

@@ -1,0 +1,63 @@
+Partial Class clsLayers
+    Inherits System.Windows.Forms.UserControl
+
+    Friend WithEvents ToolStripContainer1 As System.Windows.Forms.ToolStripContainer
+    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
+    Friend WithEvents TabPageList As System.Windows.Forms.TabPage
+    Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
+    Friend WithEvents ListViewLayers As System.Windows.Forms.ListView
+    Friend WithEvents ToolStripCmd1 As System.Windows.Forms.ToolStrip
+    Friend WithEvents ToolStripButtonReload As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ColumnHeader1 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader2 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ImageListLayerIcons As System.Windows.Forms.ImageList
+    Friend WithEvents ToolStripSwitch As System.Windows.Forms.ToolStrip
+    Friend WithEvents ToolStripButtonSteel As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButtonCns As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButtonMatOff As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButtonVi As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButtonAlu As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButtonGm As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButtonPl As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButtonWo As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButtonGl As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButtonWa As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripButtonLtOff As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButtonCont As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButtonEdge As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButtonHidd As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButtonCent As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButtonText As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButtonHatch As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripButton1 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents TextBoxCLayer As System.Windows.Forms.TextBox
+    Friend WithEvents ImageListLayerFunctions As System.Windows.Forms.ImageList
+    Friend WithEvents ImageListLayerMenu As System.Windows.Forms.ImageList
+    Friend WithEvents ToolStripButton2 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripButton4 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButton3 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripButton6 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButton5 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButton7 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButton8 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripButton9 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripButton10 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButton11 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButton12 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripCmd2 As System.Windows.Forms.ToolStrip
+    Friend WithEvents ToolStripButton14 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButton13 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator7 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripButton16 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButton15 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator8 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripButton18 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButton17 As System.Windows.Forms.ToolStripButton
+
+End Class
