@@ -129,9 +129,9 @@ Public Class MibeBex2
             Exit Sub
         End Try
 
-        ' AppVersion must have at least 3 characters or Substring throws, and nothing here catches
-        ' it. For "PWT10" this gives "10", so the file becomes LanguageM10.xml.
-        Dim AppP As String = AppVersion.Substring(3)
+        ' For "PWT10" this gives "10", so the file becomes LanguageM10.xml. Mid gives "" for a
+        ' prefix shorter than 4 characters.
+        Dim AppP As String = Mid(AppVersion, 4)
 
         ' The path is stored on first run, for example
         ' CommonApplicationData\CALDATEC\PWT10\LanguageM10.xml. Later runs use the stored value.
@@ -189,6 +189,7 @@ Public Class MibeBex2
 
         ' The default 3 is never written. Only a chosen language above 3 is saved.
         If Language > 3 Then
+            basRegistry.create_Sub_Key(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\Translations")
             basRegistry.set_Key_Value(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\Translations\Language", Language)
         End If
 
@@ -637,10 +638,10 @@ Public Class MibeBex2
 
                 If frmSel.ComboBoxLanguage.Items.Count > 0 Then
 
-                    ' Language minus 3 becomes the list index, so the default 3 selects the first
-                    ' entry. An index at or beyond the item count throws, and the Catch below
-                    ' turns that into an error.
-                    Dim root As Integer = Language - 3
+                    ' The items start at column 4, so the list index is Language minus 4; the
+                    ' default 3 also selects the first entry. An index at or beyond the item
+                    ' count throws, and the Catch below turns that into an error.
+                    Dim root As Integer = Math.Max(Language - 4, 0)
                     frmSel.ComboBoxLanguage.SelectedIndex = root
                 End If
 

@@ -440,7 +440,7 @@ Module basRegistry
     ''' IFind = 13 and Left(…, 12) gives "Software\App". With no backslash, the whole string is
     ''' returned, the same as from GetSubKeyFromString.
     ''' </summary>
-    Private Function GetKeyFromString(ByVal KeyString As String) As String
+    Friend Function GetKeyFromString(ByVal KeyString As String) As String
 
         Dim IFind As Integer
 

@@ -91,7 +91,6 @@ Partial Class transLang
         '
         'ToolStripContainer1.TopToolStripPanel
         '
-        Me.ToolStripContainer1.TopToolStripPanel.BackColor = System.Drawing.Color.Transparent
         Me.ToolStripContainer1.TopToolStripPanel.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.ToolStripContainer1.TopToolStripPanel.Controls.Add(Me.MenuStrip1)
         Me.ToolStripContainer1.TopToolStripPanel.Controls.Add(Me.ToolStrip1)

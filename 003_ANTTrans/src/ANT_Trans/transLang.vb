@@ -912,7 +912,7 @@ Public Class transLang
 
         Dim str As String
         Try
-            str = Common.OpenFile("", ".xml")
+            str = BribeRel.Common.OpenFile("", ".xml")
             ' An empty result leaves the current file and table unchanged.
             If str <> "" Then
                 xmlPath = str
@@ -930,7 +930,7 @@ Public Class transLang
         Dim str As String
         Try
             Cursor = Cursors.WaitCursor
-            str = Common.OpenFile("", ".xml")
+            str = BribeRel.Common.OpenFile("", ".xml")
             If str <> "" Then
                 Dim xml2 As New DataSet
                 xml2.ReadXml(str)
