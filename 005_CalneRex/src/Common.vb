@@ -122,7 +122,7 @@ Module Common
                 End If
             Next i
         End If
-
+        Return FilesProcessed
     End Function
 
     Public Function ExecuteXmlCmd(ByVal XmlCmd As String) As Boolean

@@ -10,7 +10,6 @@ Partial Module TelvovanProfil
     ''' Every function here takes ATT1 and ATT2 as parameters, which hide these module fields inside
     ''' them.
     ''' </summary>
-    Dim ATT1%, ATT2%
 
     '*****************************************************************
     '*      Profil Euro                                             *
@@ -20,7 +19,7 @@ Partial Module TelvovanProfil
     Private Function Ltdef_i(
                 ByVal ObjList As ArrayList, ByVal PB As Double, ByVal PH As Double,
                 ByVal TS As Double, ByVal TF As Double, ByVal FLI As Double, ByVal FRE As Double,
-                ByVal ATT1 As Integer, ByVal ATT2 As Integer, ByVal PtOffset) As ArrayList
+                ByVal ATT1 As Integer, ByVal ATT2 As Integer, ByVal PtOffset As Object) As ArrayList
 
         Dim AL#, PtQ#(3)
 
@@ -68,7 +67,7 @@ Partial Module TelvovanProfil
     Private Function Ltdef_t(
                     ByVal ObjList As ArrayList, ByVal PB As Double, ByVal PH As Double,
                     ByVal TS As Double, ByVal TF As Double, ByVal FLI As Double, ByVal FRE As Double,
-                    ByVal ATT1 As Integer, ByVal ATT2 As Integer, ByVal PtOffset) As ArrayList
+                    ByVal ATT1 As Integer, ByVal ATT2 As Integer, ByVal PtOffset As Object) As ArrayList
 
         Dim PtQ#(1), AL#
 
@@ -134,7 +133,7 @@ Partial Module TelvovanProfil
     Private Function Ltdef_f(
                     ByVal ObjList As ArrayList, ByVal PB As Double, ByVal PH As Double,
                     ByVal TS As Double, ByVal TF As Double, ByVal FLI As Double, ByVal FRE As Double,
-                    ByVal ATT1 As Integer, ByVal ATT2 As Integer, ByVal PtOffset,
+                    ByVal ATT1 As Integer, ByVal ATT2 As Integer, ByVal PtOffset As Object,
                     Optional ByVal TY As String = "") As ArrayList
 
         Dim PtQ#(1)
@@ -160,7 +159,7 @@ Partial Module TelvovanProfil
     Private Function Ltdef_6k(
                     ByVal ObjList As ArrayList, ByVal PB As Double, ByVal PH As Double,
                     ByVal TS As Double, ByVal TF As Double, ByVal FLI As Double, ByVal FRE As Double,
-                    ByVal ATT1 As Integer, ByVal ATT2 As Integer, ByVal PtOffset) As ArrayList
+                    ByVal ATT1 As Integer, ByVal ATT2 As Integer, ByVal PtOffset As Object) As ArrayList
 
         Dim PtQ#(1), TmpR#
         If ATT2 = 1 Then    '  PB
@@ -182,7 +181,7 @@ Partial Module TelvovanProfil
     Private Function Ltdef_lx(
                     ByVal ObjList As ArrayList, ByVal PB As Double, ByVal PH As Double,
                     ByVal TS As Double, ByVal TF As Double, ByVal FLI As Double, ByVal FRE As Double,
-                    ByVal ATT1 As Integer, ByVal ATT2 As Integer, ByVal PtOffset) As ArrayList
+                    ByVal ATT1 As Integer, ByVal ATT2 As Integer, ByVal PtOffset As Object) As ArrayList
 
         Dim TmpI As Integer = ATT1
         ' ZHO is module state that Ltdef_l reads. It is cleared here on every call, so only ATT2 =
@@ -206,7 +205,7 @@ Partial Module TelvovanProfil
     Private Function Ltdef_l(
                     ByVal ObjList As ArrayList, ByVal PB As Double, ByVal PH As Double,
                     ByVal TS As Double, ByVal TF As Double, ByVal FLI As Double, ByVal FRE As Double,
-                    ByVal ATT1 As Integer, ByVal ATT2 As Integer, ByVal PtOffset) As ArrayList
+                    ByVal ATT1 As Integer, ByVal ATT2 As Integer, ByVal PtOffset As Object) As ArrayList
 
         Dim ID As Integer = 0, PtQ#(1), AL#
 
@@ -273,7 +272,7 @@ Partial Module TelvovanProfil
     Private Function Ltdef_uh(
                     ByVal ObjList As ArrayList, ByVal PB As Double, ByVal PH As Double,
                     ByVal TS As Double, ByVal TF As Double, ByVal FLI As Double, ByVal FRE As Double,
-                    ByVal ATT1 As Integer, ByVal ATT2 As Integer, ByVal PtOffset) As ArrayList
+                    ByVal ATT1 As Integer, ByVal ATT2 As Integer, ByVal PtOffset As Object) As ArrayList
 
         Dim TmpI As Integer = ATT1, TmpR As Double
         If TmpI = 4 Then ATT1 = 6
@@ -292,7 +291,7 @@ Partial Module TelvovanProfil
     Private Function Ltdef_u(
                     ByVal ObjList As ArrayList, ByVal PB As Double, ByVal PH As Double,
                     ByVal TS As Double, ByVal TF As Double, ByVal FLI As Double, ByVal FRE As Double,
-                    ByVal ATT1 As Integer, ByVal ATT2 As Integer, ByVal PtOffset) As ArrayList
+                    ByVal ATT1 As Integer, ByVal ATT2 As Integer, ByVal PtOffset As Object) As ArrayList
 
         Dim PtQ#(3), AL#
 
@@ -351,7 +350,7 @@ Partial Module TelvovanProfil
     Private Function Ltdef_r(
                     ByVal ObjList As ArrayList, ByVal PB As Double, ByVal PH As Double,
                     ByVal TS As Double, ByVal TF As Double, ByVal FLI As Double, ByVal FRE As Double,
-                    ByVal ATT1 As Integer, ByVal ATT2 As Integer, ByVal PtOffset,
+                    ByVal ATT1 As Integer, ByVal ATT2 As Integer, ByVal PtOffset As Object,
                     Optional ByVal TY As String = "") As ArrayList
 
         Dim PtQ#(3)
@@ -379,7 +378,7 @@ Partial Module TelvovanProfil
     Private Function Ltdef_zh(
                     ByVal ObjList As ArrayList, ByVal PB As Double, ByVal PH As Double,
                     ByVal TS As Double, ByVal TF As Double, ByVal FLI As Double, ByVal FRE As Double,
-                    ByVal ATT1 As Integer, ByVal ATT2 As Integer, ByVal PtOffset) As ArrayList
+                    ByVal ATT1 As Integer, ByVal ATT2 As Integer, ByVal PtOffset As Object) As ArrayList
 
         Dim TmpI As Integer = ATT1, TmpR As Double
         If TmpI = 4 Then ATT1 = 6

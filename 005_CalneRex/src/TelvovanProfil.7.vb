@@ -1,4 +1,3 @@
-Imports Zwcad = Application
 Imports ZwSoft.ZwCAD.Runtime
 Imports ZwSoft.ZwCAD.Interop
 Imports ZwSoft.ZwCAD.Interop.Common
@@ -26,7 +25,7 @@ Partial Module TelvovanProfil
                        ByVal FRE As Double, _
                        ByVal ATT1 As Int32, _
                        ByVal ATT2 As Int32, _
-                       ByVal PtOffset) As ArrayList
+                       ByVal PtOffset As Object) As ArrayList
 
         Dim TblV(2) As Double
         Dim Tampon2 As Double
@@ -151,7 +150,7 @@ Partial Module TelvovanProfil
                       ByVal FRE As Double, _
                       ByVal ATT1 As Int32, _
                       ByVal ATT2 As Int32, _
-                      ByVal PtOffset) As ArrayList
+                      ByVal PtOffset As Object) As ArrayList
 
         Dim Tampon As Int32
         Dim Tampon2 As Double
@@ -180,7 +179,7 @@ Partial Module TelvovanProfil
                        ByVal FRE As Double, _
                        ByVal ATT1 As Int32, _
                        ByVal ATT2 As Int32, _
-                       ByVal PtOffset) As ArrayList
+                       ByVal PtOffset As Object) As ArrayList
 
         Dim TblV(3) As Double
         Dim Tampon2 As Double
@@ -272,7 +271,7 @@ Partial Module TelvovanProfil
                          ByVal FRE As Double, _
                          ByVal ATT1 As Int32, _
                          ByVal ATT2 As Int32, _
-                         ByVal PtOffset) As ArrayList
+                         ByVal PtOffset As Object) As ArrayList
 
         Dim TblV(1) As Double
         Dim Tampon2 As Double
@@ -347,7 +346,7 @@ Partial Module TelvovanProfil
                       ByVal FRE As Double, _
                       ByVal ATT1 As Int32, _
                       ByVal ATT2 As Int32, _
-                      ByVal PtOffset) As ArrayList
+                      ByVal PtOffset As Object) As ArrayList
 
         Dim TblV(3) As Double
 

@@ -788,14 +788,14 @@ Module basCADComDotNET
             Dim x As Integer = PStart.X
             Dim P2 As Point3d = New Point3d(2, 2, 0)
             Dim P1 As Point3d = New Point3d(0, 0, 0)
-            Dim cStr As String = "RtAutoMansfen"
+            Dim [cStr] As String = "RtAutoMansfen"
             Dim sLayer As String = "0"
             ' A 2×2 rectangle block on layer "0" is created once per drawing and then reused. The
             ' user stretches an inserted reference to pick the opposite corner while seeing a
             ' rectangle aligned to the UCS.
-            If Not IsBlockExist(cStr) Then
+            If Not IsBlockExist([cStr]) Then
                 Dim P0 As New Point3d(0, 0, 0)
-                CreateBlock(P0, cStr)
+                CreateBlock(P0, [cStr])
                 Dim nPoly As Polyline
 
                 nPoly = DrawRectangle(P1, P2, sLayer, 0)
@@ -804,7 +804,7 @@ Module basCADComDotNET
 
                 ents.Add(nPoly)
 
-                AddObjectsToBlock(cStr, ents)
+                AddObjectsToBlock([cStr], ents)
 
             End If
 
@@ -824,7 +824,7 @@ Module basCADComDotNET
             ' first. The returned corner is converted back to UCS below.
             Dim _p1 As Point3d = TranslatePoint3DToWCS(PStart)
 
-            Dim br As BlockReference = InsertBlock(cStr, _p1, sLayer, 1, ang)
+            Dim br As BlockReference = InsertBlock([cStr], _p1, sLayer, 1, ang)
 
             ' The temporary reference is erased right after the stretch. Only the point returned
             ' by StretchBlock survives.

@@ -14,7 +14,7 @@ Module basInit
     Public dbVersion As String = ""
     Private Reg As New ClsCheckReg
     Private Doc As Document = Application.DocumentManager.MdiActiveDocument
-    Private MyAppPath As String = HostApplicationServices.Current.FindFile("TELVOVAN-ToolsZW.dll", Doc.Database, FindFileHint.Default)
+    Private MyAppPath As String = HostApplicationServices.Current.FindFile("MBA-ToolsZW2015.dll", Doc.Database, FindFileHint.Default)
     Public AppPath As String = Directory.GetParent(MyAppPath).ToString
     Public AppPathTools As String = AppPath
     Public SqlPath As String
@@ -211,7 +211,7 @@ Module basInit
                 If SqlServer = "" Then SqlServer = ".\sqlexpress"
 
                 If LimConnString = "" Then LimConnString = "Data Source=" & SqlServer & ";Initial Catalog=dbLIM; user id=SA; password=<sql-password>"
-                g_obj_MD.DATABASE_TYPE = DataBase.SQL
+                g_obj_MD.DATABASE_TYPE = doMD.DataBase.SQLSERVER
                 LimSQL = New SqlConnection(LimConnString)
                 g_obj_MD.CONNECTIONSTRING = LimConnString
 
@@ -221,7 +221,7 @@ Module basInit
 
 
         Else
-            g_obj_MD.DATABASE_TYPE = DataBase.Mdb
+            g_obj_MD.DATABASE_TYPE = doMD.DataBase.MSACCESS
             dbPath = read_value(RegistryRoot.CurrentUser, "Software\CALDATEC\LIM\dbpath")
             If dbPath = "" Then
                 dbPath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\CALDATEC\Database\dbLIM.mdb"

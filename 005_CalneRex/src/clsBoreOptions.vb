@@ -372,7 +372,7 @@ selbegin:
         On Error GoTo L0
         ' Binds to the running instance. Error 429 means none is running and leaves myApp and
         ' myDoc as they were.
-        myApp = GetObject(, "AutoCAD.Application")
+        myApp = GetObject(, "ZWCAD+.Application")
 
         If Not myApp.Visible Then
 

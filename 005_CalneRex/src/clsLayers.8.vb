@@ -6,14 +6,10 @@ Imports ZwSoft.ZwCAD.EditorInput
 Partial Public Class clsLayers
     Inherits System.Windows.Forms.UserControl
 
-    Private Delegate Sub DelgMakeSureVisible(ByVal I As Integer)
     Private Delegate Sub DelgChangeStateIcon(ByVal Lvi As ListViewItem, ByVal Imgi As Integer)
     Private Delegate Sub DelgCurrentLayerTreeview()
     Private Delegate Sub DelgCurrentLayerListview()
-    Private Delegate Sub DelgHighlightObjectlayersTable()
     Private Delegate Sub DelgLoading()
-    Private Delegate Function DelgGetLayersTag(ByVal I As Integer) As Object
-    Private Delegate Sub DelgSetItemBackColor(ByVal I As Integer, ByVal C As System.Drawing.Color)
     Private Delegate Function DelgCheckActiveTabcontrol() As Object
     Private Delegate Sub DelgShowCLayer()
     Private Delegate Function DelgGetActiveLvi(ByVal Item As Integer) As ListViewItem

@@ -13,7 +13,6 @@ Imports System.ComponentModel
 Imports System.Windows
 Imports ZwManaged.Core
 Imports Dornerio
-Imports ZWCAD = ZwManaged.CAD
 
 Partial Public Class clsLayouts
     Inherits System.Windows.Forms.UserControl

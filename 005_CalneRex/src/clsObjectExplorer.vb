@@ -6,7 +6,6 @@ Imports ZW3D.ZcadConst
 Imports ZWCAD
 Imports ZW3D
 
-Imports Interop
 Imports System
 Imports System.Threading
 Imports System.Threading.Thread

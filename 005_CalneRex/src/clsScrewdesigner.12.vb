@@ -11,7 +11,6 @@ Imports ZWCAD
 Partial Public Class clsScrewdesigner
     Inherits System.Windows.Forms.UserControl
 
-    Public Const Weiss As Integer = &H80000005
 
 #Region "Subs"
     Public Sub nenncombo_S_o1N()

@@ -9,7 +9,7 @@ Partial Public Class clsScrewdesigner
     ''' Pt1 and Pt2 define the screw axis, W is its direction, and Matrix holds the table row for
     ''' the chosen size.
     ''' </summary>
-    Function Metrisch(ByRef Pt1, ByRef Pt2, ByRef W As Double, ByRef Verd As Boolean, ByRef Ueberstand As Double, ByRef Matrix) As Object
+    Function Metrisch(ByRef Pt1 As Object, ByRef Pt2 As Object, ByRef W As Double, ByRef Verd As Boolean, ByRef Ueberstand As Double, ByRef Matrix As Object) As Object
         Dim Zaehler As Short
         Dim MyDXFCode As Short
         Dim myLine As ZcadLine

@@ -7,7 +7,6 @@ Partial Public Class clsScrewdesigner
 
     Public WithEvents tab_M1 As System.Windows.Forms.Label
 
-    Public Const Gelb = &HFFFF
 
     Private Sub clsScrewdesigner_Load(ByVal sender As Object, _
                                   ByVal e As System.EventArgs) Handles MyBase.Load

@@ -4,7 +4,6 @@ Partial Public Class clsScrewdesigner
     Inherits System.Windows.Forms.UserControl
 
 #Region "Declarations"
-    Public Const Weiss = &H80000005
 
 #End Region
 

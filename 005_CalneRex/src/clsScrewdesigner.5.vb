@@ -13,7 +13,6 @@ Partial Public Class clsScrewdesigner
     ''' OLE colours are stored as 0x00BBGGRR, so &amp;HFFFF&amp; has full red and green and renders
     ''' as yellow.
     ''' </summary>
-    Public Const Gelb As Integer = &HFFFF&
 
     ''' <summary>
     ''' Fills the first upper screw slot if its checkbox is still hidden, otherwise the second slot;

@@ -1,7 +1,6 @@
 Partial Public Class clsScrewdesigner
     Inherits System.Windows.Forms.UserControl
 
-    Public Const Weiss = &H80000005   ' Window background colour
 
     Sub NavigatorN()
         On Error GoTo L0

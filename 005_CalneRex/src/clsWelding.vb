@@ -210,7 +210,7 @@ Public Class clsWelding
 
         Try
 
-            myApp = GetObject(, "AutoCAD.Application")
+            myApp = GetObject(, "ZWCAD+.Application")
             myDoc = myApp.ActiveDocument
 
 
@@ -306,7 +306,7 @@ Public Class clsWelding
     Public Sub Nimm_Obj()
 
 
-        myApp = GetObject(, "AutoCAD.Application")
+        myApp = GetObject(, "ZWCAD+.Application")
 
         Dim PickedPoint As ZwSoft.ZwCAD.Geometry.Point3d
         Dim DrillReference As ZWCAD.ZcadBlockReference
@@ -473,7 +473,7 @@ ab1:
 
         ' GetObject with no path attaches to the running instance; error 429 means none is
         ' running. A hidden application only gets a warning and myDoc is still set.
-        myApp = GetObject(, "AutoCAD.Application")
+        myApp = GetObject(, "ZWCAD+.Application")
         If myApp.Visible = False Then
             MsgBox(txAutoCADErr, MsgBoxStyle.SystemModal, txTitle)
         End If

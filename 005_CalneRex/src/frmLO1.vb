@@ -182,7 +182,6 @@ Partial Public Class frmLO1
     ''' <summary>
     ''' This is the same Double value as Math.PI.
     ''' </summary>
-    Public Const Pi As Double = 3.1415926535897931
 
     Public LF As String
     Public Pfad As String

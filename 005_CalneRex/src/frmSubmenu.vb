@@ -1,4 +1,3 @@
-Imports ZWCAD = ZwSoft.ZwCAD
 Public Class frmSubmenu
     Private MnuFile As String
     Private rsxml As DataSet

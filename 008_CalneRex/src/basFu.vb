@@ -1,12 +1,12 @@
-Imports GcadVbaLib
-Imports GcadVbaLib.GcadObject
-Imports GcadVbaLib.GcadHatch
+Imports ZWCAD
+Imports ZWCAD.ZcadObject
+Imports ZWCAD.ZcadHatch
 
 Public Class basFu
 
 
     Public FuType As String
-    Dim myDoc As GcadDocument
+    Dim myDoc As ZcadDocument
 
      Public Structure Punkte
 
@@ -21,10 +21,10 @@ Public Class basFu
     Dim mvarPoint4 As Object
     Public check As Boolean
 
-    Public Bo(0) As GcadPolyline
-    Public Schraff1 As GcadHatch
-    Public S(0) As GcadPolyline
-    Public Ha As GcadHatch
+    Public Bo(0) As ZcadPolyline
+    Public Schraff1 As ZcadHatch
+    Public S(0) As ZcadPolyline
+    Public Ha As ZcadHatch
     Public PT As Punkte
     Public PT4
     Public PT2
@@ -113,7 +113,7 @@ Public Class basFu
         On Error Resume Next
 
         ' An AutoCAD object can be created in this way
-        Acad = GetObject(, "GCAD.Application")
+        Acad = GetObject(, "ZWCAD+.Application")
         ' Check if the AutoCAD object is created
         If Err.Number <> 0 Then
             ' The AutoCAD object is not created
@@ -141,15 +141,15 @@ Public Class basFu
         ' Each later pick uses the previous point, translated from world to UCS, as its
         ' rubber-band base.
         PT.P1 = AcDoc.Utility.GetPoint(Text:=txFistPoint)
-        Dim P = AcDoc.Utility.TranslateCoordinates(PT.P1, GcCoordinateSystem.gcWorld, _
-                    GcCoordinateSystem.gcUCS, 0)
+        Dim P = AcDoc.Utility.TranslateCoordinates(PT.P1, ZcCoordinateSystem.zcWorld, _
+                    ZcCoordinateSystem.zcUCS, 0)
 
         PT.P2 = AcDoc.Utility.GetPoint(P, txSecondPoint)
-        P = AcDoc.Utility.TranslateCoordinates(PT.P2, GcCoordinateSystem.gcWorld, _
-                     GcCoordinateSystem.gcUCS, 0)
+        P = AcDoc.Utility.TranslateCoordinates(PT.P2, ZcCoordinateSystem.zcWorld, _
+                     ZcCoordinateSystem.zcUCS, 0)
         PT.P3 = AcDoc.Utility.GetPoint(P, txThirdPoint)
-        P = AcDoc.Utility.TranslateCoordinates(PT.P3, GcCoordinateSystem.gcWorld, _
-                     GcCoordinateSystem.gcUCS, 0)
+        P = AcDoc.Utility.TranslateCoordinates(PT.P3, ZcCoordinateSystem.zcWorld, _
+                     ZcCoordinateSystem.zcUCS, 0)
 
 Einfügen_Exit:
         Exit Sub
@@ -178,14 +178,14 @@ Einfügen_Err:
         On Error Resume Next
         ' Errors are ignored, so a failed pick leaves that point variable as it was.
         PT1 = AcDoc.Utility.GetPoint(Text:=txFistPoint)
-        Dim P = AcDoc.Utility.TranslateCoordinates(PT1, GcCoordinateSystem.gcWorld, _
-                    GcCoordinateSystem.gcUCS, 0)
+        Dim P = AcDoc.Utility.TranslateCoordinates(PT1, ZcCoordinateSystem.zcWorld, _
+                    ZcCoordinateSystem.zcUCS, 0)
         PT2 = AcDoc.Utility.GetPoint(P, txSecondPoint)
-        P = AcDoc.Utility.TranslateCoordinates(PT2, GcCoordinateSystem.gcWorld, _
-                     GcCoordinateSystem.gcUCS, 0)
+        P = AcDoc.Utility.TranslateCoordinates(PT2, ZcCoordinateSystem.zcWorld, _
+                     ZcCoordinateSystem.zcUCS, 0)
         PT3 = AcDoc.Utility.GetPoint(P, txThirdPoint)
-        P = AcDoc.Utility.TranslateCoordinates(PT3, GcCoordinateSystem.gcWorld, _
-                     GcCoordinateSystem.gcUCS, 0)
+        P = AcDoc.Utility.TranslateCoordinates(PT3, ZcCoordinateSystem.zcWorld, _
+                     ZcCoordinateSystem.zcUCS, 0)
         PT4 = AcDoc.Utility.GetPoint(P, txFourthPoint)
 
     End Sub
@@ -197,22 +197,22 @@ Function Fuge1()
 
     On Error GoTo Fuge1_Err
 
-    Dim Block As GcadBlockReference
+    Dim Block As ZcadBlockReference
     Dim Attr()
     Dim I As Integer
-    Dim curv(0) As GcadPolyline
-    Dim placev(0) As GcadPolyline
+    Dim curv(0) As ZcadPolyline
+    Dim placev(0) As ZcadPolyline
     Dim tempar(11) As Double
     Dim temparr(11) As Double
-    Dim Arc1(3) As GcadArc
-    Dim curv2 As GcadLine
+    Dim Arc1(3) As ZcadArc
+    Dim curv2 As ZcadLine
 
-    Dim Group As GcadGroup = Nothing
+    Dim Group As ZcadGroup = Nothing
     Dim Ins
 
-    Dim Schraff As GcadHatch
-    Dim Objekt(1) As GcadObject
-    Dim Schraff2 As GcadHatch
+    Dim Schraff As ZcadHatch
+    Dim Objekt(1) As ZcadObject
+    Dim Schraff2 As ZcadHatch
 
     Dim CT
     Dim winkel As Double
@@ -233,10 +233,10 @@ Function Fuge1()
     Laenge = curv2.Length
     curv2.Delete()
     PT.P4 = AcDoc.Utility.PolarPoint(PT.P3, winkel, Laenge)
-    Dim psp2 = AcDoc.Utility.TranslateCoordinates(PT.P2, GcCoordinateSystem.gcWorld,
-                                                  GcCoordinateSystem.gcUCS, 0)
-    Dim psp3 = AcDoc.Utility.TranslateCoordinates(PT.P3, GcCoordinateSystem.gcWorld, _
-                                                  GcCoordinateSystem.gcUCS, 0)
+    Dim psp2 = AcDoc.Utility.TranslateCoordinates(PT.P2, ZcCoordinateSystem.zcWorld,
+                                                  ZcCoordinateSystem.zcUCS, 0)
+    Dim psp3 = AcDoc.Utility.TranslateCoordinates(PT.P3, ZcCoordinateSystem.zcWorld, _
+                                                  ZcCoordinateSystem.zcUCS, 0)
     ' The angle is measured in UCS so the NET pattern follows P2 to P3 as the user sees it.
     Dim winkelU = AcDoc.Utility.AngleFromXAxis(psp2, psp3)
     Dim winkel2 = AcDoc.Utility.AngleFromXAxis(PT.P2, PT.P3)
@@ -375,7 +375,7 @@ Function Fuge1()
 
     End If
     ' Regenerates so the new hatches are drawn.
-    AcDoc.Regen(GcRegenType.gcActiveViewport)
+    AcDoc.Regen(ZcRegenType.zcActiveViewport)
 
     ' AppendItems takes arrays, so single objects are wrapped in one-element arrays.
     Objekt(0) = Schraff2
@@ -417,7 +417,7 @@ Function Fuge1()
     If CheckLayer("TELVOVAN_DEF", AcDoc, False) Then
         Block.Layer = "TELVOVAN_DEF"
     End If
-    Dim Entities(0) As GcadEntity
+    Dim Entities(0) As ZcadEntity
     Entities(UBound(Entities)) = Block
     Group.AppendItems(Entities)
 
@@ -448,7 +448,7 @@ End Function
         AbfrageStopfschnur()
 
         Dim CT
-        Dim Block As GcadBlockReference
+        Dim Block As ZcadBlockReference
         Dim Attr As Object()
         Dim I As Integer
 
@@ -456,7 +456,7 @@ End Function
         AcDoc.SetVariable("USERi1", CT + 1)
 
 
-        Dim Group As GcadGroup = AcDoc.Groups.Add("FU" & CT & "_" & Format(Now, "yyMMddHHmmss").ToString)
+        Dim Group As ZcadGroup = AcDoc.Groups.Add("FU" & CT & "_" & Format(Now, "yyMMddHHmmss").ToString)
 
         Block = AcDoc.ModelSpace.InsertBlock(Insertionpoint:=PT1, BlockName:="telvovan_def2.dwg", _
                                              XScale:=1, YScale:=1, ZScale:=1, Rotation:=0)
@@ -478,15 +478,15 @@ End Function
 
         End If
         Group.AppendItems(Bo)
-        Dim Entities(0) As GcadEntity
+        Dim Entities(0) As ZcadEntity
         Entities(UBound(Entities)) = Block
         Group.AppendItems(Entities)
 
-        Dim Objekt(0) As GcadObject
+        Dim Objekt(0) As ZcadObject
         Objekt(0) = Schraff1
         Group.AppendItems(Objekt)
 
-        Dim Object2(0) As GcadObject
+        Dim Object2(0) As ZcadObject
         ' Cord outline and hatch are added only when Schnur completed in this run.
         If check Then
             Group.AppendItems(S)
@@ -603,14 +603,14 @@ End Function
 
         Dim Kord3
 
-        M = AcDoc.Utility.TranslateCoordinates(PT4, GcCoordinateSystem.gcWorld, _
-                    GcCoordinateSystem.gcUCS, 0)
+        M = AcDoc.Utility.TranslateCoordinates(PT4, ZcCoordinateSystem.zcWorld, _
+                    ZcCoordinateSystem.zcUCS, 0)
 
         Kord2 = AcDoc.Utility.GetPoint(M, tx2Cord)
 
 
-        M = AcDoc.Utility.TranslateCoordinates(Kord2, GcCoordinateSystem.gcWorld, _
-                     GcCoordinateSystem.gcUCS, 0)
+        M = AcDoc.Utility.TranslateCoordinates(Kord2, ZcCoordinateSystem.zcWorld, _
+                     ZcCoordinateSystem.zcUCS, 0)
         Kord3 = AcDoc.Utility.GetPoint(M, tx3Cord)
         ' The cord polygon runs PT4, Kord2, Kord3, PT3 and closes back to PT4, so it shares the
         ' PT3 to PT4 edge of the joint outline.

@@ -7,11 +7,11 @@ Imports CalneRex.basEigeneFunktionen
 Imports CalneRex.glGeneral
 Imports CalneRex.basRegistry
 Imports CalneRex.Classes
-Imports GrxCAD.ApplicationServices
-Imports GrxCAD.DatabaseServices
-Imports GrxCAD.EditorInput
-Imports GrxCAD.Geometry
-Imports GrxCAD.Runtime
+Imports ZwSoft.ZwCAD.ApplicationServices
+Imports ZwSoft.ZwCAD.DatabaseServices
+Imports ZwSoft.ZwCAD.EditorInput
+Imports ZwSoft.ZwCAD.Geometry
+Imports ZwSoft.ZwCAD.Runtime
 
 Imports Microsoft.Win32
 
@@ -520,7 +520,7 @@ Public Class clsGlassRailing
     End Sub
 
     Private Sub ComboBox1_DropDown(sender As Object, e As EventArgs) Handles ComboBox1.DropDown
-        If Not (psGlassRailing.Dock).Equals(GrxCAD.Windows.DockSides.None) Then
+        If Not (psGlassRailing.Dock).Equals(ZwSoft.ZwCAD.Windows.DockSides.None) Then
             ' The palette keeps focus only while docked and while the list is open.
             psGlassRailing.KeepFocus = True
         End If
@@ -528,7 +528,7 @@ Public Class clsGlassRailing
     End Sub
 
     Private Sub ComboBox1_DropDownClosed(sender As Object, e As EventArgs) Handles ComboBox1.DropDownClosed
-        If Not (psGlassRailing.Dock).Equals(GrxCAD.Windows.DockSides.None) Then
+        If Not (psGlassRailing.Dock).Equals(ZwSoft.ZwCAD.Windows.DockSides.None) Then
             psGlassRailing.KeepFocus = False
         End If
     End Sub
@@ -597,7 +597,7 @@ Public Class clsGlassRailing
             SetVariable("USERS1", dataString.ToString)
 
             'Userzähler erhöhen
-            counter = CInt(GrxCAD.ApplicationServices.Application.GetSystemVariable("USERi1"))
+            counter = CInt(ZwSoft.ZwCAD.ApplicationServices.Application.GetSystemVariable("USERi1"))
             ' USERi1 grows by one per pane drawn.
             SetVariable("USERi1", CStr(counter + 1))
 
@@ -637,14 +637,14 @@ Public Class clsGlassRailing
     End Sub
 
     Private Sub ComboBox2_DropDown(sender As Object, e As EventArgs) Handles ComboBox2.DropDown
-        If Not (psGlassRailing.Dock).Equals(GrxCAD.Windows.DockSides.None) Then
+        If Not (psGlassRailing.Dock).Equals(ZwSoft.ZwCAD.Windows.DockSides.None) Then
             psGlassRailing.KeepFocus = True
         End If
 
     End Sub
 
     Private Sub ComboBox2_DropDownClosed(sender As Object, e As EventArgs) Handles ComboBox2.DropDownClosed
-        If Not (psGlassRailing.Dock).Equals(GrxCAD.Windows.DockSides.None) Then
+        If Not (psGlassRailing.Dock).Equals(ZwSoft.ZwCAD.Windows.DockSides.None) Then
             psGlassRailing.KeepFocus = False
         End If
     End Sub

@@ -1,14 +1,14 @@
 #Region "Imports"
 
-Imports GrxCAD.BoundaryRepresentation
+Imports ZwSoft.ZwCAD.BoundaryRepresentation
 Imports CExt = MBA_Lib.clsExtensions
-Imports GrxCAD.EditorInput
-Imports GrxCAD.DatabaseServices
-Imports GrxCAD.ApplicationServices
-Imports GrxCAD.Colors
-Imports GrxCAD.Geometry
-Imports GrxCAD.Windows
-Imports GrxCAD.Runtime
+Imports ZwSoft.ZwCAD.EditorInput
+Imports ZwSoft.ZwCAD.DatabaseServices
+Imports ZwSoft.ZwCAD.ApplicationServices
+Imports ZwSoft.ZwCAD.Colors
+Imports ZwSoft.ZwCAD.Geometry
+Imports ZwSoft.ZwCAD.Windows
+Imports ZwSoft.ZwCAD.Runtime
 
 #End Region
 
@@ -24,7 +24,7 @@ Public Class clsStairCalc
 	''' </summary>
 	Public Shared Function Mba2D(ByVal Start As Point2d, ByVal WInkel As Double, ByVal Laenge As Double) As Point2d
 		
-		Return Start + New GrxCAD.Geometry.Vector2d(Math.Cos(WInkel) * Laenge, Math.Sin(WInkel) * Laenge)
+		Return Start + New ZwSoft.ZwCAD.Geometry.Vector2d(Math.Cos(WInkel) * Laenge, Math.Sin(WInkel) * Laenge)
 		
 	End Function
 	
@@ -51,49 +51,49 @@ Public Class clsStairCalc
     ''' Late bound. Punkt must be indexable with at least three numeric items, such as a COM
     ''' coordinate array.
     ''' </summary>
-    Public Shared Function MbaPointConv(ByVal Punkt As Object) As GrxCAD.Geometry.Point3d
+    Public Shared Function MbaPointConv(ByVal Punkt As Object) As ZwSoft.ZwCAD.Geometry.Point3d
         
-        Return New GrxCAD.Geometry.Point3d(CDbl(Punkt(0)), CDbl(Punkt(1)), CDbl(Punkt(2)))
+        Return New ZwSoft.ZwCAD.Geometry.Point3d(CDbl(Punkt(0)), CDbl(Punkt(1)), CDbl(Punkt(2)))
         
     End Function
     
-    Public Shared Function MbaVectorConv(ByVal Punkt As Object) As GrxCAD.Geometry.Vector3d
+    Public Shared Function MbaVectorConv(ByVal Punkt As Object) As ZwSoft.ZwCAD.Geometry.Vector3d
         
-        Return New GrxCAD.Geometry.Vector3d(CDbl(Punkt(0)), CDbl(Punkt(1)), CDbl(Punkt(2)))
+        Return New ZwSoft.ZwCAD.Geometry.Vector3d(CDbl(Punkt(0)), CDbl(Punkt(1)), CDbl(Punkt(2)))
         
     End Function
 	
 	''' <summary>
 	''' Drops Z.
 	''' </summary>
-	Public Shared Function Mba2DPointConv(ByVal Punkt As GrxCAD.Geometry.Point3d) As GrxCAD.Geometry.Point2d
+	Public Shared Function Mba2DPointConv(ByVal Punkt As ZwSoft.ZwCAD.Geometry.Point3d) As ZwSoft.ZwCAD.Geometry.Point2d
 		
-		Return New GrxCAD.Geometry.Point2d(Punkt.x, Punkt.y)
+		Return New ZwSoft.ZwCAD.Geometry.Point2d(Punkt.x, Punkt.y)
 		
 	End Function
 	
 	''' <summary>
 	''' Sets Z to 0.
 	''' </summary>
-	Public Shared Function Mba2DPointConv(ByVal Punkt As GrxCAD.Geometry.Point2d) As GrxCAD.Geometry.Point3d
+	Public Shared Function Mba2DPointConv(ByVal Punkt As ZwSoft.ZwCAD.Geometry.Point2d) As ZwSoft.ZwCAD.Geometry.Point3d
 		
-        Return New GrxCAD.Geometry.Point3d(Punkt.x, Punkt.y, 0)
+        Return New ZwSoft.ZwCAD.Geometry.Point3d(Punkt.x, Punkt.y, 0)
 		
 	End Function
 	
 	''' <summary>
 	''' Uses only the first two items of Punkt.
 	''' </summary>
-	Public Shared Function Mba2DPointConv(ByVal Punkt As Object) As GrxCAD.Geometry.Point2d
+	Public Shared Function Mba2DPointConv(ByVal Punkt As Object) As ZwSoft.ZwCAD.Geometry.Point2d
         
-        Return New GrxCAD.Geometry.Point2d(CDbl(Punkt(0)), CDbl(Punkt(1)))
+        Return New ZwSoft.ZwCAD.Geometry.Point2d(CDbl(Punkt(0)), CDbl(Punkt(1)))
         
     End Function
     
     ''' <summary>
     ''' The vector points from Start to ende.
     ''' </summary>
-    Public Shared Function MbaVector3d(Start As Point3d, ende As Point3d) As GrxCAD.Geometry.Vector3d
+    Public Shared Function MbaVector3d(Start As Point3d, ende As Point3d) As ZwSoft.ZwCAD.Geometry.Vector3d
       
             Return (ende - Start)
         

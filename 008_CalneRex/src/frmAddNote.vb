@@ -439,10 +439,10 @@ Public Class frmAddNote
         ''' Attaches to the running GstarCAD instance and matches the full path case-insensitively.
         ''' It also sets the shared Acad and AcDoc objects.
         ''' </summary>
-        Private Function CheckGcadDocument(ByVal Drawing As String) As GcadVbaLib.GcadDocument
-            Dim Doc As GcadVbaLib.GcadDocument
+        Private Function CheckGcadDocument(ByVal Drawing As String) As ZWCAD.ZcadDocument
+            Dim Doc As ZWCAD.ZcadDocument
             Dim i As Integer
-            Acad = GetObject(, "GCAD.Application")
+            Acad = GetObject(, "ZWCAD+.Application")
             For i = 0 To Acad.Documents.Count - 1
                 AcDoc = Acad.Documents(i)
                 If AcDoc.FullName.ToLower = Drawing.ToLower Then
@@ -461,8 +461,8 @@ Public Class frmAddNote
             Dim x As String
             Dim Attz As Array
             Dim Att As String
-            Dim ActDoc As GcadVbaLib.GcadDocument
-            Dim AcLay As GcadVbaLib.GcadLayout
+            Dim ActDoc As ZWCAD.ZcadDocument
+            Dim AcLay As ZWCAD.ZcadLayout
             Dim IdNum As Integer
             Dim LayAttr As String
             Dim NameIni As String
@@ -491,7 +491,7 @@ Public Class frmAddNote
                 End If
 
                 If FullFilename <> "" Then
-                    Acad = GetObject(, "GCAD.Application")
+                    Acad = GetObject(, "ZWCAD+.Application")
                     AcDoc = CheckGcadDocument(FullFilename)
                     ' Both branches rely on the opened or activated drawing becoming
                     ' ActiveDocument on the next lines.
@@ -508,7 +508,7 @@ Public Class frmAddNote
                         Dim DrOption As DataRow()
                         Dim BName As String
                         Dim LayName As String = ""
-                        Dim BlkRef As GcadVbaLib.GcadBlockReference = Nothing
+                        Dim BlkRef As ZWCAD.ZcadBlockReference = Nothing
                         Dim Tries As Integer
                         Dim AtRet As Object = Nothing
 

@@ -76,21 +76,21 @@ Public Class frmConvertUnit
 
             Cursor = Cursors.WaitCursor
 
-            Dim AcadApp As GcadVbaLib.GcadApplication
-            Dim doc As GcadVbaLib.GcadDocument
+            Dim AcadApp As ZWCAD.ZcadApplication
+            Dim doc As ZWCAD.ZcadDocument
 
             ' Attaches to a running instance. If none is running, the error reaches the outer
             ' Catch.
-            AcadApp = GetObject(, "GCAD.Application")
+            AcadApp = GetObject(, "ZWCAD+.Application")
 
             doc = AcadApp.ActiveDocument
 
             '"Bemassungen"
             If ListView1.Items(0).Checked Then
 
-                Dim dimTyBase As GcadVbaLib.GcadDimStyle = doc.ActiveDimStyle
+                Dim dimTyBase As ZWCAD.ZcadDimStyle = doc.ActiveDimStyle
 
-                For Each dimTy As GcadVbaLib.GcadDimStyle In doc.DimStyles
+                For Each dimTy As ZWCAD.ZcadDimStyle In doc.DimStyles
 
                     Dim DimTyName As String = dimTy.Name
 
@@ -129,7 +129,7 @@ Public Class frmConvertUnit
             '"Textstyles"
             If ListView1.Items(2).Checked Then
 
-                For Each textstyle As GcadVbaLib.GcadTextStyle In doc.TextStyles
+                For Each textstyle As ZWCAD.ZcadTextStyle In doc.TextStyles
 
                     If textstyle.Height > 0 Then
                         textstyle.Height = textstyle.Height * Fac
@@ -192,13 +192,13 @@ Public Class frmConvertUnit
             If ListView1.Items(4).Checked Then
 
                 'Tempäre Selection
-                Dim selSet As GcadVbaLib.GcadSelectionSet
+                Dim selSet As ZWCAD.ZcadSelectionSet
                 ' The set name must not already exist in SelectionSets. Deleting the set at the
                 ' end frees the name.
                 selSet = doc.SelectionSets.Add(TimeOfDay)
 
                 selSet.Clear()
-                selSet.Select(GcadVbaLib.GcSelect.gcSelectionSetAll)
+                selSet.Select(ZWCAD.ZcSelect.zcSelectionSetAll)
 
                 doc.SendCommand("_UCS _W ")
 
@@ -209,7 +209,7 @@ Public Class frmConvertUnit
                 basMitte(1) = 0
                 basMitte(2) = 0
 
-                Dim objTemp As GcadVbaLib.GcadEntity
+                Dim objTemp As ZWCAD.ZcadEntity
 
                 For Each objTemp In selSet
 

@@ -605,7 +605,7 @@ Public Class frmFileselect
     Private Sub StartNewFile(ByVal fPath As String, ByVal Profile As String, ByVal Template As String)
         ' This attaches to a running instance only. If none is running it throws, and
         ' UpdateDbFiles shows the error.
-        Dim Gap As GcadVbaLib.GcadApplication = CType(GetObject(, "GCAD.Application"), GcadVbaLib.GcadApplication)
+        Dim Gap As ZWCAD.ZcadApplication = CType(GetObject(, "ZWCAD+.Application"), ZWCAD.ZcadApplication)
 
         If Not Profile = "" Then
             Try

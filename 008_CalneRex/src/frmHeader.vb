@@ -1,4 +1,4 @@
-Imports GcadVbaLib
+Imports ZWCAD
 Public Class frmHeader
     ''' <summary>
     ''' This is the row whose mapping column the combo is currently editing.
@@ -151,11 +151,11 @@ Public Class frmHeader
 
     Private Sub ButtonReadAtt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonReadAtt.Click
         Dim OtherFI As System.IO.FileInfo
-        Dim ent As GcadBlockReference
-        Dim lay As GcadLayout
-        Dim oAtt As GcadAttributeReference
+        Dim ent As ZcadBlockReference
+        Dim lay As ZcadLayout
+        Dim oAtt As ZcadAttributeReference
         Dim pts(2) As Double
-        Dim oDoc As GcadDocument
+        Dim oDoc As ZcadDocument
         Dim arrAttributes As Array
         Dim newItem As ListViewItem
         If TextBoxDwgFile.Text = "" Then Exit Sub
@@ -169,7 +169,7 @@ Public Class frmHeader
             Threading.Thread.Sleep(1000)
             ' This attaches to the running GstarCAD instance. It sits outside the Try, so a
             ' failure here is not caught by the Catch below.
-            Common.Acad = GetObject(, "GCAD.Application")
+            Common.Acad = GetObject(, "ZWCAD+.Application")
             Try
                 oDoc = Common.Acad.ActiveDocument
                 lay = oDoc.Layouts(0)

@@ -1,5 +1,5 @@
 Imports System.IO
-Imports al = GcadVbaLib
+Imports al = ZWCAD
 
 ''' <summary>
 ''' Library dialog: builds a tree of main category, subcategories and drawings from g_obj_MD,
@@ -147,14 +147,14 @@ Public Class frmLib
 
     ' For Blockselect and preview 
     Public Sub BlockSelect()
-        Dim obAcad As al.GcadApplication
-        Dim oBlkRef As al.GcadBlockReference = Nothing
+        Dim obAcad As al.ZcadApplication
+        Dim oBlkRef As al.ZcadBlockReference = Nothing
         ' Attaches to an already running GCAD.Application; GetObject fails if none is running.
-        obAcad = CType(GetObject(, "GCAD.Application"), al.GcadApplication)
-        Dim oAcadObjects As al.GcadDocument = obAcad.ActiveDocument
+        obAcad = CType(GetObject(, "ZWCAD+.Application"), al.ZcadApplication)
+        Dim oAcadObjects As al.ZcadDocument = obAcad.ActiveDocument
         Dim VarPoint As Object = Nothing   ' First way to place the insert block
         Dim sObjName As String
-        Dim oblock As al.GcadBlock
+        Dim oblock As al.ZcadBlock
 
         Try
             oAcadObjects.Utility.GetEntity(oBlkRef, VarPoint, "Block wählen: ")
@@ -188,7 +188,7 @@ Public Class frmLib
                 Dim ent As Object
                 For Each ent In oblock
                     If ent.ObjectName = "AcDbBlockReference" Then
-                        Dim subblock As al.GcadBlockReference = ent
+                        Dim subblock As al.ZcadBlockReference = ent
                         Dim tagname As String = subblock.Name.ToUpper
                         If tagname = "TELVOVAN_DEF" Or tagname = "TELVOVAN_DEF2" Or tagname = "TELVOVAN_DEF3" Then
                             ' get the attribute from the subblock

@@ -1,11 +1,11 @@
-Imports GcadVbaLib
+Imports ZWCAD
 
 
 Partial Public Class frmSN
 	Dim PointFirst(2) As Double
 	Dim PointLast(2) As Double
 	Public Lage As String
-	Dim AcGruppe As GcadGroup
+	Dim AcGruppe As ZcadGroup
 	Public ind As Short
 	Dim xUpdate As Boolean = False
 	Private txErrInsertBlock As String = "Fehler beim Block-Einfügen"
@@ -47,11 +47,11 @@ Partial Public Class frmSN
 		Dim Sb1 As String = ""
 		Dim Sb2 As String = ""
 		Dim TextH As Double
-		Dim Block As GcadBlock
-		Dim Blockreference As GcadBlockReference
-		Dim Blockreference1 As GcadBlockReference
+		Dim Block As ZcadBlock
+		Dim Blockreference As ZcadBlockReference
+		Dim Blockreference1 As ZcadBlockReference
 		Dim Anzahl As Short
-		Dim E1(1) As GcadEntity
+		Dim E1(1) As ZcadEntity
 
 		TextH = TH
 		Anzahl = AcDoc.Blocks.Count
@@ -125,7 +125,7 @@ Partial Public Class frmSN
 			MsgBox(txErrInsertBlock)
 			Me.Close()
 		End Try
-		If AcDoc.ActiveSpace = GcActiveSpace.gcModelSpace Then
+		If AcDoc.ActiveSpace = ZcActiveSpace.zcModelSpace Then
 			' TextH scales the markers in X and Y, so the block geometry is drawn for unit text
 			' height.
 			Blockreference = AcDoc.ModelSpace.InsertBlock(PointFirst, Sb1, TextH, TextH, 1.0, 0.0)
@@ -134,14 +134,14 @@ Partial Public Class frmSN
 			Blockreference = AcDoc.PaperSpace.InsertBlock(PointFirst, Sb1, TextH, TextH, 1.0, 0.0)
 			Blockreference1 = AcDoc.PaperSpace.InsertBlock(PointLast, Sb2, TextH, TextH, 1.0, 0.0)
 		End If
-		Dim LayerVItxt As GcadLayer
+		Dim LayerVItxt As ZcadLayer
 		Try
 			' Layers.Item throws when the layer is missing, so the layer is created and styled
 			' only in that case.
 			LayerVItxt = AcDoc.Layers.Item("VI_TEXT")
 		Catch ex As Exception
 			LayerVItxt = AcDoc.Layers.Add("VI_TEXT")
-			LayerVItxt.color = CType(121, GcColor)
+			LayerVItxt.color = CType(121, ZcColor)
 			LayerVItxt.Linetype = "Continuous"
 		End Try
 		Blockreference.Layer = "VI_TEXT"
@@ -158,7 +158,7 @@ Partial Public Class frmSN
 
 		AcGruppe.AppendItems(E1)
 
-		AcDoc.Regen(GcRegenType.gcActiveViewport)
+		AcDoc.Regen(ZcRegenType.zcActiveViewport)
 	End Sub
 
 	Public Sub Main(ByVal L As String)
@@ -202,7 +202,7 @@ Partial Public Class frmSN
 	Public Function ACADINI()
 		On Error Resume Next
 
-		Acad = GetObject(, "GCAD.Application")
+		Acad = GetObject(, "ZWCAD+.Application")
 		If Err.Number Then
 			MsgBox(txAcadNotLoaded, MsgBoxStyle.Critical, txError)
 			Me.Close()
@@ -213,14 +213,14 @@ Partial Public Class frmSN
 	End Function
 
 	Public Function SchnittLinieZeichnen()
-		Dim AcPoly As GcadPolyline
+		Dim AcPoly As ZcadPolyline
 		Dim PointArray() As Double
-		Dim AcLayer As GcadLayer
+		Dim AcLayer As ZcadLayer
 		Dim PointFromDraw As Object = Nothing
 		Dim x As Short
 		Dim y As Short
 		Dim NextUpper As Short
-		Dim E1(0) As GcadEntity
+		Dim E1(0) As ZcadEntity
 
 		x = 0
 
@@ -266,7 +266,7 @@ Partial Public Class frmSN
 				Exit Do
 			End Try
 		Loop
-		If AcDoc.ActiveSpace = GcActiveSpace.gcModelSpace Then
+		If AcDoc.ActiveSpace = ZcActiveSpace.zcModelSpace Then
 			AcPoly = AcDoc.ModelSpace.AddPolyline(PointArray)
 		Else
 			AcPoly = AcDoc.PaperSpace.AddPolyline(PointArray)
@@ -278,7 +278,7 @@ Partial Public Class frmSN
 
 			Try
 				AcLayer = AcDoc.Layers.Add("VI_CENT")
-				AcLayer.color = CType(133, GcColor)
+				AcLayer.color = CType(133, ZcColor)
 				AcLayer.Linetype = "CENTER2"
 			Catch ex1 As Exception
 				MsgBox(Err.Description, MsgBoxStyle.SystemModal)

@@ -7,7 +7,6 @@ Imports ZwSoft.ZwCAD.EditorInput
 Imports ANT_Trans
 
 
-Namespace CalneRex
 
 Public Class MBACommands
 
@@ -37,12 +36,12 @@ Public Class MBACommands
 
 #Region "Misc commands"
 
-    <CommandMethod("MBA_Pfrieze")> _
+    <CommandMethod("MBA_Pfrieze"), CommandMethod("TELVOVAN_Pfrieze")> _
     Public Sub mbapfrieze()
         basCADComDotNET.PFrieze()
     End Sub
 
-    <CommandMethod("MBA_Punfrieze")> _
+    <CommandMethod("MBA_Punfrieze"), CommandMethod("TELVOVAN_Punfrieze")> _
     Public Sub mbapthaw()
         basCADComDotNET.PThaw()
     End Sub
@@ -405,7 +404,7 @@ Public Class MBACommands
         Common.PsDim(0)
     End Sub
 
-    <CommandMethod("MBA_PSDIMMAKE")> _
+    <CommandMethod("MBA_PSDIMMAKE"), CommandMethod("TELVOVAN_PSDIMMAKE")> _
     Public Sub mba_psdimmake()
         If CheckRegistration(3, False) = False Then Exit Sub
 
@@ -427,7 +426,7 @@ Public Class MBACommands
 
     '+++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
 
-    <CommandMethod("MBA_VPMAKE")> _
+    <CommandMethod("MBA_VPMAKE"), CommandMethod("TELVOVAN_VPMAKE")> _
     Public Sub mba_vpmake()
         Dim ed As Editor = ZwSoft.ZwCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor
         If CheckRegistration(3, False) = False Then Exit Sub
@@ -558,7 +557,7 @@ Public Class MBACommands
         End Try
     End Sub
 
-    <CommandMethod("MBA_LAYOUTS")> _
+    <CommandMethod("MBA_LAYOUTS"), CommandMethod("TELVOVAN_LAYOUTS")> _
     Public Sub Layouts()
         Dim ed As Editor = ZwSoft.ZwCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor
         If CheckRegistration(3, False) = False Then Exit Sub
@@ -620,7 +619,7 @@ Public Class MBACommands
         End Try
     End Sub
 
-    <CommandMethod("MBA_OBJEXPLORER")> _
+    <CommandMethod("MBA_OBJEXPLORER"), CommandMethod("TELVOVAN_OBJEXPLORER")> _
     Public Sub ObjectExplorer()
         Dim ed As Editor = ZwSoft.ZwCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor
         If CheckRegistration(3, False) = False Then Exit Sub
@@ -673,7 +672,7 @@ Public Class MBACommands
         End Try
     End Sub
 
-    <CommandMethod("MBA_LAYERS")> _
+    <CommandMethod("MBA_LAYERS"), CommandMethod("TELVOVAN_LAYERS")> _
     Public Sub MBALayers()
         Dim ed As Editor = ZwSoft.ZwCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor
         If CheckRegistration(3, False) = False Then Exit Sub
@@ -917,7 +916,7 @@ Public Class MBACommands
     End Sub
 
 
-    <CommandMethod("MBA_Macromanager")> _
+    <CommandMethod("MBA_Macromanager"), CommandMethod("TELVOVAN_Macromanager")> _
     Public Sub MBA_Macromanager()
         Dim ed As Editor = ZwSoft.ZwCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor
         If CheckRegistration(2, False) = False Then Exit Sub
@@ -1010,7 +1009,7 @@ Public Class MBACommands
         End Try
     End Sub
 
-    <CommandMethod("MBA_Frame")> _
+    <CommandMethod("MBA_Frame"), CommandMethod("TELVOVAN_Frame")> _
     Public Sub MBA_Frame()
         Dim ed As Editor = ZwSoft.ZwCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor
         If CheckRegistration(1, False) = False Then Exit Sub
@@ -1353,4 +1352,3 @@ Public Class MBACommands
 
 End Class
 
-End Namespace

@@ -14,12 +14,10 @@ Imports System.Windows.Forms
 Imports System.Threading
 Imports System.Reflection
 Imports System.Environment
-Imports CalneRex.CalneRex.TELVOVANPlugin
 
-<Assembly: ExtensionApplication(GetType(CalneRex.CalneRex.TELVOVANPlugin))> 
-<Assembly: CommandClass(GetType(CalneRex.CalneRex.TELVOVANPlugin))>
+<Assembly: ExtensionApplication(GetType(CalneRex.TELVOVANPlugin))> 
+<Assembly: CommandClass(GetType(CalneRex.MBACommands))>
 
-Namespace CalneRex
 Public Class TELVOVANPlugin
     Implements IExtensionApplication
     Public WithEvents Timer1 As System.Windows.Forms.Timer
@@ -47,6 +45,9 @@ Public Class TELVOVANPlugin
 
     Public Sub Initialize() Implements ZwSoft.ZwCAD.Runtime.IExtensionApplication.Initialize
         System.Diagnostics.Debug.Print("Initialize TELVOVAN")
+        ' The program reads and writes German dates (dd.MM.yyyy) and numbers, as on the machines it was made for.
+        System.Globalization.CultureInfo.DefaultThreadCurrentCulture = New System.Globalization.CultureInfo("de-DE")
+        System.Threading.Thread.CurrentThread.CurrentCulture = System.Globalization.CultureInfo.DefaultThreadCurrentCulture
 
 
         Translate()
@@ -58,6 +59,7 @@ Public Class TELVOVANPlugin
         ' A Windows Forms timer raises Tick on the UI thread, here every 500 ms.
         Timer1 = New System.Windows.Forms.Timer
         Timer1.Interval = 500
+        Timer1.Start()
         Start()
 
 
@@ -69,4 +71,3 @@ Public Class TELVOVANPlugin
 
 End Class
 
-End Namespace
