@@ -63,7 +63,6 @@ Partial Class transLang
         '
         'StatusStrip1
         '
-        Me.StatusStrip1.BackColor = System.Drawing.Color.Transparent
         Me.StatusStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripStatusLabel1})
         Me.StatusStrip1.Location = New System.Drawing.Point(0, 389)
         Me.StatusStrip1.Name = "StatusStrip1"
@@ -91,6 +90,7 @@ Partial Class transLang
         '
         'ToolStripContainer1.TopToolStripPanel
         '
+        Me.ToolStripContainer1.TopToolStripPanel.AutoSize = False 'Mono sizes an auto-sized panel to one row
         Me.ToolStripContainer1.TopToolStripPanel.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.ToolStripContainer1.TopToolStripPanel.Controls.Add(Me.MenuStrip1)
         Me.ToolStripContainer1.TopToolStripPanel.Controls.Add(Me.ToolStrip1)
@@ -232,6 +232,7 @@ Partial Class transLang
         '
         Me.ToolStripTextBoxFilter.Name = "ToolStripTextBoxFilter"
         Me.ToolStripTextBoxFilter.Size = New System.Drawing.Size(140, 25)
+        Me.ToolStripTextBoxFilter.TextBox.MinimumSize = New System.Drawing.Size(140, 0) 'Mono sizes the box to its text
         '
         'ToolStripButtonFilter
         '

@@ -54,6 +54,7 @@ Public Class transLang
     Public Sub Start(ByVal sender)
         RsXml = New DataSet("RsXml")        'Define new DataSet even if ich has no records
         dgSource = New BindingSource        'Definedatasource for datagridview
+        Dim hGrid As IntPtr = DataGridView1.Handle  'Mono makes the columns anew when the grid's handle is made
         If L < 3 Then L = 3
 
         'xmlPath Bestimmen   - did we call with a specific user function? 
@@ -281,6 +282,7 @@ Public Class transLang
         If Not dgSource Is Nothing Then
             Try
                 dgSource.DataSource = RsXml.Tables("Dialog")
+                DataGridView1.DataSource = Nothing      'Mono binds the new table's columns only on a new DataSource
                 DataGridView1.DataSource = dgSource
 
                 If DataGridView1.Columns.Count > 0 Then
