@@ -44,7 +44,7 @@ Friend Module Tables
         Dim file As String = Path.Combine(Home, "Own.xml")
         WriteTable(file, {"German", "English"},
                    {"Language", "", "byCode", "Deutsch", "English"},
-                   {"MainForm", "TX_transLang", "Language settings", "Spracheinstellungen", "Language settings"},
+                   {"MainForm", "TX_transLang", "Language settings", "Spracheinstellungen", "Languages"},
                    {"transLang.transLang", "VA_txTotal", "Total Records", "Datensätze gesamt", "Total"},
                    {"transLang.transLang", "VA_txVisible", "Records visible", "sichtbar", "visible"},
                    {"transLang.transLang", "VA_txSave", "Save changed records?", "Geänderte Datensätze speichern?", Nothing},

@@ -87,6 +87,7 @@ Public Class transLang
         ' The combo and the dialog texts must be ready before ShowDialog, which blocks until the
         ' form closes.
         MyLanguage()
+        Prog = sender                       'Save translates the caller anew
         Me.ShowDialog()
 
     End Sub
@@ -284,6 +285,7 @@ Public Class transLang
                 dgSource.DataSource = RsXml.Tables("Dialog")
                 DataGridView1.DataSource = Nothing      'Mono binds the new table's columns only on a new DataSource
                 DataGridView1.DataSource = dgSource
+                AddHandler RsXml.Tables("Dialog").Columns.CollectionChanged, AddressOf TableColumnsChanged
 
                 If DataGridView1.Columns.Count > 0 Then
                     DataGridView1.Columns(0).Width = 30
@@ -308,6 +310,18 @@ Public Class transLang
 
             End Try
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Mono's grid keeps its old columns (whose cells read by position) when the shown table gains or loses a
+    ''' column: bind it anew, with ID, Module, Component and Original read-only as when the table was loaded.
+    ''' </summary>
+    Private Sub TableColumnsChanged(ByVal sender As Object, ByVal e As System.ComponentModel.CollectionChangeEventArgs)
+        DataGridView1.DataSource = Nothing
+        DataGridView1.DataSource = dgSource
+        For i As Integer = 0 To Math.Min(3, DataGridView1.Columns.Count - 1)
+            DataGridView1.Columns(i).ReadOnly = True
+        Next
     End Sub
 
     Private Sub ReadDialog()
@@ -786,7 +800,7 @@ Public Class transLang
             RsXml.WriteXml(xmlPath, XmlWriteMode.WriteSchema)
         End If
         ChangedSomething = False
-        If Not Prog Is Nothing Then SearchControl(Prog)
+        If Not Prog Is Nothing Then Init(myLang, Prog, xmlPath)  'in the user's language; Init tells controls from other objects
 
     End Sub
 
