@@ -6,10 +6,10 @@ namespace ZWCAD
     using System.Runtime.InteropServices;
 
     /// <summary>
-    /// Embedded interop type: the GUID and DispIds must match the ZWCAD type library exactly, since
+    /// Interop type: the GUID and DispIds must match the ZWCAD type library exactly, since
     /// calls are dispatched by these numbers, not by member names.
     /// </summary>
-    [ComImport, TypeIdentifier, Guid("1F0BDC7C-A414-4A46-A4D6-AC2A6F8FC375")]
+    [ComImport, Guid("1F0BDC7C-A414-4A46-A4D6-AC2A6F8FC375")]
     public interface IZcadObject
     {
         /// <summary>
@@ -21,11 +21,11 @@ namespace ZWCAD
     }
 
     /// <summary>
-    /// TypeIdentifier ties this local enum to the type library's own type, so values cross the COM
+    /// This enum stands for the type library's own type, so values cross the COM
     /// boundary as the same integers; members may be listed in any order, but each value must stay
     /// as declared.
     /// </summary>
-    [Guid("8B2FC4C2-FBF3-4A41-809C-A98DBCF45E5D"), TypeIdentifier("e960fd67-6402-4514-b8e9-8245b86649cf", "ZWCAD.ZCAD_COLOR")]
+    [Guid("8B2FC4C2-FBF3-4A41-809C-A98DBCF45E5D")]
     public enum ZCAD_COLOR
     {
         zcByBlock = 0,
@@ -47,14 +47,14 @@ namespace ZWCAD
     /// Paper space is 0 and model space is 1, so a default or zero-initialised value means paper
     /// space, not model space.
     /// </summary>
-    [Guid("918A27ED-8350-422F-9BD0-DB75EC0E4F0F"), TypeIdentifier("e960fd67-6402-4514-b8e9-8245b86649cf", "ZWCAD.ZcActiveSpace")]
+    [Guid("918A27ED-8350-422F-9BD0-DB75EC0E4F0F")]
     public enum ZcActiveSpace
     {
         zcModelSpace = 1,
         zcPaperSpace = 0
     }
 
-    [Guid("6C96CBEC-1D4C-4542-969B-86F669FEC6C9"), TypeIdentifier("e960fd67-6402-4514-b8e9-8245b86649cf", "ZWCAD.ZcAttachmentPoint")]
+    [Guid("6C96CBEC-1D4C-4542-969B-86F669FEC6C9")]
     public enum ZcAttachmentPoint
     {
         /// <summary>
@@ -76,7 +76,7 @@ namespace ZWCAD
     /// Attribute modes are bit flags and may be combined with a bitwise OR, for example Invisible
     /// plus Constant gives 3; Normal is 0 and so means no flag set.
     /// </summary>
-    [Guid("55A55AB0-C6AD-4CCF-A3DD-D71A72A452D1"), TypeIdentifier("e960fd67-6402-4514-b8e9-8245b86649cf", "ZWCAD.ZcAttributeMode")]
+    [Guid("55A55AB0-C6AD-4CCF-A3DD-D71A72A452D1")]
     public enum ZcAttributeMode
     {
         zcAttributeModeConstant = 2,
@@ -88,7 +88,7 @@ namespace ZWCAD
         zcAttributeModeVerify = 4
     }
 
-    [TypeIdentifier("e960fd67-6402-4514-b8e9-8245b86649cf", "ZWCAD.ZcCellAlignment"), Guid("878812BC-D268-41E9-9292-4704BCA8730A")]
+    [Guid("878812BC-D268-41E9-9292-4704BCA8730A")]
     public enum ZcCellAlignment
     {
         zcBottomCenter = 8,
@@ -102,7 +102,7 @@ namespace ZWCAD
         zcTopRight = 3
     }
 
-    [TypeIdentifier("e960fd67-6402-4514-b8e9-8245b86649cf", "ZWCAD.ZcCellType"), Guid("E397177C-369B-4C7B-ABD0-20F948D8BAB0")]
+    [Guid("E397177C-369B-4C7B-ABD0-20F948D8BAB0")]
     public enum ZcCellType
     {
         zcBlockCell = 2,
@@ -114,7 +114,7 @@ namespace ZWCAD
     /// Same values as ZCAD_COLOR, but a separate type; converting between them needs an explicit
     /// cast.
     /// </summary>
-    [Guid("91655BE6-318D-4F17-AB1A-17A90FDB02D5"), TypeIdentifier("e960fd67-6402-4514-b8e9-8245b86649cf", "ZWCAD.ZcColor")]
+    [Guid("91655BE6-318D-4F17-AB1A-17A90FDB02D5")]
     public enum ZcColor
     {
         zcBlue = 5,
@@ -128,7 +128,7 @@ namespace ZWCAD
         zcYellow = 2
     }
 
-    [TypeIdentifier("e960fd67-6402-4514-b8e9-8245b86649cf", "ZWCAD.ZcCoordinateSystem"), Guid("047C68C9-6BB0-498D-AC16-F6C441F1A91C")]
+    [Guid("047C68C9-6BB0-498D-AC16-F6C441F1A91C")]
     public enum ZcCoordinateSystem
     {
         zcDisplayDCS = 2,
@@ -138,7 +138,7 @@ namespace ZWCAD
         zcWorld = 0
     }
 
-    [Guid("9D21FC53-EFC1-4337-91FA-2241ECCB360B"), TypeIdentifier("e960fd67-6402-4514-b8e9-8245b86649cf", "ZWCAD.ZcExtendOption")]
+    [Guid("9D21FC53-EFC1-4337-91FA-2241ECCB360B")]
     public enum ZcExtendOption
     {
         /// <summary>
@@ -150,7 +150,7 @@ namespace ZWCAD
         zcExtendThisEntity = 1
     }
 
-    [Guid("6EAEA175-606B-4C10-A37C-13BF7C560F42"), TypeIdentifier("e960fd67-6402-4514-b8e9-8245b86649cf", "ZWCAD.ZcHatchStyle")]
+    [Guid("6EAEA175-606B-4C10-A37C-13BF7C560F42")]
     public enum ZcHatchStyle
     {
         zcHatchStyleIgnore = 2,
@@ -158,7 +158,7 @@ namespace ZWCAD
         zcHatchStyleOuter = 1
     }
 
-    [TypeIdentifier("e960fd67-6402-4514-b8e9-8245b86649cf", "ZWCAD.ZcLeaderType"), Guid("799452AA-AC81-491C-A086-9403B70A20C6")]
+    [Guid("799452AA-AC81-491C-A086-9403B70A20C6")]
     public enum ZcLeaderType
     {
         /// <summary>
@@ -170,7 +170,7 @@ namespace ZWCAD
         zcSplineWithArrow = 3
     }
 
-    [Guid("ACE4C627-318E-46B3-B7C4-1293883A7366"), TypeIdentifier("e960fd67-6402-4514-b8e9-8245b86649cf", "ZWCAD.ZcPlotPaperUnits")]
+    [Guid("ACE4C627-318E-46B3-B7C4-1293883A7366")]
     public enum ZcPlotPaperUnits
     {
         zcInches = 0,
@@ -178,14 +178,14 @@ namespace ZWCAD
         zcPixels = 2
     }
 
-    [TypeIdentifier("e960fd67-6402-4514-b8e9-8245b86649cf", "ZWCAD.ZcRegenType"), Guid("F270F984-F927-414F-BA3E-22A2DC3358BF")]
+    [Guid("F270F984-F927-414F-BA3E-22A2DC3358BF")]
     public enum ZcRegenType
     {
         zcActiveViewport = 0,
         zcAllViewports = 1
     }
 
-    [Guid("F25593CC-073C-48BC-A4C0-2F9039E51E70"), TypeIdentifier("e960fd67-6402-4514-b8e9-8245b86649cf", "ZWCAD.ZcSelect")]
+    [Guid("F25593CC-073C-48BC-A4C0-2F9039E51E70")]
     public enum ZcSelect
     {
         /// <summary>
@@ -204,7 +204,7 @@ namespace ZWCAD
     /// <summary>
     /// Item is the default member, so the indexer and Item call the same DispId 0.
     /// </summary>
-    [DefaultMember("Item"), Guid("5B43C7B6-D462-41FD-8BCF-60CC14462A85"), ComImport, TypeIdentifier]
+    [DefaultMember("Item"), Guid("5B43C7B6-D462-41FD-8BCF-60CC14462A85"), ComImport]
     public interface IZcadPaperSpace : IZcadBlock
     {
         [DispId(0)][return: MarshalAs(UnmanagedType.Interface)]
@@ -221,7 +221,7 @@ namespace ZWCAD
         ZcadBlockReference InsertBlock([In, MarshalAs(UnmanagedType.Struct)] object InsertionPoint, [In, MarshalAs(UnmanagedType.BStr)] string Name, [In] double Xscale, [In] double Yscale, [In] double Zscale, [In] double Rotation, [MarshalAs(UnmanagedType.Struct), In, Optional] object Password);
     }
 
-    [Guid("F70DECBD-526A-4502-A1D8-F5D4CDF3C51B"), ComImport, TypeIdentifier]
+    [Guid("F70DECBD-526A-4502-A1D8-F5D4CDF3C51B"), ComImport]
     public interface IZcadUtility
     {
         /// <summary>
@@ -249,7 +249,7 @@ namespace ZWCAD
         void GetEntity([MarshalAs(UnmanagedType.IDispatch)] out object Object, [MarshalAs(UnmanagedType.Struct)] out object PickedPoint, [MarshalAs(UnmanagedType.Struct), Optional, In] object Prompt);
     }
 
-    [DefaultMember("Item"), Guid("BE8E8235-1705-4CD1-9F6C-7F9F571DE996"), ComImport, TypeIdentifier]
+    [DefaultMember("Item"), Guid("BE8E8235-1705-4CD1-9F6C-7F9F571DE996"), ComImport]
     public interface IZcadSelectionSet : IEnumerable
     {
         [DispId(0)][return: MarshalAs(UnmanagedType.Interface)]
