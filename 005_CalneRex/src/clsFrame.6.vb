@@ -28,10 +28,10 @@ Partial Public Class clsFrame
         ' Width, height and divisions are saved only in corner mode. In boundary mode they come
         ' from the boundary and are forced to 1.
         If Me.txtPoint1.Text = "1" Then
-            basRegistry.Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\RaBreite") = txtBreite.Text
-            basRegistry.Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\RaHoehe") = txtHoehe.Text
-            basRegistry.Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\TeH") = txtTeilungH.Text
-            basRegistry.Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\TeV") = txtTeilungV.Text
+            basRegistry.set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\RaBreite", txtBreite.Text)
+            basRegistry.set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\RaHoehe", txtHoehe.Text)
+            basRegistry.set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\TeH", txtTeilungH.Text)
+            basRegistry.set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\TeV", txtTeilungV.Text)
         End If
 
         ' P1b holds the corner of the previous draw. Drawing again at the same point asks first,
@@ -254,9 +254,9 @@ Partial Public Class clsFrame
     Private Sub ChkClose_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChkClose.CheckedChanged
         If ChkClose.Checked Then
             ' The close option is stored as "1" or "0".
-            basRegistry.Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\Close") = "1"
+            basRegistry.set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\Close", "1")
         Else
-            basRegistry.Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\Close") = "0"
+            basRegistry.set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\Close", "0")
         End If
     End Sub
 
@@ -346,10 +346,10 @@ Partial Public Class clsFrame
 
     Private Sub btnScriptSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnScriptSave.Click
         If Me.txtPoint1.Text = "1" Then
-            basRegistry.Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\RaBreite") = txtBreite.Text
-            basRegistry.Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\RaHoehe") = txtHoehe.Text
-            basRegistry.Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\TeH") = txtTeilungH.Text
-            basRegistry.Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\TeV") = txtTeilungV.Text
+            basRegistry.set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\RaBreite", txtBreite.Text)
+            basRegistry.set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\RaHoehe", txtHoehe.Text)
+            basRegistry.set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\TeH", txtTeilungH.Text)
+            basRegistry.set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\TeV", txtTeilungV.Text)
         End If
         btnToggle_Click(Nothing, Nothing)
         CreateScript(0)

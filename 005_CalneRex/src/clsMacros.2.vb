@@ -2,7 +2,6 @@ Imports System.IO
 Imports Microsoft.Win32
 Imports CALDATEC_TELVOVAN
 Imports CALDATEC_TELVOVAN.clsWindows
-Imports ZwSoft.ZWCAD
 Imports ZwSoft.ZwCAD.Runtime
 
 Partial Public Class clsMacros

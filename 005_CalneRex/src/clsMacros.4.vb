@@ -120,7 +120,7 @@ Partial Public Class clsMacros
 
     End Sub
 
-    Private Sub btnDrag_MouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub btnDrag_MouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles btnDrag.MouseMove
         ' A drag starts only while the left button is held. Afterwards Execute is shown again and
         ' File1 is cleared, so the next drag needs a new ExecuteMacro.
         If Me.MouseButtons = Windows.Forms.MouseButtons.Left Then
@@ -292,55 +292,55 @@ Partial Public Class clsMacros
     End Sub
 
 #Region "Toolbarevents"
-    Private Sub FoldersToolStripButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub FoldersToolStripButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles FoldersToolStripButton.Click
         ToggleFoldersVisible()
     End Sub
 
-    Private Sub ListToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ListToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListToolStripMenuItem.Click
         SetView(System.Windows.Forms.View.List)
     End Sub
 
-    Private Sub DetailsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub DetailsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DetailsToolStripMenuItem.Click
         SetView(System.Windows.Forms.View.Details)
     End Sub
 
-    Private Sub LargeIconsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub LargeIconsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LargeIconsToolStripMenuItem.Click
         SetView(System.Windows.Forms.View.LargeIcon)
     End Sub
 
-    Private Sub SmallIconsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub SmallIconsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SmallIconsToolStripMenuItem.Click
         SetView(System.Windows.Forms.View.SmallIcon)
     End Sub
 
-    Private Sub TileToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TileToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TileToolStripMenuItem.Click
         SetView(System.Windows.Forms.View.Tile)
     End Sub
 
-    Private Sub btnNewCategory_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnNewCategory_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNewCategory.Click
         AddCategory()
     End Sub
 
-    Private Sub btnNewFolder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnNewFolder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNewFolder.Click
         AddFolder()
     End Sub
 
-    Private Sub btnNewDoc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnNewDoc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNewDoc.Click
         AddDocument()
     End Sub
 
-    Private Sub btnCreateDoc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnCreateDoc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCreateDoc.Click, mnuNewScript.Click
         CreateScript()
     End Sub
 
-    Private Sub btnNewMacro_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnNewMacro_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNewMacro.Click
         AddMacro()
     End Sub
 
-    Private Sub btnCopyMacro_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnCopyMacro_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCopyMacro.Click
         CopyMacro()
     End Sub
 
-    Private Sub btnDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDelete.Click
 
         If ListView.SelectedItems.Count > 0 Then
             ' When CheckLocked returns True, nothing is deleted.
@@ -353,17 +353,17 @@ Partial Public Class clsMacros
         End If
     End Sub
 
-    Private Sub btnExecute_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnExecute_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExecute.Click
         ExecuteMacro()
     End Sub
 
-    Private Sub btnXmlCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnXmlCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnXmlCancel.Click
         btnXmlCancel.Visible = False
         btnXmlSend.Visible = False
         btnExecute.Visible = True
     End Sub
 
-    Private Sub btnInputCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnInputCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnInputCancel.Click
         txtInput.Text = ""
         txtInput.Visible = False
         btnInputSave.Visible = False
@@ -371,7 +371,7 @@ Partial Public Class clsMacros
         btnExecute.Visible = True
     End Sub
 
-    Private Sub btnInputSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnInputSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnInputSave.Click
         If txtInput.Text <> "" Then
             AddDocument(txtInput.Text)
             ' SaveOK is set by AddDocument. On failure the input box stays open so the name can be
@@ -386,7 +386,7 @@ Partial Public Class clsMacros
         End If
     End Sub
 
-    Private Sub btnXmlSend_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnXmlSend_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnXmlSend.Click
         Dim nMacroID As Integer
         Dim XmlFile As String
 
@@ -470,7 +470,7 @@ Partial Public Class clsMacros
         dgDataBindingSource.Filter = String.Format("MacroID = 0")
     End Sub
 
-    Private Sub ListView_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ListView_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListView.Click
     End Sub
 
     Private Sub Listview_ActiveItem()
@@ -556,7 +556,7 @@ Partial Public Class clsMacros
 
     End Sub
 
-    Private Sub ListView_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ListView_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListView.DoubleClick
         Dim strDatei As String
 
         Dim nMacroID As Integer = Convert.ToInt16(ListView.SelectedItems(0).SubItems(2).Text)
@@ -581,14 +581,14 @@ Partial Public Class clsMacros
         End If
     End Sub
 
-    Private Sub ListView_ItemDrag(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ItemDragEventArgs)
+    Private Sub ListView_ItemDrag(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ItemDragEventArgs) Handles ListView.ItemDrag
         ' The drag data is the ListViewItem object itself, unlike ExecuteDrag, which drags a
         ' FileDrop list of paths.
         DoDragDrop(e.Item, DragDropEffects.Move)
 
     End Sub
 
-    Private Sub ListView_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub ListView_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ListView.KeyUp
         'Processing of Keysctroke to the Listviewitems
         Dim drNode As TreeNode = TreeView.SelectedNode
 
@@ -601,13 +601,13 @@ Partial Public Class clsMacros
         End If
     End Sub
 
-    Private Sub ListView_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub ListView_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ListView.MouseClick
         If e.Button = System.Windows.Forms.MouseButtons.Right Then
             ContextMenuStrip2.Show(MousePosition)
         End If
     End Sub
 
-    Private Sub ListView_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ListView_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListView.SelectedIndexChanged
         Dim icounter As Integer
 
         ' GreyItem holds the items highlighted by the previous selection. Errors while resetting

@@ -158,13 +158,13 @@ Partial Public Class clsMacros
     ''' Both grid events go through the LostFocus handler, so every finished edit is written to
     ''' the XML file.
     ''' </summary>
-    Private Sub DataGridView1_CellEndEdit(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs)
+    Private Sub DataGridView1_CellEndEdit(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView1.CellEndEdit
         DataGridView1_LostFocus(Nothing, Nothing)
     End Sub
-    Private Sub DataGridView1_CellLeave(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs)
+    Private Sub DataGridView1_CellLeave(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView1.CellLeave
         DataGridView1_LostFocus(Nothing, Nothing)
     End Sub
-    Private Sub DataGridView1_LostFocus(sender As Object, e As EventArgs)
+    Private Sub DataGridView1_LostFocus(sender As Object, e As EventArgs) Handles DataGridView1.LostFocus
         ' OnWorking is set while a bulk delete runs, so grid edits and focus changes do not
         ' save in the middle of it; the delete saves once when it is done.
         If OnWorking = False Then
@@ -188,11 +188,11 @@ Partial Public Class clsMacros
         xAKAD.ActiveDocument.Activate()
     End Sub
 
-    Private Sub btnGridviewAdd_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub btnGridviewAdd_Click(sender As System.Object, e As System.EventArgs) Handles btnGridviewAdd.Click
         AddRecord()
     End Sub
 
-    Private Sub btnGridViewDelete_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub btnGridViewDelete_Click(sender As System.Object, e As System.EventArgs) Handles btnGridViewDelete.Click
         If DataGridView1.SelectedRows.Count > 0 Then
             Try
                 OnWorking = True
@@ -231,7 +231,7 @@ Partial Public Class clsMacros
 
     End Sub
 
-    Private Sub ComboBox1_DropDown(sender As Object, e As System.EventArgs)
+    Private Sub ComboBox1_DropDown(sender As Object, e As System.EventArgs) Handles ComboBox1.DropDown
         ' Only a docked palette set gets KeepFocus while the list is open; a floating one is
         ' left unchanged.
         If Not basInit.psMacro.Dock.Equals(ZwSoft.ZwCAD.Windows.DockSides.None) Then
@@ -239,13 +239,13 @@ Partial Public Class clsMacros
         End If
     End Sub
 
-    Private Sub ComboBox1_DropDownClosed(sender As Object, e As System.EventArgs)
+    Private Sub ComboBox1_DropDownClosed(sender As Object, e As System.EventArgs) Handles ComboBox1.DropDownClosed
         If Not basInit.psMacro.Dock.Equals(ZwSoft.ZwCAD.Windows.DockSides.None) Then
             basInit.psMacro.KeepFocus = False
         End If
     End Sub
 
-    Private Sub ComboBox1_SelectedIndexChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub ComboBox1_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles ComboBox1.SelectedIndexChanged
         If m_dts_Category Is Nothing = False Then
 
 
@@ -256,29 +256,29 @@ Partial Public Class clsMacros
                     ' that is kept in Category and in the registry.
                     If m_dts_Category.Tables(0).Rows(i).Item(1) = ComboBox1.SelectedItem Then
                         Category = m_dts_Category.Tables(0).Rows(i).Item(0).ToString
-                        Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\Category") = Category
+                        set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\Category", Category)
                         Fill_SubCategory(Category, SubCategory)
                         ' This is written after Fill_SubCategory, so the stored value is
                         ' whatever SubCategory holds once the subcategory list has been
                         ' refilled.
-                        Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\SubCategory") = SubCategory
+                        set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\SubCategory", SubCategory)
                     End If
                 Next
             End If
         End If
     End Sub
-    Private Sub ComboBox2_DropDown(sender As Object, e As System.EventArgs)
+    Private Sub ComboBox2_DropDown(sender As Object, e As System.EventArgs) Handles ComboBox2.DropDown
         If Not basInit.psMacro.Dock.Equals(ZwSoft.ZwCAD.Windows.DockSides.None) Then
             basInit.psMacro.KeepFocus = True
         End If
     End Sub
 
-    Private Sub ComboBox2_DropDownClosed(sender As Object, e As System.EventArgs)
+    Private Sub ComboBox2_DropDownClosed(sender As Object, e As System.EventArgs) Handles ComboBox2.DropDownClosed
         If Not basInit.psMacro.Dock.Equals(ZwSoft.ZwCAD.Windows.DockSides.None) Then
             basInit.psMacro.KeepFocus = False
         End If
     End Sub
-    Private Sub ComboBox2_SelectedIndexChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub ComboBox2_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles ComboBox2.SelectedIndexChanged
         If m_dts_SubCategory Is Nothing = False Then
 
 
@@ -286,7 +286,7 @@ Partial Public Class clsMacros
                 For i As Long = 0 To m_dts_SubCategory.Tables(0).Rows.Count - 1 Step 1
                     If m_dts_SubCategory.Tables(0).Rows(i).Item(1) = ComboBox2.SelectedItem Then
                         SubCategory = m_dts_SubCategory.Tables(0).Rows(i).Item(0).ToString
-                        Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\SubCategory") = SubCategory
+                        set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\SubCategory", SubCategory)
 
                     End If
                 Next
@@ -408,7 +408,7 @@ Partial Public Class clsMacros
         PictureBox1.SizeMode = PictureBoxSizeMode.Zoom
     End Sub
 
-    Private Sub SplitContainer1_SplitterMoved(sender As Object, e As System.Windows.Forms.SplitterEventArgs)
+    Private Sub SplitContainer1_SplitterMoved(sender As Object, e As System.Windows.Forms.SplitterEventArgs) Handles SplitContainer1.SplitterMoved
         ' Splitter moves are saved only after AllLoaded is set, so layout changes during
         ' startup do not overwrite the stored positions.
         If AllLoaded = True Then
@@ -416,7 +416,7 @@ Partial Public Class clsMacros
         End If
     End Sub
 
-    Private Sub SplitContainer2_SplitterMoved(sender As Object, e As System.Windows.Forms.SplitterEventArgs)
+    Private Sub SplitContainer2_SplitterMoved(sender As Object, e As System.Windows.Forms.SplitterEventArgs) Handles SplitContainer2.SplitterMoved
         If AllLoaded = True Then
             SaveWinSettings()
         End If
@@ -454,15 +454,15 @@ Partial Public Class clsMacros
         End If
     End Sub
 
-    Private Sub txtBBezeichnung_LostFocus(sender As Object, e As System.EventArgs)
+    Private Sub txtBBezeichnung_LostFocus(sender As Object, e As System.EventArgs) Handles txtBBezeichnung.LostFocus
         ListView_dbUpdate(, txtBBezeichnung.Text)
     End Sub
 
-    Private Sub txtBDatei_LostFocus(sender As Object, e As System.EventArgs)
+    Private Sub txtBDatei_LostFocus(sender As Object, e As System.EventArgs) Handles txtBDatei.LostFocus
         ListView_dbUpdate(txtBDatei.Text)
     End Sub
 
-    Private Sub txtBDatei_TextChanged(sender As Object, e As System.EventArgs)
+    Private Sub txtBDatei_TextChanged(sender As Object, e As System.EventArgs) Handles txtBDatei.TextChanged
         ' The file name is limited to 50 characters. The text is cut back before the warning,
         ' and focus returns so the user can correct it.
         If txtBDatei.Text.Length > 50 Then

@@ -47,7 +47,7 @@ Partial Public Class clsMacros
     'CAD Events -- over the main application - actions occour with it's documents
     Public WithEvents cev As CADEvents
 
-    Private Sub clsMacros_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub clsMacros_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Leave
 
 
     End Sub
@@ -56,7 +56,7 @@ Partial Public Class clsMacros
     ''' Loads the panel in numbered steps. After each completed step the registry value lastStep is
     ''' overwritten, so after an interrupted load it names the last step that finished.
     ''' </summary>
-    Private Sub clsMacros_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub clsMacros_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
         dsMacro = New DataSet("dsMacro")
         tvRoot = New TreeNode

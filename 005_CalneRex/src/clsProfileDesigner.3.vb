@@ -3,7 +3,7 @@ Imports Microsoft.Win32
 Partial Public Class clsProfileDesigner
     Inherits System.Windows.Forms.UserControl
 
-    Dim RestoreMe As Boolean = False
+    Public RestoreMe As Boolean = False
     Dim blnMoving As Boolean = False
 
     Public AutoEx As Boolean = False
@@ -67,8 +67,8 @@ Partial Public Class clsProfileDesigner
             SaveControls(ctl, 1983)
         Next
 
-        basRegistry.Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\" & ProgName & "\CNode") = CNode
-        basRegistry.Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\" & ProgName & "\CDrawing") = CDrawing
+        basRegistry.set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\" & ProgName & "\CNode", CNode)
+        basRegistry.set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\" & ProgName & "\CDrawing", CDrawing)
 
     End Sub
     ' get the data from last quiet
@@ -165,10 +165,10 @@ Partial Public Class clsProfileDesigner
             ' is stored on a later load.
             If System.IO.File.Exists(xmlDb) Then
                 If Not Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\CALDATEC\" & ProgName) Is Nothing Then
-                    basRegistry.Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\" & ProgName & "\xmlpath") = xmlDb
+                    basRegistry.set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\" & ProgName & "\xmlpath", xmlDb)
                 Else
                     basRegistry.create_Sub_Key(RegistryRoot.CurrentUser, "Software\CALDATEC\" & ProgName)
-                    basRegistry.Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\" & ProgName & "\xmlpath") = xmlDb
+                    basRegistry.set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\" & ProgName & "\xmlpath", xmlDb)
                 End If
             Else
                 CreateXmlFavorites()

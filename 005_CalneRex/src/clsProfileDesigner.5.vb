@@ -23,41 +23,9 @@ Imports System
 Partial Public Class clsProfileDesigner
     Inherits System.Windows.Forms.UserControl
 
-    ''' <summary>
-    ''' WithEvents is needed for the Handles clauses of the two tree events below.
-    ''' </summary>
-    Friend WithEvents TreeViewProfile As System.Windows.Forms.TreeView
 
 #Region "Parameter_Variable"
-    ''' <summary>
-    ''' Lookup table read from Tables(0). It needs the columns ParamNr, ParamValue and SubValue.
-    ''' </summary>
-    Dim m_dts_ParamStringTable As DataSet
-    ''' <summary>
-    ''' Must hold a table named DrawingList with columns Param1 to Param22, one row per drawing.
-    ''' </summary>
-    Dim m_dts_DrawingListDWGBMP As DataSet
-    ''' <summary>
-    ''' The first index is the row number in DrawingList, the second the parameter number 1 to 22.
-    ''' </summary>
-    Dim m_str_Parameters(,) As String
 
-    Public Param1 As string
-    Public Param2 As string
-    Public Param4 As Double
-    Public Param5 As Double
-    Public Param6 As Double
-    Public Param10 As Double
-    Public Param11 As Double
-    Public Param12 As Double
-    Public Param13 As Double
-    Public Param14 As Double
-    Public Param15 As Double
-    Public Param16 As Double
-    Public Param17 As Double
-    Public Param18 As Double
-    Public Param21 As String
-    Public Param22 As String
 #End Region
 
 #Region "fill_Parameters"
@@ -276,11 +244,6 @@ Partial Public Class clsProfileDesigner
 #Region "Treeview_Events"
 
 
-    ''' <summary>
-    ''' The drawing branch expanded last. It is collapsed when any node is expanded next, so only
-    ''' one drawing branch stays open at a time.
-    ''' </summary>
-    Dim LastNode As TreeNode
     ''' <summary>
     ''' Collapsing LastNode first raises AfterCollapse for it, which clears its children, before the
     ''' newly expanded node can take its place.

@@ -372,7 +372,7 @@ Partial Public Class clsProfileDesigner
             If TreeViewProfile.SelectedNode Is Nothing Then
                 Exit Sub
             End If
-            basRegistry.Key_Value(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\" & Common.ProgName & "\Preview") = Preview.ToString
+            basRegistry.set_Key_Value(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\" & Common.ProgName & "\Preview", Preview.ToString)
             Fill_TreeViewProfile()
         End If
     End Sub
@@ -396,13 +396,13 @@ Partial Public Class clsProfileDesigner
             ToolStrip2.Visible = True
             ToolStrip3.Visible = True
             ' Toolstrip visibility is stored under the registry value named Favorites.
-            basRegistry.Key_Value(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\" & Common.ProgName & "\Favorites") = "True"
+            basRegistry.set_Key_Value(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\" & Common.ProgName & "\Favorites", "True")
             Common.RestoreToolstrips(ToolStripContainer1)
         Else
             ToolStrip1.Visible = False
             ToolStrip2.Visible = False
             ToolStrip3.Visible = False
-            basRegistry.Key_Value(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\" & Common.ProgName & "\Favorites") = "False"
+            basRegistry.set_Key_Value(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\" & Common.ProgName & "\Favorites", "False")
         End If
 
     End Sub
