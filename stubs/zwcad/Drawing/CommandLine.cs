@@ -219,6 +219,12 @@ namespace ZwcadStandin
         {
             string line = ReadToken(true);
             if (line == null) return null;
+            return ParseSelection(doc, line, single);
+        }
+
+        /// <summary>The objects named by a selection answer line.</summary>
+        internal static List<ObjectId> ParseSelection(Document doc, string line, bool single)
+        {
             var db = doc.Database;
             var ids = new List<ObjectId>();
             var items = line.Split(new[] { ' ', '\t' }, StringSplitOptions.RemoveEmptyEntries);

@@ -46,6 +46,7 @@ namespace ZwcadStandin
             lock (loaded)
             {
                 if (loaded.Contains(asm)) return;
+                if (loaded.Count == 0) AppDomain.CurrentDomain.AssemblyResolve += ResolveFromPluginFolders;
                 loaded.Add(asm);
             }
             var classes = asm.GetCustomAttributes(typeof(CommandClassAttribute), false).Cast<CommandClassAttribute>().Select(a => a.Type).ToList();
@@ -71,6 +72,20 @@ namespace ZwcadStandin
                 }
                 catch (System.Exception e) { Host.ReportError("Initialize of " + asm.GetName().Name, e); }
             }
+        }
+
+        /// <summary>Assemblies a plug-in needs (also by name, e.g. a resource reader) are found beside the loaded plug-ins.</summary>
+        private static Assembly ResolveFromPluginFolders(object sender, ResolveEventArgs args)
+        {
+            string name = new AssemblyName(args.Name).Name;
+            foreach (var a in AppDomain.CurrentDomain.GetAssemblies())
+                if (string.Equals(a.GetName().Name, name, StringComparison.OrdinalIgnoreCase)) return a;
+            foreach (var folder in Folders)
+            {
+                string f = Path.Combine(folder, name + ".dll");
+                if (File.Exists(f)) return Assembly.LoadFrom(f);
+            }
+            return null;
         }
 
         private static IEnumerable<Type> SafeTypes(Assembly asm)

@@ -43,6 +43,10 @@ namespace ZwcadStandin
 
         public static bool QuitRequested { get; set; }
 
+        /// <summary>A control of the host's main (UI) thread: command strings sent from other threads (a palette's
+        /// worker thread calling SendCommand) run on that thread, as in the host.</summary>
+        public static System.Windows.Forms.Control MainThreadControl { get; set; }
+
         internal static void Write(string s) { lock (output) { output.Write(s); output.Flush(); } }
         internal static void WriteLine(string s) { lock (output) { output.WriteLine(s); output.Flush(); } }
 
@@ -106,6 +110,8 @@ namespace ZwcadStandin
         public static void Execute(Document doc, string text)
         {
             if (string.IsNullOrEmpty(text)) return;
+            var ui = MainThreadControl;
+            if (ui != null && ui.InvokeRequired) { ui.Invoke(new Action(() => Execute(doc, text))); return; }
             if (doc != null && !ReferenceEquals(doc, ActiveDocument)) Application.DocumentManager.MdiActiveDocument = doc;
             string saved = CommandLine.Push(text);
             try
@@ -211,11 +217,12 @@ namespace ZwcadStandin
         private static void List(Document doc)
         {
             if (doc == null) { WriteLine("no drawing"); return; }
-            CommandLine.Prompt("\nSelect objects: ");
-            var ids = CommandLine.ReadSelection(doc, false);
-            if (ids == null) return;
+            CommandLine.Prompt("\nSelect objects <whole drawing>: ");
+            string line = CommandLine.ReadToken(true);
+            if (line == null) return;
+            var ids = CommandLine.ParseSelection(doc, line, false);
             var sb = new StringBuilder();
-            if (ids.Count == 0)
+            if (line.Trim().Length == 0)
             {
                 string tmp = Path.GetTempFileName();
                 try { DrawingFile.Save(doc.Database, tmp); sb.Append(File.ReadAllText(tmp)); }

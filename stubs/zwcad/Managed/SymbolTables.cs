@@ -230,6 +230,16 @@ namespace ZwSoft.ZwCAD.DatabaseServices
 
         public LayerTableRecord() { }
 
+        internal override void OnAddedToDatabase()
+        {
+            if (linetype == 0 || db.GetByHandle(linetype) == null)
+            {
+                var lt = db.Get(db.LinetypeTableId) as LinetypeTable;
+                var c = lt == null ? null : lt.Find("Continuous");
+                linetype = c == null ? 0 : c.handle;
+            }
+        }
+
         public Color Color { get { return color; } set { if (value == null || value.IsByLayer || value.IsByBlock) throw new Runtime.Exception(ErrorStatus.InvalidInput, "a layer colour must be a real colour"); color = value; } }
         public ObjectId LinetypeObjectId
         {
