@@ -207,7 +207,7 @@ Partial Public Class clsSection
                 ' every such element, so later elements take Px unconverted. MBAPX is declared
                 ' inside the loop and is rebuilt on each pass.
                 If bwd = 1 Then
-                    MBAPX = myDoc.Utility.TranslateCoordinates(Px, ZcCoordinateSystem.zcWorld, ZcCoordinateSystem.zcUCS)
+                    MBAPX = myDoc.Utility.TranslateCoordinates(Px, ZcCoordinateSystem.zcWorld, ZcCoordinateSystem.zcUCS, 0)
                     MBAPX(0) = System.Math.Round(MBAPX(0), 4)
                     MBAPX(1) = System.Math.Round(MBAPX(1), 4)
                 Else
@@ -540,7 +540,7 @@ Partial Public Class clsSection
                         ' pa is built in UCS. Unless bksw is set, it is turned into world
                         ' coordinates before insertion.
                         If Not (bksw) Then
-                            pa = myDoc.Utility.TranslateCoordinates(pa, ZcCoordinateSystem.zcUCS, ZcCoordinateSystem.zcWorld)
+                            pa = myDoc.Utility.TranslateCoordinates(pa, ZcCoordinateSystem.zcUCS, ZcCoordinateSystem.zcWorld, 0)
                         End If
 
                         ' yv is passed before xv; both hold the ±1 mirror signs chosen above.
@@ -841,7 +841,7 @@ Partial Public Class clsSection
                         End If
 
                         If Not (bksw) Then
-                            pa = myDoc.Utility.TranslateCoordinates(pa, ZcCoordinateSystem.zcUCS, ZcCoordinateSystem.zcWorld)
+                            pa = myDoc.Utility.TranslateCoordinates(pa, ZcCoordinateSystem.zcUCS, ZcCoordinateSystem.zcWorld, 0)
                         End If
 
                         InsertBlockSection(DrawingName, pa, wi, yv, xv)

@@ -29,6 +29,25 @@ Public Class DragObjectUcs
         ' TryCast yields Nothing for any entity that is not a Polyline, and this call then
         ' throws. Rectang only passes polylines.
         TryCast(Entity, Polyline).TransformBy(mScaleMatrix)
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Acquires the dragged corner and scales the polyline about BasePoint so that its diagonal
+    ''' reaches that corner: each update scales by the new diagonal over the last one.
+    ''' </summary>
+    Protected Overrides Function Sampler(ByVal prompts As JigPrompts) As SamplerStatus
+        Dim opt As New JigPromptPointOptions(vbLf & "Corner:")
+        opt.BasePoint = BasePoint
+        opt.UseBasePoint = True
+        Dim ppr As PromptPointResult = prompts.AcquirePoint(opt)
+        If ppr.Status = PromptStatus.Cancel Then Return SamplerStatus.Cancel
+        Dim diag As Double = BasePoint.DistanceTo(ppr.Value)
+        If ppr.Value.Equals(SecondPoint) Or diag = 0 Or blkDiag = 0 Then Return SamplerStatus.NoChange
+        SecondPoint = ppr.Value
+        mScaleMatrix = Matrix3d.Scaling(diag / blkDiag, BasePoint)
+        blkDiag = diag
+        Return SamplerStatus.OK
     End Function
 
     Public Shared Function Rectang(ByVal ent As Polyline) As Boolean
@@ -101,6 +120,30 @@ Public Class StretchBlk
         Catch ex As Exception
             Thread.Sleep(200)
         End Try
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Acquires the dragged corner (kept in basCADComDotNET.TmpPoint for StretchBlock) and sets
+    ''' the scale factors so that the block's far corner, measured along the block's own axes from
+    ''' its insertion point, reaches it. A zero extent keeps the scale of that axis.
+    ''' </summary>
+    Protected Overrides Function Sampler(ByVal prompts As JigPrompts) As SamplerStatus
+        Dim opt As New JigPromptPointOptions(vbLf & "Corner:")
+        opt.BasePoint = BasePoint
+        opt.UseBasePoint = True
+        Dim ppr As PromptPointResult = prompts.AcquirePoint(opt)
+        If ppr.Status = PromptStatus.Cancel Then Return SamplerStatus.Cancel
+        If ppr.Value.Equals(SecondPoint) Then Return SamplerStatus.NoChange
+        SecondPoint = ppr.Value
+        basCADComDotNET.TmpPoint = ppr.Value
+        Dim v As Vector3d = BasePoint.GetVectorTo(ppr.Value).TransformBy(Matrix3d.Rotation(-blkAng, csUCS.Zaxis, Point3d.Origin))
+        Dim sx As Double = cScalefactor.X
+        Dim sy As Double = cScalefactor.Y
+        If blkX <> 0 Then sx = cScalefactor.X * v.X / blkX
+        If blkY <> 0 Then sy = cScalefactor.Y * v.Y / blkY
+        mScalefactor = New Scale3d(sx, sy, cScalefactor.Z)
+        Return SamplerStatus.OK
     End Function
 
     Public Shared Function Stretch(ByVal ent As BlockReference) As Boolean

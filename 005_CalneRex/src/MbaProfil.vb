@@ -254,7 +254,7 @@ Partial Module MbaProfil
                 Exit Sub
             End If
 
-            Dim BeltSheet As Object = MbaBaseline()
+            Dim BeltSheet As Object = TelvovanBaseline()
 
             For Each ent As Object In selectionSet
                 If ent.ObjectName = "AcDbLightWeightPolyline" Or ent.ObjectName = "AcDbPolyline" Then
@@ -348,11 +348,11 @@ Partial Module MbaProfil
             End If
 
             'calcolo la mezzeria
-            offset_ext = Offset(MbaSheet, marco, Nothing)
+            offset_ext = TelvovanProfil.Offset(MbaSheet, marco, Nothing)
             ' Half the thickness, keeping its sign, so the mid-line lies on the same side as
             ' offset_ext.
             Dim meztick As Double = marco / 2
-            offset_int = Offset(MbaSheet, meztick, Nothing)
+            offset_int = TelvovanProfil.Offset(MbaSheet, meztick, Nothing)
 
             Dim r_fill As Double = Convert.ToDouble(BeltRad) / 100
             ' This is the fillet radius for the mid-line: the inner radius plus half the
@@ -365,12 +365,12 @@ Partial Module MbaProfil
 
             If xCAD = "acad" Then
 
-                offAss = Offset(MbaSheet, meztick, Nothing)
+                offAss = TelvovanProfil.Offset(MbaSheet, meztick, Nothing)
                 strCommand3 = "_FILLET _R " & r_outfill.ToString & " _P " & "(handent " & ChrW(34) & offAss.Handle & ChrW(34) & ")" & vbCr
                 AcDoc.SendCommand(strCommand3)
 
             Else
-                Dim eSheetThk As Object = Offset(MbaSheet, meztick, Nothing)
+                Dim eSheetThk As Object = TelvovanProfil.Offset(MbaSheet, meztick, Nothing)
                 ' The handle is built into the XData string, so the search after FILLET matches
                 ' only this run's mid-line offset. The polyline is then looked up by that tag
                 ' rather than through eSheetThk.
@@ -439,9 +439,9 @@ Partial Module MbaProfil
             ' Offsetting the filleted mid-line by ±half thickness gives both faces with matching
             ' fillets. The -meztick offset falls back onto the original outline side, and the
             ' +meztick offset falls on the thickness side. Only their coordinates are kept.
-            Dim kblkArr As ZWCAD.ZcadLWPolyline = Offset(offAss, meztick, Nothing)
+            Dim kblkArr As ZWCAD.ZcadLWPolyline = TelvovanProfil.Offset(offAss, meztick, Nothing)
             Dim kblk() As Double = kblkArr.Coordinates
-            Dim refArr As ZWCAD.ZcadLWPolyline = Offset(offAss, meztick * (-1), Nothing)
+            Dim refArr As ZWCAD.ZcadLWPolyline = TelvovanProfil.Offset(offAss, meztick * (-1), Nothing)
             Dim refbelArr() As Double = refArr.Coordinates
 
             refArr.Delete()
@@ -557,11 +557,11 @@ Partial Module MbaProfil
 
             Dim marcoAbs As Double = Math.Abs(marco)
             Dim nm_off1() As Double = Ltdef_Ble(pssection, pssection(1), ioffs1, pvi, r_fill, marcoAbs)
-            Dim imb1() As Integer = MbaHideBl(pssection, pssection, pext, marcoAbs)
+            Dim imb1() As Integer = TelvovanHideBl(pssection, pssection, pext, marcoAbs)
 
             Dim nm_off2() As Double = Ltdef_Ble(pext, pssection(1), ioffs2, pvi, r_fill, marcoAbs)
 
-            Dim imb2() As Integer = MbaHideBl(pext, pssection, pext, marcoAbs)
+            Dim imb2() As Integer = TelvovanHideBl(pext, pssection, pext, marcoAbs)
 
             For i = 0 To nm_off1.Length - 1
                 nm_off1(i) *= -1

@@ -12,7 +12,7 @@ Partial Module TelvovanProfil
     ''' Returns {index of smallest, index of largest}. Strict comparisons keep the earliest index on
     ''' ties, and an empty array fails at PList(0).
     ''' </summary>
-    Private Function GetMinMax(ByVal PList() As Double) As Integer()
+    Friend Function GetMinMax(ByVal PList() As Double) As Integer()
         Dim Minx As Double
         Dim MaxX As Double
         Dim RetList(1) As Integer
@@ -30,7 +30,7 @@ Partial Module TelvovanProfil
         Return RetList
     End Function
 
-    Private Function TelvovanHideBl(ByVal PtList() As Double, ByVal PtList1() As Double, _
+    Friend Function TelvovanHideBl(ByVal PtList() As Double, ByVal PtList1() As Double, _
                                ByVal PtList2() As Double, ByVal Thick As Double) As Integer()
         Dim RetList(0) As Integer
         Dim Px As Integer

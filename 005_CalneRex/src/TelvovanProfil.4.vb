@@ -30,7 +30,7 @@ Partial Module TelvovanProfil
     ''' returns the inserted block references. Objlist(0), Objlist(1) and the last item must be
     ''' lightweight polylines.
     ''' </summary>
-    Private Function CutP(ByVal Objlist As arrayList, ByVal RAD As String, ByVal AXIS As String, ByVal Thick As Double, ByVal ATT1x As String, ByVal ATT2x As String, ByVal Layer As String, ByVal NH As String, Optional ByVal PtList2() As Double = Nothing, Optional ByVal Prefix As String = "PR", Optional ByVal Dyn As Boolean = True) As arrayList
+    Friend Function CutP(ByVal Objlist As arrayList, ByVal RAD As String, ByVal AXIS As String, ByVal Thick As Double, ByVal ATT1x As String, ByVal ATT2x As String, ByVal Layer As String, ByVal NH As String, Optional ByVal PtList2() As Double = Nothing, Optional ByVal Prefix As String = "PR", Optional ByVal Dyn As Boolean = True) As arrayList
 
         Dim ObjectIdArray As arrayList = New arrayList
 

@@ -126,11 +126,11 @@ Partial Module TelvovanProfil
     ''' Returns a two-element array: the picked or drawn polyline (Nothing on cancel, wrong type or
     ''' error) and a point on the side to offset toward.
     ''' </summary>
-    Private Function TelvovanBaseline() As Object
+    Friend Function TelvovanBaseline() As Object
 
         Dim RetP(1) As Object
         Dim PtBase, Tmp As Object
-        Dim Obj1, SEnbl As ZWCAD.ZcadEntity
+        Dim Obj1, SEnbl As Object
         Dim i, Nseg As Integer
         Dim D1, An1, An2, VarAng As Double
         Dim Pty(), Ptx(), VertPt(), Pt1() As Double
@@ -290,7 +290,7 @@ Partial Module TelvovanProfil
     ''' <summary>
     ''' Point2 needs at least as many elements as Point1.
     ''' </summary>
-    Private Function DistanceBtween2Points(ByVal Point1() As Double, ByVal Point2() As Double) As Double
+    Friend Function DistanceBtween2Points(ByVal Point1() As Double, ByVal Point2() As Double) As Double
 
         Dim SumVal As Double = 0
         Dim i As Integer
@@ -339,7 +339,7 @@ Partial Module TelvovanProfil
 
     End Function
 
-    Private Function Pside(ByVal ObjList As ArrayList, ByVal Vl() As Double, ByVal PtOffset As Object, Optional ByVal Hl() As Integer = Nothing) As ArrayList
+    Friend Function Pside(ByVal ObjList As ArrayList, ByVal Vl() As Double, ByVal PtOffset As Object, Optional ByVal Hl() As Integer = Nothing) As ArrayList
 
         Dim Spx, i As Integer
         Dim Nam As ZWCAD.ZcadLWPolyline
@@ -387,7 +387,7 @@ Partial Module TelvovanProfil
 
     End Function
 
-    Private Function Offset(ByVal Obj1 As Object, ByVal Dist As Double, Optional ByVal Poffset As Object = Nothing) As Object
+    Friend Function Offset(ByVal Obj1 As Object, ByVal Dist As Double, Optional ByVal Poffset As Object = Nothing) As Object
 
         Dim Obj2, Op1 As Object
         Dim Pty(), Ptx(), Ptxx(), Ptyy(), Op() As Double
@@ -550,7 +550,7 @@ Partial Module TelvovanProfil
     ''' bend correction there. Example: Ptk1 = 5 with vertices (-10,10), (0,0), (10,10), radius 2
     ''' and Inside = 1 gives -5, 4.172, -5.
     ''' </summary>
-    Private Function Ltdef_Ble(ByVal Pl() As Double, ByVal Ptk1 As Double, ByVal Inside As Integer, ByVal VerPt() As Double, ByVal ValRad As Double, ByVal Thick As Double) As Double()
+    Friend Function Ltdef_Ble(ByVal Pl() As Double, ByVal Ptk1 As Double, ByVal Inside As Integer, ByVal VerPt() As Double, ByVal ValRad As Double, ByVal Thick As Double) As Double()
 
         Dim Nvert As Integer
         Dim i As Integer

@@ -354,7 +354,7 @@ Partial Module TelvovanProfil
         Ltdef_x = ObjList
     End Function
 
-    Private Sub AcadInit()
+    Friend Sub AcadInit()
         Try
             ' GetObject with an empty path only attaches to a running instance; it does not start
             ' one.

@@ -21,13 +21,13 @@ Partial Module TelvovanProfil
     Public MaxDist As Double = 0.0
     Public Profile90 As Boolean = False
     Dim Invers As Boolean = False
-    Dim LayCont As String = "ST_CONT"
-    Dim LayEdge As String = "ST_EDGE"
-    Dim LayHidd As String = "ST_HIDD"
-    Dim LayMat As String = "ST_MAT_HIDD"
-    Dim LayHatch As String = "ST_HATCH"
-    Dim LayText As String = "ST_TEXT"
-    Dim LayCent As String = "ST_CENT"
+    Friend LayCont As String = "ST_CONT"
+    Friend LayEdge As String = "ST_EDGE"
+    Friend LayHidd As String = "ST_HIDD"
+    Friend LayMat As String = "ST_MAT_HIDD"
+    Friend LayHatch As String = "ST_HATCH"
+    Friend LayText As String = "ST_TEXT"
+    Friend LayCent As String = "ST_CENT"
     Dim LayDots As String = "ST_DOTS"
 
     Dim txBaseObj As String = "Basis-Objekt wählen - oder 'Enter' für neu :"
@@ -37,7 +37,7 @@ Partial Module TelvovanProfil
     Dim txOffset As String = "Seite, auf die versetzt werden soll: "
     Dim txSelectPoint As String = "Punkt wählen oder 'Enter' für Objekt ändern: "
     Dim txNoBoundary As String = "Keine Umgrenzung gefunden.. "
-    Dim txSelectSheet As String = "Blechprofil-Schnitt wählen:"
+    Friend txSelectSheet As String = "Blechprofil-Schnitt wählen:"
 
     ''' <summary>
     ''' Maps material codes onto the codes used for layer names: A2, CNS and ? become CN, ALU

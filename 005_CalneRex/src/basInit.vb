@@ -21,7 +21,7 @@ Module basInit
     Public SqlServer As String
     Public dbPath As String
     Public Diag As Boolean
-    Public g_obj_MD As doMD
+    Public g_obj_MD As DORNERIO.doMD
     Public hnd As IntPtr
     Public ValidSNPro() As String
     Public ValidSNStd() As String
@@ -194,7 +194,7 @@ Module basInit
     ''' again.
     ''' </summary>
     Public Sub dbini()
-        g_obj_MD = New doMD
+        g_obj_MD = New DORNERIO.doMD
         g_obj_MD.MD = g_obj_MD
         IniRead()
         If dbVersion = "SQL" Then
@@ -211,7 +211,7 @@ Module basInit
                 If SqlServer = "" Then SqlServer = ".\sqlexpress"
 
                 If LimConnString = "" Then LimConnString = "Data Source=" & SqlServer & ";Initial Catalog=dbLIM; user id=SA; password=<sql-password>"
-                g_obj_MD.DATABASE_TYPE = doMD.DataBase.SQLSERVER
+                g_obj_MD.DATABASE_TYPE = DORNERIO.doMD.DataBase.SQLSERVER
                 LimSQL = New SqlConnection(LimConnString)
                 g_obj_MD.CONNECTIONSTRING = LimConnString
 
@@ -221,7 +221,7 @@ Module basInit
 
 
         Else
-            g_obj_MD.DATABASE_TYPE = doMD.DataBase.MSACCESS
+            g_obj_MD.DATABASE_TYPE = DORNERIO.doMD.DataBase.MSACCESS
             dbPath = read_value(RegistryRoot.CurrentUser, "Software\CALDATEC\LIM\dbpath")
             If dbPath = "" Then
                 dbPath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\CALDATEC\Database\dbLIM.mdb"

@@ -54,7 +54,7 @@ Module basLayertools
 
                 Return True
             End If
-        Catch ex As Runtime.Exception
+        Catch ex As ZwSoft.ZwCAD.Runtime.Exception
         End Try
 
         ' Reached when the layer could not be provided or a ZWCAD runtime exception was swallowed.
@@ -160,7 +160,7 @@ Module basLayertools
                     Return False ' layer is neither in the drawing or xml file
                 End If
 
-            Catch ex As Runtime.Exception
+            Catch ex As ZwSoft.ZwCAD.Runtime.Exception
                 Return False ' Something went wrong
             End Try
 
@@ -203,7 +203,7 @@ Module basLayertools
 
             End Using
 
-        Catch ex As Runtime.Exception
+        Catch ex As ZwSoft.ZwCAD.Runtime.Exception
             ' Only ZWCAD runtime exceptions are mapped to False.
             Return False
         End Try
@@ -246,7 +246,7 @@ Module basLayertools
                 ' xml datei layers fehlt
             End If
 
-        Catch ex As Runtime.Exception
+        Catch ex As ZwSoft.ZwCAD.Runtime.Exception
             ' ignore errors
         End Try
 
@@ -318,7 +318,7 @@ Module basLayertools
 
             End Using
 
-        Catch ex As Runtime.Exception
+        Catch ex As ZwSoft.ZwCAD.Runtime.Exception
             Return False
         End Try
 
@@ -407,7 +407,7 @@ Module basLayertools
                     End If
                 End Using
 
-            Catch ex As Runtime.Exception
+            Catch ex As ZwSoft.ZwCAD.Runtime.Exception
             End Try
 
         End If
@@ -516,7 +516,7 @@ Module basLayertools
                 End Using
 
 
-            Catch ex As Runtime.Exception
+            Catch ex As ZwSoft.ZwCAD.Runtime.Exception
             End Try
 
         End If

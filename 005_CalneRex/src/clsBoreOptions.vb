@@ -320,7 +320,7 @@ selbegin:
         Try
             Dim i
             Dim AttVal = block.GetAttributes
-            Dim Blk As ZcadEntity = block
+            Dim Blk As ZcadBlockReference = block
             P1 = Blk.insertionpoint
             ObjTemp = block
             Dim Blkdef As ZcadBlockReference = Nothing

@@ -760,7 +760,7 @@ Partial Public Class clsFrame
                         ' The argument order must stay identical to the script line above,
                         ' including the literal 1 and the three zeros, so that both outputs
                         ' draw the same part.
-                        MbaProfil.MbaProfil2(Par(k2 + 2),
+                        TelvovanProfil.TelvovanProfil2(Par(k2 + 2),
                                Par(k2 + 18),
                                Replace(Par(k2 + 17), ",", "."),
                                Replace(Par(k2 + 6), ",", "."),

@@ -414,7 +414,7 @@ Partial Public Class clsLayouts
             If Err.Number = -2145320825 Then
                 MsgBox(txErrorDrawing, MsgBoxStyle.SystemModal, txTitle)
             Else
-                MsgBox(txErrorOther, vbHelp, txTitle)
+                MsgBox(txErrorOther, MsgBoxStyle.MsgBoxHelp, txTitle)
             End If
 
             Exit Sub

@@ -62,7 +62,7 @@ Partial Public Class clsLayouts
     ''' Being WithEvents, replacing this reference moves every Handles-based handler from the old
     ''' object to the new one.
     ''' </summary>
-    Dim WithEvents cev As CADEvents
+    Public WithEvents cev As CADEvents
     Dim Acad As ZWCAD.ZcadApplication 'Interface-Verweis
     Dim MyDoc As ZWCAD.ZcadDocument
     Dim MyDwg As String = ""

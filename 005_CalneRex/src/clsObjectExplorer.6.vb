@@ -202,7 +202,7 @@ Partial Public Class clsObjectExplorer
             If SSet.Count > 0 Then 'nichts selektiert --> Abbruch
 
                 For i = 0 To SSet.Count - 1
-                    Dim xName As String = CStr(SSet(i).Name)
+                    Dim xName As String = CStr(CType(SSet(i), ZWCAD.ZcadBlockReference).Name)
                     ' Block names are compared without regard to case.
                     If xName.ToLower = BlkName.ToLower Then
                         Dim sNr As String = SSet(i).Handle.ToString

@@ -145,7 +145,7 @@ Partial Public Class clsScrewdesigner
         ' Fix(Timer) is whole seconds since midnight. It makes the name of the same screw differ
         ' between runs made in different seconds.
         DZ = "SC_SC_" & DI & "_" & Matrix(3) & "_" & Matrix(14) _
-        & "_" & SDef.sMat & "_" & SDef.sOberf & "_" & Fix(Timer) & "_" & Nummer
+        & "_" & SDef.sMat & "_" & SDef.sOberf & "_" & Fix(DateAndTime.Timer) & "_" & Nummer
         SDef.sName = DZ
         '----------------------------------------------------------------------
         Select Case DI

@@ -88,7 +88,7 @@ Partial Public Class clsScrewdesigner
         SC_Para.sü = Ueberstand
         ' Fix(Timer) counts whole seconds since midnight. It and Nummer keep names apart between
         ' calls, but two calls in the same second with the same Nummer give the same name.
-        Block_Name = "SC_SC_" & Kopf & "_" & Matrix(3) & "_" & Matrix(14) & "_" & SC_Para.sMat & "_" & SC_Para.sOberf & "_" & Fix(Timer) & "_" & Nummer
+        Block_Name = "SC_SC_" & Kopf & "_" & Matrix(3) & "_" & Matrix(14) & "_" & SC_Para.sMat & "_" & SC_Para.sOberf & "_" & Fix(DateAndTime.Timer) & "_" & Nummer
         SC_Para.sName = Block_Name '26.04.2017
         Dim Pt4
         Dim Vollgewinde As Boolean

@@ -82,7 +82,7 @@ Partial Public Class clsScrewdesigner
 
         ' Fix(Timer), the whole seconds since midnight, and Nummer are part of the name, so screws
         ' with equal data placed at different times get different block names.
-        blockname = "SC_SC_" & text & "_" & Matrix(3) & "_" & Matrix(14) & "_" & iSC.sMat & "_" & iSC.sOberf & "_" & Fix(Timer) & "_" & Nummer
+        blockname = "SC_SC_" & text & "_" & Matrix(3) & "_" & Matrix(14) & "_" & iSC.sMat & "_" & iSC.sOberf & "_" & Fix(DateAndTime.Timer) & "_" & Nummer
         iSC.sName = blockname
         'Ausgangswert
         Schraubenschaft(1) = System.Convert.ToDouble(D1.Text)              'Übergabe des durchgangslochs an Schraubenschaft pos1

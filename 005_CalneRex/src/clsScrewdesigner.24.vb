@@ -84,7 +84,7 @@ Partial Public Class clsScrewdesigner
             End If
             ' Fix(Timer) is whole seconds since midnight. Together with Nummer, it keeps two
             ' screws with equal data from getting the same block name.
-            BN = "SC_SC_" & Text & "_" & Matrix(3) & "_" & Matrix(14) & "_" & Ds.sMat & "_" & Ds.sOberf & "_" & Fix(Timer) & "_" & Nummer
+            BN = "SC_SC_" & Text & "_" & Matrix(3) & "_" & Matrix(14) & "_" & Ds.sMat & "_" & Ds.sOberf & "_" & Fix(DateAndTime.Timer) & "_" & Nummer
             Ds.sName = BN
             'Einsenkung
             Seite1(1) = Convert.ToDouble(D1.Text)
@@ -208,7 +208,7 @@ Partial Public Class clsScrewdesigner
             Attribute_Zuweisen(Ds, Block)
             ' The geometry was drawn in drawing coordinates with base Pt0. Inserting at Pt0 at
             ' scale 1 and no rotation puts it back where it was drawn.
-            SchraubeBlock = Common.AcDoc.ModelSpace.InsertBlock(Pt0, Block.Name, 1, 1, 1)
+            SchraubeBlock = Common.AcDoc.ModelSpace.InsertBlock(Pt0, Block.Name, 1, 1, 1, 0)
         End With
         ' This skips the message on success. The function has no return value on either path.
         GoTo 1

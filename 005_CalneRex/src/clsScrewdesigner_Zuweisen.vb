@@ -55,7 +55,7 @@ Partial Public Class clsScrewdesigner
         End Select
         ' Fix(Timer) is the whole seconds since midnight, and Nummer is added to it, so calls in
         ' different seconds or with different Nummer get distinct block names.
-        Dim Name As String = "SC_SC_" & DIN & "_" & Matrix(3) & "_" & Matrix(14) & "_" & Scdef.sMat & "_" & Scdef.sOberf & "_" & Fix(Timer) & "_" & Nummer
+        Dim Name As String = "SC_SC_" & DIN & "_" & Matrix(3) & "_" & Matrix(14) & "_" & Scdef.sMat & "_" & Scdef.sOberf & "_" & Fix(DateAndTime.Timer) & "_" & Nummer
         Scdef.sName = Name
         '----------------------------CReate LineS 
         Dim Flag1 As Boolean = True

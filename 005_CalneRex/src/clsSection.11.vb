@@ -8,7 +8,7 @@ Partial Public Class clsSection
 
     Public Delegate Sub DwgChangedEventHandler()
 
-    Private Sub cev_DrawingChanged(sender As Object, e As ZwSoft.ZwCAD.ApplicationServices.DocumentCollectionEventArgs)
+    Private Sub cev_DrawingChanged(sender As Object, e As ZwSoft.ZwCAD.ApplicationServices.DocumentCollectionEventArgs) Handles cev.DrawingChanged
         ' RaiseEvent does nothing when no handler is attached.
         RaiseEvent DwgChanged()
     End Sub

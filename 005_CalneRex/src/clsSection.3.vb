@@ -618,7 +618,7 @@ Partial Public Class clsSection
     ''' Setting the other boxes raises TextChanged again. xUpdate stops re-entry until UpdateText1
     ''' clears it.
     ''' </summary>
-    Private Sub _Text1_0_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text1_0_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text1_0.TextChanged, _Text1_1.TextChanged
         If Not xUpdate Then
             xUpdate = True
             UpdateText1(CStr(sender.text))
@@ -636,7 +636,7 @@ Partial Public Class clsSection
         xUpdate = False
     End Sub
 
-    Private Sub _Text2_3_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text2_3_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text2_0.TextChanged, _Text2_1.TextChanged
         If Not xUpdate Then
             xUpdate = True
             UpdateText2(CStr(sender.text))

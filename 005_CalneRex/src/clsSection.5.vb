@@ -177,7 +177,7 @@ Partial Public Class clsSection
     ''' handler, which writes True back to this one. Since this one already has that value, no
     ''' further event fires and the exchange ends after one round.
     ''' </summary>
-    Private Sub RadioButton1_Achse_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub RadioButton1_Achse_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton1_Achse.CheckedChanged
         If RadioButton1_Achse.Checked = True Then
             RadioButton2_Licht.Checked = False
         Else : RadioButton2_Licht.Checked = True
@@ -186,7 +186,7 @@ Partial Public Class clsSection
     ''' <summary>
     ''' Mirror of the Achse handler; changing either keeps exactly one of the two checked.
     ''' </summary>
-    Private Sub RadioButton2_Licht_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub RadioButton2_Licht_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton2_Licht.CheckedChanged
         If RadioButton2_Licht.Checked = True Then
             RadioButton1_Achse.Checked = False
         Else : RadioButton1_Achse.Checked = True
@@ -197,7 +197,7 @@ Partial Public Class clsSection
     ''' The reference choice only applies when dimensions are included, so both options are disabled
     ''' while the box is unchecked. Their checked state is left as it was.
     ''' </summary>
-    Private Sub CheckBox1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckBox1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkDimensions.CheckedChanged
         If chkDimensions.Checked = True Then
             RadioButton1_Achse.Enabled = True
             RadioButton2_Licht.Enabled = True
@@ -212,7 +212,7 @@ Partial Public Class clsSection
     ''' Down is tied to links: choosing it also checks V_links and shows only the down and links
     ''' buttons. ind 0 and SLDirections True mark this pair; up and rechts give ind 1 and False.
     ''' </summary>
-    Private Sub RadioButton_H_down_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub RadioButton_H_down_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton_H_down.CheckedChanged
 
         ' SLDirections and ind are written on every change, including unchecking. After a switch
         ' they hold whatever the last of the four direction handlers to run wrote.
@@ -232,7 +232,7 @@ Partial Public Class clsSection
     ''' <summary>
     ''' Mirror of the down handler: up is tied to rechts, giving ind 1 and SLDirections False.
     ''' </summary>
-    Private Sub RadioButton_H_up_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub RadioButton_H_up_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton_H_up.CheckedChanged
 
         SLDirections = False
         If RadioButton_H_up.Checked = True Then
@@ -251,7 +251,7 @@ Partial Public Class clsSection
     ''' Checking rechts also forces up, so the horizontal and vertical choices always belong to the
     ''' same pair.
     ''' </summary>
-    Private Sub RadioButton_V_rechts_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub RadioButton_V_rechts_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton_V_rechts.CheckedChanged
         SLDirections = False
         If RadioButton_V_rechts.Checked = True Then
             Button_V_links.Visible = False
@@ -268,7 +268,7 @@ Partial Public Class clsSection
     ''' <summary>
     ''' Checking links also forces down, matching the down and links pair.
     ''' </summary>
-    Private Sub RadioButton_V_links_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub RadioButton_V_links_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton_V_links.CheckedChanged
 
         SLDirections = True
         If RadioButton_V_links.Checked = True Then
@@ -283,7 +283,7 @@ Partial Public Class clsSection
         End If
         ind = 0
     End Sub
-    Private Sub CheckBox_zentrieren_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckBox_zentrieren_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox_zentrieren.CheckedChanged
         If CheckBox_zentrieren.Checked = True Then
             CentreAlign = True
             BottomAlign = False
@@ -299,7 +299,7 @@ Partial Public Class clsSection
     ''' other pair, here from down and links to up and rechts. Setting the radio buttons raises
     ''' their CheckedChanged handlers, which update ind and SLDirections.
     ''' </summary>
-    Private Sub Button_H_down_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button_H_down_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_H_down.Click
         Button_H_down.Visible = False
         Button_H_up.Visible = True
         RadioButton_H_down.Checked = False
@@ -314,7 +314,7 @@ Partial Public Class clsSection
     ''' <summary>
     ''' Flips up and rechts back to down and links, the reverse of Button_H_down_Click.
     ''' </summary>
-    Private Sub Button_H_up_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button_H_up_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_H_up.Click
         Button_H_down.Visible = True
         Button_H_up.Visible = False
         RadioButton_H_down.Checked = True
@@ -329,7 +329,7 @@ Partial Public Class clsSection
     ''' <summary>
     ''' Same switch as Button_H_down_Click, reached from the vertical side.
     ''' </summary>
-    Private Sub Button_V_links_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button_V_links_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_V_links.Click
         Button_V_rechts.Visible = True
         Button_V_links.Visible = False
         RadioButton_V_rechts.Checked = True
@@ -344,7 +344,7 @@ Partial Public Class clsSection
     ''' <summary>
     ''' Same switch as Button_H_up_Click, reached from the vertical side.
     ''' </summary>
-    Private Sub Button_V_rechts_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button_V_rechts_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_V_rechts.Click
         Button_V_rechts.Visible = False
         Button_V_links.Visible = True
         RadioButton_V_rechts.Checked = False

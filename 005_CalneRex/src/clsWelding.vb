@@ -608,7 +608,6 @@ errorhandler:
         Dim plg As ZWCAD.ZcadPolyline
         Dim Dummys(2) As Object
         Dim DummyE(2) As Object
-        Dim DummyS(2) As Object
         Dim DummyG(2) As Object
         Dim DummySe(2) As Object
         Dim DummyW(2) As Object
@@ -697,7 +696,7 @@ errorhandler:
         Dim BL_Objenum As Object
         Dim attblkname As Object
         Dim SorAo As Integer
-        Dim Bohr As ZWCAD.ZcadEntity
+        Dim Bohr As ZWCAD.ZcadBlockReference
         Dim Bl As Object
         Dim found As Boolean = False
         Dim insertionPoint As Object = Nothing

@@ -73,7 +73,7 @@ Partial Public Class frmLO1
 		OFDial.RestoreDirectory = True
 		OFDial.Title = txSelectFile
 		OFDial.Multiselect = False
-		If OFDial.ShowDialog() = Windows.Forms.DialogResult.OK Then
+		If OFDial.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
 			Try
 				Path = OFDial.FileName
 				Name = OFDial.SafeFileName
@@ -493,7 +493,7 @@ ErrorHandler:
             BlkPT1(2) = BlkPT(2)
         Next
 
-        If Check1.CheckState = Windows.Forms.CheckState.Checked Then
+        If Check1.CheckState = System.Windows.Forms.CheckState.Checked Then
             Call Bemassung()
         End If
 

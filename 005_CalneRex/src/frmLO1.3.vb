@@ -48,7 +48,7 @@ Partial Public Class frmLO1
         Next
         sset.Delete()
 
-        Punktz = myDoc.Utility.TranslateCoordinates(PT, ZWCAD.ZcCoordinateSystem.zcWorld, ZWCAD.ZcCoordinateSystem.zcUCS)
+        Punktz = myDoc.Utility.TranslateCoordinates(PT, ZWCAD.ZcCoordinateSystem.zcWorld, ZWCAD.ZcCoordinateSystem.zcUCS, 0)
         PT2 = myDoc.Utility.GetPoint(Punktz, txSecondPoint)
 
         radWin = myDoc.Utility.AngleFromXAxis(PT, PT2)

@@ -325,7 +325,7 @@ Ende:
         End Select
 
     End Sub
-    Private Sub winkel1(ByRef wp As Object, ByRef wp1 As Object, ByRef wab As Object, ByRef wab1 As Double)
+    Private Sub winkel1(ByRef wp As Object, ByRef wp1 As Object, ByRef wab As Object, Optional ByRef wab1 As Double = 0)
         ' *******************************
         On Error GoTo Ende
         Dim winkel As Object

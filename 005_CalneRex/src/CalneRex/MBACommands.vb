@@ -254,7 +254,7 @@ Public Class MBACommands
     ''' </summary>
     Private Sub StartWithTimer(ByVal sender As Object, ByVal e As System.EventArgs) Handles T1.Tick
         T1.Stop()
-        MbaProfil.MbaProfil3(Args)
+        TelvovanProfil.TelvovanProfil3(Args)
     End Sub
 
     <LispFunction("MBA_PROFIL4")> _
@@ -274,7 +274,7 @@ Public Class MBACommands
         ' literal "$" or "~" cannot be passed through.
         Meldung = Replace(Meldung, "$", " ")
         Meldung = Replace(Meldung, "~", ";")
-        MbaProfil.MbaProfil4(Meldung)
+        TelvovanProfil.TelvovanProfil4(Meldung)
     End Sub
 
 #End Region 'Fenster und Fassaden
@@ -311,14 +311,14 @@ Public Class MBACommands
         Common.switch_lay(Meldung)
     End Sub
 
-    <CommandMethod("MBA_ZoomXP")> _
+    <LispFunction("MBA_ZoomXP")> _
     Public Sub MBA_ZoomXP(ByVal ArgB As ResultBuffer)
         Dim S As String
         Try
             Dim clslayout As New basLayouts
             ' Any failure is swallowed and the command ends silently, including an argument buffer
             ' that is Nothing.
-            S = ArgB.ToString
+            S = CStr(ArgB.AsArray()(0).Value)
             clslayout.SetMansfenFactor(S)
         Catch ex As Exception
         End Try
@@ -1329,7 +1329,7 @@ Public Class MBACommands
     End Sub
 
 
-    <CommandMethod("MBA_PAttrib")> _
+    <LispFunction("MBA_PAttrib")> _
     Public Sub MBA_PAttrib(ByVal args As ResultBuffer)
 
     End Sub
