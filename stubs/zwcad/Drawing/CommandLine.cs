@@ -57,9 +57,11 @@ namespace ZwcadStandin
             lock (sync) { string s = pending.ToString(); pending.Clear(); return s; }
         }
 
+        /// <summary>Shows a prompt on a new line of the command line.</summary>
         internal static void Prompt(string message)
         {
-            if (!string.IsNullOrEmpty(message)) Host.Write(message);
+            if (string.IsNullOrEmpty(message)) return;
+            Host.Write(message.StartsWith("\n") || message.StartsWith("\r") ? message : "\n" + message);
         }
 
         private static bool Fill()

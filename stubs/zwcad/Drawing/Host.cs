@@ -200,6 +200,15 @@ namespace ZwcadStandin
             { "SAVE", d => Save(d, false) },
             { "QSAVE", d => Save(d, true) },
             { "SAVEAS", d => Save(d, false) },
+            { "-LAYER", BuiltInCommands.Layer },
+            { "PSPACE", d => { if (d != null && !d.Database.TileMode) d.Editor.SwitchToPaperSpace(); } },
+            { "MSPACE", d => { if (d != null && !d.Database.TileMode) d.Editor.SwitchToModelSpace(); } },
+            { "SETVAR", BuiltInCommands.SetVar },
+            { "REGEN", d => { } },
+            { "REGENALL", d => { } },
+            { "REDRAW", d => { } },
+            { "REDRAWALL", d => { } },
+            { "GRAPHSCR", d => { } },
         };
 
         /// <summary>NETLOAD: asks for the assembly file (found on the support path) and loads it.</summary>
