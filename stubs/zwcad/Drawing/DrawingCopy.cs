@@ -153,7 +153,7 @@ namespace ZwcadStandin
     /// <summary>The support file search of the host.</summary>
     public static class SupportPath
     {
-        internal const string VersionKey = @"Software\ZWSOFT\ZWCAD\2015";
+        public const string VersionKey = @"Software\ZWSOFT\ZWCAD\2015";
 
         /// <summary>HKCU Software\ZWSOFT\ZWCAD\2015\&lt;CurVer&gt; (CurVer as written by the install step).</summary>
         public static string ProductKey

@@ -47,8 +47,9 @@ namespace ZwcadStandin
         /// worker thread calling SendCommand) run on that thread, as in the host.</summary>
         public static System.Windows.Forms.Control MainThreadControl { get; set; }
 
-        internal static void Write(string s) { lock (output) { output.Write(s); output.Flush(); } }
-        internal static void WriteLine(string s) { lock (output) { output.WriteLine(s); output.Flush(); } }
+        /// <summary>Writes to the command line (Output).</summary>
+        public static void Write(string s) { lock (output) { output.Write(s); output.Flush(); } }
+        public static void WriteLine(string s) { lock (output) { output.WriteLine(s); output.Flush(); } }
 
         // ---------------- documents ----------------
 
