@@ -118,7 +118,7 @@ namespace ZWCAD
         }
 
         /// <summary>A mirrored copy (about the line Point1-Point2, in the XY plane); the original stays.</summary>
-        public ZcadEntity Mirror(object Point1, object Point2)
+        public object Mirror(object Point1, object Point2)
         {
             var p1 = V.Pt(Point1); var p2 = V.Pt(Point2);
             if (p1.DistanceTo(p2) < 1e-12) throw V.Err("the mirror line needs two different points");
@@ -126,7 +126,7 @@ namespace ZWCAD
             {
                 var m = Matrix3d.Mirroring(new Line3d(p1, p2));
                 var c = DrawingCopy.CopyEntity(E, (BlockTableRecord)E.db.Get(E.ownerId), m);
-                return ComFactory.Wrap<ZcadEntity>(c);
+                return ComFactory.Wrap(c);
             });
         }
 

@@ -537,9 +537,20 @@ namespace ZwSoft.ZwCAD.DatabaseServices
 
         internal override void Transform(Matrix3d m)
         {
-            var dir = m.ApplyVector(new Vector3d(Math.Cos(rotation), Math.Sin(rotation), 0));
+            var u = new Vector3d(Math.Cos(rotation), Math.Sin(rotation), 0);
+            var dir = m.ApplyVector(u);
             double scale = dir.Length;
-            position = m.Apply(position); alignment = m.Apply(alignment);
+            bool readable = m.Det3() < 0 && Convert.ToInt32((db ?? HostApplicationServices.WorkingDatabase ?? new Database(true, true)).sysvars.Get("MIRRTEXT")) == 0;
+            if (readable)
+            {
+                // MIRRTEXT 0: the text box is mirrored but the text keeps reading forwards
+                double w = Math.Max(1, text.Length) * height * 0.8 * widthFactor;
+                if (hmode == TextHorizontalMode.TextLeft) position = m.Apply(position + u * w);
+                else position = m.Apply(position);
+                alignment = m.Apply(alignment);
+                dir = dir.Negate();
+            }
+            else { position = m.Apply(position); alignment = m.Apply(alignment); }
             rotation = GeomUtil.Norm(Math.Atan2(dir.Y, dir.X));
             height *= scale;
         }
