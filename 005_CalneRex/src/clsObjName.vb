@@ -126,8 +126,11 @@ Public Class clsObjName
         ClearXmlFields()
         If ObjectID Is Nothing OrElse ObjectID = "" Then Return False
         Try
+            ' A file written under the other product name (TableOfMBA_PosAttribute) has its rows
+            ' in its first table, as the explorer's search reads it.
             Dim Tbl As DataTable = RsXml.Tables(PosTable)
-            If Tbl Is Nothing Then Return False
+            If Tbl Is Nothing AndAlso RsXml.Tables.Count > 0 Then Tbl = RsXml.Tables(0)
+            If Tbl Is Nothing OrElse Not Tbl.Columns.Contains("Referenz") Then Return False
             For Each Row As DataRow In Tbl.Rows
                 If RefersTo(Field(Row, "Referenz"), ObjectID) Then
                     xmlPositionsNummer = Field(Row, "PositionsNummer")
