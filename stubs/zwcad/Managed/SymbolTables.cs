@@ -240,7 +240,7 @@ namespace ZwSoft.ZwCAD.DatabaseServices
             }
         }
 
-        public Color Color { get { return color; } set { if (value == null || value.IsByLayer || value.IsByBlock) throw new Runtime.Exception(ErrorStatus.InvalidInput, "a layer colour must be a real colour"); color = value; } }
+        public Color Color { get { return color; } set { color = value ?? Color.FromColorIndex(ColorMethod.ByAci, 7); } }
         public ObjectId LinetypeObjectId
         {
             get { return db == null ? ObjectId.Null : (linetype != 0 ? db.Id(linetype) : ((LinetypeTable)db.Get(db.LinetypeTableId))["Continuous"]); }
