@@ -73,7 +73,7 @@ namespace ZwcadStandin
         private static string AskNames()
         {
             CommandLine.Prompt("Enter name list of layer(s): ");
-            return CommandLine.ReadToken(true);
+            return CommandLine.ReadToken(false);
         }
 
         private static System.Collections.Generic.List<LayerTableRecord> Layers(Database db, string pattern)
@@ -92,6 +92,127 @@ namespace ZwcadStandin
             string v = CommandLine.ReadToken(cur is string);
             if (string.IsNullOrEmpty(v)) return;
             Application.SetSystemVariable(n, v);
+        }
+    
+        /// <summary>VPLAYER: Freeze/Thaw/Reset layers (name list with wildcards) in the Current viewport or in All
+        /// viewports of the layout; Enter ends the command.</summary>
+        internal static void VpLayer(Document doc)
+        {
+            if (doc == null) return;
+            var db = doc.Database;
+            if (db.TileMode) { Host.WriteLine("** Command not allowed in Model Tab **"); CommandLine.TakeRest(); return; }
+            while (true)
+            {
+                CommandLine.Prompt("Enter an option [?/Freeze/Thaw/Reset/Vpvisdflt]: ");
+                string opt = CommandLine.ReadToken(false);
+                if (string.IsNullOrEmpty(opt)) return;
+                opt = opt.TrimStart('_').ToUpperInvariant();
+                if (opt == "?") continue;
+                string names = AskNames();
+                if (names == null) return;
+                var layers = Layers(db, names);
+                if (opt.StartsWith("V"))
+                {
+                    CommandLine.Prompt("Change default viewport visibility to [Frozen/Thawed]: ");
+                    string ft = CommandLine.ReadToken(false);
+                    if (ft == null) return;
+                    foreach (var l in layers) l.vpDefault = ft.TrimStart('_').StartsWith("F", StringComparison.OrdinalIgnoreCase);
+                    continue;
+                }
+                CommandLine.Prompt("Enter an option [All/Select/Current] <Current>: ");
+                string where = CommandLine.ReadToken(false);
+                if (where == null) return;
+                where = where.TrimStart('_').ToUpperInvariant();
+                var vps = new System.Collections.Generic.List<Viewport>();
+                var layout = DrawingModel.CurrentLayout(db);
+                if (where.StartsWith("A")) vps.AddRange(DrawingModel.Viewports(db, layout));
+                else { var v = DrawingModel.ActiveViewport(db); if (v != null) vps.Add(v); else Host.WriteLine("No current viewport."); }
+                foreach (var v in vps)
+                {
+                    foreach (var l in layers)
+                    {
+                        if (opt.StartsWith("F")) { if (!v.frozenLayers.Contains(l.handle)) v.frozenLayers.Add(l.handle); }
+                        else if (opt.StartsWith("T")) v.frozenLayers.Remove(l.handle);
+                        else if (opt.StartsWith("R")) { if (l.vpDefault) { if (!v.frozenLayers.Contains(l.handle)) v.frozenLayers.Add(l.handle); } else v.frozenLayers.Remove(l.handle); }
+                    }
+                    db.RaiseObjectModified(v);
+                }
+            }
+        }
+
+        /// <summary>SCRIPT: runs the lines of a script file (found on the support path) as typed.</summary>
+        internal static void Script(Document doc)
+        {
+            CommandLine.Prompt("Enter script file name: ");
+            string f = CommandLine.ReadToken(true);
+            if (string.IsNullOrEmpty(f)) return;
+            f = f.Trim().Trim('"');
+            string path = SupportPath.Find(f, doc == null ? null : doc.Database) ?? SupportPath.Find(f + ".scr", doc == null ? null : doc.Database);
+            if (path == null) { Host.WriteLine("Cannot find script file " + f); return; }
+            Host.Execute(doc, System.IO.File.ReadAllText(path));
+        }
+
+        /// <summary>-BOUNDARY: internal points; each closed outline around one becomes a polyline on the current layer.</summary>
+        internal static void Boundary(Document doc)
+        {
+            if (doc == null) return;
+            while (true)
+            {
+                CommandLine.Prompt("Pick internal point: ");
+                string s = CommandLine.ReadToken(false);
+                if (string.IsNullOrEmpty(s)) return;
+                ZwSoft.ZwCAD.Geometry.Point3d p;
+                if (!CommandLine.TryPoint(s, ZwSoft.ZwCAD.Geometry.Point3d.Origin, out p)) { Host.WriteLine("Invalid point."); continue; }
+                var pl = ZwcadStandin.Boundary.Trace(doc.Database, doc.Editor.UcsToWcs(p));
+                if (pl == null) { Host.WriteLine("Valid hatch boundary not found."); continue; }
+                var space = (BlockTableRecord)doc.Database.Get(doc.Database.CurrentSpaceId);
+                pl.SetDatabaseDefaults(doc.Database);
+                space.AppendEntity(pl);
+                Host.WriteLine("BOUNDARY created 1 polyline");
+            }
+        }
+
+        /// <summary>ZOOM: Center (point, height), Extents/All, Window (two corners) or a scale factor.</summary>
+        internal static void Zoom(Document doc)
+        {
+            if (doc == null) return;
+            var app = (ZWCAD.ZcadApplication)Application.ZcadApplication;
+            CommandLine.Prompt("Specify corner of window, enter a scale factor (nX or nXP), or [All/Center/Extents/Window] <real time>: ");
+            string opt = CommandLine.ReadToken(false);
+            if (string.IsNullOrEmpty(opt)) return;
+            string o = opt.TrimStart('_').ToUpperInvariant();
+            ZwSoft.ZwCAD.Geometry.Point3d a, b;
+            if (o == "A" || o == "ALL" || o == "E" || o == "EXTENTS") { app.ZoomExtents(); return; }
+            if (o == "C" || o == "CENTER")
+            {
+                CommandLine.Prompt("Specify center point: ");
+                string c = CommandLine.ReadToken(false);
+                if (c == null || !CommandLine.TryPoint(c, ZwSoft.ZwCAD.Geometry.Point3d.Origin, out a)) return;
+                CommandLine.Prompt("Enter magnification or height: ");
+                string h = CommandLine.ReadToken(false);
+                double height;
+                if (h == null || !CommandLine.TryNumber(h.TrimEnd('x', 'X'), out height)) return;
+                app.ZoomCenter(new[] { a.X, a.Y, a.Z }, height);
+                return;
+            }
+            if (o == "W" || o == "WINDOW")
+            {
+                CommandLine.Prompt("Specify first corner: ");
+                string p1 = CommandLine.ReadToken(false);
+                CommandLine.Prompt("Specify opposite corner: ");
+                string p2 = CommandLine.ReadToken(false);
+                if (p1 == null || p2 == null || !CommandLine.TryPoint(p1, ZwSoft.ZwCAD.Geometry.Point3d.Origin, out a) || !CommandLine.TryPoint(p2, ZwSoft.ZwCAD.Geometry.Point3d.Origin, out b)) return;
+                app.ZoomWindow(new[] { a.X, a.Y, a.Z }, new[] { b.X, b.Y, b.Z });
+                return;
+            }
+            double f;
+            if (CommandLine.TryNumber(o.TrimEnd('X', 'P'), out f) && f > 0) { app.ZoomScaled(f, 0); return; }
+            if (CommandLine.TryPoint(opt, ZwSoft.ZwCAD.Geometry.Point3d.Origin, out a))
+            {
+                CommandLine.Prompt("Specify opposite corner: ");
+                string p2 = CommandLine.ReadToken(false);
+                if (p2 != null && CommandLine.TryPoint(p2, ZwSoft.ZwCAD.Geometry.Point3d.Origin, out b)) app.ZoomWindow(new[] { a.X, a.Y, a.Z }, new[] { b.X, b.Y, b.Z });
+            }
         }
     }
 }

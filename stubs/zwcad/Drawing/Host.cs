@@ -1,7 +1,7 @@
 // Stand-in for the ZWCAD host: the host side that a CAD program provides around the API - input and output of the
 // command line, documents, loading plug-ins as NETLOAD does, the command and LISP function registry, running
-// command lines and the built-in commands NETLOAD, LIST and SAVE. Tests use this class to run the plug-in
-// in-process:
+// command lines and the built-in commands (NETLOAD, LIST, SAVE and the few CAD commands the plug-in sends itself).
+// Tests use this class to run the plug-in in-process:
 //     Host.Input = New StringReader("answers..."); Host.Output = writer
 //     Dim doc = Host.NewDocument()                ' or Host.OpenDocument(path)
 //     Host.LoadPlugin("path\TELVOVAN-ToolsZW.dll") ' IExtensionApplication.Initialize + commands
@@ -205,6 +205,11 @@ namespace ZwcadStandin
             { "PSPACE", d => { if (d != null && !d.Database.TileMode) d.Editor.SwitchToPaperSpace(); } },
             { "MSPACE", d => { if (d != null && !d.Database.TileMode) d.Editor.SwitchToModelSpace(); } },
             { "SETVAR", BuiltInCommands.SetVar },
+            { "VPLAYER", BuiltInCommands.VpLayer },
+            { "-VPLAYER", BuiltInCommands.VpLayer },
+            { "SCRIPT", BuiltInCommands.Script },
+            { "-BOUNDARY", BuiltInCommands.Boundary },
+            { "ZOOM", BuiltInCommands.Zoom },
             { "REGEN", d => { } },
             { "REGENALL", d => { } },
             { "REDRAW", d => { } },

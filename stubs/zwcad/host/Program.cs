@@ -7,7 +7,7 @@
 //       (command "netload" "...") and (command "NAME") lines), loads the given plug-ins as NETLOAD does, then reads
 //       command lines from stdin ("Command: " prompt) until the input ends or QUIT. Prompts of commands read their
 //       answers from the same input (syntax: see the library's CommandLine.cs). Built-ins: NETLOAD, LIST, SAVE,
-//       QSAVE, SAVEAS, -LAYER, SETVAR, PSPACE, MSPACE. Palettes show as windows (needs a display, e.g. xvfb-run).
+//       QSAVE, SAVEAS, -LAYER, VPLAYER, SETVAR, SCRIPT, -BOUNDARY, ZOOM, PSPACE, MSPACE. Palettes show as windows (needs a display, e.g. xvfb-run).
 using System;
 using System.Collections.Concurrent;
 using System.Collections.Generic;
