@@ -270,7 +270,7 @@ Public Class clsObjName
         If Not BlkRef.HasAttributes Then Return ""
         Dim Atts As Object = BlkRef.GetAttributes
         For i As Integer = 0 To Atts.Length - 1
-            If CStr(Atts(i).TagString) = Tag Then Return CStr(Atts(i).TextString)
+            If String.Equals(CStr(Atts(i).TagString), Tag, StringComparison.OrdinalIgnoreCase) Then Return CStr(Atts(i).TextString)
         Next
         Return ""
     End Function
@@ -403,27 +403,28 @@ Public Class clsObjName
     End Sub
 
     ''' <summary>
-    ''' Value of one attribute of TELVOVANPosPart3b, by the tags frmPosUpdate rewrites.
+    ''' Value of one attribute of TELVOVANPosPart3b, by the tags frmPosUpdate rewrites. The CAD
+    ''' keeps attribute tags in upper case, so they are compared that way.
     ''' </summary>
     Private Function PosPartValue(ByVal Tag As String) As String
-        Select Case Tag
-            Case "Pos. Nr." : Return xmlPositionsNummer
-            Case "Bezeichnung" : Return xmlBezeichnung
-            Case "BezLang" : Return xmlBezLang
-            Case "Material" : Return xmlMaterial
-            Case "Stück" : Return xmlStück
-            Case "Länge" : Return xmlLänge
-            Case "Linker Winkel" : Return xmlWinkelLinks
-            Case "Rechter Winkel" : Return xmlWinkelRechts
-            Case "Zusatz Text" : Return xmlZusatzText
-            Case "Gewicht" : Return xmlGewicht
-            Case "Oberfläche" : Return xmlOberfläche
-            Case "Bemerkung" : Return xmlBemerkung
-            Case "Hauptposition" : Return xmlHauptposition
-            Case "Referenz" : Return ObjectID
-            Case "Breite" : Return xmlBreite
-            Case "Höhe" : Return xmlHöhe
-            Case "Stückliste" : Return XmlImportInStückliste
+        Select Case Tag.ToUpperInvariant
+            Case "POS. NR." : Return xmlPositionsNummer
+            Case "BEZEICHNUNG" : Return xmlBezeichnung
+            Case "BEZLANG" : Return xmlBezLang
+            Case "MATERIAL" : Return xmlMaterial
+            Case "STÜCK" : Return xmlStück
+            Case "LÄNGE" : Return xmlLänge
+            Case "LINKER WINKEL" : Return xmlWinkelLinks
+            Case "RECHTER WINKEL" : Return xmlWinkelRechts
+            Case "ZUSATZ TEXT" : Return xmlZusatzText
+            Case "GEWICHT" : Return xmlGewicht
+            Case "OBERFLÄCHE" : Return xmlOberfläche
+            Case "BEMERKUNG" : Return xmlBemerkung
+            Case "HAUPTPOSITION" : Return xmlHauptposition
+            Case "REFERENZ" : Return ObjectID
+            Case "BREITE" : Return xmlBreite
+            Case "HÖHE" : Return xmlHöhe
+            Case "STÜCKLISTE" : Return XmlImportInStückliste
         End Select
         Return ""
     End Function
@@ -516,7 +517,7 @@ Public Class clsObjName
         Dim NrRef As ZcadBlockReference = Blk.InsertBlock(MoveVector, PosNrBlock, h, h, 1.0, 0.0)
         Dim Atts As Object = NrRef.GetAttributes
         For i As Integer = 0 To Atts.Length - 1
-            If CStr(Atts(i).TagString) = "POS" Then Atts(i).TextString = Number
+            If CStr(Atts(i).TagString).ToUpperInvariant = "POS" Then Atts(i).TextString = Number
         Next
         Dim Label As ZcadBlockReference = ActiveSpace().InsertBlock(Pt(0, 0, 0), BlkName, 1.0, 1.0, 1.0, 0.0)
         SetLabelLayer(Label)
