@@ -123,6 +123,9 @@ namespace ZwcadStandin
             var dm = Application.DocumentManager;
             if (doc != null)
             {
+                // Without UsePickSet a command starts with an empty pick-first selection, as in the host.
+                if ((e.Flags & CommandFlags.UsePickSet) == 0 && doc.impliedSelection.Count > 0 && doc.commandStack.Count == 0)
+                    doc.Editor.SetImpliedSelection(new ObjectId[0]);
                 doc.commandStack.Add(global);
                 dm.RaiseLockModeChanged(doc, global, DocumentLockMode.NotLocked, DocumentLockMode.Write);
                 doc.RaiseCommandWillStart(global);

@@ -218,7 +218,6 @@ namespace ZwcadStandin
             }
             else if (o is DBDictionary)
             {
-                // layouts are written after the blocks they point at would be fine either way: references are by handle
                 foreach (var e in ((DBDictionary)o).entries) Walk(db, e.Value, e.Key, lines, written);
             }
         }

@@ -450,7 +450,6 @@ namespace ZwcadStandin
             if (ext.MaxPoint.X < x0 || ext.MinPoint.X > x1 || ext.MaxPoint.Y < y0 || ext.MinPoint.Y > y1) return false;
             var prims = e.Primitives().ToList();
             if (prims.Count == 0) return true;
-            var rect = new Entity[] { };
             var edges = new[]
             {
                 Prim.Seg(new Point3d(x0, y0, 0), new Point3d(x1, y0, 0)), Prim.Seg(new Point3d(x1, y0, 0), new Point3d(x1, y1, 0)),
