@@ -31,7 +31,7 @@ Friend Module Isolation
                                         Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), ".nuget", "packages"))
                 runner = Path.Combine(pkgs, "xunit.runner.console", "2.9.3", "tools", "net472", "xunit.console.exe")
             End If
-            Dim psi As New ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" -method ""{2}.{3}"" -parallel none -noshadow -nologo",
+            Dim psi As New ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" -method ""{2}.{3}"" -parallel none -noshadow -noappdomain -nologo",
                                                                   runner, testClass.Assembly.Location, testClass.FullName, method))
             psi.UseShellExecute = False
             psi.RedirectStandardOutput = True
