@@ -1,5 +1,3 @@
-Imports ANT_Trans
-
 ''' <summary>Issue 3: the translation editor transLang.Start(sender), driven as a user works it.</summary>
 Public Class EditorTests
 

@@ -1,5 +1,3 @@
-Imports ANT_Trans
-
 ''' <summary>Issue 2: transLang.Init translates a caller's form and adds its missing texts to the XML.</summary>
 Public Class InitTests
 

@@ -1,5 +1,3 @@
-Imports System.Runtime.CompilerServices
-
 ''' <summary>
 ''' Mono keeps HKCU under $HOME/.mono/registry and reads HOME once per process. Each test therefore runs in a
 ''' child xunit.console with a HOME and MONO_REGISTRY_PATH of its own (a new temporary folder), so the tests

@@ -1,7 +1,3 @@
-Imports System.Reflection
-Imports ANT_Trans
-Imports Microsoft.Win32
-
 ''' <summary>Finding and working the open forms (editor, import dialog, MsgBox, InputBox, file dialog).</summary>
 Friend Module Ui
 
