@@ -160,7 +160,7 @@ Module basLayertools
                     Return False ' layer is neither in the drawing or xml file
                 End If
 
-            Catch ex As ZwSoft.ZwCAD.Runtime.Exception
+            Catch ex As System.Exception
                 Return False ' Something went wrong
             End Try
 
