@@ -32,6 +32,8 @@ Public Class StartTests
         Assert.Equal(InstallDir.TrimEnd("/"c), CStr(ModuleField("basInit", "AppPath")).TrimEnd("/"c))
         ' Common.Start: the event relay exists.
         Assert.NotNull(ModuleField("Common", "ce"))
+        ' German dates and numbers from the start on.
+        Assert.Equal("de-DE", Threading.Thread.CurrentThread.CurrentCulture.Name)
     End Sub
 
     <Fact>
@@ -58,6 +60,20 @@ Public Class StartTests
             Threading.Thread.Sleep(50)
         Loop
         Assert.Equal("xline", CurrentLayer(), StringComparer.OrdinalIgnoreCase)
+        Assert.Empty(Host.Errors)
+    End Sub
+
+    <Fact>
+    Public Sub Dbini_OpensTheLibraryDatabaseOfTheRegistry_ThroughTheOleDbReplacement()
+        If RanInChild(GetType(StartTests), Sub() Registry.SetValue("HKEY_CURRENT_USER\Software\CALDATEC\LIM", "dbpath", IO.Path.Combine(InstallDir, "Database", "dbLIM.mdb"))) Then Return
+        Dim init As Type = Plugin.GetType("CalneRex.basInit", True)
+        init.GetMethod("dbini").Invoke(Nothing, Nothing)
+        Assert.NotNull(ModuleField("basInit", "g_obj_MD"))
+        Assert.Contains("dbLIM.mdb", CStr(ModuleField("basInit", "dbPath")))
+        init.GetMethod("LimdbQueryCategory").Invoke(Nothing, Nothing)
+        Dim ds As DataSet = CType(ModuleField("basInit", "dsLimCategory"), DataSet)
+        Assert.True(ds.Tables(0).Rows.Count > 0)
+        Assert.True(ds.Tables(0).Columns.Contains("CategoryName"))
         Assert.Empty(Host.Errors)
     End Sub
 
