@@ -337,16 +337,10 @@ Public Class deg2bmpClass
         Dim Ret As Integer
 
         Try
-            Size = MAX_PATH
-            Buffer = Space(Size)
-            Ret = GetTempPath(Size, Buffer)
-            TempPath = Left$(Buffer, Ret)
-            Buffer = Space$(Size)
+            TempPath = IO.Path.GetTempPath()
 
-            ' GetTempFileName creates the file and returns a NUL-terminated name, so the name is
-            ' cut at the first Chr(0). The return value of GetTempPath is the path length.
-            Ret = GetTempFileName(TempPath, "bmp", 0, Buffer)
-            mvarFileName = Left$(Buffer, InStr(1, Buffer, Chr(0)) - 1)
+            ' GetTempFileName creates the (empty) file and returns its name.
+            mvarFileName = IO.Path.GetTempFileName()
         Catch ex As Exception
             MsgBox("GetFileName: " & Err.Description & vbCr & "TmpDir= " & TempPath, MsgBoxStyle.SystemModal)
         End Try
