@@ -150,7 +150,6 @@ namespace ZwSoft.ZwCAD.DatabaseServices
             if (entity == null) throw new Runtime.Exception(ErrorStatus.InvalidInput);
             if (db == null) throw new Runtime.Exception(ErrorStatus.NotInDatabase);
             UpgradeOpen();
-            if (entity.layer == 0) entity.SetDefaultsFrom(db, false);
             db.AddObject(entity, Id, 0, false);
             entities.Add(entity.handle);
             entity.OnAppended(this);
