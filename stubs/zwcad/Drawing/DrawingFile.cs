@@ -6,7 +6,8 @@
 //   lines starting with '#' are comments; empty lines are ignored.
 //   HEADER <TAB> key=value ...      handles of the tables/dictionaries and of the current layer, dimension style,
 //                                   multileader style, text style, linetype; handseed (next free handle)
-//   SYSVAR <TAB> name=N <TAB> type=I|L|D|S|P3|P2 <TAB> value=V     a stored system variable
+//   SYSVAR <TAB> name=N <TAB> value=T:V     a stored system variable; T is I (short), L (int), D (double),
+//                                   S (string), P3 or P2 (point); the same typed values are used for dim.* fields
 //   <Type> <TAB> h=HEX <TAB> owner=HEX [<TAB> key=K] <TAB> field=value ...
 //        one object: Type is the managed class name (LayerTableRecord, BlockTableRecord, Line, Polyline, Circle,
 //        Arc, DBText, MText, BlockReference, AttributeDefinition, AttributeReference, RotatedDimension, Viewport,
@@ -15,11 +16,21 @@
 //        their order. Fields: numbers with '.' decimals; points "x,y,z"; booleans 0/1; colours "aci:N" or
 //        "rgb:R,G,B"; references to other objects by handle or, for layers, linetypes, blocks and styles, by name;
 //        xdata as x0=code:value, x1=... . In values, \t \n \r \\ stand for tab, newline, return and backslash.
+//   A file WITHOUT a HEADER line (written by hand) adds its objects to a new standard drawing: h and owner may be
+//   left out (objects go to their table/dictionary, entities to model space; a line may name an owner by the h of
+//   an earlier line, e.g. the entities of a block definition), and a named object the standard drawing already has
+//   (layer 0, dimension style Standard, ...) takes the line's values.
 //
-// Example:
+// Example (hand-written; fields are separated by TABs):
 //   ZWCAD-STANDIN-DRAWING 1
-//   LayerTableRecord	h=12	owner=2	name=WALL	color=aci:1	linetype=E
-//   Line	h=2A	owner=1F	layer=WALL	color=bylayer	linetype=ByLayer	ltscale=1	start=0,0,0	end=100,0,0
+//   LayerTableRecord	name=WALL	color=aci:1
+//   DimStyleTableRecord	name=DIM_PSTemplate	dim.DIMSCALE=D:1	dim.DIMTXT=D:2.5
+//   MLeaderStyle	name=ML_PSTemplate	arrowsize=2.5	textheight=3.5
+//   BlockTableRecord	h=100	name=DOOR	origin=0,0,0
+//   Line	owner=100	start=0,0,0	end=1,0,0
+//   AttributeDefinition	owner=100	tag=NR	prompt=Number	text=1	position=0,1,0	height=2.5
+//   BlockReference	block=DOOR	position=10,10,0	rotation=0	sx=1	sy=1	sz=1
+//   Line	layer=WALL	start=0,0,0	end=100,0,0
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -247,6 +258,11 @@ namespace ZwcadStandin
             var lines = File.ReadAllLines(path, Encoding.UTF8);
             if (lines.Length == 0 || lines[0].Trim() != Magic)
                 throw new ZwSoft.ZwCAD.Runtime.Exception(ErrorStatus.InvalidDwgVersion, path + " is not a stand-in drawing file (first line must be '" + Magic + "')");
+            // A file without HEADER line (written by hand) adds its objects to a new standard drawing.
+            bool complete = lines.Any(l => l.StartsWith("HEADER\t", StringComparison.Ordinal) || l == "HEADER");
+            if (!complete) DefaultDrawing.Build(db);
+            var handleMap = new Dictionary<long, long>();
+            Func<long, long> map = complete ? (Func<long, long>)null : (h => { long a; return handleMap.TryGetValue(h, out a) ? a : h; });
             var loaded = new List<DBObject>();
             db.loading = true;
             try
@@ -254,9 +270,9 @@ namespace ZwcadStandin
                 for (int n = 1; n < lines.Length; n++)
                 {
                     string line = lines[n];
-                    if (line.Length == 0 || line[0] == '#') continue;
+                    if (line.Trim().Length == 0 || line[0] == '#') continue;
                     var parts = line.Split('\t');
-                    var r = new RecordReader(parts.Skip(1), null);
+                    var r = new RecordReader(parts.Skip(1), map);
                     if (parts[0] == "HEADER")
                     {
                         db.blockTable = r.Ref("blocktable"); db.layerTable = r.Ref("layertable"); db.linetypeTable = r.Ref("linetypetable");
@@ -279,17 +295,62 @@ namespace ZwcadStandin
                     o.LoadFields(r);
                     o.xdata = r.XData();
                     if (o.xdata.Count == 0) o.xdata = null;
-                    long h = r.Ref("h");
+                    long fileHandle = r.Has("h") ? Convert.ToInt64(r.Str("h", "0"), 16) : 0;
                     long owner = r.Ref("owner");
-                    db.AddObject(o, db.Id(owner), h, false);
+                    string key = r.Str("key", null);
+                    if (!complete)
+                    {
+                        if (owner == 0) owner = DefaultOwner(db, o);
+                        var named = o as INamedEntry;
+                        if (key == null && named != null) key = named.EntryName;
+                        // a named object that the standard drawing has already takes the file's values
+                        DBObject existing = null;
+                        var table = db.GetByHandle(owner) as SymbolTable;
+                        var dict = db.GetByHandle(owner) as DBDictionary;
+                        if (table != null && o is SymbolTableRecord) existing = table.Find(((SymbolTableRecord)o).name);
+                        else if (dict != null && key != null && dict.Contains(key)) existing = db.Get(dict.GetAt(key));
+                        if (existing != null)
+                        {
+                            existing.LoadFields(r);
+                            if (fileHandle != 0) handleMap[fileHandle] = existing.handle;
+                            loaded.Add(existing);
+                            continue;
+                        }
+                        db.AddObject(o, db.Id(owner), 0, false);
+                        if (fileHandle != 0) handleMap[fileHandle] = o.handle;
+                    }
+                    else db.AddObject(o, db.Id(owner), fileHandle, false);
                     var container = db.GetByHandle(owner) as IContainer;
-                    if (container != null) container.AddChild(o, r.Str("key", null));
+                    if (container != null) container.AddChild(o, key);
                     loaded.Add(o);
                 }
             }
             finally { db.loading = false; }
             foreach (var o in loaded) o.OnAddedToDatabase();
             FixCurrentPaperSpace(db);
+        }
+
+        /// <summary>Where an object of a hand-written file goes when its line names no owner.</summary>
+        private static long DefaultOwner(Database db, DBObject o)
+        {
+            if (o is Entity) return db.modelSpace;
+            if (o is LayerTableRecord) return db.layerTable;
+            if (o is LinetypeTableRecord) return db.linetypeTable;
+            if (o is TextStyleTableRecord) return db.textStyleTable;
+            if (o is DimStyleTableRecord) return db.dimStyleTable;
+            if (o is UcsTableRecord) return db.ucsTable;
+            if (o is ViewTableRecord) return db.viewTable;
+            if (o is RegAppTableRecord) return db.regAppTable;
+            if (o is BlockTableRecord) return db.blockTable;
+            if (o is Layout) return db.layoutDict;
+            if (o is Group) return db.groupDict;
+            if (o is MLeaderStyle) return db.mleaderDict;
+            if (o is PlotSettings)
+            {
+                var nod = (DBDictionary)db.GetByHandle(db.namedDict);
+                return nod.GetAt("ACAD_PLOTSETTINGS").h;
+            }
+            return db.namedDict;
         }
 
         private static void FixCurrentPaperSpace(Database db)

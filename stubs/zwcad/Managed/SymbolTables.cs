@@ -352,7 +352,11 @@ namespace ZwSoft.ZwCAD.DatabaseServices
         internal override void LoadFields(RecordReader r)
         {
             base.LoadFields(r);
-            foreach (var kv in r.WithPrefix("dim.")) vars[kv.Key] = kv.Value;
+            foreach (var kv in r.WithPrefix("dim."))
+            {
+                object def;
+                vars[kv.Key] = SysVarStore.DimVarDefaults.TryGetValue(kv.Key, out def) ? SysVarStore.Coerce(def, kv.Value) : kv.Value;
+            }
         }
     }
 
