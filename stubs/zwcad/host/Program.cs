@@ -1,7 +1,8 @@
 // Stand-in for the ZWCAD program (ZWCAD.exe / ZwHost.exe): a command-line CAD host around the stand-in library.
 //
 //   ZWCAD.exe --install                 writes the registry keys of a ZWCAD 2015 installation (this folder as its
-//                                       location, a profile with support path and menu file) and ends
+//                                       location, a profile with support path and a menu file in the user's
+//                                       application data folder) and ends
 //   ZWCAD.exe [drawing.dwg] [--netload plugin.dll]... [--no-mnl]
 //       opens the drawing (stand-in text format) or a new one, runs the profile's menu .mnl (its
 //       (command "netload" "...") and (command "NAME") lines), loads the given plug-ins as NETLOAD does, then reads
@@ -103,7 +104,9 @@ namespace ZwHost
         {
             string dir = Path.GetDirectoryName(Path.GetFullPath(typeof(Program).Assembly.Location));
             string support = Path.Combine(dir, "Support");
-            Directory.CreateDirectory(support);
+            // the user's own support folder (menu file and its .mnl), as the host keeps it under the user's profile
+            string userSupport = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "ZWSoft", "ZWCAD", "2015", CurVer, "Support");
+            Directory.CreateDirectory(userSupport);
             string product = SupportPath.VersionKey + "\\" + CurVer;
             using (var k = Registry.CurrentUser.CreateSubKey(SupportPath.VersionKey)) k.SetValue("CurVer", CurVer);
             using (var k = Registry.LocalMachine.CreateSubKey(@"SOFTWARE\ZWSOFT\ZWCAD\2015\" + CurVer))
@@ -113,10 +116,10 @@ namespace ZwHost
             }
             using (var k = Registry.CurrentUser.CreateSubKey(product + @"\Profiles")) k.SetValue("", ProfileName);
             using (var k = Registry.CurrentUser.CreateSubKey(product + @"\Profiles\" + ProfileName + @"\CommonSettings"))
-                k.SetValue("MenuFile", Path.Combine(support, "ZWCAD.cuix"));
+                k.SetValue("MenuFile", Path.Combine(userSupport, "ZWCAD.cuix"));
             using (var k = Registry.CurrentUser.CreateSubKey(product + @"\Profiles\" + ProfileName + @"\Config"))
             {
-                if (string.IsNullOrEmpty(Convert.ToString(k.GetValue("ZWCAD", "")))) k.SetValue("ZWCAD", support + ";");
+                if (string.IsNullOrEmpty(Convert.ToString(k.GetValue("ZWCAD", "")))) k.SetValue("ZWCAD", userSupport + ";" + support + ";");
                 k.SetValue("PLOTSTYLETABLEPATH", Path.Combine(dir, "PlotStyles"));
             }
             Console.WriteLine("ZWCAD+ 2015 stand-in installed: " + dir + " (CurVer " + CurVer + ", profile " + ProfileName + ")");
