@@ -298,7 +298,7 @@ ErrHandler:
         Dim l_str_SQL As String
 
 
-        l_str_SQL = "update tbCategory set deleted=0 where CategoryIDF= " & CStr(l_lng_doCategoryID)
+        l_str_SQL = "update tbCategory set deleted=1 where CategoryIDP= " & CStr(l_lng_doCategoryID)
 
         Select Case DATABASE_NAME
             Case DATABASENAME.AccessDB

@@ -64,6 +64,7 @@ Public Class doDrawingLibrary
 
 
             Case MMode.Delete
+                m_enm_mode = general.EnumColEditMode.Delete
 
 
             Case MMode.None

@@ -220,11 +220,12 @@ errhandler:
                     cmd_doDrawingLibrary1.Parameters.AddWithValue("@SubCategoryIDF", .SubCategoryIDF)
                     cmd_doDrawingLibrary1.Parameters.AddWithValue("@CategoryIDF", .CategoryIDF)
 
-                    cmd_doDrawingLibrary1.Parameters.AddWithValue("@DrawingSize", .DrawingSize)
                     cmd_doDrawingLibrary1.Parameters.AddWithValue("@NameOfDrawing", RepSingleQt(.NameOfDrawing) & "")
                     cmd_doDrawingLibrary1.Parameters.AddWithValue("@Remarks", RepSingleQt(.Remarks) & "")
                     cmd_doDrawingLibrary1.Parameters.AddWithValue("@Published", .Published)
+                    cmd_doDrawingLibrary1.Parameters.AddWithValue("@DrawingSize", .DrawingSize)
                     cmd_doDrawingLibrary1.Parameters.AddWithValue("@extra2", .Extra2)
+                    cmd_doDrawingLibrary1.Parameters.AddWithValue("@sortorder", .DrawingIDP * 100)
 
                 End With
 
@@ -285,7 +286,7 @@ errhandler:
 
                 Select Case a_obj_doDrawingLibrary.m_obj_DrawingParameter.Mode
                     Case EnumColEditMode.Add
-                        a_obj_doDrawingLibrary.m_obj_DrawingParameter.DrawingLibraryIDF = l_lng_DrawingID
+                        a_obj_doDrawingLibrary.m_obj_DrawingParameter.DrawingLibraryIDF = a_obj_doDrawingLibrary.DrawingIDP
                         l_mgr_drawingParam.adddoDrawingParameters(a_obj_doDrawingLibrary.m_obj_DrawingParameter)
                     Case EnumColEditMode.Edit
                         l_mgr_drawingParam.editdoDrawingParameters(a_obj_doDrawingLibrary.m_obj_DrawingParameter)
@@ -428,7 +429,7 @@ errhandler:
                     Else
                         Dim l_ds_Data As DataSet
 
-                        l_str_Update = "Select DrawingIDP from [" & a_obj_drawingLibrary.CategoryIDF & "|" & a_obj_drawingLibrary.SubCategoryIDF & "D] where drawingIDP = " & a_obj_drawingLibrary.DrawingIDP
+                        l_str_Update = "Select DrawingID from [" & a_obj_drawingLibrary.CategoryIDF & "|" & a_obj_drawingLibrary.SubCategoryIDF & "D] where DrawingID = " & a_obj_drawingLibrary.DrawingIDP
 
                         l_ds_Data = generalSQL.FetchData(l_str_Update)
 

@@ -3,6 +3,9 @@ Public Class doSubCategoryManager
         NotOrdered = 1
         ByName = 2
         ByIDP = 3
+        Name = 2
+        NAME_ASC = 2
+        Name_Order_ASC = 2
     End Enum
     Public OrderInfo As EnumdoSubCategoryOrder = EnumdoSubCategoryOrder.NotOrdered
 

@@ -1,0 +1,60 @@
+Imports Xunit
+Imports SubOrder = DORNERIO.doSubCategoryManager.EnumdoSubCategoryOrder
+
+''' <summary>Job 1: the reads the plug-in's profile designer, frame designer and library dialog make.</summary>
+Public Class ReadTests
+
+    Private Shared Function Column(ByVal t As DataTable, ByVal name As String) As List(Of String)
+        Return t.Rows.Cast(Of DataRow).Select(Function(r) CStr(r(name))).ToList()
+    End Function
+
+    Private Shared Function Text(ByVal blob As Object) As String
+        Return System.Text.Encoding.UTF8.GetString(CType(blob, Byte()))
+    End Function
+
+    <Theory>
+    <InlineData(doMD.DataBase.MSACCESS)>
+    <InlineData(doMD.DataBase.SQLSERVER)>
+    Public Sub PluginReadsTheLibrary(ByVal type As doMD.DataBase)
+        Using db As New DbLIM(type)
+            ' Categories that hold undeleted drawings, by name (category 4 has none).
+            Dim cats As DataTable = db.MD.CategoryManager.getAllCategory_PDTreeview().Tables(0)
+            Assert.Equal({"Aluminiumprofile", "Stahlprofile", "System"}, Column(cats, "CategoryName"))
+            Assert.Equal({"3", "2", "1"}, Column(cats, "CategoryIDP"))
+
+            ' Subcategories as clsFrame/frmLib ask for them: by name, or by id.
+            Dim byName As DataTable = db.MD.SubCategoryManager.getAlldoSubCategorys("*", "CategoryIDF=2 AND Deleted=0", SubOrder.Name).Tables(0)
+            Assert.Equal({"HEA", "IPE", "Träger", "Winkel"}, Column(byName, "Name"))
+            Dim byId As DataTable = db.MD.SubCategoryManager.getAlldoSubCategorys("*", "CategoryIDF=2", SubOrder.ByIDP).Tables(0)
+            Assert.Equal({"20", "21", "22", "23"}, Column(byId, "SubCategoryIDP"))
+
+            ' A subcategory's published drawings with parameters and descriptions, its DWG table and PDF pages.
+            Dim list As DataSet = db.MD.DrawingLIBManager.getDrawingList(2, 21)
+            Dim drawings As DataTable = list.Tables("DrawingList")
+            Assert.Equal({"HEA100.dwg", "HEA120.dwg"}, Column(drawings, "NameOfDrawing"))
+            Assert.Equal("Breitflanschträger HEA 120", drawings.Rows(1)("German"))
+            Assert.Equal(114.0, CDbl(drawings.Rows(1)("Param4")))
+            Assert.Equal({"101", "102", "104"}, Column(list.Tables("DWG"), "DrawingID"))
+            Assert.Equal("DWG HEA120.dwg", Text(list.Tables("DWG").Rows(1)(3)))
+            Assert.Equal({"12", "12"}, Column(list.Tables("PDF"), "PageNumber"))
+            ' The SQL Server branch also reads the BMP table.
+            Assert.Equal(type = doMD.DataBase.SQLSERVER, list.Tables.Contains("BMP"))
+
+            ' The profile designer's list of a subcategory, and one drawing by id and by name with its DWG.
+            Assert.Equal({"HEA100.dwg", "HEA120.dwg"}, Column(db.MD.DrawingLIBManager.getDrawingList_PD(2, 21).Tables(0), "NameOfDrawing"))
+            Dim one As DataSet = db.MD.DrawingLIBManager.getDrawingList_PD(103)
+            Assert.Equal("I-Träger IPE 100", one.Tables("DrawingList").Rows(0)("German"))
+            Assert.Equal("DWG IPE100.dwg", Text(one.Tables(1).Rows(0)(3)))
+            Dim named As DataSet = db.MD.DrawingLIBManager.getDrawingList_PD("HEA120.dwg")
+            Assert.Equal("HEA", named.Tables("DrawingList").Rows(0)("Param1"))
+            Assert.Equal("DWG HEA120.dwg", Text(named.Tables(1).Rows(0)(3)))
+
+            ' Parameter names per language and the substitutes, as clsSection looks them up.
+            Dim languages As DataTable = db.MD.ParameterLanguageManager.getParameterLanguageList().Tables(0)
+            Assert.Equal("Größe", languages.Select("ParamNr=2")(0)("German"))
+            Dim substitutes As DataTable = db.MD.getAllParameterSubstitute().Tables(0)
+            Assert.Equal("HE-A", substitutes.Select("ParamNr=1 AND ParamValue='HEA'")(0)("SubValue"))
+        End Using
+    End Sub
+
+End Class
