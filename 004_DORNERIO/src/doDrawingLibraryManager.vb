@@ -20,12 +20,12 @@ Public Class doDrawingLibraryManager
             Case DATABASENAME.OleDB
                 If Not generalOLEDB.IsTableExist(a_lng_CategoryID & "|" & a_lng_SubCategory & "D") Then
                     'If the table is not existing then create the new table.
-                    generalOLEDB.MakeTable("Create Table [" & a_lng_CategoryID & "|" & a_lng_SubCategory & "D] (DrawingID int, SupplierID int, CategoryID int, BinaryDrawingDWG image)")
+                    generalOLEDB.MakeTable("Create Table [" & a_lng_CategoryID & "|" & a_lng_SubCategory & "D] (DrawingID int, CategoryID int, SubCategoryID int, BinaryDrawingDWG image)")
                 End If
             Case DATABASENAME.SQL
                 If Not generalSQL.IsTableExist(a_lng_CategoryID & "|" & a_lng_SubCategory & "D") Then
                     'If the table is not existing then create the new table.
-                    generalSQL.MakeTable("Create Table [" & a_lng_CategoryID & "|" & a_lng_SubCategory & "D] (DrawingID int, SupplierID int, CategoryID int, BinaryDrawingDWG image)")
+                    generalSQL.MakeTable("Create Table [" & a_lng_CategoryID & "|" & a_lng_SubCategory & "D] (DrawingID int, CategoryID int, SubCategoryID int, BinaryDrawingDWG image)")
                 End If
         End Select
 

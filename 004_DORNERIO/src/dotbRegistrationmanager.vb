@@ -26,18 +26,18 @@ Public Class dotbRegistrationmanager
                     m_cmd_insert.Parameters.AddWithValue("@RegistrationIDP", .RegistrationIDP)
                     m_cmd_insert.Parameters.AddWithValue("@Type", .Type)
                     m_cmd_insert.Parameters.AddWithValue("@Name", .Name)
-                    m_cmd_insert.Parameters.AddWithValue("@Company", .Company)
-                    m_cmd_insert.Parameters.AddWithValue("@Add1", .Add1)
-                    m_cmd_insert.Parameters.AddWithValue("@Add2", .Add2)
+                    m_cmd_insert.Parameters.AddWithValue("@Company", .Company & "")
+                    m_cmd_insert.Parameters.AddWithValue("@Add1", .Add1 & "")
+                    m_cmd_insert.Parameters.AddWithValue("@Add2", .Add2 & "")
                     m_cmd_insert.Parameters.AddWithValue("@City", .City)
                     m_cmd_insert.Parameters.AddWithValue("@State", .State)
                     m_cmd_insert.Parameters.AddWithValue("@PIN", .PIN)
                     m_cmd_insert.Parameters.AddWithValue("@Country", .Country)
-                    m_cmd_insert.Parameters.AddWithValue("@Tel", .Tel)
-                    m_cmd_insert.Parameters.AddWithValue("@Fax", .Fax)
-                    m_cmd_insert.Parameters.AddWithValue("@Email", .Email)
-                    m_cmd_insert.Parameters.AddWithValue("@WWW", .WWW)
-                    m_cmd_insert.Parameters.AddWithValue("@Remarks", .Remarks)
+                    m_cmd_insert.Parameters.AddWithValue("@Tel", .Tel & "")
+                    m_cmd_insert.Parameters.AddWithValue("@Fax", .Fax & "")
+                    m_cmd_insert.Parameters.AddWithValue("@Email", .Email & "")
+                    m_cmd_insert.Parameters.AddWithValue("@WWW", .WWW & "")
+                    m_cmd_insert.Parameters.AddWithValue("@Remarks", .Remarks & "")
                     m_cmd_insert.Parameters.AddWithValue("@ProductCode", .ProductCode)
                     m_cmd_insert.Parameters.AddWithValue("@RegistrationDate", .RegistrationDate)
                     m_cmd_insert.Parameters.AddWithValue("@InstallationDate", .InstallationDate)
@@ -46,6 +46,7 @@ Public Class dotbRegistrationmanager
                     m_cmd_insert.Parameters.AddWithValue("@ComputerName", .ComputerName)
                     m_cmd_insert.Parameters.AddWithValue("@ProcessorID", .ProcessorID)
                     m_cmd_insert.Parameters.AddWithValue("@WindowsSerialNumber", .WindowsSerialNumber)
+                    .LicenseCode = DoMD5Hash(DoMD5Hash(Encrypt(a_obj_dotbRegistration.ProductCode) & Encrypt(a_obj_dotbRegistration.InstallationDate) & Encrypt(CStr(a_obj_dotbRegistration.NumberOfUsers)) & Encrypt(a_obj_dotbRegistration.ExpiryDate) & Encrypt(a_obj_dotbRegistration.ComputerName) & Encrypt(a_obj_dotbRegistration.WindowsSerialNumber) & Encrypt(a_obj_dotbRegistration.ProcessorID)))
                     m_cmd_insert.Parameters.AddWithValue("@LicenseCode", .LicenseCode)
                     m_cmd_insert.Parameters.AddWithValue("@Status", .Status)
                     m_cmd_insert.Parameters.AddWithValue("@Subscription", .Subscription)
@@ -388,6 +389,7 @@ err_Handler:
             Select Case DATABASE_NAME
                 Case DATABASENAME.OLEDB
                     If DORNERIO.OleDb.generalOLEDB.IsRecordExist(l_str_Select) Then
+                        Call errhandler(ErrConst.errNotAllowed, , "Duplicate record found")
                     End If
                 Case DATABASENAME.SQL
                     If DORNERIO.SQL.generalSQL.IsRecordExist(l_str_Select) Then
@@ -398,6 +400,7 @@ err_Handler:
             Select Case DATABASE_NAME
                 Case DATABASENAME.OLEDB
                     If DORNERIO.OleDb.generalOLEDB.IsRecordExist(l_str_Select) Then
+                        Call errhandler(ErrConst.errNotAllowed, , "Duplicate record found")
                     End If
                 Case DATABASENAME.SQL
                     If DORNERIO.SQL.generalSQL.IsRecordExist(l_str_Select) Then

@@ -138,6 +138,41 @@ Public Class CrudTests
     <Theory>
     <InlineData(doMD.DataBase.MSACCESS)>
     <InlineData(doMD.DataBase.SQLSERVER)>
+    Public Sub DrawingBlobArrivesInANewBlobTable(ByVal type As doMD.DataBase)
+        Using db As New DbLIM(type)
+            Dim m As doDrawingLibraryManager = db.MD.DrawingLIBManager
+            ' Drawing 105 (category 2, subcategory 23) is unpublished until its DWG arrives; 2|23 has no table yet.
+            Dim blobs As New DataSet
+            Dim t As DataTable = blobs.Tables.Add("DWG")
+            t.Columns.Add("DrawingID", GetType(Integer))
+            t.Columns.Add("CategoryID", GetType(Integer))
+            t.Columns.Add("SubCategoryID", GetType(Integer))
+            t.Columns.Add("BinaryDrawingDWG", GetType(Byte()))
+            t.Rows.Add(105, 2, 23, Bytes("DWG L50x5.dwg"))
+            m.addDWGBMP(2, 23, blobs)
+
+            Dim one As DataSet = m.getDrawingList_PD(105)
+            Assert.Equal("DWG L50x5.dwg", System.Text.Encoding.UTF8.GetString(CType(one.Tables(1).Rows(0)(3), Byte())))
+            Assert.Equal({"L50x5.dwg"}, m.getDrawingList_PD(2, 23).Tables(0).Rows.Cast(Of DataRow).Select(Function(r) CStr(r("NameOfDrawing"))))
+
+            ' The table takes the next drawing of the subcategory as well.
+            Dim d As doDrawingLibrary = m.getNewdoDrawingLibrary()
+            d.DrawingIDP = 106
+            d.CategoryIDF = 2
+            d.SubCategoryIDF = 23
+            d.NameOfDrawing = "L60x6.dwg"
+            d.Published = 1
+            d.Extra2 = ""
+            d.DWG = Bytes("DWG L60x6.dwg")
+            d.m_obj_DrawingParameter.DrawingParametersIDP = 1106
+            m.adddoDrawingLibrary(d)
+            Assert.Equal(2L, db.Scalar("SELECT COUNT(*) FROM [2|23D]"))
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData(doMD.DataBase.MSACCESS)>
+    <InlineData(doMD.DataBase.SQLSERVER)>
     Public Sub DrawingParameters(ByVal type As doMD.DataBase)
         Using db As New DbLIM(type)
             Dim m As doDrawingParametersManager = db.MD.DrawingParameterManager

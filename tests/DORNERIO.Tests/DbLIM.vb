@@ -19,7 +19,9 @@ Public Class DbLIM
     Public ReadOnly Dialogs As New List(Of String)
     Private WithEvents m_tmr_Dialogs As New Windows.Forms.Timer With {.Interval = 200}
 
-    Public Sub New(ByVal type As doMD.DataBase, Optional ByVal asPlugin As Boolean = True)
+    ''' <param name="serverDefault">SQL Server only: keep the connection string doMD sets itself (the
+    ''' licence server's database dbLIM, as TelreVia's server side uses it) instead of the plug-in's.</param>
+    Public Sub New(ByVal type As doMD.DataBase, Optional ByVal serverDefault As Boolean = False)
         Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE")
         Directory.CreateDirectory(Dir)
         m_tmr_Dialogs.Start()
@@ -28,8 +30,8 @@ Public Class DbLIM
         MD = New doMD
         MD.MD = MD
         MD.DATABASE_TYPE = type
-        If Not asPlugin Then Return
         If type = doMD.DataBase.SQLSERVER Then
+            If serverDefault Then Return
             MD.CONNECTIONSTRING = "Data Source=.\sqlexpress;Initial Catalog=dbLIM; user id=SA; password=<sql-password>"
         Else
             ' The plug-in joins the folder and the file name with a backslash.

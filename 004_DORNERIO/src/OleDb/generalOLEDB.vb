@@ -223,6 +223,7 @@ errhandler:
             l_cmd_Insert = New OleDbCommand(a_str_SQL, m_cn_OLEDBConnection)
             l_cmd_Insert.Connection.Open()
             l_tran = l_cmd_Insert.Connection.BeginTransaction
+            l_cmd_Insert.Transaction = l_tran
             l_cmd_Insert.ExecuteNonQuery()
             l_tran.Commit()
             m_cn_OLEDBConnection.Close()
