@@ -318,7 +318,7 @@ NoId:
             Dim TELVOVANRegistrationCode As String
             Dim REGOUTPUT As Double
 
-            TELVOVANRegistrationCode = AppPath + "\TelreVia.exe"
+            TELVOVANRegistrationCode = System.IO.Path.Combine(AppPath, "TelreVia.exe")
             If Arg <> "" Then TELVOVANRegistrationCode = TELVOVANRegistrationCode + " " + Arg
             REGOUTPUT = Shell(TELVOVANRegistrationCode, vbNormalFocus, Wait)
         Catch ex As ZwSoft.ZwCAD.Runtime.Exception
@@ -353,7 +353,7 @@ NoId:
                 Try
                     Dim TELVOVANRegistrationCode As String
                     Dim REGOUTPUT As Double
-                    TELVOVANRegistrationCode = AppPath + "\TelreVia.exe"
+                    TELVOVANRegistrationCode = System.IO.Path.Combine(AppPath, "TelreVia.exe")
                     REGOUTPUT = Shell(TELVOVANRegistrationCode, vbNormalFocus, False)
                 Catch ex As ZwSoft.ZwCAD.Runtime.Exception
 

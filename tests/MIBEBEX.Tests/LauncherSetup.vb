@@ -1,25 +1,28 @@
 ''' <summary>
-''' A temporary installation of the launcher: a copy of the install folder's launcher files with
-''' the dialog driver beside them (so the startup folder is this copy), its own HOME and
-''' MONO_REGISTRY_PATH, and an optional stand-in CAD (a script that records its start).
+''' A temporary installation of the launcher: a copy of the install folder's launcher files (or of
+''' all its files) with the dialog driver beside them (so the startup folder is this copy), its own
+''' HOME and MONO_REGISTRY_PATH, and a CAD: a script that records its start, or the ZWCAD stand-in.
 ''' </summary>
 Public Class LauncherSetup
     Implements IDisposable
 
+    Public Shared ReadOnly Repo As String = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", ".."))
     Public ReadOnly Root As String = IO.Path.Combine(IO.Path.GetTempPath(), "mibebex-" & Guid.NewGuid.ToString("N"))
     Public ReadOnly StartupDir As String = IO.Path.Combine(Root, "app")
     Public ReadOnly CadDir As String = IO.Path.Combine(Root, "cad")
     Public ReadOnly XmlPath As String = IO.Path.Combine(Root, "LanguageM10.xml")
     Public ReadOnly Registry As New List(Of String)
 
-    Public Sub New(Optional ByVal prefix As String = "PWT10", Optional ByVal storedXmlPath As Boolean = True)
-        Dim repo As String = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", ".."))
+    ''' <param name="wholeInstall">copies every file of the install folder (the plug-in and its parts too)</param>
+    Public Sub New(Optional ByVal prefix As String = "PWT10", Optional ByVal storedXmlPath As Boolean = True, Optional ByVal wholeInstall As Boolean = False)
         IO.Directory.CreateDirectory(StartupDir)
         IO.Directory.CreateDirectory(CadDir)
-        For Each f As String In {"MIBEBEX.exe", "ANT_Trans.dll", "System.Resources.Extensions.dll", "System.Memory.dll", "System.Buffers.dll", "System.Runtime.CompilerServices.Unsafe.dll", "System.Numerics.Vectors.dll", "PowertoolsZc2015.mnl"}
-            IO.File.Copy(IO.Path.Combine(repo, "install", f), IO.Path.Combine(StartupDir, f))
+        Dim files() As String = {"MIBEBEX.exe", "ANT_Trans.dll", "System.Resources.Extensions.dll", "System.Memory.dll", "System.Buffers.dll", "System.Runtime.CompilerServices.Unsafe.dll", "System.Numerics.Vectors.dll", "PowertoolsZc2015.mnl"}
+        If wholeInstall Then files = IO.Directory.GetFiles(IO.Path.Combine(Repo, "install")).Select(Function(f) IO.Path.GetFileName(f)).ToArray()
+        For Each f As String In files
+            IO.File.Copy(IO.Path.Combine(Repo, "install", f), IO.Path.Combine(StartupDir, f))
         Next
-        IO.File.Copy(IO.Path.Combine(repo, "tests", "LauncherDriver", "bin", "LauncherDriver.exe"), IO.Path.Combine(StartupDir, "LauncherDriver.exe"))
+        IO.File.Copy(IO.Path.Combine(Repo, "tests", "LauncherDriver", "bin", "LauncherDriver.exe"), IO.Path.Combine(StartupDir, "LauncherDriver.exe"))
         IO.File.WriteAllText(IO.Path.Combine(StartupDir, "LIMInfo.ini"), "[Installation]" & vbCrLf & "Prefix=" & prefix & vbCrLf)
         If storedXmlPath Then Registry.Add("HKCU\Software\CALDATEC\" & prefix & "|xmlPath|" & XmlPath)
     End Sub
@@ -37,6 +40,16 @@ Public Class LauncherSetup
         If withPlugin Then IO.File.WriteAllText(IO.Path.Combine(StartupDir, "MBA-ToolsZW2015.dll"), "")
     End Sub
 
+    ''' <summary>Installs the ZWCAD stand-in for this HOME as its install step does (registry keys, profile, menu).</summary>
+    Public Sub InstallStandin()
+        Dim psi As New ProcessStartInfo("mono", """" & IO.Path.Combine(Repo, "install", "zwcad", "ZwHost.exe") & """ --install") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        SetEnvironment(psi)
+        Using p As Process = Process.Start(psi)
+            p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+        End Using
+    End Sub
+
     ''' <summary>Writes the launcher's translation table: a header row with the language names and the given rows.</summary>
     Public Sub WriteLanguages(ByVal languages() As String, ParamArray rows()() As String)
         Dim ds As New DataSet("RsXml")
@@ -52,22 +65,30 @@ Public Class LauncherSetup
         ds.WriteXml(XmlPath, XmlWriteMode.WriteSchema)
     End Sub
 
-    ''' <summary>Runs the launcher as a user starts it and returns the driver's lines.</summary>
+    ''' <summary>
+    ''' Runs the launcher as a user starts it and returns the driver's lines (with the output of
+    ''' what it starts, until that ends: its standard input is closed).
+    ''' </summary>
     Public Function Run(Optional ByVal args As String = "", Optional ByVal script As String = "CANCEL", Optional ByVal dump As String = "") As List(Of String)
-        Dim psi As New ProcessStartInfo("mono", "LauncherDriver.exe " & args) With {.WorkingDirectory = StartupDir, .UseShellExecute = False, .RedirectStandardOutput = True}
-        psi.EnvironmentVariables("HOME") = IO.Path.Combine(Root, "home")
-        psi.EnvironmentVariables("MONO_REGISTRY_PATH") = IO.Path.Combine(Root, "machine")
-        psi.EnvironmentVariables("MONO_IOMAP") = "all"
+        Dim psi As New ProcessStartInfo("mono", "LauncherDriver.exe " & args) With {.WorkingDirectory = StartupDir, .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardInput = True}
+        SetEnvironment(psi)
         psi.EnvironmentVariables("DRIVER_TARGET") = "MIBEBEX.exe"
         psi.EnvironmentVariables("DRIVER_SCRIPT") = script
         psi.EnvironmentVariables("DRIVER_REG") = String.Join(vbLf, Registry)
         psi.EnvironmentVariables("DRIVER_DUMP") = dump
         Using p As Process = Process.Start(psi)
+            p.StandardInput.Close()
             Dim output As String = p.StandardOutput.ReadToEnd()
             If Not p.WaitForExit(60000) Then p.Kill()
             Return output.Split(New Char() {ChrW(10)}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) l.TrimEnd(ChrW(13))).ToList()
         End Using
     End Function
+
+    Private Sub SetEnvironment(ByVal psi As ProcessStartInfo)
+        psi.EnvironmentVariables("HOME") = IO.Path.Combine(Root, "home")
+        psi.EnvironmentVariables("MONO_REGISTRY_PATH") = IO.Path.Combine(Root, "machine")
+        psi.EnvironmentVariables("MONO_IOMAP") = "all"
+    End Sub
 
     ''' <summary>True once the stand-in CAD has recorded its start (it is started without waiting).</summary>
     Public Function CadStarted() As Boolean
