@@ -16,7 +16,7 @@ Partial Public Class clsLayers
 #Region "Declarations" '=====================================================================================
 
     'New class vars
-    Private RestoreMe As Boolean = False
+    Public RestoreMe As Boolean = False
     Private Clayer As String = "0"
     Private CurrentMatSwitch As String = "MATOFF"
     Private CurrentLTSwitch As String = "LTOFF"
@@ -268,7 +268,7 @@ Partial Public Class clsLayers
     ''' Deferred current-layer refresh. It runs only when no command is active and more than 2 s
     ''' have passed since LastObjectChange, then stops Timer4 and resets that timestamp.
     ''' </summary>
-    Public Sub Timer4_Tick()
+    Public Sub Timer4_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer4.Tick
         'Timer for the trigger layerChanged
 
 
