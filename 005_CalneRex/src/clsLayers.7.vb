@@ -564,6 +564,7 @@ Partial Public Class clsLayers
                 If IO.File.Exists(XmlFileName) = True Then
                     ' The chosen file is kept under the current user's registry key before
                     ' reloading, so it is used again on later loads.
+                    create_Sub_Key(RegistryRoot.CurrentUser, "Software\CALDATEC\MBA-Tools\clsLayers")
                     set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\MBA-Tools\clsLayers\XmlFile", XmlFileName)
                     Call LoadLayers()
                 End If
