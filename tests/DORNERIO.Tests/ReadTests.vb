@@ -35,7 +35,7 @@ Public Class ReadTests
             Assert.Equal("Breitflanschträger HEA 120", drawings.Rows(1)("German"))
             Assert.Equal(114.0, CDbl(drawings.Rows(1)("Param4")))
             Assert.Equal({"101", "102", "104"}, Column(list.Tables("DWG"), "DrawingID"))
-            Assert.Equal("DWG HEA120.dwg", Text(list.Tables("DWG").Rows(1)(3)))
+            Assert.Contains("DWG HEA120.dwg", Text(list.Tables("DWG").Rows(1)(3)))
             Assert.Equal({"12", "12"}, Column(list.Tables("PDF"), "PageNumber"))
             ' The SQL Server branch also reads the BMP table.
             Assert.Equal(type = doMD.DataBase.SQLSERVER, list.Tables.Contains("BMP"))
@@ -44,10 +44,10 @@ Public Class ReadTests
             Assert.Equal({"HEA100.dwg", "HEA120.dwg"}, Column(db.MD.DrawingLIBManager.getDrawingList_PD(2, 21).Tables(0), "NameOfDrawing"))
             Dim one As DataSet = db.MD.DrawingLIBManager.getDrawingList_PD(103)
             Assert.Equal("I-Träger IPE 100", one.Tables("DrawingList").Rows(0)("German"))
-            Assert.Equal("DWG IPE100.dwg", Text(one.Tables(1).Rows(0)(3)))
+            Assert.Contains("DWG IPE100.dwg", Text(one.Tables(1).Rows(0)(3)))
             Dim named As DataSet = db.MD.DrawingLIBManager.getDrawingList_PD("HEA120.dwg")
             Assert.Equal("HEA", named.Tables("DrawingList").Rows(0)("Param1"))
-            Assert.Equal("DWG HEA120.dwg", Text(named.Tables(1).Rows(0)(3)))
+            Assert.Contains("DWG HEA120.dwg", Text(named.Tables(1).Rows(0)(3)))
 
             ' Parameter names per language and the substitutes, as clsSection looks them up.
             Dim languages As DataTable = db.MD.ParameterLanguageManager.getParameterLanguageList().Tables(0)

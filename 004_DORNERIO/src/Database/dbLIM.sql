@@ -6,7 +6,7 @@
 -- reference. Deleted/Published are 0/1 (0 where an insert leaves them out). Dates are stored as 'yyyy-MM-dd HH:mm:ss'.
 -- Category 1 holds the internal drawings that the library dialogs leave out (CategoryIDF<>1).
 -- Each category|subcategory pair with drawings has a DWG table [c|sD] and may have a BMP table
--- [c|sB] (DrawingID, CategoryID, SubCategoryID, blob); the blobs below are small placeholders.
+-- [c|sB] (DrawingID, CategoryID, SubCategoryID, blob); the DWG blobs below are stand-in drawings, the BMP blobs small placeholders.
 
 CREATE TABLE tbAutoID (tablename text(50) PRIMARY KEY, [value] int);
 INSERT INTO tbAutoID VALUES ('tbDrawingLibrary', 300);
@@ -45,6 +45,7 @@ INSERT INTO tbDrawingLibrary VALUES (103, 2, 22, 'IPE100.dwg', '', 19, 0, 1, 103
 INSERT INTO tbDrawingLibrary VALUES (104, 2, 21, 'HEA140.dwg', 'zurückgezogen', 19, 1, 0, 10400, '', '', '2024-01-17 00:00:00');
 INSERT INTO tbDrawingLibrary VALUES (105, 2, 23, 'L50x5.dwg', 'noch nicht freigegeben', 18, 0, 0, 10500, '', '', '2024-01-20 00:00:00');
 INSERT INTO tbDrawingLibrary VALUES (201, 3, 31, 'P50x50.dwg', '', 19, 0, 1, 20100, '', '', '2024-02-01 00:00:00');
+INSERT INTO tbDrawingLibrary VALUES (202, 3, 31, 'RR60x40.dwg', '', 19, 0, 1, 20200, '', '', '2024-02-01 00:00:00');
 
 -- Param1 type, Param2 size, Param3 material, Param4..7 height/width/web/flange, Param8 standard,
 -- Param9/10 notes, Param11..20 further values, Param21/22 texts.
@@ -60,6 +61,9 @@ INSERT INTO tbDrawingParameters VALUES (1103, 103, 'IPE', 100, 'S235', 100, 55, 
 INSERT INTO tbDrawingParameters VALUES (1104, 104, 'HEA', 140, 'S235', 133, 140, 5.5, 8.5, 'DIN 1025-3', '', '', 24.7, 31.4, 0, 0, 0, 0, 0, 0, 0, 0, '', '', '2024-01-17 00:00:00');
 INSERT INTO tbDrawingParameters VALUES (1105, 105, 'L', 50, 'S235', 50, 50, 5, 5, 'DIN EN 10056', '', '', 3.77, 4.8, 0, 0, 0, 0, 0, 0, 0, 0, '', '', '2024-01-20 00:00:00');
 INSERT INTO tbDrawingParameters VALUES (1201, 201, 'Pfosten', 50, 'EN AW-6060', 50, 50, 2, 2, '', '', '', 1.2, 0, 0, 0, 0, 0, 0, 0, 0, 0, '', '', '2024-02-01 00:00:00');
+-- As the profile designer reads them: Param1 material, 2 line type, 3 name, 4 width, 5 height, 6 weight,
+-- 10 wall/flange, 11 web, 12 radius, 21 form (R = rectangular tube).
+INSERT INTO tbDrawingParameters VALUES (1202, 202, 'AL', 1, 'Rechteckrohr 60x40x2', 60, 40, 1.2, 0, '', '', '2', 2, 0, 0, 0, 0, 0, 0, 0, 0, 0, 'R', '', '2024-02-01 00:00:00');
 
 CREATE TABLE tbParameterDescriptionLang (descriptionIDP int PRIMARY KEY, drawingparameterIDF int, German text(255),
     English text(255), French text(255), Italian text(255), LastUpdateDate datetime);
@@ -70,6 +74,7 @@ INSERT INTO tbParameterDescriptionLang VALUES (5103, 1103, 'I-Träger IPE 100', 
 INSERT INTO tbParameterDescriptionLang VALUES (5104, 1104, 'Breitflanschträger HEA 140', 'Wide flange beam HEA 140', 'Poutrelle HEA 140', 'Trave HEA 140', '2024-01-17 00:00:00');
 INSERT INTO tbParameterDescriptionLang VALUES (5105, 1105, 'Winkel L 50x5', 'Angle L 50x5', 'Cornière L 50x5', 'Angolare L 50x5', '2024-01-20 00:00:00');
 INSERT INTO tbParameterDescriptionLang VALUES (5201, 1201, 'Fassadenpfosten 50x50', 'Mullion 50x50', 'Montant 50x50', 'Montante 50x50', '2024-02-01 00:00:00');
+INSERT INTO tbParameterDescriptionLang VALUES (5202, 1202, 'Rechteckrohr 60x40x2', 'Rectangular tube 60x40x2', 'Tube rectangulaire 60x40x2', 'Tubo rettangolare 60x40x2', '2024-02-01 00:00:00');
 
 CREATE TABLE tbDrawingLibrary_PDF (DrawingLibraryPDFIDP int PRIMARY KEY, DrawingLibraryIDF int, PDFFileName text(255),
     PageNumber smallint, BookMark text(255), Folder text(255), LastUpdateDate datetime);
@@ -120,17 +125,36 @@ INSERT INTO [Zip-A] VALUES ('5020', 'Salzburg', 'Salzburg', 'S');
 CREATE TABLE [Zip-CH] (ZIP text(10), City text(255), Region text(255), State text(10));
 INSERT INTO [Zip-CH] VALUES ('8001', 'Zürich', 'Zürich', 'ZH');
 
--- Drawing blobs: placeholders (the text 'DWG <name>' / 'BMP <name>').
+-- Drawing blobs: the DWG rows hold stand-in drawings (the ZWCAD stand-in's text format, stubs/zwcad/Drawing/DrawingFile.cs;
+-- their comment line names the drawing), the BMP rows placeholders (the text 'BMP <name>').
 CREATE TABLE [1|10D] (DrawingID int, CategoryID int, SubCategoryID int, BinaryDrawingDWG image);
-INSERT INTO [1|10D] VALUES (1, 1, 10, CAST('DWG Rahmen.dwg' AS BLOB));
+INSERT INTO [1|10D] VALUES (1, 1, 10, CAST('ZWCAD-STANDIN-DRAWING 1
+# DWG Rahmen.dwg: Zeichnungsrahmen A3 420 x 297 (stand-in drawing data)
+Polyline	layer=0	closed=1	vertices=0,0;420,0;420,297;0,297
+Polyline	layer=0	closed=1	vertices=20,10;410,10;410,287;20,287' AS BLOB));
 CREATE TABLE [2|21D] (DrawingID int, CategoryID int, SubCategoryID int, BinaryDrawingDWG image);
-INSERT INTO [2|21D] VALUES (101, 2, 21, CAST('DWG HEA100.dwg' AS BLOB));
-INSERT INTO [2|21D] VALUES (102, 2, 21, CAST('DWG HEA120.dwg' AS BLOB));
-INSERT INTO [2|21D] VALUES (104, 2, 21, CAST('DWG HEA140.dwg' AS BLOB));
+INSERT INTO [2|21D] VALUES (101, 2, 21, CAST('ZWCAD-STANDIN-DRAWING 1
+# DWG HEA100.dwg: HEA 100, h 96, b 100, s 5, t 8 (stand-in drawing data)
+Polyline	layer=0	closed=1	vertices=-50,0;50,0;50,8;2.5,8;2.5,88;50,88;50,96;-50,96;-50,88;-2.5,88;-2.5,8;-50,8' AS BLOB));
+INSERT INTO [2|21D] VALUES (102, 2, 21, CAST('ZWCAD-STANDIN-DRAWING 1
+# DWG HEA120.dwg: HEA 120, h 114, b 120, s 5, t 8 (stand-in drawing data)
+Polyline	layer=0	closed=1	vertices=-60,0;60,0;60,8;2.5,8;2.5,106;60,106;60,114;-60,114;-60,106;-2.5,106;-2.5,8;-60,8' AS BLOB));
+INSERT INTO [2|21D] VALUES (104, 2, 21, CAST('ZWCAD-STANDIN-DRAWING 1
+# DWG HEA140.dwg: HEA 140, h 133, b 140, s 5.5, t 8.5 (stand-in drawing data)
+Polyline	layer=0	closed=1	vertices=-70,0;70,0;70,8.5;2.75,8.5;2.75,124.5;70,124.5;70,133;-70,133;-70,124.5;-2.75,124.5;-2.75,8.5;-70,8.5' AS BLOB));
 CREATE TABLE [2|21B] (DrawingID int, CategoryID int, SubCategoryID int, BinaryDrawingBMP image);
 INSERT INTO [2|21B] VALUES (101, 2, 21, CAST('BMP HEA100.dwg' AS BLOB));
 INSERT INTO [2|21B] VALUES (102, 2, 21, CAST('BMP HEA120.dwg' AS BLOB));
 CREATE TABLE [2|22D] (DrawingID int, CategoryID int, SubCategoryID int, BinaryDrawingDWG image);
-INSERT INTO [2|22D] VALUES (103, 2, 22, CAST('DWG IPE100.dwg' AS BLOB));
+INSERT INTO [2|22D] VALUES (103, 2, 22, CAST('ZWCAD-STANDIN-DRAWING 1
+# DWG IPE100.dwg: IPE 100, h 100, b 55, s 4.1, t 5.7 (stand-in drawing data)
+Polyline	layer=0	closed=1	vertices=-27.5,0;27.5,0;27.5,5.7;2.05,5.7;2.05,94.3;27.5,94.3;27.5,100;-27.5,100;-27.5,94.3;-2.05,94.3;-2.05,5.7;-27.5,5.7' AS BLOB));
 CREATE TABLE [3|31D] (DrawingID int, CategoryID int, SubCategoryID int, BinaryDrawingDWG image);
-INSERT INTO [3|31D] VALUES (201, 3, 31, CAST('DWG P50x50.dwg' AS BLOB));
+INSERT INTO [3|31D] VALUES (201, 3, 31, CAST('ZWCAD-STANDIN-DRAWING 1
+# DWG P50x50.dwg: Pfosten 50 x 50 x 2 (stand-in drawing data)
+Polyline	layer=0	closed=1	vertices=0,0;50,0;50,50;0,50
+Polyline	layer=0	closed=1	vertices=2,2;48,2;48,48;2,48' AS BLOB));
+INSERT INTO [3|31D] VALUES (202, 3, 31, CAST('ZWCAD-STANDIN-DRAWING 1
+# DWG RR60x40.dwg: Rechteckrohr 60 x 40 x 2 (stand-in drawing data)
+Polyline	layer=0	closed=1	vertices=0,0;60,0;60,40;0,40
+Polyline	layer=0	closed=1	vertices=2,2;58,2;58,38;2,38' AS BLOB));
