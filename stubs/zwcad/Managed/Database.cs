@@ -258,6 +258,10 @@ namespace ZwSoft.ZwCAD.DatabaseServices
             return DrawingCopy.InsertAsBlock(this, destinationBlockName, dataBase);
         }
 
+        private System.Drawing.Bitmap thumbnail;
+        /// <summary>The preview picture: the one set, else drawn from the model space (the file format keeps none).</summary>
+        public System.Drawing.Bitmap ThumbnailBitmap { get { return thumbnail ?? Thumbnail.Render(this); } set { thumbnail = value; } }
+
         public override string ToString() { return "Database(" + filename + ")"; }
     }
 
