@@ -74,6 +74,7 @@ Partial Public Class CADEvents
     Public Sub VariableCh(ByVal sender As Object, ByVal e As SystemVariableChangedEventArgs)
 
         RaiseEvent VariableChanged(sender, e)
+        SysVarCh(e.Name, Application.GetSystemVariable(e.Name))
     End Sub
 
     Public Sub SysVarCh(ByVal SysvarName As String, ByVal newVal As Object)
