@@ -23,6 +23,7 @@ Partial Public Class CADEvents
         AddHandler d.Editor.PointMonitor, AddressOf PointMonitorCh
         AddHandler d.CommandWillStart, AddressOf CmdWillStart
         AddHandler d.CommandEnded, AddressOf CmdEnded
+        AddHandler LayoutManager.Current.LayoutSwitched, AddressOf LayoutSw
         Started = True
     End Sub
 
@@ -44,6 +45,7 @@ Partial Public Class CADEvents
             RemoveHandler d.Editor.PointMonitor, AddressOf PointMonitorCh
             RemoveHandler d.CommandWillStart, AddressOf CmdWillStart
             RemoveHandler d.CommandEnded, AddressOf CmdEnded
+            RemoveHandler LayoutManager.Current.LayoutSwitched, AddressOf LayoutSw
         Catch ex As System.Exception
         End Try
     End Sub

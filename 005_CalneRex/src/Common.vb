@@ -1459,7 +1459,8 @@ Module Common
             End If
         Next
 
-        Return Hex(Format(Now(), "yyMMddHHmmss") & x.ToString)
+        ' From 2019 on the time stamp and x can exceed 64 bits; the key wraps there (Hex takes 64 bits at most).
+        Return Hex(CULng(CDec(Format(Now(), "yyMMddHHmmss") & x.ToString) Mod 18446744073709551616D))
     End Function
     Public Function AutoNumChar(ByVal num As String) As String
         Dim newAlli As String

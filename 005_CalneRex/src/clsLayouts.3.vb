@@ -246,7 +246,7 @@ Partial Public Class clsLayouts
 
 #Region "Layer"
 
-    Private Sub LayoutSwitched()
+    Private Sub LayoutSwitched() Handles cev.LayoutSwitched
         HighlightCurrentLayoutListview()
     End Sub
 

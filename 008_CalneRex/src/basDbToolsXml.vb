@@ -1288,7 +1288,7 @@ Implements IDisposable
             ' the very start of the segment is not treated as a separator.
             If name = "" Then
                 name = Mid(fPath, 1, fPath.LastIndexOf("\"))
-                name = Mid(name, name.LastIndexOf("\") + 2)
+                name = Mid(name, name.LastIndexOfAny("\/".ToCharArray) + 2)
                 If name.IndexOf("_") > 0 Then
                     Num = Mid(name, 1, name.IndexOf("_"))
                     name = Mid(name, name.IndexOf("_") + 2)
@@ -1801,7 +1801,7 @@ Implements IDisposable
     ''' backslash is taken as the folder itself, so "D:\Jobs\A\" comes back unchanged. A file path
     ''' gives its containing folder: "D:\Jobs\A\x.dwg" gives "D:\Jobs\A\". For the "type@/path" form
     ''' only the part after "@/" is kept and a backslash is appended, so "Layout1@/D:\Jobs\x.dwg"
-    ''' gives "D:\Jobs\x.dwg\". A bare name with no backslash falls back to the documents folder
+    ''' gives "D:\Jobs\x.dwg\". A bare name with no backslash or slash falls back to the documents folder
     ''' under the user profile.
     ''' </summary>
     Public Function SearchParent(ByVal ParentPath As String) As String
@@ -1816,10 +1816,10 @@ Implements IDisposable
         ElseIf ParentPath.IndexOf("@/") > 0 Then
             ParentPath = Mid(ParentPath, ParentPath.IndexOf("@/") + 3)
         Else
-            If ParentPath.LastIndexOf("\") = -1 Then
+            If ParentPath.LastIndexOfAny("\/".ToCharArray) = -1 Then
                 ParentPath = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile) & "\documents"
             Else
-                ParentPath = Mid(ParentPath, 1, ParentPath.LastIndexOf("\"))
+                ParentPath = Mid(ParentPath, 1, ParentPath.LastIndexOfAny("\/".ToCharArray))
             End If
         End If
 
