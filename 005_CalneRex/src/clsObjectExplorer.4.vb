@@ -206,7 +206,7 @@ Partial Public Class clsObjectExplorer
                         If objBR.Name.Substring(0, 3) = "SC_" Then
                             If objBR.HasAttributes Then
                                 entAtt = objBR.GetAttributes
-                                ChangeTreeItem(myNode, objBR.Name, entAtt, 13, SPTXT, First, "Txt")
+                                ChangeTreeItem(myNode, objBR.Name, entAtt, 13, SPTXT, First, "TXT")
                                 GoTo weiter
                             End If
                         End If

@@ -1,0 +1,168 @@
+Imports System.Reflection
+Imports ZwSoft.ZwCAD.ApplicationServices
+Imports ZwSoft.ZwCAD.DatabaseServices
+Imports ZwSoft.ZwCAD.Windows
+Imports ZwcadStandin
+
+''' <summary>Issue 11: the object explorer (MBA_OBJEXPLORER), labels and positions.</summary>
+Public Class ObjectExplorerTests
+
+    ''' <summary>The active drawing as the plug-in's COM calls see it.</summary>
+    Private Shared Function ComDoc() As ZWCAD.ZcadDocument
+        Return CType(Application.DocumentManager.MdiActiveDocument.ZcadDocument, ZWCAD.ZcadDocument)
+    End Function
+
+    Private Shared Function Pt(x As Double, y As Double) As Double()
+        Return New Double() {x, y, 0}
+    End Function
+
+    ''' <summary>
+    ''' A drawing saved under Home\name.dwg with: profile blocks PRF1 (attribute PRF) inserted twice, a screw SC_M12
+    ''' (attributes), a group "GE-Frame" holding a block whose nested TELVOVAN_DEF names it, and a line.
+    ''' Returns the handles: profile 1, profile 2, screw, group member, line.
+    ''' </summary>
+    Private Shared Function MakeDrawing(name As String) As String()
+        Dim d As ZWCAD.ZcadDocument = ComDoc()
+        Dim prf As ZWCAD.ZcadBlock = d.Blocks.Add(Pt(0, 0), "PRF1")
+        prf.AddLine(Pt(0, 0), Pt(100, 0))
+        prf.AddLine(Pt(100, 0), Pt(100, 50))
+        prf.AddAttribute(2.5, ZWCAD.ZcAttributeMode.zcAttributeModeNormal, "Profil", Pt(0, 0), "PRF", "HEA 100")
+        Dim scr As ZWCAD.ZcadBlock = d.Blocks.Add(Pt(0, 0), "SC_M12")
+        scr.AddCircle(Pt(0, 0), 6)
+        scr.AddAttribute(2.5, ZWCAD.ZcAttributeMode.zcAttributeModeNormal, "Typ", Pt(0, 0), "TXT", "M12x40")
+        Dim def As ZWCAD.ZcadBlock = d.Blocks.Add(Pt(0, 0), "TELVOVAN_DEF")
+        def.AddAttribute(2.5, ZWCAD.ZcAttributeMode.zcAttributeModeInvisible, "Name", Pt(0, 0), "NAME", "GE-Frame 1")
+        Dim frame As ZWCAD.ZcadBlock = d.Blocks.Add(Pt(0, 0), "FRAME1")
+        frame.AddLine(Pt(0, 0), Pt(0, 200))
+        frame.InsertBlock(Pt(0, 0), "TELVOVAN_DEF", 1, 1, 1, 0)
+        Dim ms As ZWCAD.ZcadModelSpace = d.ModelSpace
+        Dim p1 As ZWCAD.ZcadBlockReference = ms.InsertBlock(Pt(0, 0), "PRF1", 1, 1, 1, 0)
+        Dim p2 As ZWCAD.ZcadBlockReference = ms.InsertBlock(Pt(300, 0), "PRF1", 1, 1, 1, 0)
+        Dim s As ZWCAD.ZcadBlockReference = ms.InsertBlock(Pt(50, 100), "SC_M12", 1, 1, 1, 0)
+        Dim f As ZWCAD.ZcadBlockReference = ms.InsertBlock(Pt(500, 0), "FRAME1", 1, 1, 1, 0)
+        Dim ln As ZWCAD.ZcadLine = ms.AddLine(Pt(0, -50), Pt(100, -50))
+        d.Groups.Add("GE-Frame").AppendItems(New Object() {f})
+        d.SaveAs(IO.Path.Combine(Home, name & ".dwg"))
+        Return {CStr(p1.Handle), CStr(p2.Handle), CStr(s.Handle), CStr(f.Handle), CStr(ln.Handle)}
+    End Function
+
+    ''' <summary>The palette as MBA_OBJEXPLORER builds it behind its licence check (level 3).</summary>
+    Private Shared Function OpenExplorer() As Object
+        Dim ctl As Object = NewOf("clsObjectExplorer")
+        ctl.cev = ModuleField("Common", "ce")
+        Translate(ctl)
+        Dim ps As New PaletteSet("Objektexplorer", "MBA_OBJEXPLORER", New Guid("0F90FBE3-AE00-471F-855C-68F8F69906DE"))
+        SetModuleField("basInit", "psObjExp", ps)
+        SetModuleField("basInit", "myCtrlObjExp", ctl)
+        ps.MinimumSize = New Size(290, 550)
+        ctl.Dock = DockStyle.None
+        ps.Add("Objektexplorer", CType(ctl, Control))
+        ps.Visible = True
+        Return ctl
+    End Function
+
+    Private Shared Function Tree(ctl As Object) As TreeView
+        Return CType(Member(ctl, "TreeViewObjects"), TreeView)
+    End Function
+
+    Private Shared Function Dump(n As TreeNodeCollection, ind As String) As String
+        Dim s As String = ""
+        For Each x As TreeNode In n
+            s &= ind & x.Text & " [" & CStr(x.Tag) & "] img=" & x.ImageIndex & vbLf & Dump(x.Nodes, ind & "  ")
+        Next
+        Return s
+    End Function
+
+    ''' <summary>Clicks Reload and waits until the tree is filled (the fill runs on a thread that hands it to the UI).</summary>
+    Private Shared Sub Reload(ctl As Object)
+        Click(CType(Member(ctl, "ToolStripButtonReload"), ToolStripItem))
+        Assert.True(PumpUntil(Function() Tree(ctl).Nodes.Count > 0 AndAlso Not CBool(Member(ctl, "ThreadWorking"))))
+    End Sub
+
+    ''' <summary>The model space nodes (below the drawing and Modell).</summary>
+    Private Shared Function ModelNodes(ctl As Object) As List(Of TreeNode)
+        Return Tree(ctl).Nodes(0).Nodes(0).Nodes.Cast(Of TreeNode)().ToList()
+    End Function
+
+    Private Shared Function NodeOf(ctl As Object, handle As String) As TreeNode
+        Dim all As New List(Of TreeNode)
+        Dim walk As Action(Of TreeNodeCollection) = Sub(ns)
+                                                        For Each n As TreeNode In ns
+                                                            all.Add(n)
+                                                            walk(n.Nodes)
+                                                        Next
+                                                    End Sub
+        walk(Tree(ctl).Nodes)
+        Return all.FirstOrDefault(Function(n) String.Equals(CStr(n.Tag), handle, StringComparison.OrdinalIgnoreCase))
+    End Function
+
+    Private Shared Function Properties(ctl As Object) As Dictionary(Of String, String)
+        Dim d As New Dictionary(Of String, String)
+        For Each i As ListViewItem In CType(Member(ctl, "ListViewProperties"), ListView).Items
+            d(i.Text) = If(i.SubItems.Count > 1, i.SubItems(1).Text, "")
+        Next
+        Return d
+    End Function
+
+    Private Shared Function Ent(handle As String) As ZWCAD.ZcadEntity
+        Return CType(ComDoc().HandleToObject(handle), ZWCAD.ZcadEntity)
+    End Function
+
+    Private Shared Function Managed(handle As String) As Entity
+        Using tr As Transaction = Db.TransactionManager.StartTransaction()
+            Return CType(tr.GetObject(Db.GetObjectId(False, New Handle(Convert.ToInt64(handle, 16)), 0), OpenMode.ForRead), Entity)
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub Tree_Properties_Show_PickAndFastSearch()
+        If RanInChild(GetType(ObjectExplorerTests)) Then Return
+        Dim h As String() = MakeDrawing("Plan")
+        Dim ctl As Object = OpenExplorer()
+        Reload(ctl)
+        ' Groups first, then the blocks of model space that are in no group; kinds from names and attributes.
+        Assert.EndsWith("Plan.dwg", Tree(ctl).Nodes(0).Text)
+        Assert.Equal({"GE-Frame (Gruppe)", "PRF1 (Block)", "PRF1 (Block)", "SC_M12 - M12x40 (Block)"}, ModelNodes(ctl).Select(Function(n) n.Text).ToArray())
+        Assert.Equal("FRAME1 (Block)", NodeOf(ctl, h(3)).Text)
+        Assert.Equal(10, NodeOf(ctl, h(3)).ImageIndex)
+        Assert.Equal(13, NodeOf(ctl, h(2)).ImageIndex)
+        Assert.Equal("Total Blöcke: 4 (davon in Gruppen: 1 )", CType(Member(ctl, "Label1"), Label).Text)
+        Assert.Equal("Total Gruppen: 1", CType(Member(ctl, "Label2"), Label).Text)
+        ' A block's node opens to the objects of its definition.
+        NodeOf(ctl, h(0)).Expand()
+        Assert.Equal({"AcDbAttributeDefinition", "AcDbLine", "AcDbLine"}, NodeOf(ctl, h(0)).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray())
+        ' The property list of the selected object, with its attributes.
+        Tree(ctl).SelectedNode = NodeOf(ctl, h(0))
+        Dim p As Dictionary(Of String, String) = Properties(ctl)
+        Assert.Equal(h(0), p("Objekt-ID"))
+        Assert.Equal("PRF1", p("Blockname"))
+        Assert.Equal("Ja", p("Sichtbar"))
+        Assert.Equal("0", p("Layer"))
+        Assert.Equal("HEA 100", p("PRF"))
+        ' Show: highlight and zoom onto it; Remove takes the highlight back.
+        Click(CType(Member(ctl, "ToolStripButton1"), ToolStripItem))
+        Assert.True(Managed(h(0)).IsHighlighted)
+        Dim ctr As ZwSoft.ZwCAD.Geometry.Point3d = CType(Application.GetSystemVariable("VIEWCTR"), ZwSoft.ZwCAD.Geometry.Point3d)
+        Assert.Equal(50.0, ctr.X, 3)
+        Click(CType(Member(ctl, "ToolStripButtonUnselect"), ToolStripItem))
+        Assert.False(Managed(h(0)).IsHighlighted)
+        ' Pick an object in the drawing: its node is selected.
+        Host.Input = New StringReader(h(1) & vbLf)
+        Click(CType(Member(ctl, "ToolStripButtonSelect"), ToolStripItem))
+        Assert.Equal(h(1), CStr(Tree(ctl).SelectedNode.Tag))
+        ' Fast search: the hits in the combo, back and forward go round them.
+        Dim search As ToolStripComboBox = CType(Member(ctl, "ToolStripComboBoxSearch"), ToolStripComboBox)
+        search.Text = "PRF1"
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(search.ComboBox, New Object() {New KeyEventArgs(Keys.Enter)})
+        Assert.Equal(2, search.Items.Count)
+        Assert.Equal(h(0), CStr(Tree(ctl).SelectedNode.Tag))
+        Click(CType(Member(ctl, "ToolStripButtonFor"), ToolStripItem))
+        Assert.Equal(h(1), CStr(Tree(ctl).SelectedNode.Tag))
+        Click(CType(Member(ctl, "ToolStripButtonFor"), ToolStripItem))
+        Assert.Equal(h(0), CStr(Tree(ctl).SelectedNode.Tag))
+        Click(CType(Member(ctl, "ToolStripButtonBack"), ToolStripItem))
+        Assert.Equal(h(1), CStr(Tree(ctl).SelectedNode.Tag))
+        Assert.Empty(Host.Errors)
+    End Sub
+
+End Class
