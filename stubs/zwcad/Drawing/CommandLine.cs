@@ -14,6 +14,7 @@
 //   - selections (GetSelection, SelectOnScreen): one line of items separated by spaces: handles, picks "x,y",
 //     "ALL" (everything in the current space on thawed layers), "L" (last), "P" (previous), "W x1,y1 x2,y2"
 //     (window), "C x1,y1 x2,y2" (crossing). An empty line selects nothing.
+//   - a LISP expression at a prompt answers with its value: (handent "2A") the entity, (getvar "VIEWCTR") the point.
 //   - keywords: the keyword or an unambiguous start of it; angles: degrees or a point (direction from the base point).
 //   - at the command prompt: a command name (optional leading "_", "." or "'"), or a LISP call "(NAME args...)" of
 //     a registered LISP function; "(command "A" "B" ...)" runs "A B ..." as typed.
@@ -82,6 +83,23 @@ namespace ZwcadStandin
             lock (sync)
             {
                 if (!Fill()) return null;
+                // a LISP expression answers with its value, e.g. (handent "2A") an entity, (getvar "VIEWCTR") a point
+                if (pending.Length > 0 && pending[0] == '(')
+                {
+                    int end = ExpressionEnd(pending.ToString());
+                    if (end > 0)
+                    {
+                        string expr = pending.ToString(0, end);
+                        int n = end;
+                        if (n < pending.Length && (pending[n] == ' ' || pending[n] == '\n' || pending[n] == '\r'))
+                        {
+                            n++;
+                            if (pending[end] == '\r' && n < pending.Length && pending[n] == '\n') n++;
+                        }
+                        pending.Remove(0, n);
+                        return Lisp.Answer(Host.ActiveDocument, expr);
+                    }
+                }
                 var sb = new StringBuilder();
                 int i = 0;
                 // a quoted answer keeps its spaces
@@ -111,6 +129,21 @@ namespace ZwcadStandin
                 if (t.Equals("ESC", StringComparison.OrdinalIgnoreCase) || t == "^C" || t == "\u001b") return null;
                 return t;
             }
+        }
+
+        /// <summary>The length of the balanced "(...)" expression at the start of s (strings may hold parentheses), 0 if
+        /// it does not close.</summary>
+        private static int ExpressionEnd(string s)
+        {
+            int depth = 0; bool inStr = false;
+            for (int j = 0; j < s.Length; j++)
+            {
+                char c = s[j];
+                if (c == '"' && (j == 0 || s[j - 1] != '\\')) inStr = !inStr;
+                else if (!inStr && c == '(') depth++;
+                else if (!inStr && c == ')') { depth--; if (depth == 0) return j + 1; }
+            }
+            return 0;
         }
 
         /// <summary>The next command-line item at the command prompt: a command name or a balanced "(...)" expression;

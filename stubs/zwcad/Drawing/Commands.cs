@@ -1,6 +1,7 @@
 // Stand-in for the ZWCAD host: the command registry (CommandClass/CommandMethod/LispFunction/ExtensionApplication
 // found in loaded plug-ins, as NETLOAD registers them) and the small LISP reader the command line needs
-// ("(NAME args)" for registered LISP functions, "(command ...)", "(findfile ...)").
+// ("(NAME args)" for registered LISP functions, "(command ...)", "(findfile ...)", "(handent ...)"; an expression as a
+// prompt's answer).
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -165,7 +166,8 @@ namespace ZwcadStandin
         }
     }
 
-    /// <summary>Just enough LISP for the command line: (NAME args) of registered functions, (command ...), (findfile ...).</summary>
+    /// <summary>Just enough LISP for the command line: (NAME args) of registered functions, (command ...), (findfile ...),
+    /// (getvar/setvar ...), (handent ...); an expression given as a prompt's answer answers with its value.</summary>
     internal static class Lisp
     {
         private sealed class Sym { public string Name; public override string ToString() { return Name; } }
@@ -177,6 +179,23 @@ namespace ZwcadStandin
             var result = Eval(doc, expr, text);
             if (result != null) Host.WriteLine(Print(result));
             return result;
+        }
+
+        /// <summary>The value of an expression given as a prompt's answer, as the answer's text: a point "x,y,z", an
+        /// entity (handent) its handle, a number or string as it is, nil "" (Enter).</summary>
+        internal static string Answer(Document doc, string text)
+        {
+            int i = 0;
+            object v;
+            try { v = Eval(doc, Read(text, ref i), text); }
+            catch (System.Exception e) { Host.ReportError(text, e); return null; }
+            if (v == null) return "";
+            if (v is ZwSoft.ZwCAD.Geometry.Point3d) { var p = (ZwSoft.ZwCAD.Geometry.Point3d)v; v = new[] { p.X, p.Y, p.Z }; }
+            if (v is ZwSoft.ZwCAD.Geometry.Point2d) { var p = (ZwSoft.ZwCAD.Geometry.Point2d)v; v = new[] { p.X, p.Y }; }
+            var seq = v as System.Collections.IEnumerable;
+            if (seq != null && !(v is string)) return string.Join(",", seq.Cast<object>().Select(x => Convert.ToString(x, CultureInfo.InvariantCulture)));
+            if (v is bool) return (bool)v ? "T" : "";
+            return Convert.ToString(v, CultureInfo.InvariantCulture);
         }
 
         private static object Eval(Document doc, object expr, string source)
@@ -202,6 +221,14 @@ namespace ZwcadStandin
                     return args.Count == 0 ? null : SupportPath.Find(Convert.ToString(args[0]), doc == null ? null : doc.Database);
                 case "strcat":
                     return string.Concat(args.Select(a => Convert.ToString(a, CultureInfo.InvariantCulture)));
+                case "handent":
+                    {
+                        // the entity name of a handle: the stand-in names entities by their handle
+                        long h;
+                        if (doc == null || args.Count == 0 || !long.TryParse(Convert.ToString(args[0]), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out h)) return null;
+                        var o = doc.Database.GetByHandle(h);
+                        return o == null || o.erased ? null : h.ToString("X");
+                    }
                 case "getvar":
                     return args.Count == 0 ? null : Application.GetSystemVariable(Convert.ToString(args[0]));
                 case "setvar":

@@ -210,6 +210,8 @@ namespace ZwcadStandin
             { "SCRIPT", BuiltInCommands.Script },
             { "-BOUNDARY", BuiltInCommands.Boundary },
             { "ZOOM", BuiltInCommands.Zoom },
+            { "BREAK", EditCommands.Break },
+            { "PEDIT", EditCommands.PEdit },
             { "REGEN", d => { } },
             { "REGENALL", d => { } },
             { "REDRAW", d => { } },
