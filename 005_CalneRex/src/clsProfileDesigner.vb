@@ -1241,46 +1241,46 @@ Partial Public Class clsProfileDesigner
     Private DWGBMP As deg2bmpClass  '13.2.2013
     '#####################################################
     '###################Language Block#########################
-    Private txMaterial As String
-    Private txUnit As String
-    Private txParam3 As String
-    Private txWidth As String
-    Private txHeight As String
-    Private txWeight As String
-    Private txParam7 As String
-    Private txParam8 As String
-    Private txParam9 As String
-    Private txFlat As String
-    Private txBridge As String
-    Private txRad As String
-    Private txSurface As String
-    Private txW1 As String
-    Private txW2 As String
-    Private txW3 As String
-    Private txFlatLeft As String
-    Private txFlatRight As String
-    Private txParam19 As String
-    Private txParam20 As String
-    Private txForm As String
-    Private txDescr As String
-    Private txProfiledesigner As String
-    Private txSelectBlock As String
-    Private txNoBlockSelected As String
-    Private txBoreWelding As String
-    Private txBore As String
-    Private txBoreLong As String
-    Private txThread As String
-    Private txWelding As String
-    Private txAllocate As String
-    Private txRestLeft As String
-    Private txRestRight As String
-    Private txLeftRight As String
-    Private txSelectPoint As String
-    Private txNoBoundary As String
-    Private txDetails As String
-    Private txFavorites As String
-    Private txXmlFail As String
-    Private txAlready As String
-    Private txDelete As String
-    Private txEditName As String
+    Private txMaterial As String = "Material"
+    Private txUnit As String = "Linientyp"
+    Private txParam3 As String = "?"
+    Private txWidth As String = "Breite mm"
+    Private txHeight As String = "Höhe mm"
+    Private txWeight As String = "Gewicht kg/m"
+    Private txParam7 As String = "Ix cm4"
+    Private txParam8 As String = "?"
+    Private txParam9 As String = "?"
+    Private txFlat As String = "Flansch-/Materialstärke"
+    Private txBridge As String = "Stegdicke"
+    Private txRad As String = "Radius"
+    Private txSurface As String = "Oberfläche"
+    Private txW1 As String = "W1"
+    Private txW2 As String = "W2"
+    Private txW3 As String = "W3"
+    Private txFlatLeft As String = "Lappentiefe Links"
+    Private txFlatRight As String = "Lappentiefe Rechts"
+    Private txParam19 As String = "Glaseinstand Links"
+    Private txParam20 As String = "Glaseinstand Rechts"
+    Private txForm As String = "Profilform"
+    Private txDescr As String = "Bezeichnung"
+    Private txProfiledesigner As String = "CALDATEC - Profildesigner"
+    Private txSelectBlock As String = "Block wählen:"
+    Private txNoBlockSelected As String = "Kein Profil Block ausgewählt!"
+    Private txBoreWelding As String = "Bohrung / Schweissung"
+    Private txBore As String = "Bohrung"
+    Private txBoreLong As String = "Langloch"
+    Private txThread As String = "Gewinde"
+    Private txWelding As String = "Schweissung"
+    Private txAllocate As String = "Verteilen"
+    Private txRestLeft As String = "Restmass links"
+    Private txRestRight As String = "Restmass rechts"
+    Private txLeftRight As String = "Restmass links und rechts"
+    Private txSelectPoint As String = "Punkt wählen für Umgrenzung "
+    Private txNoBoundary As String = "Keine Umgrenzung gefunden.. "
+    Private txDetails As String = "Detailbereich ein- oder ausschalten"
+    Private txFavorites As String = "Favoriten"
+    Private txXmlFail As String = "Problem beim Zugriff auf die xml-Datei"
+    Private txAlready As String = "Dieser Eintrag ist bereits vorhanden"
+    Private txDelete As String = "Wollen Sie alle markierten Einträge löschen?"
+    Private txEditName As String = "Bezeichnung bearbeiten"
 End Class

@@ -400,6 +400,19 @@ Public Class deg2bmpClass
                 End If
             End If
 
+            ' A drawing of the CAD stand-in (its text format) holds no preview block: the picture comes from
+            ' the drawing itself, as the host gives it.
+            If System.Text.Encoding.UTF8.GetString(dwgMem, 0, Math.Min(40, dwgMem.Length)).TrimStart(ChrW(&HFEFF)).StartsWith("ZWCAD-STANDIN-DRAWING") Then
+                GetFileName()
+                IO.File.WriteAllBytes(mvarFileName, dwgMem)
+                Using db As New ZwSoft.ZwCAD.DatabaseServices.Database(False, True)
+                    db.ReadDwgFile(mvarFileName, IO.FileShare.Read, True, "")
+                    mvarPicture = db.ThumbnailBitmap
+                End Using
+                Kill(mvarFileName)
+                Return mvarPicture IsNot Nothing
+            End If
+
             ' Fewer than 18 bytes cannot hold the version characters at 4 and 5 or the length at
             ' 13 to 16.
             If dwgMem.Length < 18 Then
