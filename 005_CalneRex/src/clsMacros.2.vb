@@ -16,32 +16,31 @@ Partial Public Class clsMacros
 
     Private AutoCAD As ZWCAD.ZcadApplication
 
-    Private txMacroManager As String
-    Private txAllDelete As String
-    Private txAllDeleteNode As String
-    Private txNewFolder As String
-    Private txDestinationFolder As String
-    Private txDestinationFOlder2 As String
-    Private txNewScript As String
-    Private txSelectScript As String
-    Private txAcadScr As String
-    Private txFastLisp As String
-    Private txError As String
-    Private txNewDescription As String
-    Private txScrUserHelp As String
-    Private txScr01 As String
-    Private txScr02 As String
-    Private txScr03 As String
-    Private txScr04 As String
-    Private txScr05 As String
-    Private txScr06 As String
-    Private txScr07 As String
-    Private txScr08 As String
-    Private txScr09 As String
-    Private txScr10 As String
-    Private txScr11 As String
-    Private txSelectDestinationfolder As String
-
+    Private txMacroManager As String = "CALDATEC-MBA Makro-Manager"
+    Private txAllDelete As String = "Sollen die markierten Makros gelöscht werden?"
+    Private txAllDeleteNode As String = "Soll der Ordner mit allen Unterordnern und Makros gelöscht werden?"
+    Private txNewFolder As String = "Neuer Ordner"
+    Private txDestinationFolder As String = "Bitte zuerst eine Kategorie oder einen Ordner wählen"
+    Private txDestinationFOlder2 As String = "Bitte einen Ordner wählen: Dateien und Skripte werden nur in Ordnern abgelegt"
+    Private txNewScript As String = "Neues Skript"
+    Private txSelectScript As String = "Skript- oder Lisp-Datei wählen"
+    Private txAcadScr As String = "AutoCAD Skript"
+    Private txFastLisp As String = "Fast Lisp"
+    Private txError As String = "Fehler beim Lesen der Datei"
+    Private txNewDescription As String = "Neue Beschreibung"
+    Private txScrUserHelp As String = "Hinweise zum Bearbeiten:"
+    Private txScr01 As String = "Zeilen, die mit einem Semikolon beginnen, sind Kommentare"
+    Private txScr02 As String = "Jede Zeile wird wie in der Befehlszeile eingegeben"
+    Private txScr03 As String = "Ein Leerzeichen oder das Zeilenende wirkt wie die Eingabetaste"
+    Private txScr04 As String = "Befehle mit _ und - schreiben (z.B. _-Layer), damit kein Dialogfenster erscheint"
+    Private txScr05 As String = "Punkte als x,y,z mit Punkt als Dezimalzeichen eingeben"
+    Private txScr06 As String = "Beispiel: Layer ST_CONT wird aktuell gesetzt"
+    Private txScr07 As String = "Die Funktion mylisp wird beim Laden der Datei ausgeführt"
+    Private txScr08 As String = "Befehle werden mit (command ...) aufgerufen"
+    Private txScr09 As String = "Eigene Zeilen zwischen (defun mylisp () und (princ) einfügen"
+    Private txScr10 As String = "Beispiel: Layer ST_CONT wird aktuell gesetzt"
+    Private txScr11 As String = "Hier eigene Befehle einfügen"
+    Private txSelectDestinationfolder As String = "Bitte einen Zielordner wählen"
     Friend WithEvents ListView As System.Windows.Forms.ListView
     Friend WithEvents ComboBox1 As System.Windows.Forms.ComboBox
 

@@ -23,11 +23,11 @@ Partial Public Class clsMacros
     Public SubCategory As String
 
 #Region "Phrases"
-    Private txBasePoint As String
-    Private txProfileCombi As String
-    Private txSelectMacro As String
-    Private txTypeCannotCopy As String
-    Private txTooLong As String
+    Private txBasePoint As String = "Basispunkt wählen: "
+    Private txProfileCombi As String = "Profilkombination"
+    Private txSelectMacro As String = "Bitte zuerst ein Makro wählen"
+    Private txTypeCannotCopy As String = "Nur Makros aus Profilen können kopiert werden, keine Skript- oder Lisp-Dateien"
+    Private txTooLong As String = "Der Name ist zu lang (höchstens 50 Zeichen)"
 #End Region
 
 #Region "Macro-Manager"

@@ -27,9 +27,8 @@ Partial Public Class clsMacros
 
     Dim isDragging As Boolean
 
-    Dim txNewTitle As String
-    Dim txDatabaseSlow As String
-
+    Dim txNewTitle As String = "Datei wählen"
+    Dim txDatabaseSlow As String = "Die Makro-Datenbank reagiert nicht schnell genug. Bitte nochmals versuchen."
     Friend WithEvents btnDrag As System.Windows.Forms.ToolStripButton
     Friend WithEvents btnExecute As System.Windows.Forms.ToolStripButton
     Friend WithEvents ComboBox2 As System.Windows.Forms.ComboBox

@@ -14,16 +14,15 @@ Partial Public Class clsMacros
 
 #Region "language"
 
-    Private txName As String
-    Private txDescr As String
-    Private txID As String
-    Private txDate As String
-    Private txScriptError As String
-    Private txDwgNotFound As String
-    Private txInsertPoint As String
-    Private txLocked As String
-    Private txNoPoint As String
-
+    Private txName As String = "Name"
+    Private txDescr As String = "Beschreibung"
+    Private txID As String = "ID"
+    Private txDate As String = "Datum"
+    Private txScriptError As String = "Fehler beim Schreiben des Skripts: "
+    Private txDwgNotFound As String = "Zeichnung nicht gefunden"
+    Private txInsertPoint As String = "Einfügepunkt wählen: "
+    Private txLocked As String = "Dieser Eintrag ist gesperrt und kann nicht geändert werden"
+    Private txNoPoint As String = "Kein Punkt gewählt"
 #End Region
 
     Friend WithEvents ListViewToolStripButton As ToolStripDropDownButton

@@ -1,0 +1,211 @@
+Imports Microsoft.Win32
+Imports ZwSoft.ZwCAD.ApplicationServices
+Imports ZwSoft.ZwCAD.DatabaseServices
+Imports ZwcadStandin
+Imports P = CalneRex.Tests.DesignerPalettes
+
+''' <summary>
+''' Issue 12: the macro manager (MBA_Macromanager / MACROMANAGER, MBA_MACROUPDATE) on a temporary Macros.xml (HKCU
+''' Macros\xmlpath, macro files in Macros\FileMacPath) and the library database the build makes.
+''' </summary>
+Public Class MacrosTests
+
+    Private Shared ReadOnly Property XmlFile As String
+        Get
+            Return IO.Path.Combine(Home, "Macros.xml")
+        End Get
+    End Property
+
+    Private Shared ReadOnly Property MacroFolder As String
+        Get
+            Return IO.Path.Combine(Home, "Makros") & "/"
+        End Get
+    End Property
+
+    ''' <summary>The registry of an installation: the macro data set and folder, the library and its category.</summary>
+    Private Shared Sub Installed()
+        Directory.CreateDirectory(MacroFolder)
+        Registry.SetValue("HKEY_CURRENT_USER\Software\CALDATEC\Macros", "xmlpath", XmlFile)
+        Registry.SetValue("HKEY_CURRENT_USER\Software\CALDATEC\Macros", "FileMacPath", MacroFolder)
+        Registry.SetValue("HKEY_CURRENT_USER\Software\CALDATEC\Frame", "Category", "3")
+        Registry.SetValue("HKEY_CURRENT_USER\Software\CALDATEC\Frame", "SubCategory", "30")
+        P.Library()
+    End Sub
+
+    ''' <summary>The shipped Macros.xml (empty tables), as a data set.</summary>
+    Private Shared Function Shipped() As DataSet
+        Dim ds As New DataSet()
+        ds.ReadXml(IO.Path.Combine(InstallDir, "Database", "Macros.xml"))
+        Return ds
+    End Function
+
+    ''' <summary>Adds a row of column/value pairs (unlocked, dated today, with a key, unless given).</summary>
+    Private Shared Function Add(ds As DataSet, table As String, ParamArray values As Object()) As DataRow
+        Dim r As DataRow = ds.Tables(table).NewRow()
+        r("Locked") = False
+        r("SaveDate") = Today
+        r("UKey") = table & ds.Tables(table).Rows.Count
+        For i As Integer = 0 To values.Length - 1 Step 2
+            r(CStr(values(i))) = values(i + 1)
+        Next
+        ds.Tables(table).Rows.Add(r)
+        Return r
+    End Function
+
+    ''' <summary>The macro data set as the palette left it on disk.</summary>
+    Private Shared Function Saved() As DataSet
+        Dim ds As New DataSet()
+        ds.ReadXml(XmlFile)
+        Return ds
+    End Function
+
+    Private Shared Function Node(parent As TreeNode, text As String) As TreeNode
+        Return parent.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = text)
+    End Function
+
+    Private Shared Function Item(m As Object, text As String) As ListViewItem
+        Return CType(P.Part(m, "ListView"), ListView).Items.Cast(Of ListViewItem)().First(Function(i) i.Text = text)
+    End Function
+
+    ''' <summary>Selects one list item as a click does.</summary>
+    Private Shared Sub SelectItem(m As Object, text As String)
+        Dim lv As ListView = P.Part(m, "ListView")
+        lv.SelectedItems.Clear()
+        Item(m, text).Selected = True
+    End Sub
+
+    ''' <summary>Renames a tree node through its label editor, as typing a name and Enter do.</summary>
+    Private Shared Sub TypeLabel(tv As TreeView, node As TreeNode, text As String)
+        Assert.True(node.IsEditing)
+        ' Mono's tree view keeps its label editor in a field.
+        Dim box As TextBox = GetType(TreeView).GetField("edit_text_box", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(tv)
+        box.Text = text
+        node.EndEdit(False)
+    End Sub
+
+    <Fact>
+    Public Sub Tree_ShowsCategoriesFoldersAndMacrosOfMacrosXml_TheStoredFolderOpen()
+        If RanInChild(GetType(MacrosTests), AddressOf Installed) Then Return
+        Dim ds As DataSet = Shipped()
+        Add(ds, "tbCategory", "CategoryName", "Fassade")
+        Add(ds, "tbCategory", "CategoryName", "Werksnormen", "Locked", True)
+        Add(ds, "tbSubCategory", "CategoryID", 1, "SubCategoryIDF", 0, "SubCategoryName", "Pfosten")
+        Add(ds, "tbSubCategory", "CategoryID", 1, "SubCategoryIDF", 1, "SubCategoryName", "Riegel")
+        Add(ds, "tbSubCategory", "CategoryID", 2, "SubCategoryIDF", 0, "SubCategoryName", "Stahl", "Locked", True)
+        Add(ds, "tbMacro", "Name", "Achsen.scr", "Description", "Achsen zeichnen", "SubCategoryID", 2, "Type", 2, "Filename", "1Achsen.scr")
+        Add(ds, "tbMacro", "Name", "Riegel 60", "Description", "Riegel mit Deckel", "SubCategoryID", 2, "Type", 1, "Filename", "", "Locked", True)
+        Add(ds, "tbMacro", "Name", "Anderes", "Description", "", "SubCategoryID", 1, "Type", 1, "Filename", "")
+        ds.WriteXml(XmlFile, XmlWriteMode.WriteSchema)
+        Registry.SetValue("HKEY_CURRENT_USER\Software\CALDATEC\Macros", "Node", "1|2")
+
+        Dim m As Object = P.Macros()
+        Try
+            Dim tv As TreeView = P.Part(m, "TreeView")
+            Dim root As TreeNode = tv.Nodes(0)
+            Assert.Equal("CALDATEC-MBA Makro-Manager", root.Text)
+            Dim riegel As TreeNode = Node(Node(Node(root, "Fassade"), "Pfosten"), "Riegel")
+            Assert.Equal("1|2", CStr(riegel.Tag))
+            ' The stored folder is opened and selected.
+            Assert.Same(riegel, tv.SelectedNode)
+            Assert.True(riegel.Parent.IsExpanded)
+            Assert.Equal("hard driveLocked", Node(root, "Werksnormen").ImageKey)
+            Assert.Equal("ClosedFolderLocked", Node(Node(root, "Werksnormen"), "Stahl").ImageKey)
+            ' The list: the selected folder's macros only, with their headers and type icons.
+            Dim lv As ListView = P.Part(m, "ListView")
+            Assert.Equal({"Name", "Beschreibung", "ID", "Datum"}, lv.Columns.Cast(Of ColumnHeader)().Select(Function(c) c.Text).ToArray())
+            Assert.Equal({"Achsen.scr", "Riegel 60"}, lv.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).OrderBy(Function(t) t).ToArray())
+            Assert.Equal("Ico_Scr", Item(m, "Achsen.scr").ImageKey)
+            Assert.Equal("Lim2Locked", Item(m, "Riegel 60").ImageKey)
+            Assert.Equal({"Achsen zeichnen", "1"}, {Item(m, "Achsen.scr").SubItems(1).Text, Item(m, "Achsen.scr").SubItems(2).Text})
+            ' The library's category and system from the registry (dbLIM).
+            Assert.Equal("Aluminiumprofile", CType(P.Part(m, "ComboBox1"), ComboBox).Text)
+            Assert.Equal("Fassade", CType(P.Part(m, "ComboBox2"), ComboBox).Text)
+            ' Selecting a macro shows it; a locked one cannot be edited, a script has no profile rows to copy.
+            SelectItem(m, "Riegel 60")
+            Assert.Equal("Riegel mit Deckel", CType(P.Part(m, "txtBBezeichnung"), TextBox).Text)
+            Assert.False(CType(P.Part(m, "txtBDatei"), TextBox).Enabled)
+            Assert.False(CType(P.Part(m, "DataGridView1"), DataGridView).Enabled)
+            SelectItem(m, "Achsen.scr")
+            Assert.True(CType(P.Part(m, "txtBDatei"), TextBox).Enabled)
+            Assert.False(CType(P.Part(m, "btnCopyMacro"), ToolStripButton).Enabled)
+            Assert.Equal(XmlFile, Registry.GetValue("HKEY_CURRENT_USER\Software\CALDATEC\Macros", "xmlpath", Nothing))
+            Assert.Empty(Host.Errors)
+        Finally
+            P.CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NewCategoryFolderMacroAndScript_Rename_Copy_Delete_SavedInMacrosXml()
+        If RanInChild(GetType(MacrosTests), AddressOf Installed) Then Return
+        Shipped().WriteXml(XmlFile, XmlWriteMode.WriteSchema)
+        Dim m As Object = P.Macros()
+        Try
+            Dim tv As TreeView = P.Part(m, "TreeView")
+            Dim lv As ListView = P.Part(m, "ListView")
+            Dim said As List(Of String) = P.Answering(
+                Sub()
+                    tv.SelectedNode = tv.Nodes(0)
+                    P.Part(m, "btnNewCategory").PerformClick()
+                    Dim cat As TreeNode = tv.SelectedNode
+                    Assert.Equal("Neuer Ordner", cat.Text)
+                    ' A name with "." is refused and the label opens again.
+                    TypeLabel(tv, cat, "Fassade.1")
+                    TypeLabel(tv, cat, "Fassade")
+                    Assert.Equal("Fassade", cat.Text)
+                    P.Part(m, "btnNewFolder").PerformClick()
+                    Dim folder As TreeNode = tv.SelectedNode
+                    Assert.Same(cat, folder.Parent)
+                    TypeLabel(tv, folder, "Pfosten")
+                    P.Part(m, "btnNewMacro").PerformClick()
+                    P.Part(m, "btnCreateDoc").PerformClick()
+                    SelectItem(m, "Profilkombination")
+                    P.Part(m, "btnCopyMacro").PerformClick()
+                    Assert.Equal(3, lv.Items.Count)
+                    SelectItem(m, "Kopie von Profilkombination")
+                    P.Part(m, "btnDelete").PerformClick()
+                End Sub,
+                Sub(f)
+                    If f.GetType().Name = "frmNewFile" Then
+                        CType(P.Find(f, "TextBox1"), TextBox).Text = "Achsen"
+                        P.Press(f, "OK")
+                    Else
+                        P.Press(f, "Yes", "OK")
+                    End If
+                End Sub)
+            Assert.Equal({"Ungültiger Name. " & vbCr & "Ungültige Zeichen: '@','.', ',', '!'", "Neue Datei", "Sollen die markierten Makros gelöscht werden?"}, said.ToArray())
+
+            Dim ds As DataSet = Saved()
+            Assert.Equal("Fassade", ds.Tables("tbCategory").Rows(0)("CategoryName"))
+            Dim sub1 As DataRow = ds.Tables("tbSubCategory").Rows(0)
+            Assert.Equal({"Pfosten", "1", "0"}, {CStr(sub1("SubCategoryName")), CStr(sub1("CategoryID")), CStr(sub1("SubCategoryIDF"))})
+            Dim macros As DataRow() = ds.Tables("tbMacro").Select("", "MacroID")
+            Assert.Equal({"Profilkombination", "Achsen.scr"}, macros.Select(Function(r) CStr(r("Name"))).ToArray())
+            Assert.Equal({1, 2}, macros.Select(Function(r) CInt(r("Type"))).ToArray())
+            ' The new script: a file in the macro folder under a time stamp, from the script template.
+            Dim script As String = MacroFolder & CStr(macros(1)("Filename"))
+            Assert.EndsWith("Achsen.scr", script)
+            Dim lines As String() = File.ReadAllLines(script)
+            Assert.StartsWith(";File created by CALDATEC-TELVOVAN Macromanager", lines(0))
+            Assert.Equal(";Hinweise zum Bearbeiten:", lines(1))
+            Assert.Equal("-Layer se ST_CONT ", lines.Last())
+
+            ' Deleting the category takes its folders, their macros and the macro files.
+            Dim said2 As List(Of String) = P.Answering(
+                Sub()
+                    tv.SelectedNode = Node(tv.Nodes(0), "Fassade")
+                    CType(P.Part(m, "mnuDelete"), ToolStripMenuItem).PerformClick()
+                End Sub,
+                Sub(f) P.Press(f, "Yes"))
+            Assert.Equal({"Soll der Ordner mit allen Unterordnern und Makros gelöscht werden?"}, said2.ToArray())
+            ds = Saved()
+            Assert.Equal(0, ds.Tables("tbCategory").Rows.Count + ds.Tables("tbSubCategory").Rows.Count + ds.Tables("tbMacro").Rows.Count)
+            Assert.False(File.Exists(script))
+            Assert.Empty(tv.Nodes(0).Nodes)
+            Assert.Empty(Host.Errors)
+        Finally
+            P.CloseAll()
+        End Try
+    End Sub
+
+End Class
