@@ -479,7 +479,7 @@ namespace ZWCAD
         public void SelectAtPoint(object Point, object FilterType = null, object FilterData = null)
         {
             var id = Selection.AtPoint(owner.Db, V.Pt(Point));
-            if (!id.IsNull) AddAll(new[] { id }, FilterType, FilterData);
+            if (!id.IsNull) AddAll(Selection.WithGroups(owner.Db, id), FilterType, FilterData);
         }
 
         public void SelectByPolygon(ZcSelect Mode, object PointsList, object FilterType = null, object FilterData = null)

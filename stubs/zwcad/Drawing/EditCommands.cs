@@ -1,5 +1,5 @@
 // Stand-in for the ZWCAD host: the editing commands the plug-in sends as command lines, on lines and lightweight
-// polylines: BREAK (at one point or between two), PEDIT (Join, Close, Open, Reverse).
+// polylines: BREAK (at one point or between two), PEDIT (Join, Close, Open, Reverse), FILLET (a polyline's corners).
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -145,6 +145,84 @@ namespace ZwcadStandin
                 }
                 doc.Database.RaiseObjectModified(pl);
             }
+        }
+
+        /// <summary>FILLET: Radius sets FILLETRAD; Polyline rounds every corner between two straight segments of a
+        /// lightweight polyline with that radius (corners whose segments are too short are left).</summary>
+        internal static void Fillet(Document doc)
+        {
+            if (doc == null) return;
+            var db = doc.Database;
+            while (true)
+            {
+                CommandLine.Prompt("Select first object or [Undo/Polyline/Radius/Trim/Multiple]: ");
+                string opt = CommandLine.ReadToken(false);
+                if (string.IsNullOrEmpty(opt)) return;
+                string o = opt.TrimStart('_').ToUpperInvariant();
+                if (o == "R" || o == "RADIUS")
+                {
+                    CommandLine.Prompt("Specify fillet radius <" + Convert.ToDouble(db.sysvars.Get("FILLETRAD")).ToString(System.Globalization.CultureInfo.InvariantCulture) + ">: ");
+                    string r = CommandLine.ReadToken(false);
+                    if (r == null) return;
+                    double rad;
+                    if (r.Length > 0)
+                    {
+                        if (!CommandLine.TryNumber(r, out rad) || rad < 0) { Host.WriteLine("Requires a non-negative distance."); continue; }
+                        db.sysvars.Set("FILLETRAD", rad);
+                    }
+                    continue;
+                }
+                if (o == "P" || o == "POLYLINE")
+                {
+                    CommandLine.Prompt("Select 2D polyline: ");
+                    string t = CommandLine.ReadToken(false);
+                    if (string.IsNullOrEmpty(t)) return;
+                    Point3d picked;
+                    var pl = CommandLine.ParseEntity(doc, t, out picked) as Polyline;
+                    if (pl == null) { Host.WriteLine("Object selected is not a 2D polyline."); return; }
+                    int n = FilletCorners(pl, Convert.ToDouble(db.sysvars.Get("FILLETRAD")));
+                    db.RaiseObjectModified(pl);
+                    Host.WriteLine(n + " lines were filleted");
+                    return;
+                }
+                Host.WriteLine("Only the Radius and Polyline options are available in the stand-in.");
+                return;
+            }
+        }
+
+        private static int FilletCorners(Polyline pl, double r)
+        {
+            var v = pl.vertices;
+            int count = v.Count, done = 0;
+            if (r <= 0 || count < 3) return 0;
+            var result = new List<PVertex>();
+            for (int i = 0; i < count; i++)
+            {
+                bool interior = pl.closed || (i > 0 && i < count - 1);
+                int prev = (i - 1 + count) % count, next = (i + 1) % count;
+                if (interior && v[prev].Bulge == 0 && v[i].Bulge == 0)
+                {
+                    var a = v[prev].Pt; var c = v[i].Pt; var b = v[next].Pt;
+                    double x1 = c.X - a.X, y1 = c.Y - a.Y, x2 = b.X - c.X, y2 = b.Y - c.Y;
+                    double l1 = Math.Sqrt(x1 * x1 + y1 * y1), l2 = Math.Sqrt(x2 * x2 + y2 * y2);
+                    if (l1 > Fuzz && l2 > Fuzz)
+                    {
+                        x1 /= l1; y1 /= l1; x2 /= l2; y2 /= l2;
+                        double turn = Math.Atan2(x1 * y2 - y1 * x2, x1 * x2 + y1 * y2);
+                        double t = r * Math.Tan(Math.Abs(turn) / 2);
+                        if (Math.Abs(turn) > 1e-9 && t <= l1 + Fuzz && t <= l2 + Fuzz)
+                        {
+                            result.Add(new PVertex(new Point2d(c.X - x1 * t, c.Y - y1 * t), Math.Tan(turn / 4), v[i].StartWidth, v[i].EndWidth));
+                            result.Add(new PVertex(new Point2d(c.X + x2 * t, c.Y + y2 * t), 0, v[i].StartWidth, v[i].EndWidth));
+                            done++;
+                            continue;
+                        }
+                    }
+                }
+                result.Add(v[i]);
+            }
+            pl.vertices = result;
+            return done;
         }
 
         private static int Join(Database db, Polyline pl, IEnumerable<Entity> picks)

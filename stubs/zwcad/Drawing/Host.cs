@@ -212,6 +212,7 @@ namespace ZwcadStandin
             { "ZOOM", BuiltInCommands.Zoom },
             { "BREAK", EditCommands.Break },
             { "PEDIT", EditCommands.PEdit },
+            { "FILLET", EditCommands.Fillet },
             { "REGEN", d => { } },
             { "REGENALL", d => { } },
             { "REDRAW", d => { } },

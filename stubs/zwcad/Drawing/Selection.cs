@@ -54,6 +54,16 @@ namespace ZwcadStandin
             return Math.Max(1e-6, box * size / 700.0);
         }
 
+        /// <summary>With group selection on (PICKSTYLE 1 or 3) the members of the selectable groups of a picked entity.</summary>
+        internal static IEnumerable<ObjectId> WithGroups(Database db, ObjectId picked)
+        {
+            var ids = new List<ObjectId> { picked };
+            if ((Convert.ToInt32(db.sysvars.Get("PICKSTYLE")) & 1) == 0) return ids;
+            foreach (var g in db.objects.Values.OfType<ZwSoft.ZwCAD.DatabaseServices.Group>().Where(g => !g.erased && g.selectable && g.items.Contains(picked.h)).ToList())
+                ids.AddRange(g.Live().Select(e => e.Id).Where(id => !ids.Contains(id)));
+            return ids;
+        }
+
         /// <summary>The entity nearest to the point within the pick box (topmost = last drawn on ties).</summary>
         internal static ObjectId AtPoint(Database db, Point3d p)
         {
