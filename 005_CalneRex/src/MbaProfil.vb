@@ -259,7 +259,7 @@ Partial Module MbaProfil
             For Each ent As Object In selectionSet
                 If ent.ObjectName = "AcDbLightWeightPolyline" Or ent.ObjectName = "AcDbPolyline" Then
 
-                    EntLay = ent.layer
+                    EntLay = AcDoc.Layers.Item(ent.layer)
 
                     ' Without wildcard characters, Like is an exact match. When several entities
                     ' match, the last one in the set wins.
@@ -270,7 +270,7 @@ Partial Module MbaProfil
                     ' READ ATTRIBUTES
                 ElseIf ent.ObjectName = "AcDbPoint" Then
 
-                    EntLay = ent.layer
+                    EntLay = AcDoc.Layers.Item(ent.layer)
 
                     If EntLay.Name Like "MBA_DEF" Then
                         pDefine = ent
@@ -388,7 +388,7 @@ Partial Module MbaProfil
 
                 eSheetThk.SetXData(XDataType2, XDataValue2)
 
-                strCommand3 = "_FILLET _R " & r_outfill.ToString & " _P " & "(handent " & ChrW(34) & eSheetThk.Handle & ChrW(34) & ")" & vbCr
+                strCommand3 = "_FILLET _R " & Replace(r_outfill.ToString, ",", ".") & " _P " & "(handent " & ChrW(34) & eSheetThk.Handle & ChrW(34) & ")" & vbCr
                 AcDoc.SendCommand(strCommand3)
 
                 Dim xdataList2 As Object = Nothing
