@@ -4,7 +4,7 @@ Imports System.ComponentModel
 Imports System.Runtime.InteropServices
 
 
-Module basRegistry
+Public Module basRegistry
 
     'Volontairement bas niveau pour ne pas dépendre de l'objet RegWow64Options. Voir aide pour les niveaux.
     Public Enum RegWow64Options
