@@ -238,6 +238,8 @@ Fehler:
         End If
 
         Layer = AcDoc.Layers.Item(pLayername)
+        ' The errors let pass above are not handed on: a caller that ends in its own handler would report them.
+        Err.Clear()
         Exit Function
 
 ' Only errors raised before the switch to Resume Next arrive here. For the two listed numbers,

@@ -212,7 +212,6 @@ err_:
         Hiralevel = 1
         Nummer = 0
         Schaft = False
-        Blocksource = ""
         DWish = 0
         NewIn = False
         SchraubeBlock = Nothing

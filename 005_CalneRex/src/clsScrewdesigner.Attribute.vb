@@ -6,7 +6,8 @@ Partial Public Class clsScrewdesigner
     ' .19 Attribute_Zuweisen_Sm(NTdef, ...) on the block definition before its reference is
     ' inserted, so every reference gets the part's data as attributes. SCEdit
     ' (clsScrewdesigner_Event) reads them back: the tag "Nr" gives the part's slot (0 screw, 1-4
-    ' washers, 5-6 nuts) and the positions 0 (block name, ending in "_" & Nummer), 3 (size),
+    ' washers, 5-6 nuts; it is position 9, which Scheibe and Mutter_zeich rewrite when they insert a
+    ' block defined before) and the positions 0 (block name, ending in "_" & Nummer), 3 (size),
     ' 5 (material), 6 (surface), 8 (type text), 10-13 (first and second clamping point), 14
     ' (overhang) and 15 (state of Check1). The attributes are invisible and sit at the block's
     ' base point.
@@ -25,7 +26,7 @@ Partial Public Class clsScrewdesigner
 
         Dim Values(,) As String = { _
             {"NAME", "Name", CStr(Block.Name)}, _
-            {"Nr", "Nr", CStr(Def.SNR)}, _
+            {"TAB", "Tabelle", Def.sTab}, _
             {"BN", "Bestellnummer", Def.sBN}, _
             {"D", "Nenndurchmesser", Def.sD}, _
             {"L", "Länge", CStr(Def.sL)}, _
@@ -33,7 +34,7 @@ Partial Public Class clsScrewdesigner
             {"OBERFL", "Oberfläche", Def.sOberf}, _
             {"DIN", "Norm", Def.sDIN}, _
             {"TXT", "Bezeichnung", Def.sTxt}, _
-            {"TAB", "Tabelle", Def.sTab}, _
+            {"Nr", "Nr", CStr(Def.SNR)}, _
             {"XB", "Klemmpunkt 1 X", CStr(pA(0))}, _
             {"YB", "Klemmpunkt 1 Y", CStr(pA(1))}, _
             {"XH", "Klemmpunkt 2 X", CStr(pB(0))}, _
@@ -50,7 +51,7 @@ Partial Public Class clsScrewdesigner
     Private Sub Attribute_Zuweisen_Sh(ByVal Def As SHdef, ByVal Block As Object)
         Dim Values(,) As String = { _
             {"NAME", "Name", CStr(Block.Name)}, _
-            {"Nr", "Nr", CStr(Def.SNR)}, _
+            {"TAB", "Tabelle", Def.sTab}, _
             {"BN", "Bestellnummer", Def.sBN}, _
             {"D", "Nenndurchmesser", Def.sD}, _
             {"S", "Dicke", CStr(Def.sS)}, _
@@ -58,7 +59,7 @@ Partial Public Class clsScrewdesigner
             {"OBERFL", "Oberfläche", Def.sOberf}, _
             {"DIN", "Norm", Def.sDIN}, _
             {"TXT", "Bezeichnung", Def.sTxt}, _
-            {"TAB", "Tabelle", Def.sTab}}
+            {"Nr", "Nr", CStr(Def.SNR)}}
         AddScrewAttributes(Block, Values)
     End Sub
 
@@ -70,7 +71,7 @@ Partial Public Class clsScrewdesigner
     Private Sub Attribute_Zuweisen_Sm(ByVal Def As NTdef, ByVal Block As Object)
         Dim Values(,) As String = { _
             {"NAME", "Name", CStr(Block.Name)}, _
-            {"Nr", "Nr", CStr(Def.SNR)}, _
+            {"TAB", "Tabelle", Def.sTab}, _
             {"BN", "Bestellnummer", Def.sBN}, _
             {"D", "Nenndurchmesser", Def.sD}, _
             {"S", "Höhe", CStr(Def.sS)}, _
@@ -78,7 +79,7 @@ Partial Public Class clsScrewdesigner
             {"OBERFL", "Oberfläche", Def.sOberf}, _
             {"DIN", "Norm", Def.sDIN}, _
             {"TXT", "Bezeichnung", Def.sName}, _
-            {"TAB", "Tabelle", Def.sTab}}
+            {"Nr", "Nr", CStr(Def.SNR)}}
         AddScrewAttributes(Block, Values)
     End Sub
 

@@ -1,8 +1,8 @@
 Partial Public Class clsScrewdesigner
 
     ''' <summary>
-    ''' Shows the catalogue page of the screw table Tab: one row per nominal size (#003#48) with the
-    ''' lengths (#014#48) the table lists for it. Each cell carries its size in Tag and its length in
+    ''' Shows the catalogue page of the screw table Tab (the head's norm, material and surface above it):
+    ''' one row per nominal size (#003#48) with the lengths (#014#48) the table lists for it. Each cell carries its size in Tag and its length in
     ''' ToolTipText; a double click picks that size in nenncombo.
     ''' </summary>
     Private Sub Katalogseite(ByVal Tab As String)
@@ -17,7 +17,9 @@ Partial Public Class clsScrewdesigner
             If dt.Columns.Contains("#014#48") AndAlso r("#014#48").ToString <> "" Then sizes(m).Add(r("#014#48").ToString)
         Next
         Using frm As New frmScrKatalogseite
-            frm.Schraubenname.Text = Tab
+            frm.Schraubenname.Text = Text_Kopf.Text
+            frm.MAterial.Text = MaterialKopf.Text
+            frm.Oberfläche.Text = oberflkopf.Text
             Dim g As DataGridView = frm.DataGridViewCatalog
             g.Columns.Clear()
             Dim nCols As Integer = Math.Max(1, sizes.Values.Select(Function(l) l.Count).DefaultIfEmpty(0).Max())

@@ -109,7 +109,7 @@ Partial Public Class clsScrewdesigner
             block1 = SSet.Item(i2)
             attr = block1.GetAttributes
             For Attn = 0 To UBound(attr)
-                If attr(Attn).TagString = "Nr" Then nr = attr(Attn).TextString
+                If attr(Attn).TagString = "NR" Then nr = attr(Attn).TextString
             Next
             SB1block(nr) = block1
         Next
