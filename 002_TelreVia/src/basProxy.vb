@@ -50,6 +50,7 @@ Module basProxy
         If v_File_R.Exists = True Then
             If v_File_ProgramData.Exists = True Then
             Else
+                Directory.CreateDirectory(v_txt_file_path1)
                 v_File_R.CopyTo(v_txt_file_path1 + "\Ant112.dat")
             End If
         End If

@@ -230,8 +230,8 @@ Partial Public Class basRegister
     '______________________________________________________________________________
     Public Function GetHash4(Optional ByVal DskNr As String = "X")
         If Diag = True Then
-            MsgBox(get_ComputerName(), MsgBoxStyle.SystemModal, Nothing)
-            MsgBox(get_HardDiskSrNumber("1A"), MsgBoxStyle.SystemModal, Nothing)
+            MsgBox(ComputerName(), MsgBoxStyle.SystemModal, Nothing)
+            MsgBox(HardDiskSrNumber("1A"), MsgBoxStyle.SystemModal, Nothing)
             MsgBox(getProcessorInfo(), MsgBoxStyle.SystemModal, Nothing)
         End If
 
@@ -240,19 +240,20 @@ Partial Public Class basRegister
         allParam(1) = basEncrypt.Encrypt(InstallationDate.ToString("dd,MM,yyyy"))
         allParam(2) = basEncrypt.Encrypt(NumberOfUsers)
         allParam(3) = basEncrypt.Encrypt(ExpiryDate.ToString("dd,MM,yyyy"))
-        allParam(4) = basEncrypt.Encrypt(get_ComputerName)
-        allParam(5) = basEncrypt.Encrypt(get_HardDiskSrNumber(DskNr))
+        allParam(4) = basEncrypt.Encrypt(ComputerName)
+        allParam(5) = basEncrypt.Encrypt(HardDiskSrNumber(DskNr))
         allParam(6) = basEncrypt.Encrypt(getProcessorInfo())
         Dim Result5 As String = basEncrypt.DoMD5Hash(basEncrypt.DoMD5Hash(allParam(0) & allParam(1) & allParam(2) & allParam(3) & allParam(4) & allParam(5) & allParam(6)))
         GetHash4 = Result5
     End Function
     '______________________________________________________________________________
-    Public Function get_ComputerName() As String
-        get_ComputerName = basRegistry.read_value(basRegistry.RegistryRoot.LocalMachine, "SYSTEM\CurrentControlSet\Control\ComputerName\ComputerName\ComputerName")
-        If Diag = True Then MsgBox("Computername= " & get_ComputerName, MsgBoxStyle.SystemModal, Nothing)
+    Public Function ComputerName() As String
+        ComputerName = basRegistry.read_value(basRegistry.RegistryRoot.LocalMachine, "SYSTEM\CurrentControlSet\Control\ComputerName\ComputerName\ComputerName")
+        If ComputerName = "" Then ComputerName = Environment.MachineName
+        If Diag = True Then MsgBox("Computername= " & ComputerName, MsgBoxStyle.SystemModal, Nothing)
     End Function
     '______________________________________________________________________________
-    Public Function get_HardDiskSrNumber(Optional ByVal CurDskNr As String = "1A") As String
+    Public Function HardDiskSrNumber(Optional ByVal CurDskNr As String = "1A") As String
         Dim DiskNumber As String = ""
         Dim SerNo As String = ""
         Dim Model As String = ""
@@ -317,6 +318,7 @@ Partial Public Class basRegister
     Public Sub FolderPermits()
         Dim tx As String = ""
         Dim directoryInfo As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\CALDATEC"
+        Directory.CreateDirectory(directoryInfo)
         Try
             Try
                 AddDirectorySecurity(directoryInfo, "Jeder", FileSystemRights.FullControl, AccessControlType.Allow)
@@ -341,6 +343,7 @@ Partial Public Class basRegister
         Try
             Dim newAccess As DirectorySecurity = Directory.GetAccessControl(directoryInfo)
             Debug.Print("FolderPermits")
+        Catch ex As PlatformNotSupportedException
         Catch ex As Exception
             MsgBox(txPermits & directoryInfo, MsgBoxStyle.Critical, txTitle)
             End
@@ -385,6 +388,7 @@ Partial Public Class basRegister
             myCache.Add(New System.Uri("http://update.example"), "Negotiate", biCredentials)
             bip = New Net.WebProxy(basEncrypt.Decrypt(pd.ServerName), pd.ServerPort)
             bip.Credentials = biCredentials
+            System.Net.WebRequest.DefaultWebProxy = bip
 
         End If
         Dim bralelixStph As New clsANTSTPHClass
@@ -394,12 +398,12 @@ Partial Public Class basRegister
             data = ws.getnewRegistration("", "", "YOUR_SERVICE_KEY")
             With data
                 .ProductCode = licInfo(0)
-                If licInfo.Length > 3 Then
+                If licInfo.Length > 4 Then
                     .LicenseCode = licInfo(4)
                 Else : Return False
                 End If
                 .ProcessorID = getProcessorInfo()
-                .ComputerName = get_ComputerName()
+                .ComputerName = ComputerName()
             End With
             data = ws.refreshLicense(data, "YOUR_SERVICE_KEY")
             If Not IsNothing(data) Then
@@ -417,7 +421,7 @@ Partial Public Class basRegister
                 PrintLine(1, "</Configurations>")
                 FileClose(1)
 
-                bralelixStph.Embed(LogoFile, data.ProductCode & "$" & data.InstallationDate & "$1$" & data.ExpiryDate & "$" & data.LicenseCode & "$" & get_ComputerName() & "$" & get_HardDiskSrNumber("1A") & "$" & getProcessorInfo() & "$" & Now.ToString("dd,MM,yyyy") & "$1$" & data.Company & "$" & data.Name)
+                bralelixStph.Embed(LogoFile, data.ProductCode & "$" & data.InstallationDate & "$1$" & data.ExpiryDate & "$" & data.LicenseCode & "$" & ComputerName() & "$" & HardDiskSrNumber("1A") & "$" & getProcessorInfo() & "$" & Now.ToString("dd,MM,yyyy") & "$1$" & data.Company & "$" & data.Name)
                 NewExpiryDate = Convert.ToDateTime(data.ExpiryDate)
                 If Convert.ToDateTime(data.ExpiryDate) - Now < New TimeSpan(4, 0, 0) Then Return False
                 If Convert.ToDateTime(data.ExpiryDate) - Convert.ToDateTime(licInfo(3)) = New TimeSpan(0) Then

@@ -53,6 +53,25 @@ Public Class frmRegForm
         AddHandler Me.Load, AddressOf frmRegForm_Load
     End Sub
 
+    Private Sub frmRegForm_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        BasReg = frmRegSplash.BasReg
+        If BasReg Is Nothing Then BasReg = New basRegister
+        steg = New zalneBex
+        Tt1 = New ToolTip
+        Tt1.SetToolTip(ButtonProxy, txProxy)
+        ToolStripStatusLabelInfo.Text = StateText
+        dsState = New DataSet
+        dsState.ReadXml(GetType(frmRegForm).Assembly.GetManifestResourceStream("States.xml"))
+        dsZIP = New DataSet
+        dsZIP.ReadXml(GetType(frmRegForm).Assembly.GetManifestResourceStream("ZIP.xml"))
+        GetState()
+        readINI()
+        XmlFile = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\CALDATEC\" & BasReg.xVersion & "\lic_N.xml"
+        BmpFile = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\CALDATEC\" & BasReg.xVersion & "\Layout-View.bmp"
+        GetText()
+        LoadComboDisk()
+    End Sub
+
     Private Sub OK_Button_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles OK_Button.Click
         Try
             Me.Cursor = Cursors.WaitCursor
@@ -141,7 +160,7 @@ Public Class frmRegForm
         If RegisterOffline() = True Then
             P = CreateFile()
             If Trialversion = False Then
-                If MsgBox(txOnlineFailed, 4096 & 4, txTitle) = MsgBoxResult.Yes Then
+                If MsgBox(txOnlineFailed, 4096 + 4, txTitle) = MsgBoxResult.Yes Then
                     SendMessage("license@caldatec.example", "Registration-" & TextBoxPrefix.Text & TextBoxSn.Text, P)
                 End If
             Else
@@ -214,7 +233,7 @@ Public Class frmRegForm
             AddMailParam(sAdditional, "subject=" & sSubject)
         End If
         If sBody.Length > 0 Then
-            AddMailParam(sAdditional, "body=" & sBody.Replace(vbLf, "%0d").Replace(vbCr, "%0a"))
+            AddMailParam(sAdditional, "body=" & sBody.Replace(vbLf, "%0a").Replace(vbCr, "%0d"))
         End If
 
         System.Diagnostics.Process.Start("mailto: " & sRecipient & sAdditional)
@@ -250,6 +269,7 @@ Public Class frmRegForm
             _proxy = New WebProxy(basEncrypt.Decrypt(_settings.ServerName), _
                 _settings.ServerPort)
             _proxy.Credentials = _credentials
+            WebRequest.DefaultWebProxy = _proxy
         End If
 
         Try

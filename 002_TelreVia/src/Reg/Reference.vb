@@ -5,6 +5,62 @@ Option Explicit On
 Namespace Reg
     
     ''' <summary>
+    ''' One registration as the service keeps it (tbRegistration). Dates travel as text, "dd,MM,yyyy".
+    ''' </summary>
+    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.Runtime.Serialization", "4.0.0.0"),  _
+     System.Runtime.Serialization.DataContractAttribute(Name:="dotbRegistration", [Namespace]:="http://tempuri.org/LIM_LU_REG/reg")>  _
+    Partial Public Class dotbRegistration
+        <System.Runtime.Serialization.DataMemberAttribute(IsRequired:=true, Order:=0)> Public RegistrationIDP As Integer
+        <System.Runtime.Serialization.DataMemberAttribute(IsRequired:=true, Order:=1)> Public Type As Byte
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=2)> Public Name As String
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=3)> Public Company As String
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=4)> Public Add1 As String
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=5)> Public Add2 As String
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=6)> Public City As String
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=7)> Public State As String
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=8)> Public PIN As String
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=9)> Public Country As String
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=10)> Public Tel As String
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=11)> Public Fax As String
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=12)> Public Email As String
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=13)> Public WWW As String
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=14)> Public Remarks As String
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=15)> Public ProductCode As String
+        <System.Runtime.Serialization.DataMemberAttribute(IsRequired:=true, Order:=16)> Public RegistrationDate As Date
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=17)> Public InstallationDate As String
+        <System.Runtime.Serialization.DataMemberAttribute(IsRequired:=true, Order:=18)> Public NumberOfUsers As Short
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=19)> Public ExpiryDate As String
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=20)> Public ComputerName As String
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=21)> Public ProcessorID As String
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=22)> Public WindowsSerialNumber As String
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=23)> Public LicenseCode As String
+        <System.Runtime.Serialization.DataMemberAttribute(IsRequired:=true, Order:=24)> Public Status As Byte
+        <System.Runtime.Serialization.DataMemberAttribute(IsRequired:=true, Order:=25)> Public Subscription As Byte
+        <System.Runtime.Serialization.DataMemberAttribute(IsRequired:=true, Order:=26)> Public LiveUpdatePDF As Byte
+        <System.Runtime.Serialization.DataMemberAttribute(IsRequired:=true, Order:=27)> Public ApplicationMajor As Short
+        <System.Runtime.Serialization.DataMemberAttribute(IsRequired:=true, Order:=28)> Public ApplicationMinor As Byte
+        <System.Runtime.Serialization.DataMemberAttribute(IsRequired:=true, Order:=29)> Public Re_Registration As Boolean
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.ServiceModel.ServiceContractAttribute([Namespace]:="http://tempuri.org/LIM_LU_REG/reg", ConfigurationName:="Reg.regSoap")>  _
+    Public Interface regSoap
+        
+        <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/LIM_LU_REG/reg/getnewSerialNumber", ReplyAction:="*")>  _
+        Function getnewSerialNumber(ByVal request As TelreVia.Reg.getnewSerialNumberRequest) As TelreVia.Reg.getnewSerialNumberResponse
+        
+        <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/LIM_LU_REG/reg/getnewRegistration", ReplyAction:="*")>  _
+        Function getnewRegistration(ByVal request As TelreVia.Reg.getnewRegistrationRequest) As TelreVia.Reg.getnewRegistrationResponse
+        
+        <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/LIM_LU_REG/reg/adddoRegistration", ReplyAction:="*")>  _
+        Function adddoRegistration(ByVal request As TelreVia.Reg.adddoRegistrationRequest) As TelreVia.Reg.adddoRegistrationResponse
+        
+        <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/LIM_LU_REG/reg/refreshLicense", ReplyAction:="*")>  _
+        Function refreshLicense(ByVal request As TelreVia.Reg.refreshLicenseRequest) As TelreVia.Reg.refreshLicenseResponse
+    End Interface
+    
+    ''' <summary>
     ''' Request message for a new serial number. It carries only the body below.
     ''' </summary>
     <System.Diagnostics.DebuggerStepThroughAttribute(),  _
@@ -149,6 +205,50 @@ Namespace Reg
         End Sub
     End Class
     
+    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://tempuri.org/LIM_LU_REG/reg")>  _
+    Public Class getnewRegistrationRequestBody
+        
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=0)>  _
+        Public UserName As String
+        
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=1)>  _
+        Public Password As String
+        
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=2)>  _
+        Public StrongID As String
+        
+        Public Sub New()
+            MyBase.New
+        End Sub
+        
+        Public Sub New(ByVal UserName As String, ByVal Password As String, ByVal StrongID As String)
+            MyBase.New
+            Me.UserName = UserName
+            Me.Password = Password
+            Me.StrongID = StrongID
+        End Sub
+    End Class
+    
+    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.ServiceModel.MessageContractAttribute(IsWrapped:=false)>  _
+    Public Class getnewRegistrationResponse
+        
+        <System.ServiceModel.MessageBodyMemberAttribute(Name:="getnewRegistrationResponse", Namespace:="http://tempuri.org/LIM_LU_REG/reg", Order:=0)>  _
+        Public Body As TelreVia.Reg.getnewRegistrationResponseBody
+        
+        Public Sub New()
+            MyBase.New
+        End Sub
+        
+        Public Sub New(ByVal Body As TelreVia.Reg.getnewRegistrationResponseBody)
+            MyBase.New
+            Me.Body = Body
+        End Sub
+    End Class
+    
     <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced),  _
      System.Runtime.Serialization.DataContractAttribute(Namespace:="http://tempuri.org/LIM_LU_REG/reg"),  _
      System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
@@ -194,6 +294,36 @@ Namespace Reg
         Public Sub New(ByVal Body As TelreVia.Reg.adddoRegistrationRequestBody)
             MyBase.New
             Me.Body = Body
+        End Sub
+    End Class
+    
+    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://tempuri.org/LIM_LU_REG/reg")>  _
+    Public Class adddoRegistrationRequestBody
+        
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=0)>  _
+        Public a_obj_Registration As dotbRegistration
+        
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=1)>  _
+        Public UserName As String
+        
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=2)>  _
+        Public Password As String
+        
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=3)>  _
+        Public StrongID As String
+        
+        Public Sub New()
+            MyBase.New
+        End Sub
+        
+        Public Sub New(ByVal a_obj_Registration As dotbRegistration, ByVal UserName As String, ByVal Password As String, ByVal StrongID As String)
+            MyBase.New
+            Me.a_obj_Registration = a_obj_Registration
+            Me.UserName = UserName
+            Me.Password = Password
+            Me.StrongID = StrongID
         End Sub
     End Class
     
@@ -335,6 +465,79 @@ Namespace Reg
             MyBase.New
             Me.refreshLicenseResult = refreshLicenseResult
         End Sub
+    End Class
+    
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")>  _
+    Public Interface regSoapChannel
+        Inherits TelreVia.Reg.regSoap, System.ServiceModel.IClientChannel
+    End Interface
+    
+    ''' <summary>
+    ''' Client of the licence web service. The parameterless constructor takes the endpoint "regSoap" of the
+    ''' application's configuration file.
+    ''' </summary>
+    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")>  _
+    Partial Public Class regSoapClient
+        Inherits System.ServiceModel.ClientBase(Of TelreVia.Reg.regSoap)
+        Implements TelreVia.Reg.regSoap
+        
+        Public Sub New()
+            MyBase.New
+        End Sub
+        
+        Public Sub New(ByVal endpointConfigurationName As String)
+            MyBase.New(endpointConfigurationName)
+        End Sub
+        
+        Public Sub New(ByVal binding As System.ServiceModel.Channels.Binding, ByVal remoteAddress As System.ServiceModel.EndpointAddress)
+            MyBase.New(binding, remoteAddress)
+        End Sub
+        
+        Function TelreVia_Reg_regSoap_getnewSerialNumber(ByVal request As TelreVia.Reg.getnewSerialNumberRequest) As TelreVia.Reg.getnewSerialNumberResponse Implements TelreVia.Reg.regSoap.getnewSerialNumber
+            Return MyBase.Channel.getnewSerialNumber(request)
+        End Function
+        
+        Public Function getnewSerialNumber(ByVal Prefix As String, ByVal FirstNumbers As Integer, ByVal Password As String) As String
+            Dim inValue As TelreVia.Reg.getnewSerialNumberRequest = New TelreVia.Reg.getnewSerialNumberRequest()
+            inValue.Body = New TelreVia.Reg.getnewSerialNumberRequestBody(Prefix, FirstNumbers, Password)
+            Dim retVal As TelreVia.Reg.getnewSerialNumberResponse = CType(Me,TelreVia.Reg.regSoap).getnewSerialNumber(inValue)
+            Return retVal.Body.getnewSerialNumberResult
+        End Function
+        
+        Function TelreVia_Reg_regSoap_getnewRegistration(ByVal request As TelreVia.Reg.getnewRegistrationRequest) As TelreVia.Reg.getnewRegistrationResponse Implements TelreVia.Reg.regSoap.getnewRegistration
+            Return MyBase.Channel.getnewRegistration(request)
+        End Function
+        
+        Public Function getnewRegistration(ByVal UserName As String, ByVal Password As String, ByVal StrongID As String) As TelreVia.Reg.dotbRegistration
+            Dim inValue As TelreVia.Reg.getnewRegistrationRequest = New TelreVia.Reg.getnewRegistrationRequest()
+            inValue.Body = New TelreVia.Reg.getnewRegistrationRequestBody(UserName, Password, StrongID)
+            Dim retVal As TelreVia.Reg.getnewRegistrationResponse = CType(Me,TelreVia.Reg.regSoap).getnewRegistration(inValue)
+            Return retVal.Body.getnewRegistrationResult
+        End Function
+        
+        Function TelreVia_Reg_regSoap_adddoRegistration(ByVal request As TelreVia.Reg.adddoRegistrationRequest) As TelreVia.Reg.adddoRegistrationResponse Implements TelreVia.Reg.regSoap.adddoRegistration
+            Return MyBase.Channel.adddoRegistration(request)
+        End Function
+        
+        Public Function adddoRegistration(ByVal a_obj_Registration As TelreVia.Reg.dotbRegistration, ByVal UserName As String, ByVal Password As String, ByVal StrongID As String) As TelreVia.Reg.dotbRegistration
+            Dim inValue As TelreVia.Reg.adddoRegistrationRequest = New TelreVia.Reg.adddoRegistrationRequest()
+            inValue.Body = New TelreVia.Reg.adddoRegistrationRequestBody(a_obj_Registration, UserName, Password, StrongID)
+            Dim retVal As TelreVia.Reg.adddoRegistrationResponse = CType(Me,TelreVia.Reg.regSoap).adddoRegistration(inValue)
+            Return retVal.Body.adddoRegistrationResult
+        End Function
+        
+        Function TelreVia_Reg_regSoap_refreshLicense(ByVal request As TelreVia.Reg.refreshLicenseRequest) As TelreVia.Reg.refreshLicenseResponse Implements TelreVia.Reg.regSoap.refreshLicense
+            Return MyBase.Channel.refreshLicense(request)
+        End Function
+        
+        Public Function refreshLicense(ByVal a_obj_Registration As TelreVia.Reg.dotbRegistration, ByVal StrongID As String) As TelreVia.Reg.dotbRegistration
+            Dim inValue As TelreVia.Reg.refreshLicenseRequest = New TelreVia.Reg.refreshLicenseRequest()
+            inValue.Body = New TelreVia.Reg.refreshLicenseRequestBody(a_obj_Registration, StrongID)
+            Dim retVal As TelreVia.Reg.refreshLicenseResponse = CType(Me,TelreVia.Reg.regSoap).refreshLicense(inValue)
+            Return retVal.Body.refreshLicenseResult
+        End Function
     End Class
     
 End Namespace
