@@ -694,7 +694,7 @@ Public Class clsGirth
             Dim rowsXml() As DataRow
             ' Picks the smallest tabulated Angle at or above the bend angle, for this method and
             ' exactly this sheet thickness. Tables(1) holds the values and Tables(0) the methods.
-            rowsXml = RsXml.Tables(1).Select("MethodId=" & SelectedMethod & " and Thickness=" & BlTh & " and Angle>=" & erg2, "Angle")
+            rowsXml = RsXml.Tables(1).Select("MethodId=" & SelectedMethod & " and Thickness=" & Str(BlTh) & " and Angle>=" & Str(erg2), "Angle")
 
             ' Leaving here is free of side effects, because no point has been picked and nothing
             ' has been added to the drawing yet.
