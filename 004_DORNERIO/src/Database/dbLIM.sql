@@ -91,6 +91,8 @@ CREATE TABLE tbParamSubst (ParamNr smallint, ParamValue text(255), SubValue text
 INSERT INTO tbParamSubst VALUES (1, 'HEA', 'HE-A', 'HE-A', 'HE-A', 'HE-A', '2024-01-15 00:00:00');
 INSERT INTO tbParamSubst VALUES (1, 'IPE', 'I-PE', 'I-PE', 'I-PE', 'I-PE', '2024-01-15 00:00:00');
 INSERT INTO tbParamSubst VALUES (3, 'S235', 'S235JR', 'S235JR', 'S235JR', 'S235JR', '2024-01-15 00:00:00');
+-- The profile designer's line type (Param2) 1: the material's edge layer (<Param1>_EDGE).
+INSERT INTO tbParamSubst VALUES (2, '1', 'EDGE', 'EDGE', 'EDGE', 'EDGE', '2024-02-01 00:00:00');
 
 CREATE TABLE tbParamLanguage (ParamNr smallint PRIMARY KEY, German text(255), English text(255), French text(255),
     Italian text(255));
