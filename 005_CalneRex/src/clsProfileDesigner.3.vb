@@ -45,6 +45,7 @@ Partial Public Class clsProfileDesigner
 
     Private Sub clsProfileDesigner_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         PrepareTreeViewProfile()
+        Fill_TreeviewFunctions()
         FillCombo()
         LoadFavorites()
         ' Load runs after the constructor's GetSettings, so this value replaces anything restored

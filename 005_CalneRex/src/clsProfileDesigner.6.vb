@@ -552,7 +552,7 @@ Partial Public Class clsProfileDesigner
             If JumpToDWG(BlRef1.Name & ".dwg") Then
                 ' The argument order mirrors the TelvovanProfil2 call in ProfileStart, with the
                 ' orientation read from the block.
-                argu = "(C:MBP_PROFIL2 """ & _
+                argu = "(MBA_PROFIL3a """ & _
              LispText(Profile) & """ """ & _
              LispText(Param22) & """ """ & _
              LispText(Param21) & """ " & _
