@@ -1,4 +1,5 @@
 Option Explicit On
+Option Compare Text ' the CAD hands attribute tags back in upper case; they are matched without regard to case
 
 Imports System.Windows.Forms
 Imports ZWCAD

@@ -21,7 +21,7 @@ Public Class ObjectExplorerTests
     ''' (attributes), a group "GE-Frame" holding a block whose nested TELVOVAN_DEF names it, and a line.
     ''' Returns the handles: profile 1, profile 2, screw, group member, line.
     ''' </summary>
-    Private Shared Function MakeDrawing(name As String) As String()
+    Friend Shared Function MakeDrawing(name As String) As String()
         Dim d As ZWCAD.ZcadDocument = ComDoc()
         Dim prf As ZWCAD.ZcadBlock = d.Blocks.Add(Pt(0, 0), "PRF1")
         prf.AddLine(Pt(0, 0), Pt(100, 0))
@@ -162,6 +162,152 @@ Public Class ObjectExplorerTests
         Assert.Equal(h(0), CStr(Tree(ctl).SelectedNode.Tag))
         Click(CType(Member(ctl, "ToolStripButtonBack"), ToolStripItem))
         Assert.Equal(h(1), CStr(Tree(ctl).SelectedNode.Tag))
+        Assert.Empty(Host.Errors)
+    End Sub
+
+    ''' <summary>Double-clicks the property row caption (as the user edits it).</summary>
+    Private Shared Sub EditProperty(ctl As Object, caption As String)
+        Dim lv As ListView = CType(Member(ctl, "ListViewProperties"), ListView)
+        lv.SelectedItems.Clear()
+        lv.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = caption).Selected = True
+        GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(lv, New Object() {EventArgs.Empty})
+    End Sub
+
+    Private Shared Function AllControls(c As Control) As List(Of Control)
+        Dim l As New List(Of Control)
+        For Each ch As Control In c.Controls
+            l.Add(ch)
+            l.AddRange(AllControls(ch))
+        Next
+        Return l
+    End Function
+
+    <Fact>
+    Public Sub PropertyDialogs_EditLayerColourLinetypeVisibilityAndAttributes()
+        If RanInChild(GetType(ObjectExplorerTests)) Then Return
+        Dim h As String() = MakeDrawing("Plan")
+        ComDoc().Layers.Add("ST_EDGE")
+        ComDoc().Linetypes.Load("HIDDEN", IO.Path.Combine(InstallDir, "zwcad", "Support", "acadiso.lin"))
+        Dim ctl As Object = OpenExplorer()
+        Reload(ctl)
+        Tree(ctl).SelectedNode = NodeOf(ctl, h(0))
+        ' Layer: the layer dialog lists the drawing's layers.
+        Dim seen As List(Of String) = Answering(Sub() EditProperty(ctl, "Layer"),
+            Sub(f)
+                Dim lb As ListBox = AllControls(f).OfType(Of ListBox)().First()
+                Assert.Equal("0", CStr(lb.SelectedItem))
+                lb.SelectedItem = "ST_EDGE"
+                AllControls(f).OfType(Of Button)().First(Function(b) b.Name = "OK_Button").PerformClick()
+            End Sub)
+        Assert.Single(seen)
+        Assert.Equal("ST_EDGE", Ent(h(0)).Layer)
+        Assert.Equal("ST_EDGE", Properties(ctl)("Layer"))
+        ' Colour and linetype: the host's dialogs.
+        Answering(Sub() EditProperty(ctl, "Farbe"),
+            Sub(f)
+                CType(AllControls(f).First(Function(c) c.Name = "ColorIndex"), NumericUpDown).Value = 3
+                AllControls(f).OfType(Of Button)().First(Function(b) b.Name = "OK").PerformClick()
+            End Sub)
+        Assert.Equal(3S, Managed(h(0)).ColorIndex)
+        Answering(Sub() EditProperty(ctl, "Linientyp"),
+            Sub(f)
+                CType(AllControls(f).First(Function(c) c.Name = "Linetypes"), ListBox).SelectedItem = "HIDDEN"
+                AllControls(f).OfType(Of Button)().First(Function(b) b.Name = "OK").PerformClick()
+            End Sub)
+        Assert.Equal("HIDDEN", Managed(h(0)).Linetype)
+        ' An attribute: typed in an input box.
+        Answering(Sub() EditProperty(ctl, "PRF"),
+            Sub(f)
+                Dim box As TextBox = AllControls(f).OfType(Of TextBox)().First()
+                Assert.Equal("HEA 100", box.Text)
+                box.Text = "HEB 120"
+                AllControls(f).OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+            End Sub)
+        Assert.Equal("HEB 120", CStr(CType(CType(Ent(h(0)), ZWCAD.ZcadBlockReference).GetAttributes(), Object())(0).TextString))
+        Assert.Equal("HEB 120", Properties(ctl)("PRF"))
+        ' Attributes in the CAD's own editor: the context menu sends EATTEDIT for the object.
+        Click(CType(Member(ctl, "ToolStripMenuItemAttrib"), ToolStripItem))
+        Assert.Contains("_.EATTEDIT (handent """ & h(0) & """)", Host.NotAvailable)
+        ' Visibility: switched off; the invisible objects are found; switched on again.
+        EditProperty(ctl, "Sichtbar")
+        Assert.False(Ent(h(0)).Visible)
+        Assert.Equal("Nein", Properties(ctl)("Sichtbar"))
+        EditProperty(ctl, "Sichtbar")
+        Assert.True(Ent(h(0)).Visible)
+        ' New note: it needs a row of the list chosen.
+        CType(Member(ctl, "ListViewProperties"), ListView).SelectedItems.Clear()
+        Dim said As String = ""
+        Answering(Sub() Click(CType(Member(ctl, "ToolStripButtonNewNote"), ToolStripItem)),
+                  Sub(f)
+                      said = MessageText(f)
+                      f.Close()
+                  End Sub)
+        Assert.Equal("Es ist kein Objekt ausgewählt", said)
+        Assert.Empty(Host.Errors)
+    End Sub
+
+    <Fact>
+    Public Sub Filter_BlockList_IdenticalBlocks_AndPositionLabels()
+        If RanInChild(GetType(ObjectExplorerTests)) Then Return
+        Dim h As String() = MakeDrawing("Plan")
+        LabelsTests.WritePosDb(CStr(ComDoc().FullName), LabelsTests.Row(h(0), "12", "Stütze", "", "S235", "2", "2500"))
+        Dim ctl As Object = OpenExplorer()
+        Reload(ctl)
+        ' The filter dialog: only one kind of object, then only the objects picked in the drawing.
+        Click(CType(Member(ctl, "ToolStripButtonFilter"), ToolStripItem))
+        Dim filter As Form = CType(Member(ctl, "frmFilterDialog"), Form)
+        Dim kinds As ComboBox = CType(Member(filter, "ComboBoxFilter"), ComboBox)
+        Assert.Equal({"Alle anzeigen", "Andere Gruppe", "Block", "Schraube"}, kinds.Items.Cast(Of Object)().Select(Function(i) i.ToString()).ToArray())
+        kinds.SelectedIndex = 3
+        CType(Member(filter, "OK_Button"), Button).PerformClick()
+        Assert.Equal({"SC_M12 - M12x40 (Block)"}, ModelNodes(ctl).Select(Function(n) n.Text).ToArray())
+        Click(CType(Member(ctl, "ToolStripButtonFilter"), ToolStripItem))
+        filter = CType(Member(ctl, "frmFilterDialog"), Form)
+        CType(Member(filter, "ComboBoxFilter"), ComboBox).SelectedIndex = 0
+        Host.Input = New StringReader(h(1) & " " & h(3) & vbLf)
+        CType(Member(filter, "ButtonSelect"), Button).PerformClick()
+        Assert.Equal("2 Objekte gewählt", CType(Member(filter, "TextBoxStatus"), TextBox).Text)
+        CType(Member(filter, "OK_Button"), Button).PerformClick()
+        Assert.Equal({"GE-Frame (Gruppe)", "PRF1 (Block)"}, ModelNodes(ctl).Select(Function(n) n.Text).ToArray())
+        Assert.Equal(h(1), CStr(ModelNodes(ctl)(1).Tag))
+        ' Show all again.
+        Click(CType(Member(ctl, "ToolStripButton2"), ToolStripItem))
+        Assert.Equal(4, ModelNodes(ctl).Count)
+        ' The fast search also finds objects by their part-list data (position file).
+        Dim search As ToolStripComboBox = CType(Member(ctl, "ToolStripComboBoxSearch"), ToolStripComboBox)
+        search.Text = "Stütze"
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(search.ComboBox, New Object() {New KeyEventArgs(Keys.Enter)})
+        Assert.Equal(1, search.Items.Count)
+        Assert.Equal(h(0), CStr(Tree(ctl).SelectedNode.Tag))
+        ' The list of blocks and groups: one row per block name with its count and position data.
+        Click(CType(Member(ctl, "ToolStripButtonShowList"), ToolStripItem))
+        Dim list As Form = System.Windows.Forms.Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType().Name = "frmObjExBlockList")
+        Dim rows As List(Of DataRowView) = CType(CType(Member(list, "DataGridView1"), DataGridView).DataSource, DataView).Cast(Of DataRowView)().ToList()
+        Dim prf As DataRowView = rows.Single(Function(r) CStr(r("Blockname")) = "PRF1")
+        Assert.Equal(2, CInt(prf("Stk")))
+        Assert.Equal({"", "12"}, CStr(prf("PosNr")).Split(";"c).OrderBy(Function(x) x).ToArray())
+        Assert.Equal({h(0), h(1)}, CStr(prf("Referenz")).Split(";"c).OrderBy(Function(x) x).ToArray())
+        Assert.Equal({"FRAME1", "PRF1", "SC_M12"}, rows.Select(Function(r) CStr(r("Blockname"))).OrderBy(Function(n) n).ToArray())
+        Assert.Equal("Anzahl Blöcke: 4", CType(Member(list, "Label2"), Label).Text)
+        ' Ticked rows go into a table in the drawing, at a picked point.
+        Click(CType(Member(list, "ToolStripButtonSelectAll"), ToolStripItem))
+        Host.Input = New StringReader("0,-200" & vbLf)
+        Click(CType(Member(list, "ToolStripButton1"), ToolStripItem))
+        Dim table As Object = LabelsTests.EntitiesOf(ComDoc().ModelSpace, "AcDbTable").Single()
+        Assert.Equal(5, CInt(table.Rows))
+        Assert.Contains("PRF1", Enumerable.Range(2, 3).Select(Function(r) CStr(table.GetText(r, 0))))
+        list.Close()
+        ' Identical blocks: every insert of the selected node's block is marked; labels then go on all of them,
+        ' a position label where the position file knows the object, a description label elsewhere.
+        Tree(ctl).SelectedNode = NodeOf(ctl, h(0))
+        Click(CType(Member(ctl, "ToolStripMenuItemIdent"), ToolStripItem))
+        Assert.Equal(Color.LightBlue, NodeOf(ctl, h(1)).BackColor)
+        Assert.Equal(Color.LightBlue, NodeOf(ctl, h(0)).BackColor)
+        Assert.NotEqual(Color.LightBlue, NodeOf(ctl, h(2)).BackColor)
+        Click(CType(Member(ctl, "ToolStripButtonLabelPos"), ToolStripItem))
+        Assert.Single(LabelsTests.BlocksNamed("$'Pos" & h(0) & "-"))
+        Assert.Empty(LabelsTests.BlocksNamed("$'Pos" & h(1) & "-"))
+        Assert.Single(LabelsTests.EntitiesOf(ComDoc().ModelSpace, "AcDbMText").Where(Function(t) CStr(t.TextString) = "HEA 100"))
         Assert.Empty(Host.Errors)
     End Sub
 

@@ -132,6 +132,12 @@ Friend Module PaletteReach
         Return seen
     End Function
 
+    ''' <summary>The text of a message box (Mono draws it and keeps it in a field), else the form's title.</summary>
+    Function MessageText(f As Form) As String
+        Dim fi As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Return If(fi IsNot Nothing, CStr(fi.GetValue(f)), f.Text)
+    End Function
+
     ''' <summary>A control of form (or any container) by name, searched through all children.</summary>
     Function Find(parent As Control, name As String) As Control
         Dim found As Control() = parent.Controls.Find(name, True)
