@@ -1154,11 +1154,11 @@ Module basCADComDotNET
             Using tr As Transaction = db.TransactionManager.StartTransaction()
 
                 Using doc.LockDocument
-                    ' IsNumeric uses the current culture while the "." test does not. "0.5" is set
-                    ' as Double 0.5, "2" as Int32 2, and anything non-numeric is set as a string.
+                    ' A "." or "," makes a Double in either notation ("0.5" and "0,5" are 0.5), "2" is
+                    ' set as Int32 2, and anything non-numeric is set as a string.
                     If IsNumeric(Val) Then
-                        If InStr(Val, ".") Then
-                            Dim dValue As Double = Convert.ToDouble(Val)
+                        If InStr(Val, ".") Or InStr(Val, ",") Then
+                            Dim dValue As Double = StringToDouble(Val)
                             Application.SetSystemVariable(VarName, dValue)
                         Else
                             Dim iValue As Integer = Convert.ToInt32(Val)

@@ -115,8 +115,9 @@ Public Class ctrlMenuGrp
                 Dim Name3 As String = Mid(TagId, 3)
                 RaiseEvent CallSub(Name3)
             Else
-                ' The worker thread calls SendCommand, which marshals back through Invoke, so the
-                ' command is only sent once this handler has returned the UI thread.
+                ' The worker thread sends through the CAD's application object, which runs the
+                ' command on the CAD's thread once this handler has returned (the menu is closed
+                ' by then, so the send does not go through this control).
                 Dim myThread As New Threading.Thread(AddressOf SendCommand)
                 myThread.Start(TagId)
                 Thread.Sleep(200)
@@ -127,10 +128,6 @@ Public Class ctrlMenuGrp
     End Sub
     Private Delegate Sub DelgSendcommand(ByVal Command As String)
     Private Sub SendCommand(ByVal Command As String)
-        If Me.InvokeRequired Then
-            Dim d As New DelgSendcommand(AddressOf SendCommand)
-            Me.Invoke(d, New Object() {Command})
-        Else
             Try
                 ' If no running instance is found, the error is swallowed and nothing is sent.
                 Acad = GetObject(, "ZwCAD+.Application")
@@ -139,7 +136,6 @@ Public Class ctrlMenuGrp
             Catch ex As Exception
             Finally
             End Try
-        End If
     End Sub
 
     Private Sub Button1_MouseLeave(ByVal sender As Object, ByVal e As EventArgs) Handles Button1.MouseLeave

@@ -1341,10 +1341,12 @@ Public Class MBACommands
         Dim AppPath As String
         AppPath = Common.GetPrjAppPath()
         ' No separator is added, so GetPrjAppPath must return a path ending in a backslash. If the
-        ' file does not exist, the command does nothing and shows nothing.
+        ' file does not exist, the command says so on the command line.
         Dim AppName As String = AppPath & "CALDATEC Projects.exe"
         If System.IO.File.Exists(AppName) Then
             Shell(AppName, vbNormalFocus)
+        Else
+            Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(vbLf & AppName & ": nicht gefunden")
         End If
     End Sub
 
