@@ -382,7 +382,7 @@ Partial Public Class clsProfileDesigner
             TextRenderer.DrawText( _
                 e.Graphics, _
                 e.Node.Name, _
-                e.Node.NodeFont, _
+                If(e.Node.NodeFont, TreeViewProfile.Font), _
                 location, _
                 e.Node.ForeColor _
                 )
@@ -395,7 +395,7 @@ Partial Public Class clsProfileDesigner
             TextRenderer.DrawText( _
                 e.Graphics, _
                 e.Node.Name, _
-                e.Node.NodeFont, _
+                If(e.Node.NodeFont, TreeViewProfile.Font), _
                 location, _
                 e.Node.ForeColor _
                 )
@@ -407,7 +407,7 @@ Partial Public Class clsProfileDesigner
             TextRenderer.DrawText( _
                 e.Graphics, _
                 e.Node.Name, _
-                e.Node.NodeFont, _
+                If(e.Node.NodeFont, TreeViewProfile.Font), _
                 location, _
                 e.Node.ForeColor _
                 )

@@ -217,7 +217,7 @@ Partial Public Class clsProfileDesigner
             ' The file inserted is Temp\DwgName, taken from the public field. It must name the
             ' same file that was written above from NameOfDrawing, or the insert reads a different
             ' file or none.
-            NewBlockRef = AcDoc.ModelSpace.InsertBlock(pf, Environ("Temp") & "\" & DwgName, CxT, CyT, 1, AngleX)
+            NewBlockRef = AcDoc.ModelSpace.InsertBlock(pf, Environ("TEMP") & "\" & DwgName, CxT, CyT, 1, AngleX)
             If CheckLayer(Layername, AcDoc, False) Then NewBlockRef.Layer = Layername
             '--- Der Befehl Update aktualisiert die Blockreferenz und blendet sie im aktiven Blick ein
             NewBlockRef.Update()
