@@ -727,7 +727,9 @@ namespace ZwSoft.ZwCAD.DatabaseServices
         public ObjectId DynamicBlockTableRecord { get { return BlockTableRecord; } }
         public ObjectId AnonymousBlockTableRecord { get { return ObjectId.Null; } }
         public bool IsDynamicBlock { get { return false; } }
-        internal BlockTableRecord Definition { get { return db == null ? null : db.GetByHandle(block) as BlockTableRecord; } }
+        /// <summary>The drawing a non-database copy was made from: the copy still measures and draws its block there.</summary>
+        internal Database sourceDb;
+        internal BlockTableRecord Definition { get { var d = db ?? sourceDb; return d == null ? null : d.GetByHandle(block) as BlockTableRecord; } }
         public string Name { get { var d = Definition; return d != null ? d.Name : (pendingBlock ?? ""); } }
         public AttributeCollection AttributeCollection { get { return new AttributeCollection(this); } }
         public void AddContext(ObjectContext context) { }
@@ -845,6 +847,7 @@ namespace ZwSoft.ZwCAD.DatabaseServices
         {
             attributes = new List<long>();
             pendingBlock = ((BlockReference)source).Name;
+            sourceDb = source.db ?? ((BlockReference)source).sourceDb;
         }
 
         void IContainer.AddChild(DBObject child, string key) { attributes.Add(child.handle); }
