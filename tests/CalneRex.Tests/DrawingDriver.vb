@@ -1,0 +1,173 @@
+Imports System.Reflection
+Imports ZwSoft.ZwCAD.ApplicationServices
+Imports ZwSoft.ZwCAD.DatabaseServices
+Imports ZwSoft.ZwCAD.Geometry
+Imports ZwcadStandin
+
+''' <summary>
+''' Helpers of the command and palette tests (issues 7 and 8): the plug-in's module methods, a layout viewport,
+''' a block to pick, the message loop, modal dialogs and tool strip clicks as a user makes them.
+''' </summary>
+Public MustInherit Class DrawingDriver
+
+    ''' <summary>Calls a method of one of the plug-in's modules (e.g. Common.psdimmake).</summary>
+    Protected Shared Function CallModule(moduleName As String, method As String, ParamArray args As Object()) As Object
+        Dim t As Type = Plugin.GetType("CalneRex." & moduleName, True)
+        Dim types As Type() = args.Select(Function(a) a.GetType()).ToArray()
+        Dim m As MethodInfo = t.GetMethod(method, BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static, Nothing, types, Nothing)
+        If m Is Nothing Then m = t.GetMethod(method, BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static)
+        Dim full As Object() = args
+        If m.GetParameters().Length > args.Length Then
+            full = m.GetParameters().Select(Function(p, i) If(i < args.Length, args(i), p.DefaultValue)).ToArray()
+        End If
+        Return m.Invoke(Nothing, full)
+    End Function
+
+    ''' <summary>A new instance of one of the plug-in's classes (a palette control, a form).</summary>
+    Protected Shared Function NewPluginObject(className As String) As Object
+        Return Activator.CreateInstance(Plugin.GetType("CalneRex." & className, True))
+    End Function
+
+    ''' <summary>Switches to Layout1, adds a floating viewport at the scale and makes it active (CVPORT).</summary>
+    Protected Shared Function MakeViewport(scale As Double) As ObjectId
+        LayoutManager.Current.CurrentLayout = "Layout1"
+        Dim vp As New Viewport()
+        Using tr As Transaction = Db.TransactionManager.StartTransaction()
+            Dim bt As BlockTable = CType(tr.GetObject(Db.BlockTableId, OpenMode.ForRead), BlockTable)
+            Dim ps As BlockTableRecord = CType(tr.GetObject(bt(BlockTableRecord.PaperSpace), OpenMode.ForWrite), BlockTableRecord)
+            vp.CenterPoint = New Point3d(200, 150, 0)
+            vp.Width = 200
+            vp.Height = 100
+            ps.AppendEntity(vp)
+            tr.AddNewlyCreatedDBObject(vp, True)
+            vp.CustomScale = scale
+            tr.Commit()
+        End Using
+        Application.SetSystemVariable("CVPORT", vp.Number)
+        Return vp.ObjectId
+    End Function
+
+    ''' <summary>The viewport (read at once).</summary>
+    Protected Shared Function ReadViewport(id As ObjectId) As Viewport
+        Using tr As Transaction = Db.TransactionManager.StartTransaction()
+            Return CType(tr.GetObject(id, OpenMode.ForRead), Viewport)
+        End Using
+    End Function
+
+    ''' <summary>True when the layer is frozen in the viewport only (VP freeze, not the layer's own flag).</summary>
+    Protected Shared Function FrozenInViewport(vpId As ObjectId, layerName As String) As Boolean
+        Return ReadViewport(vpId).IsLayerFrozenInViewport(Layer(layerName).ObjectId)
+    End Function
+
+    Protected Shared Function HasDimStyle(name As String) As Boolean
+        Using tr As Transaction = Db.TransactionManager.StartTransaction()
+            Return CType(tr.GetObject(Db.DimStyleTableId, OpenMode.ForRead), DimStyleTable).Has(name)
+        End Using
+    End Function
+
+    ''' <summary>The multileader style of that name, or Nothing.</summary>
+    Protected Shared Function MLeaderStyleOf(name As String) As MLeaderStyle
+        Using tr As Transaction = Db.TransactionManager.StartTransaction()
+            Dim d As DBDictionary = CType(tr.GetObject(Db.MLeaderStyleDictionaryId, OpenMode.ForRead), DBDictionary)
+            If Not d.Contains(name) Then Return Nothing
+            Return CType(tr.GetObject(d.GetAt(name), OpenMode.ForRead), MLeaderStyle)
+        End Using
+    End Function
+
+    ''' <summary>The entities of model space.</summary>
+    Protected Shared Function ModelEntities() As List(Of Entity)
+        Dim list As New List(Of Entity)
+        Using tr As Transaction = Db.TransactionManager.StartTransaction()
+            Dim bt As BlockTable = CType(tr.GetObject(Db.BlockTableId, OpenMode.ForRead), BlockTable)
+            For Each id As ObjectId In CType(tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForRead), BlockTableRecord)
+                list.Add(CType(tr.GetObject(id, OpenMode.ForRead), Entity))
+            Next
+        End Using
+        Return list
+    End Function
+
+    ''' <summary>The entity with the handle as the command line names it.</summary>
+    Protected Shared Function EntityOf(handle As String) As Entity
+        Using tr As Transaction = Db.TransactionManager.StartTransaction()
+            Return CType(tr.GetObject(Db.GetObjectId(False, New Handle(Convert.ToInt64(handle, 16)), 0), OpenMode.ForRead), Entity)
+        End Using
+    End Function
+
+    ''' <summary>Inserts the shipped section line drawing (install/schnittlinie.dwg: a line 0,0-0,100 and two strokes
+    ''' of 10 to the right) as a block reference at the point; returns its handle.</summary>
+    Protected Shared Function InsertSectionBlock(x As Double, y As Double, rotation As Double) As String
+        Dim com As ZWCAD.ZcadDocument = CType(Application.DocumentManager.MdiActiveDocument.ZcadDocument, ZWCAD.ZcadDocument)
+        Return com.ModelSpace.InsertBlock(New Double() {x, y, 0}, IO.Path.Combine(InstallDir, "schnittlinie.dwg"), 1, 1, 1, rotation).Handle
+    End Function
+
+    ''' <summary>Runs the message loop until the condition holds or the time is up; returns the condition.</summary>
+    Protected Shared Function PumpUntil(condition As Func(Of Boolean), Optional seconds As Double = 10) As Boolean
+        Dim until As Date = Now.AddSeconds(seconds)
+        Do Until condition() OrElse Now > until
+            System.Windows.Forms.Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+        Return condition()
+    End Function
+
+    ''' <summary>Handles the next modal dialog (message box, input box, file dialog) when it opens: the action gets
+    ''' the form; a watchdog closes dialogs that stay open so that no test hangs.</summary>
+    Protected Shared Sub OnNextDialog(action As Action(Of Form))
+        Dim t As New System.Windows.Forms.Timer()
+        Dim started As Date = Now
+        t.Interval = 100
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToList()
+                                   If f.Modal AndAlso f.Visible Then
+                                       t.Stop()
+                                       action(f)
+                                       Return
+                                   End If
+                               Next
+                               If Now > started.AddSeconds(30) Then t.Stop()
+                           End Sub
+        t.Start()
+    End Sub
+
+    ''' <summary>Types the text into the dialog's text box and presses its OK button (an input box).</summary>
+    Protected Shared Sub AnswerInputBox(f As Form, text As String)
+        Dim box As Control = Descendants(f).First(Function(c) TypeOf c Is TextBox)
+        box.Text = text
+        CType(Descendants(f).First(Function(c) TypeOf c Is Button AndAlso c.Text = "OK"), Button).PerformClick()
+    End Sub
+
+    Protected Shared Function Descendants(c As Control) As IEnumerable(Of Control)
+        Dim all As New List(Of Control)
+        For Each x As Control In c.Controls
+            all.Add(x)
+            all.AddRange(Descendants(x))
+        Next
+        Return all
+    End Function
+
+    ''' <summary>The tool strip item of that name somewhere on the control.</summary>
+    Protected Shared Function StripItem(owner As Control, name As String) As ToolStripItem
+        Return Descendants(owner).OfType(Of ToolStrip)().SelectMany(Function(s) s.Items.Cast(Of ToolStripItem)()).First(Function(i) i.Name = name)
+    End Function
+
+    ''' <summary>A left click on the item as the mouse makes it: move over it, press and release on its strip (raises
+    ''' the strip's ItemClicked and the item's Click).</summary>
+    Protected Shared Sub ClickStripItem(item As ToolStripItem)
+        Dim strip As ToolStrip = item.Owner
+        Dim x As Integer = item.Bounds.X + item.Bounds.Width \ 2
+        Dim y As Integer = item.Bounds.Y + item.Bounds.Height \ 2
+        Dim flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic
+        For Each m As String In {"OnMouseMove", "OnMouseDown", "OnMouseUp"}
+            Dim b As MouseButtons = If(m = "OnMouseMove", MouseButtons.None, MouseButtons.Left)
+            GetType(ToolStrip).GetMethod(m, flags, Nothing, {GetType(MouseEventArgs)}, Nothing).Invoke(strip, {New MouseEventArgs(b, 1, x, y, 0)})
+        Next
+    End Sub
+
+    ''' <summary>Command strings sent from other threads (palette buttons) run on this thread, as in the host.</summary>
+    Protected Shared Sub UseThisThreadAsHostThread()
+        Dim ui As New Control()
+        ui.CreateControl()
+        Host.MainThreadControl = ui
+    End Sub
+
+End Class
