@@ -20,7 +20,7 @@ namespace ZwcadStandin
         internal static readonly Dictionary<string, object> DimVarDefaults = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase)
         {
             { "DIMSCALE", 1.0 }, { "DIMASZ", 2.5 }, { "DIMTXT", 2.5 }, { "DIMEXE", 1.25 }, { "DIMEXO", 0.625 }, { "DIMGAP", 0.625 },
-            { "DIMDLI", 3.75 }, { "DIMDLE", 0.0 }, { "DIMLFAC", 1.0 }, { "DIMCEN", 2.5 }, { "DIMTFAC", 1.0 }, { "DIMRND", 0.0 },
+            { "DIMDLI", 3.75 }, { "DIMDLE", 0.0 }, { "DIMLFAC", 1.0 }, { "DIMCEN", 2.5 }, { "DIMTFAC", 1.0 }, { "DIMRND", 0.0 }, { "DIMTSZ", 0.0 },
             { "DIMDEC", (short)2 }, { "DIMADEC", (short)0 }, { "DIMTAD", (short)1 }, { "DIMTIH", (short)0 }, { "DIMTOH", (short)0 },
             { "DIMLUNIT", (short)2 }, { "DIMTOFL", (short)1 }, { "DIMCLRD", (short)0 }, { "DIMCLRE", (short)0 }, { "DIMCLRT", (short)0 },
             { "DIMZIN", (short)8 }, { "DIMATFIT", (short)3 }, { "DIMTMOVE", (short)0 }, { "DIMJUST", (short)0 }, { "DIMSE1", (short)0 }, { "DIMSE2", (short)0 },
