@@ -25,8 +25,8 @@ Public Class frmConvertUnit
 
         Cmb.Items.Add(New CmbItem(txMm, 1.0, 4))
         Cmb.Items.Add(New CmbItem(txInch, 25.4, 1))
-        Cmb.Items.Add(New CmbItem(txCm, 0.1, 5))
-        Cmb.Items.Add(New CmbItem(txM, 0.001, 6))
+        Cmb.Items.Add(New CmbItem(txCm, 10.0, 5))
+        Cmb.Items.Add(New CmbItem(txM, 1000.0, 6))
 
         ' Both lists start on Millimeter, which gives a factor of 1 until one is changed.
         Cmb.SelectedIndex = 0

@@ -23,7 +23,10 @@ Public MustInherit Class ToolTestBase
         Throw New MissingMemberException(o.GetType().Name, name)
     End Function
 
-    ''' <summary>Calls a method of o (a handler with no arguments given gets o and EventArgs.Empty).</summary>
+    ''' <summary>
+    ''' Calls a method of o, the first of that name whose parameters take the arguments (a handler with no arguments
+    ''' given gets o and EventArgs.Empty).
+    ''' </summary>
     Protected Shared Function Call_(o As Object, name As String, ParamArray args As Object()) As Object
         Dim t As Type = o.GetType()
         Do While t IsNot Nothing
@@ -33,6 +36,7 @@ Public MustInherit Class ToolTestBase
                 Dim ps As ParameterInfo() = m.GetParameters()
                 If a.Length = 0 AndAlso ps.Length = 2 AndAlso GetType(EventArgs).IsAssignableFrom(ps(1).ParameterType) Then a = New Object() {o, EventArgs.Empty}
                 If ps.Length <> a.Length Then Continue For
+                If Enumerable.Range(0, a.Length).Any(Function(i) a(i) IsNot Nothing AndAlso Not ps(i).ParameterType.IsInstanceOfType(a(i)) AndAlso Not ps(i).ParameterType.IsByRef) Then Continue For
                 Try
                     Return m.Invoke(o, a)
                 Catch ex As TargetInvocationException
@@ -57,7 +61,7 @@ Public MustInherit Class ToolTestBase
     End Sub
 
     ''' <summary>Translates a control as the commands' TranslateForm does.</summary>
-    Protected Shared Sub TranslateAsCommand(ctl As Control)
+    Protected Shared Sub TranslateAsCommand(ctl As Object)
         Call_(NewOf("MBACommands"), "TranslateForm", ctl)
     End Sub
 
@@ -100,8 +104,13 @@ Public MustInherit Class ToolTestBase
                                 For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
                                     If before.Contains(f) OrElse handled.Contains(f) OrElse Not f.Visible Then Continue For
                                     handled.Add(f)
-                                    seen.Add(FormText(f))
-                                    answer(f)
+                                    Try
+                                        seen.Add(FormText(f))
+                                        answer(f)
+                                    Catch ex As Exception
+                                        seen.Add("failed to answer: " & ex.ToString())
+                                        f.Close()
+                                    End Try
                                 Next
                                 If Now > until Then
                                     For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
