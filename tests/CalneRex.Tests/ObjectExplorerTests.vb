@@ -232,6 +232,11 @@ Public Class ObjectExplorerTests
         EditProperty(ctl, "Sichtbar")
         Assert.False(Ent(h(0)).Visible)
         Assert.Equal("Nein", Properties(ctl)("Sichtbar"))
+        Tree(ctl).SelectedNode = NodeOf(ctl, h(1))
+        Click(CType(Member(ctl, "ToolStripButtonUnvisible"), ToolStripItem))
+        Dim search As ToolStripComboBox = CType(Member(ctl, "ToolStripComboBoxSearch"), ToolStripComboBox)
+        Assert.Equal(1, search.Items.Count)
+        Assert.Equal(h(0), CStr(Tree(ctl).SelectedNode.Tag))
         EditProperty(ctl, "Sichtbar")
         Assert.True(Ent(h(0)).Visible)
         ' New note: it needs a row of the list chosen.

@@ -146,6 +146,13 @@ namespace ZwcadStandin
                 case 8: return WcMatch(e.Layer, val);
                 case 6: return WcMatch(e.Linetype, val);
                 case 62: return e.color.ColorIndex == Convert.ToInt32(tv.Value, CultureInfo.InvariantCulture);
+                case 60: return (e.visible ? 0 : 1) == Convert.ToInt32(tv.Value, CultureInfo.InvariantCulture);
+                case 67:
+                    {
+                        var b = e.db.Get(e.ownerId) as BlockTableRecord;
+                        bool paper = b != null && b.name.StartsWith(BlockTableRecord.PaperSpace, StringComparison.OrdinalIgnoreCase);
+                        return (paper ? 1 : 0) == Convert.ToInt32(tv.Value, CultureInfo.InvariantCulture);
+                    }
                 case 410:
                     {
                         var b = e.db.Get(e.ownerId) as BlockTableRecord;
