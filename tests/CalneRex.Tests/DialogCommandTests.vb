@@ -96,6 +96,122 @@ Public Class DialogCommandTests
         Assert.Empty(Host.Errors)
     End Sub
 
+    ''' <summary>
+    ''' MBP_LO behind its licence check (New frmLO1, TranslateForm, Main): the two points picked, then in the dialog the
+    ''' entries set by fill and Zeichnen clicked. Returns the texts of the forms seen (the dialog first).
+    ''' </summary>
+    Private Shared Function Divide(p1 As String, p2 As String, fill As Action(Of Form)) As List(Of String)
+        Dim frm As Object = Translated("frmLO1")
+        Host.Input = New StringReader(p1 & vbLf & p2 & vbLf)
+        Return Answering(Sub() Call_(frm, "Main"),
+                         Sub(f)
+                             If f.GetType().Name <> "frmLO1" Then Press(f, "OK") : Return
+                             fill(f)
+                             f.BeginInvoke(New Action(Sub() CType(Get_(f, "Command1"), Button).PerformClick()))
+                         End Sub, 30)
+    End Function
+
+    ''' <summary>The colour at x, y of a control as it paints itself.</summary>
+    Private Shared Function Painted(c As Object, x As Integer, y As Integer) As Color
+        Dim ctl As Control = CType(c, Control)
+        Using bmp As New Bitmap(ctl.Width, ctl.Height)
+            ctl.DrawToBitmap(bmp, New Rectangle(0, 0, ctl.Width, ctl.Height))
+            Return bmp.GetPixel(x, y)
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' The linetypes the dialog gives the centre lines and thread of its hole blocks: it expects them in the drawing
+    ''' (the company's drawings carry them; an error message otherwise).
+    ''' </summary>
+    Private Shared Sub CompanyLinetypes()
+        AcDoc.Linetypes.Add("STRICHPUNKT2")
+        AcDoc.Linetypes.Add("HIDDEN")
+    End Sub
+
+    Private Shared Function Inserts(name As String) As List(Of ZWCAD.ZcadBlockReference)
+        Return Entities("AcDbBlockReference").Cast(Of ZWCAD.ZcadBlockReference)().Where(Function(b) b.Name = name).ToList()
+    End Function
+
+    Private Shared Function Xy(b As ZWCAD.ZcadBlockReference) As String
+        Dim p As Double() = CType(b.InsertionPoint, Double())
+        Return Math.Round(p(0), 6) & ";" & Math.Round(p(1), 6)
+    End Function
+
+    <Fact>
+    Public Sub Lo_DividesTheDistance_PlacesBoreHolesSlotsThreadedHolesOrABlock_DimensionedAt0Or90Degrees()
+        If RanInChild(GetType(DialogCommandTests)) Then Return
+        CompanyLinetypes()
+        ' Bore holes: 1000 long, margins 100, 4 divisions of 200: 5 holes; the preview marks the bore hole option.
+        Dim preview As New List(Of String)
+        Dim seen As List(Of String) = Divide("0,0", "1000,0",
+            Sub(f)
+                preview.Add(Get_(f, "Text5").Text)
+                Get_(f, "Text4").Text = "4"
+                Get_(f, "Text2").Text = "100"
+                Get_(f, "Text1").Text = "0"
+                Get_(f, "Text6").Text = "10"
+                CType(Get_(f, "Check1"), CheckBox).Checked = False
+                preview.Add(Get_(f, "Label5").Text)
+                preview.Add(Get_(f, "Text3").Text)
+                preview.Add(CStr(Painted(Get_(f, "ShapeContainer3"), 5, 30).ToArgb() = Color.Red.ToArgb()))
+                preview.Add(CStr(Painted(Get_(f, "ShapeContainer5"), 5, 30).ToArgb() = Color.Red.ToArgb()))
+                preview.Add(CStr(Painted(Get_(f, "ShapeContainer1"), 10, 50).ToArgb() = Color.Yellow.ToArgb()))
+            End Sub)
+        Assert.True(seen.Count = 1, String.Join(vbLf, seen))
+        Assert.Equal({"1000,000", "4 x 200", "100", "True", "False", "True"}, preview)
+        Assert.Equal({"100;0", "300;0", "500;0", "700;0", "900;0"}, Inserts("Bohrung Ø 10 mm").Select(AddressOf Xy))
+        Dim g As ZWCAD.ZcadGroup = Groups().Single()
+        Assert.StartsWith("LR", g.Name)
+        Dim label As ZWCAD.ZcadBlockReference = g.Cast(Of Object)().OfType(Of ZWCAD.ZcadBlockReference)().First()
+        Dim atts As Dictionary(Of String, String) = CType(label.GetAttributes(), Object()).ToDictionary(Function(a) CStr(a.TagString), Function(a) CStr(a.TextString))
+        Assert.Equal({"Bohrung Ø 10 mm", g.Name}, {atts("PRF"), atts("NAME")})
+        Assert.Equal(7, g.Count)
+        Assert.Empty(Entities("AcDbAlignedDimension"))
+        ' Slots 8 x 30 turned by 90°, dimensioned: 600 long, margins 100, 2 divisions of 200: 3 slots, 5 dimensions.
+        Assert.Empty(Divide("0,500", "600,500",
+            Sub(f)
+                Get_(f, "Text4").Text = "2"
+                Get_(f, "Text2").Text = "100"
+                Get_(f, "Text1").Text = "0"
+                CType(Get_(f, "_Option2_1"), RadioButton).Checked = True
+                Assert.True(CType(Get_(f, "_Option1_2"), RadioButton).Checked)
+            End Sub).Skip(1))
+        Dim slots As List(Of ZWCAD.ZcadBlockReference) = Inserts("Langloch 8x30")
+        Assert.Equal({"100;500", "300;500", "500;500"}, slots.Select(AddressOf Xy))
+        Assert.All(slots, Sub(b) Assert.Equal(Math.PI / 2, b.Rotation, 9))
+        Assert.Equal(5, Entities("AcDbAlignedDimension").Count)
+        ' Threaded holes M8 at the divisions of a vertical distance.
+        Assert.Empty(Divide("2000,0", "2000,400",
+            Sub(f)
+                Get_(f, "Text4").Text = "2"
+                Get_(f, "Text2").Text = "100"
+                Get_(f, "Text1").Text = "0"
+                CType(Get_(f, "Check1"), CheckBox).Checked = False
+                CType(Get_(f, "cmbBorhole"), ComboBox).SelectedItem = "8"
+                Assert.True(CType(Get_(f, "_Option1_1"), RadioButton).Checked)
+            End Sub).Skip(1))
+        Assert.Equal({"2000;100", "2000;200", "2000;300"}, Inserts("Gewinde M8").Select(AddressOf Xy))
+        ' A block of the drawing (the centre mark zp), turned by the angle entered.
+        AcDoc.ModelSpace.InsertBlock(Pt(-100, -100), IO.Path.Combine(InstallDir, "zp.dwg"), 1, 1, 1, 0)
+        Assert.Empty(Divide("0,-500", "300,-500",
+            Sub(f)
+                Get_(f, "Text4").Text = "3"
+                Get_(f, "Text2").Text = "0"
+                Get_(f, "Text1").Text = "0"
+                CType(Get_(f, "Check1"), CheckBox).Checked = False
+                CType(Get_(f, "_Option1_3"), RadioButton).Checked = True
+                Dim blocks As ComboBox = CType(Get_(f, "Combo1"), ComboBox)
+                Assert.Contains("zp", blocks.Items.Cast(Of Object)().Select(Function(i) i.ToString()))
+                blocks.SelectedItem = "zp"
+                Get_(f, "txtWinkel").Text = "90"
+            End Sub).Skip(1))
+        Dim marks As List(Of ZWCAD.ZcadBlockReference) = Inserts("zp").Skip(1).ToList()
+        Assert.Equal({"0;-500", "100;-500", "200;-500", "300;-500"}, marks.Select(AddressOf Xy))
+        Assert.All(marks, Sub(b) Assert.Equal(Math.PI / 2, b.Rotation, 9))
+        Assert.Empty(Host.Errors)
+    End Sub
+
     ''' <summary>MBA_FU1/2/3 behind their licence check: New basFu, TranslateForm, Main(type).</summary>
     Private Shared Sub CallFu(type As Integer)
         Call_(Translated("basFu"), "Main", type)
