@@ -212,6 +212,59 @@ Public Class DialogCommandTests
         Assert.Empty(Host.Errors)
     End Sub
 
+    ''' <summary>An elevation mark: block KT2 with the attribute KOTE (as the object explorer knows marks), at x, y.</summary>
+    Private Shared Function Mark(x As Double, y As Double) As ZWCAD.ZcadBlockReference
+        If Not AcDoc.Blocks.Cast(Of ZWCAD.ZcadBlock)().Any(Function(b) b.Name = "KT2") Then
+            Dim blk As ZWCAD.ZcadBlock = AcDoc.Blocks.Add(Pt(0, 0), "KT2")
+            blk.AddLine(Pt(-5, 5), Pt(0, 0))
+            blk.AddLine(Pt(0, 0), Pt(5, 5))
+            blk.AddAttribute(2.5, ZWCAD.ZcAttributeMode.zcAttributeModeNormal, "Kote", Pt(0, 7), "KOTE", "")
+        End If
+        Return AcDoc.ModelSpace.InsertBlock(Pt(x, y), "KT2", 1, 1, 1, 0)
+    End Function
+
+    Private Shared Function Kote(b As ZWCAD.ZcadBlockReference) As String
+        Return CType(b.GetAttributes(), Object()).Where(Function(a) CStr(a.TagString) = "KOTE").Select(Function(a) CStr(a.TextString)).Single()
+    End Function
+
+    <Fact>
+    Public Sub An_Fb_ShowTheirForms_Ko_UpdatesTheElevationMarks()
+        If RanInChild(GetType(DialogCommandTests)) Then Return
+        ' MBA_AN1 (ungated) and MBP_FBLE (behind its licence check): their forms shown, Schliessen closes them.
+        Run("MBA_AN1")
+        Dim an As Form = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType().Name = "frmAN")
+        Assert.True(an.Visible)
+        Assert.Equal("CALDATEC - AN", an.Text)
+        CType(Get_(an, "ButtonClose"), Button).PerformClick()
+        Dim fb As Form = CType(Translated("frmFB"), Form)
+        fb.Show()
+        Assert.Equal("CALDATEC - FB", fb.Text)
+        CType(Get_(fb, "ButtonClose"), Button).PerformClick()
+        Application.DoEvents()
+        Assert.DoesNotContain(Application.OpenForms.Cast(Of Form)(), Function(f) f.GetType().Name = "frmAN" OrElse f.GetType().Name = "frmFB")
+        ' MBA_KO / MBP_KU: marks at floor level, 2800 above and 150 below, reference at y 0 = level 0, in metres.
+        Dim marks As ZWCAD.ZcadBlockReference() = {Mark(0, 0), Mark(100, 2800), Mark(200, -150)}
+        Dim ko As Form = CType(Translated("frmKOUpdate"), Form)
+        ko.Show()
+        Click(Get_(ko, "ButtonUpdate"))
+        Assert.Equal({"±0.000", "+2.800", "-0.150"}, marks.Select(AddressOf Kote))
+        Assert.Equal("3 Koten aktualisiert", Get_(ko, "LabelResult").Text)
+        ' Reference picked at y 2800 = level 3,50, two decimals: the picked marks only.
+        Get_(ko, "TextBoxRefLevel").Text = "3,50"
+        Get_(ko, "TextBoxDecimals").Text = "2"
+        Click(Get_(ko, "ButtonPickRef"), "50,2800")
+        Assert.Equal("2800", Get_(ko, "TextBoxRefY").Text)
+        CType(Get_(ko, "RadioButtonSelection"), RadioButton).Checked = True
+        Click(Get_(ko, "ButtonUpdate"), marks(0).Handle & " " & marks(2).Handle)
+        Assert.Equal({"+0.70", "+2.800", "+0.55"}, marks.Select(AddressOf Kote))
+        ' Invalid entries get the form's message and change nothing.
+        Get_(ko, "TextBoxFactor").Text = "x"
+        Assert.Equal({"CALDATEC - Koten aktualisieren / OK / Bitte gültige Zahlen eingeben"}, Answering(Sub() Click(Get_(ko, "ButtonUpdate")), Sub(f) Press(f, "OK")))
+        Assert.Equal({"+0.70", "+2.800", "+0.55"}, marks.Select(AddressOf Kote))
+        ko.Close()
+        Assert.Empty(Host.Errors)
+    End Sub
+
     ''' <summary>MBA_FU1/2/3 behind their licence check: New basFu, TranslateForm, Main(type).</summary>
     Private Shared Sub CallFu(type As Integer)
         Call_(Translated("basFu"), "Main", type)
