@@ -173,6 +173,46 @@ namespace ZwcadStandin
         }
 
         /// <summary>ZOOM: Center (point, height), Extents/All, Window (two corners) or a scale factor.</summary>
+        /// <summary>-INSERT: a block of the drawing or a drawing file (quoted path, or name found on the support path, as
+        /// ZcadBlock.InsertBlock resolves it), insertion point (Enter asks again, as the CAD does), X scale (Enter 1),
+        /// Y scale (Enter = X), rotation in degrees (Enter 0); the insert goes into the current space.</summary>
+        internal static void Insert(Document doc)
+        {
+            if (doc == null) return;
+            CommandLine.Prompt("Enter block name or [?]: ");
+            string name = CommandLine.ReadToken(false);
+            if (string.IsNullOrEmpty(name)) return;
+            ZwSoft.ZwCAD.Geometry.Point3d p;
+            while (true)
+            {
+                CommandLine.Prompt("Specify insertion point: ");
+                string s = CommandLine.ReadToken(false);
+                if (s == null) return;
+                if (CommandLine.TryPoint(s, ZwSoft.ZwCAD.Geometry.Point3d.Origin, out p)) break;
+            }
+            double sx = Number("Enter X scale factor <1>: ", 1);
+            double sy = double.IsNaN(sx) ? sx : Number("Enter Y scale factor <use X scale factor>: ", sx);
+            double rot = double.IsNaN(sy) ? sy : Number("Specify rotation angle <0>: ", 0);
+            if (double.IsNaN(rot)) return;
+            var com = (ZWCAD.ZcadDocument)doc.ZcadDocument;
+            ZWCAD.ZcadBlock space = com.ActiveSpace == ZWCAD.ZcActiveSpace.zcModelSpace ? (ZWCAD.ZcadBlock)com.ModelSpace : com.PaperSpace;
+            space.InsertBlock(new[] { p.X, p.Y, p.Z }, name, sx, sy, sx, rot * Math.PI / 180);
+        }
+
+        /// <summary>A number answer; Enter gives the default, a cancel NaN.</summary>
+        private static double Number(string prompt, double def)
+        {
+            while (true)
+            {
+                CommandLine.Prompt(prompt);
+                string s = CommandLine.ReadToken(false);
+                if (s == null) return double.NaN;
+                if (s.Length == 0) return def;
+                double d;
+                if (CommandLine.TryNumber(s, out d)) return d;
+            }
+        }
+
         internal static void Zoom(Document doc)
         {
             if (doc == null) return;

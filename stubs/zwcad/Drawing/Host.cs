@@ -207,6 +207,7 @@ namespace ZwcadStandin
             { "SETVAR", BuiltInCommands.SetVar },
             { "VPLAYER", BuiltInCommands.VpLayer },
             { "-VPLAYER", BuiltInCommands.VpLayer },
+            { "-INSERT", BuiltInCommands.Insert },
             { "SCRIPT", BuiltInCommands.Script },
             { "-BOUNDARY", BuiltInCommands.Boundary },
             { "ZOOM", BuiltInCommands.Zoom },
