@@ -83,11 +83,12 @@ namespace ZwcadStandin
             lock (sync)
             {
                 if (!Fill()) return null;
-                // a LISP expression answers with its value, e.g. (handent "2A") an entity, (getvar "VIEWCTR") a point
+                // a LISP expression (of a function the stand-in knows) answers with its value, e.g. (handent "2A") an
+                // entity, (getvar "VIEWCTR") a point; other text in parentheses is taken as it is
                 if (pending.Length > 0 && pending[0] == '(')
                 {
                     int end = ExpressionEnd(pending.ToString());
-                    if (end > 0)
+                    if (end > 0 && Lisp.Evaluates(pending.ToString(0, end)))
                     {
                         string expr = pending.ToString(0, end);
                         int n = end;

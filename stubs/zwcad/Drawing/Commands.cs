@@ -181,6 +181,17 @@ namespace ZwcadStandin
             return result;
         }
 
+        private static readonly string[] builtIn = { "command", "vl-cmdf", "findfile", "strcat", "handent", "getvar", "setvar" };
+
+        /// <summary>Whether text is a call of a function the stand-in knows (built in or a registered LISP function).</summary>
+        internal static bool Evaluates(string text)
+        {
+            int i = 0;
+            var list = Read(text, ref i) as List<object>;
+            var head = list == null || list.Count == 0 ? null : list[0] as Sym;
+            return head != null && (builtIn.Contains(head.Name, StringComparer.OrdinalIgnoreCase) || CommandRegistry.IsLispFunction(head.Name));
+        }
+
         /// <summary>The value of an expression given as a prompt's answer, as the answer's text: a point "x,y,z", an
         /// entity (handent) its handle, a number or string as it is, nil "" (Enter).</summary>
         internal static string Answer(Document doc, string text)
