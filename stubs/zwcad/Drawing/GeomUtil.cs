@@ -173,6 +173,16 @@ namespace ZwcadStandin
             {
                 // parallel: collinear overlaps report the shared end points
                 var r = new List<Point3d>();
+                // a zero-length segment (a point) meets the other only where it lies on it
+                bool aPt = dx1 == 0 && dy1 == 0, bPt = dx2 == 0 && dy2 == 0;
+                if (aPt || bPt)
+                {
+                    var pt = aPt ? a.P.P0 : b.P.P0; var seg = aPt ? b : a;
+                    double ex = seg.P.P1.X - seg.P.P0.X, ey = seg.P.P1.Y - seg.P.P0.Y;
+                    bool on = aPt && bPt ? pt.DistanceTo(b.P.P0) <= 1e-9 : Math.Abs((pt.X - seg.P.P0.X) * ey - (pt.Y - seg.P.P0.Y) * ex) <= 1e-9 * Math.Max(1, Math.Abs(ex) + Math.Abs(ey)) && InSeg(Param(seg.P, pt), seg);
+                    if (on) r.Add(pt);
+                    return r;
+                }
                 if (Math.Abs((x2 - x1) * dy1 - (y2 - y1) * dx1) > 1e-9 * Math.Max(1, Math.Abs(dx1) + Math.Abs(dy1))) return r;
                 foreach (var p in new[] { b.P.P0, b.P.P1 }) if (InSeg(Param(a.P, p), a)) r.Add(p);
                 foreach (var p in new[] { a.P.P0, a.P.P1 }) if (InSeg(Param(b.P, p), b)) r.Add(p);

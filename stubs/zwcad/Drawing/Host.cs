@@ -22,6 +22,13 @@ namespace ZwcadStandin
 {
     public static class Host
     {
+        /// <summary>The environment every Windows process starts with: TEMP, the temporary folder, when it is missing
+        /// (the plug-in writes drawings it inserts to Environ("TEMP")).</summary>
+        static Host()
+        {
+            if (string.IsNullOrEmpty(Environment.GetEnvironmentVariable("TEMP"))) Environment.SetEnvironmentVariable("TEMP", Path.GetTempPath().TrimEnd('/', '\\'));
+        }
+
         private static TextReader input = TextReader.Null;
         private static TextWriter output = Console.Out;
 
