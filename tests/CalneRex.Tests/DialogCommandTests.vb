@@ -212,6 +212,29 @@ Public Class DialogCommandTests
         Assert.Empty(Host.Errors)
     End Sub
 
+    <Fact>
+    Public Sub Lo_WithoutTheCentreLinetype_ShowsTheErrorAndKeepsTheDialogOpen()
+        If RanInChild(GetType(DialogCommandTests)) Then Return
+        Dim frm As Object = Translated("frmLO1")
+        Dim lo As Form = Nothing
+        Host.Input = New StringReader("0,0" & vbLf & "1000,0" & vbLf)
+        Dim seen As List(Of String) = Answering(Sub() Call_(frm, "Main"),
+            Sub(f)
+                If f.GetType().Name = "frmLO1" Then
+                    lo = f
+                    f.BeginInvoke(New Action(Sub() CType(Get_(f, "Command1"), Button).PerformClick()))
+                Else
+                    Press(f, "OK")
+                    ' The dialog is still open after the message: Abbrechen closes it.
+                    lo.BeginInvoke(New Action(Sub() If lo.Visible Then CType(Get_(lo, "Command2"), Button).PerformClick()))
+                End If
+            End Sub, 30)
+        Assert.Equal(2, seen.Count)
+        Assert.EndsWith("eKeyNotFound: linetype STRICHPUNKT2", seen(1))
+        Assert.Empty(Inserts("Bohrung Ø 10 mm"))
+        Assert.Empty(Host.Errors)
+    End Sub
+
     ''' <summary>An elevation mark: block KT2 with the attribute KOTE (as the object explorer knows marks), at x, y.</summary>
     Private Shared Function Mark(x As Double, y As Double) As ZWCAD.ZcadBlockReference
         If Not AcDoc.Blocks.Cast(Of ZWCAD.ZcadBlock)().Any(Function(b) b.Name = "KT2") Then
