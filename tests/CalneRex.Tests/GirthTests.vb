@@ -27,15 +27,16 @@ Public Class GirthTests
 
     ''' <summary>
     ''' A sheet segment as the sheet tool leaves it: block BL.. (base point at the lower left) holding its view outline
-    ''' (a closed polyline length x view width), its axis on layer TELVOVAN_DEF2 and the definition marker
+    ''' (a closed polyline length x view width), its axis on layer TELVOVAN_DEF2 (or TELVOVAN_DEF) and the definition marker
     ''' telvovan_def2 with the sheet's data, on its material layer: the cross-section as "segments;x,y;x,y;..." (each segment with its own
     ''' two points), AXIS "thickness*100,...;...", RAD inner radius*100. Inserted at at; returns the insert.
     ''' </summary>
-    Private Shared Function SheetBlock(name As String, at As Double(), length As Double, width As Double, section As String, axis As String, rad As String, mat As String) As ZWCAD.ZcadBlockReference
+    Private Shared Function SheetBlock(name As String, at As Double(), length As Double, width As Double, section As String, axis As String, rad As String, mat As String,
+                                       Optional axisLayer As String = "TELVOVAN_DEF2") As ZWCAD.ZcadBlockReference
         Dim blk As ZWCAD.ZcadBlock = AcDoc.Blocks.Add(New Double() {0, 0, 0}, name)
         blk.AddLightWeightPolyline(New Double() {length, width, 0, width, 0, 0, length, 0}).Closed = True
-        AcDoc.Layers.Add("TELVOVAN_DEF2")
-        blk.AddLightWeightPolyline(New Double() {0, width / 2, length, width / 2}).Layer = "TELVOVAN_DEF2"
+        AcDoc.Layers.Add(axisLayer)
+        blk.AddLightWeightPolyline(New Double() {0, width / 2, length, width / 2}).Layer = axisLayer
         Dim def As ZWCAD.ZcadBlockReference = blk.InsertBlock(New Double() {0, 0, 0}, "telvovan_def2.dwg", 1, 1, 1, 0)
         Dim values As New Dictionary(Of String, String) From {{"PRF", "Blech " & name}, {"MAT", mat}, {"NAME", name}, {"THICK", width.ToString()},
                                                                {"RAD", rad}, {"ATT1", section}, {"ATT2", section}, {"AXIS", axis}}
@@ -101,7 +102,7 @@ Public Class GirthTests
     End Sub
 
     <Fact>
-    Public Sub Girth_PolylineOnWrongLayer_EmptyPick_ScaledBlock_ThicknessWithoutValues_GetTheirMessages()
+    Public Sub Girth_PolylineOnWrongLayer_EmptyPick_ScaledBlock_ThicknessWithoutValues_AxisOnDef_GetTheirMessages()
         If RanInChild(GetType(GirthTests), AddressOf Installed) Then Return
         Dim ctl As Object = OpenGirth()
         Dim note As Label = CType(Get_(ctl, "LabelInfotext"), Label)
@@ -130,6 +131,13 @@ Public Class GirthTests
         Assert.Equal({"CALDATEC - Abwicklung / OK / Fehler beim Laden der Daten"},
                      Answering(Sub() Click(draw, "0,0"), Sub(f) Press(f, "OK")))
         Assert.Equal(before, AcDoc.ModelSpace.Count)
+        ' A sheet whose axis lies on TELVOVAN_DEF only: its length is used with a warning, the pattern is drawn.
+        SheetBlock("BL4_1-1", New Double() {0, 1500, 0}, 800, 50, "2;0,50;0,0;0,0;40,0", "150,150;0,0", "200", "ST_EDGE", "TELVOVAN_DEF")
+        Click(Get_(ctl, "ToolStripButtonSelect"), "0,1520")
+        Assert.Equal({"CALDATEC - Abwicklung / OK / Achtung: Objekt ist unvollständig, bitte Länge kontrollieren"},
+                     Answering(Sub() Click(draw, "0,0"), Sub(f) Press(f, "OK")))
+        Dim girth As ZWCAD.ZcadBlockReference = Entities("AcDbBlockReference").Cast(Of ZWCAD.ZcadBlockReference)().Single(Function(r) r.Name.StartsWith("SGIR"))
+        Assert.Contains(CType(girth.GetAttributes(), Object()), Function(a) CStr(a.TagString) = "BREITE" AndAlso CStr(a.TextString) = "800")
         Assert.Empty(Host.Errors)
     End Sub
 
