@@ -29,7 +29,7 @@ Public Class frmMacroUpdate
         Me.BringToFront()
         Me.Cursor = Cursors.WaitCursor
 
-        MacroDbPath = read_value(RegistryRoot.CurrentUser, "Software\CALDATEC\Macros\dbpath")
+        MacroDbPath = read_value(RegistryRoot.CurrentUser, "Software\CALDATEC\Macros\xmlpath")
         If MacroDbPath = "" Then MacroDbPath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\CALDATEC\Database\Macros.xml"
         ' The path is stored only when the file exists. A missing file only warns here. ReadXml
         ' then throws, and the Catch below reports the failure.

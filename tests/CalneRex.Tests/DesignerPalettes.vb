@@ -67,7 +67,7 @@ Friend NotInheritable Class DesignerPalettes
     Private Shared Function OpenPalette(className As String, ctlField As String, psField As String, cmd As String, guid As String) As Object
         Dim ctl As Object = Activator.CreateInstance(Plugin.GetType("CalneRex." & className, True))
         ctl.cev = ModuleField("Common", "ce")
-        Calls(Activator.CreateInstance(Plugin.GetType("CalneRex.MBACommands", True)), "TranslateForm", CType(ctl, Control))
+        Translate(CType(ctl, Control))
         SetModule("basInit", ctlField, ctl)
         Dim ps As New PaletteSet(cmd, cmd, New Guid(guid))
         SetModule("basInit", psField, ps)
@@ -76,6 +76,11 @@ Friend NotInheritable Class DesignerPalettes
         ps.Add(cmd, CType(ctl, Control))
         Return ctl
     End Function
+
+    ''' <summary>TranslateForm of the commands: the language file applied to a palette or dialog.</summary>
+    Shared Sub Translate(ctl As Control)
+        Calls(Activator.CreateInstance(Plugin.GetType("CalneRex.MBACommands", True)), "TranslateForm", ctl)
+    End Sub
 
     ''' <summary>MBA_Macromanager: the palette, then the hand-off of USERR1/USERS5 (1.1 input mode, 1.2 XML-send mode).</summary>
     Shared Function Macros() As Object

@@ -208,4 +208,69 @@ Public Class MacrosTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub MacroUpdate_MergesTheLockedEntriesOfMacrosUpdateXml_TheUsersOwnStay()
+        If RanInChild(GetType(MacrosTests), AddressOf Installed) Then Return
+        Dim ds As DataSet = Shipped()
+        Add(ds, "tbCategory", "CategoryName", "Hersteller", "Locked", True, "UKey", "K1")
+        Add(ds, "tbCategory", "CategoryName", "Veraltet", "Locked", True, "UKey", "K2")
+        Add(ds, "tbCategory", "CategoryName", "Meine", "UKey", "K3")
+        Add(ds, "tbSubCategory", "CategoryID", 1, "SubCategoryIDF", 0, "SubCategoryName", "Fenster", "Locked", True, "UKey", "S1")
+        Add(ds, "tbMacro", "Name", "Alt", "SubCategoryID", 1, "Type", 1, "Filename", "", "Locked", True, "UKey", "M1")
+        Add(ds, "tbMacro", "Name", "Eigenes", "SubCategoryID", 1, "Type", 1, "Filename", "", "UKey", "M2")
+        Add(ds, "tbProfile", "MacroID", 1, "Supplier", 3, "Dwg", "P50x50.dwg", "DiffX", 0, "DiffY", 0, "MirrX", 1, "MirrY", 1, "Rotate", 0, "Layer", "0")
+        ds.WriteXml(XmlFile, XmlWriteMode.WriteSchema)
+        ' The vendor's update: the category renamed, a new folder, the locked macros replaced.
+        Dim upd As DataSet = Shipped()
+        Add(upd, "tbCategory", "CategoryID", 7, "CategoryName", "Hersteller neu", "Locked", True, "UKey", "K1")
+        Add(upd, "tbSubCategory", "SubCategoryID", 9, "CategoryID", 7, "SubCategoryIDF", 0, "SubCategoryName", "Fenster", "Locked", True, "UKey", "S1")
+        Add(upd, "tbSubCategory", "SubCategoryID", 10, "CategoryID", 7, "SubCategoryIDF", 0, "SubCategoryName", "Türen", "Locked", True, "UKey", "S2")
+        Add(upd, "tbMacro", "MacroID", 20, "Name", "Neu", "SubCategoryID", 9, "Type", 1, "Filename", "", "Locked", True, "UKey", "M3")
+        Add(upd, "tbMacro", "MacroID", 21, "Name", "Tür", "SubCategoryID", 10, "Type", 1, "Filename", "", "Locked", True, "UKey", "M4")
+        Add(upd, "tbProfile", "MacroID", 20, "Supplier", 3, "Dwg", "RR60x40.dwg", "DiffX", 10, "DiffY", 0, "MirrX", 1, "MirrY", 1, "Rotate", 90, "Layer", "AL_EDGE")
+        ' The update file lies in the machine's CALDATEC folder; what was there is put back afterwards.
+        Dim updFile As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "CALDATEC", "MacrosUpdate.xml")
+        Dim aside As String = updFile & "." & Guid.NewGuid().ToString("N")
+        If File.Exists(updFile) Then File.Move(updFile, aside)
+        Try
+            upd.WriteXml(updFile, XmlWriteMode.WriteSchema)
+            ' Opening the manager offers the newer update (declined here).
+            Dim offered As List(Of String) = P.Answering(Sub() P.Macros(), Sub(f) P.Press(f, "No"))
+            Assert.Equal({"Eine neue Makro-Datenbank wurde gefunden. Jetzt aktualisieren?"}, offered.ToArray())
+            Assert.Equal(3, Saved().Tables("tbCategory").Rows.Count)
+            ' MBA_MACROUPDATE behind its licence check.
+            Dim said As List(Of String) = P.Answering(
+                Sub()
+                    Dim frm As Form = Activator.CreateInstance(Plugin.GetType("CalneRex.frmMacroUpdate", True))
+                    P.Translate(frm)
+                    frm.Show()
+                End Sub,
+                Sub(f)
+                    If f.GetType().Name <> "frmMacroUpdate" Then P.Press(f, "OK")
+                End Sub)
+            ' The progress window, then the result; the window closes itself.
+            Assert.Equal({"Makromanager Update", "Update der Makromanager-Datenbank erfolgreich abgeschlossen"}, said.ToArray())
+            Assert.All(System.Windows.Forms.Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "frmMacroUpdate"), Sub(f) Assert.True(f.IsDisposed))
+        Finally
+            File.Delete(updFile)
+            If File.Exists(aside) Then File.Move(aside, updFile)
+            P.CloseAll()
+        End Try
+        ds = Saved()
+        Assert.Equal({"Hersteller neu", "Meine"}, ds.Tables("tbCategory").Select("", "CategoryName").Select(Function(r) CStr(r("CategoryName"))).ToArray())
+        Dim cat As Integer = CInt(ds.Tables("tbCategory").Select("UKey = 'K1'")(0)("CategoryID"))
+        Assert.Equal({"Fenster", "Türen"}, ds.Tables("tbSubCategory").Select("CategoryID = " & cat, "SubCategoryName").Select(Function(r) CStr(r("SubCategoryName"))).ToArray())
+        Dim fenster As Integer = CInt(ds.Tables("tbSubCategory").Select("UKey = 'S1'")(0)("SubCategoryID"))
+        Assert.Equal(1, fenster)
+        Assert.Equal({"Eigenes", "Neu"}, ds.Tables("tbMacro").Select("SubCategoryID = 1", "Name").Select(Function(r) CStr(r("Name"))).ToArray())
+        Dim neu As DataRow = ds.Tables("tbMacro").Select("Name = 'Neu'")(0)
+        Assert.True(CBool(neu("Locked")))
+        Dim prf As DataRow() = ds.Tables("tbProfile").Select("MacroID = " & CStr(neu("MacroID")))
+        Assert.Equal("RR60x40.dwg", CStr(Assert.Single(prf)("Dwg")))
+        Assert.Empty(ds.Tables("tbProfile").Select("Dwg = 'P50x50.dwg'"))
+        Assert.Single(ds.Tables("tbMacro").Select("Name = 'Tür'"))
+        Assert.Equal(Today.ToString("dd.MM.yyyy"), Registry.GetValue("HKEY_CURRENT_USER\Software\CALDATEC\Macros", "LastDbUpdate", Nothing))
+        Assert.Empty(Host.Errors)
+    End Sub
+
 End Class
