@@ -5,14 +5,14 @@
 Public Class frmProxy
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents TextBoxServer As New TextBox With {.Location = New Point(110, 12), .Size = New Size(200, 20)}
-    Friend WithEvents TextBoxPort As New TextBox With {.Location = New Point(110, 38), .Size = New Size(60, 20)}
-    Friend WithEvents TextBoxUser As New TextBox With {.Location = New Point(110, 64), .Size = New Size(200, 20)}
-    Friend WithEvents TextBoxPassword As New TextBox With {.Location = New Point(110, 90), .Size = New Size(200, 20), .UseSystemPasswordChar = True}
-    Friend WithEvents TextBoxDomain As New TextBox With {.Location = New Point(110, 116), .Size = New Size(200, 20)}
-    Friend WithEvents CheckBoxUseProxy As New CheckBox With {.Text = "Proxy verwenden", .Location = New Point(110, 142), .AutoSize = True}
-    Friend WithEvents OK_Button As New Button With {.Text = "OK", .Location = New Point(154, 172), .Size = New Size(75, 23)}
-    Friend WithEvents Cancel_Button As New Button With {.Text = "Abbrechen", .Location = New Point(235, 172), .Size = New Size(75, 23), .DialogResult = DialogResult.Cancel}
+    Friend WithEvents TextBoxServer As New TextBox With {.Name = "TextBoxServer", .Location = New Point(110, 12), .Size = New Size(200, 20)}
+    Friend WithEvents TextBoxPort As New TextBox With {.Name = "TextBoxPort", .Location = New Point(110, 38), .Size = New Size(60, 20)}
+    Friend WithEvents TextBoxUser As New TextBox With {.Name = "TextBoxUser", .Location = New Point(110, 64), .Size = New Size(200, 20)}
+    Friend WithEvents TextBoxPassword As New TextBox With {.Name = "TextBoxPassword", .Location = New Point(110, 90), .Size = New Size(200, 20), .UseSystemPasswordChar = True}
+    Friend WithEvents TextBoxDomain As New TextBox With {.Name = "TextBoxDomain", .Location = New Point(110, 116), .Size = New Size(200, 20)}
+    Friend WithEvents CheckBoxUseProxy As New CheckBox With {.Name = "CheckBoxUseProxy", .Text = "Proxy verwenden", .Location = New Point(110, 142), .AutoSize = True}
+    Friend WithEvents OK_Button As New Button With {.Name = "OK_Button", .Text = "OK", .Location = New Point(154, 172), .Size = New Size(75, 23)}
+    Friend WithEvents Cancel_Button As New Button With {.Name = "Cancel_Button", .Text = "Abbrechen", .Location = New Point(235, 172), .Size = New Size(75, 23), .DialogResult = DialogResult.Cancel}
 
     Public Sub New()
         Me.Text = "Proxy-Einstellungen"

@@ -7,9 +7,9 @@ Public Class frmRegSplash
     Inherits System.Windows.Forms.Form
 
     Public BasReg As basRegister
-    Friend WithEvents LabelTitle As New Label With {.Text = "Caldatec Registration", .Font = New Font("Microsoft Sans Serif", 12.0!, FontStyle.Bold), .Location = New Point(12, 12), .AutoSize = True}
-    Friend WithEvents LabelInfo As New Label With {.Text = "", .Location = New Point(14, 44), .Size = New Size(376, 60)}
-    Friend WithEvents ButtonReset As New Button With {.Text = "Bestehende Registrierung ersetzen", .Location = New Point(14, 110), .Size = New Size(220, 23), .Visible = False}
+    Friend WithEvents LabelTitle As New Label With {.Name = "LabelTitle", .Text = "Caldatec Registration", .Font = New Font("Microsoft Sans Serif", 12.0!, FontStyle.Bold), .Location = New Point(12, 12), .AutoSize = True}
+    Friend WithEvents LabelInfo As New Label With {.Name = "LabelInfo", .Text = "", .Location = New Point(14, 44), .Size = New Size(376, 60)}
+    Friend WithEvents ButtonReset As New Button With {.Name = "ButtonReset", .Text = "Bestehende Registrierung ersetzen", .Location = New Point(14, 110), .Size = New Size(220, 23), .Visible = False}
     Private WithEvents CloseTimer As New Timer With {.Interval = 4000}
     Private SplashClosed As Boolean = False
 
@@ -34,14 +34,20 @@ Public Class frmRegSplash
         BasReg = New basRegister
         BasReg.Main()
         If SplashClosed Or Me.IsDisposed Then
-            ' The registration form took over and ended the program inside its dialog; under Mono that quit went to
-            ' the splash's window, gone with it: the loop still runs. With no main form the quit reaches it.
-            My.Application.ApplicationContext.MainForm = Nothing
-            Application.Exit()
+            ' The registration form took over and ended the program inside its dialog; under Mono that quit may have
+            ' gone to the splash's window, gone with it, and the loop runs on: a window of this thread takes it.
+            EndLoop()
         Else
             ButtonReset.Visible = (LabelInfo.Text <> "")
             CloseTimer.Start()
         End If
+    End Sub
+
+    Private Sub EndLoop()
+        Dim ender As New Form
+        ender.CreateControl()
+        My.Application.ApplicationContext.MainForm = ender
+        Application.Exit()
     End Sub
 
     Private Sub CloseTimer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles CloseTimer.Tick
@@ -52,8 +58,7 @@ Public Class frmRegSplash
     Private Sub ButtonReset_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ButtonReset.Click
         CloseTimer.Stop()
         BasReg.Main("Reset")
-        My.Application.ApplicationContext.MainForm = Nothing
-        Application.Exit()
+        EndLoop()
     End Sub
 
 End Class
