@@ -6,6 +6,17 @@ Imports ZwcadStandin
 
 ''' <summary>Issue 11: the object explorer (MBA_OBJEXPLORER), labels and positions.</summary>
 Public Class ObjectExplorerTests
+    Implements IDisposable
+
+    ''' <summary>
+    ''' In the child: the palette window is destroyed when the test ends, so its controls are disposed on the UI thread
+    ''' (Mono's finalizer would otherwise dispose the search combo at exit and fail in GDI+).
+    ''' </summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Home Is Nothing OrElse Plugin Is Nothing Then Return
+        Dim ps As PaletteSet = CType(ModuleField("basInit", "psObjExp"), PaletteSet)
+        If ps IsNot Nothing Then ps.Dispose()
+    End Sub
 
     ''' <summary>The active drawing as the plug-in's COM calls see it.</summary>
     Private Shared Function ComDoc() As ZWCAD.ZcadDocument
@@ -162,6 +173,12 @@ Public Class ObjectExplorerTests
         Assert.Equal(h(0), CStr(Tree(ctl).SelectedNode.Tag))
         Click(CType(Member(ctl, "ToolStripButtonBack"), ToolStripItem))
         Assert.Equal(h(1), CStr(Tree(ctl).SelectedNode.Tag))
+        ' The tree belongs to its drawing: switched off while another drawing is active.
+        Dim plan As Document = Application.DocumentManager.MdiActiveDocument
+        Host.NewDocument()
+        Assert.False(Tree(ctl).Enabled)
+        Application.DocumentManager.MdiActiveDocument = plan
+        Assert.True(Tree(ctl).Enabled)
         Assert.Empty(Host.Errors)
     End Sub
 

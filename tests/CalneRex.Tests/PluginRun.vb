@@ -17,7 +17,7 @@ Friend Module PluginRun
     ''' <summary>The repository's install folder, where the build puts the plug-in.</summary>
     ReadOnly Property InstallDir As String
         Get
-            Return IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "install"))
+            Return IO.Path.GetFullPath(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(PluginRun).Assembly.Location), "..", "..", "..", "install"))
         End Get
     End Property
 
@@ -57,7 +57,7 @@ Friend Module PluginRun
                                         IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), ".nuget", "packages"))
                 runner = IO.Path.Combine(pkgs, "xunit.runner.console", "2.9.3", "tools", "net472", "xunit.console.exe")
             End If
-            Dim psi As New ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" -method ""{2}.{3}"" -parallel none -noshadow -nologo",
+            Dim psi As New ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" -method ""{2}.{3}"" -parallel none -noshadow -noappdomain -nologo",
                                                                   runner, testClass.Assembly.Location, testClass.FullName, method))
             psi.UseShellExecute = False
             psi.RedirectStandardOutput = True
