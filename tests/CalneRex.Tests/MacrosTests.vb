@@ -83,6 +83,35 @@ Public Class MacrosTests
         node.EndEdit(False)
     End Sub
 
+    ''' <summary>A folder "Fassade / Pfosten" holding the macro (profile combination) "Riegel"; the palette opened on it.</summary>
+    Private Shared Function WithMacro() As Object
+        Dim ds As DataSet = Shipped()
+        Add(ds, "tbCategory", "CategoryName", "Fassade")
+        Add(ds, "tbSubCategory", "CategoryID", 1, "SubCategoryIDF", 0, "SubCategoryName", "Pfosten")
+        Add(ds, "tbMacro", "Name", "Riegel", "Description", "Riegel 60", "SubCategoryID", 1, "Type", 1, "Filename", "")
+        ds.WriteXml(XmlFile, XmlWriteMode.WriteSchema)
+        Registry.SetValue("HKEY_CURRENT_USER\Software\CALDATEC\Macros", "Node", "1|1")
+        Dim m As Object = P.Macros()
+        SelectItem(m, "Riegel")
+        Return m
+    End Function
+
+    ''' <summary>Chooses a drawing in the library dialog (frmLib): its folder, then the drawing, then OK.</summary>
+    Shared Sub ChooseInLibrary(f As Form, folder As String, drawing As String, ParamArray toggles As String())
+        f.BeginInvoke(New Action(
+            Sub()
+                Dim tv As TreeView = P.Find(f, "TreeView1")
+                Dim dir As TreeNode = tv.Nodes(0).Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = folder)
+                tv.SelectedNode = dir
+                tv.SelectedNode = dir.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = drawing)
+                For Each t As String In toggles
+                    Dim c As CheckBox = P.Find(f, t)
+                    c.Checked = Not c.Checked
+                Next
+                CType(P.Find(f, "OK_Button"), Button).PerformClick()
+            End Sub))
+    End Sub
+
     <Fact>
     Public Sub Tree_ShowsCategoriesFoldersAndMacrosOfMacrosXml_TheStoredFolderOpen()
         If RanInChild(GetType(MacrosTests), AddressOf Installed) Then Return
@@ -202,6 +231,108 @@ Public Class MacrosTests
             Assert.Equal(0, ds.Tables("tbCategory").Rows.Count + ds.Tables("tbSubCategory").Rows.Count + ds.Tables("tbMacro").Rows.Count)
             Assert.False(File.Exists(script))
             Assert.Empty(tv.Nodes(0).Nodes)
+            Assert.Empty(Host.Errors)
+        Finally
+            P.CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LibraryLookup_AddsTheChosenDrawingAsAProfileRowOfTheMacro()
+        If RanInChild(GetType(MacrosTests), AddressOf Installed) Then Return
+        Dim m As Object = WithMacro()
+        Try
+            ' The library of the registry's category and system; rotated (CheckBox1) and mirrored (CheckBox2).
+            Dim said As List(Of String) = P.Answering(Sub() P.Part(m, "btnGridviewAdd").PerformClick(),
+                                                      Sub(f) ChooseInLibrary(f, "Pfosten", "RR60x40", "CheckBox1", "CheckBox2"))
+            Assert.Equal({"Bibliothek"}, said.ToArray())
+            Dim prf As DataRow = Assert.Single(Saved().Tables("tbProfile").Rows.Cast(Of DataRow)())
+            Assert.Equal({"1", "3", "RR60x40.dwg", "0", "0", "-1", "1", "90", "AL_EDGE"},
+                         {"MacroID", "Supplier", "Dwg", "DiffX", "DiffY", "MirrX", "MirrY", "Rotate", "Layer"}.Select(Function(c) CStr(prf(c))).ToArray())
+            ' The grid shows the macro's rows.
+            Assert.Equal(1, CType(P.Part(m, "DataGridView1"), DataGridView).Rows.Count)
+            Assert.Empty(Host.Errors)
+        Finally
+            P.CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ReadFromDrawing_TakesLibraryBlocksWithTheirCategory_AndAsksForTheFilesOfTheOthers()
+        If RanInChild(GetType(MacrosTests), AddressOf Installed) Then Return
+        ' The drawing: the library's RR60x40 and a door block the library does not hold, both inserted from files.
+        Dim tuer As String = IO.Path.Combine(Home, "TUER.dwg")
+        File.WriteAllText(tuer, "ZWCAD-STANDIN-DRAWING 1" & vbLf & "Line" & vbTab & "start=0,0,0" & vbTab & "end=900,0,0" & vbLf)
+        File.WriteAllText(IO.Path.Combine(Home, "RR60x40.dwg"), "ZWCAD-STANDIN-DRAWING 1" & vbLf & "Line" & vbTab & "start=0,0,0" & vbTab & "end=60,0,0" & vbLf)
+        Dim ms As ZWCAD.ZcadModelSpace = CType(Host.ActiveDocument.ZcadDocument, ZWCAD.ZcadDocument).ModelSpace
+        ms.InsertBlock(New Double() {150, 40, 0}, IO.Path.Combine(Home, "RR60x40.dwg"), 1, 1, 1, Math.PI / 2)
+        ms.InsertBlock(New Double() {300, 20, 0}, tuer, -1, 1, 1, 0)
+        Dim m As Object = WithMacro()
+        Try
+            Host.Input = New StringReader("100,20" & vbLf & "ALL" & vbLf)
+            Dim said As List(Of String) = P.Answering(
+                Sub() P.Part(m, "ToolStripButtonReadFromDwg").PerformClick(),
+                Sub(f)
+                    ' The blocks not found in the library: the user names the drawing file of each.
+                    Dim lv As ListView = P.Find(f, "ListViewBlocks")
+                    Assert.Equal({"TUER.dwg"}, lv.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray())
+                    lv.Items(0).SubItems(1).Text = tuer
+                    P.Press(f, "OK")
+                End Sub)
+            Assert.Equal({"Blöcke zuordnen"}, said.ToArray())
+            Dim rows As DataRow() = Saved().Tables("tbProfile").Select("", "PrfID")
+            Assert.Equal(2, rows.Length)
+            ' Offsets from the base point, scales, rotation in degrees and layer as the blocks have them.
+            Assert.Equal({"1", "3", "RR60x40.dwg", "50", "20", "1", "1", "90", "0"},
+                         {"MacroID", "Supplier", "Dwg", "DiffX", "DiffY", "MirrX", "MirrY", "Rotate", "Layer"}.Select(Function(c) CStr(rows(0)(c))).ToArray())
+            Assert.Equal({"0", tuer, "200", "0", "-1", "0"},
+                         {"Supplier", "Dwg", "DiffX", "DiffY", "MirrX", "Rotate"}.Select(Function(c) CStr(rows(1)(c))).ToArray())
+            Assert.Empty(Host.Errors)
+        Finally
+            P.CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Pictures_OpenZoomScaleDelete_AndTakeFromTheScreen()
+        If RanInChild(GetType(MacrosTests), AddressOf Installed) Then Return
+        Dim png As String = IO.Path.Combine(Home, "bild.png")
+        Using b As New Bitmap(80, 50)
+            b.Save(png, Imaging.ImageFormat.Png)
+        End Using
+        Dim m As Object = WithMacro()
+        Try
+            Dim pb As PictureBox = P.Part(m, "PictureBox1")
+            ' Open: the file dialog of the CAD (FILEDIA 0: the file name at the command line).
+            Application.SetSystemVariable("FILEDIA", 0)
+            Host.Input = New StringReader(png & vbLf)
+            P.Part(m, "ToolStripButtonOpenImage").PerformClick()
+            Dim pic As Byte() = CType(Saved().Tables("tbMacro").Rows(0)("Picture"), Byte())
+            Using ms As New MemoryStream(pic), img As Image = Image.FromStream(ms)
+                Assert.Equal(New Size(80, 50), img.Size)
+                Assert.Equal(Imaging.ImageFormat.Jpeg.Guid, img.RawFormat.Guid)
+            End Using
+            Assert.Equal(New Size(80, 50), pb.Image.Size)
+            P.Part(m, "ToolStripButtonZoom").PerformClick()
+            Assert.Equal(PictureBoxSizeMode.Zoom, pb.SizeMode)
+            P.Part(m, "ToolStripButtonScale1").PerformClick()
+            Assert.Equal(PictureBoxSizeMode.CenterImage, pb.SizeMode)
+            P.Part(m, "ToolStripButtonDeleteImage").PerformClick()
+            Assert.True(IsDBNull(Saved().Tables("tbMacro").Rows(0)("Picture")))
+            Assert.Null(pb.Image)
+            ' Add: a rectangle of the screen, dragged on the rubber band window and ended with Enter.
+            Dim said As List(Of String) = P.Answering(
+                Sub() P.Part(m, "ToolStripButtonAddImage").PerformClick(),
+                Sub(f)
+                    P.SetPart(f, "_Rectangle", New Rectangle(10, 20, 60, 40))
+                    f.BeginInvoke(New Action(Sub() P.Calls(f, "OnKeyUp", New KeyEventArgs(Keys.Enter))))
+                End Sub)
+            Assert.Single(said)
+            pic = CType(Saved().Tables("tbMacro").Rows(0)("Picture"), Byte())
+            Using ms As New MemoryStream(pic), img As Image = Image.FromStream(ms)
+                Assert.Equal(New Size(60, 40), img.Size)
+            End Using
+            Assert.Equal(New Size(60, 40), pb.Image.Size)
             Assert.Empty(Host.Errors)
         Finally
             P.CloseAll()
