@@ -183,6 +183,12 @@ Public Class LabelsTests
         Next
         Host.Input = New StringReader(h(0) & vbLf & "30,80" & vbLf)
         labels.FastPos()
+        ' Without a position file nothing changes (and nothing is asked).
+        Dim posDb As String = IO.Path.Combine(Home, "Plan_PosDB.xml")
+        File.Move(posDb, posDb & ".away")
+        Dim frm0 As Form = CType(NewOf("frmPosUpdate"), Form)
+        Assert.Empty(Answering(Sub() CallMember(frm0, "PosUpdate"), Sub(f) f.Close()))
+        Assert.Equal("12", Attributes(EntitiesOf(BlocksNamed("$'Pos" & h(0) & "-1").Single(), "AcDbBlockReference").Single())("POS. NR."))
         ' The part list changed: new numbers, a new material and length for 12, a new description for 13.
         WritePosDb(dwg, Row(h(0), "112", "Stütze", "", "S355", "2", "2600"), Row(h(1), "113", "Riegel oben", "", "S355", "1", "1800"))
         Dim frm As Form = CType(NewOf("frmPosUpdate"), Form)

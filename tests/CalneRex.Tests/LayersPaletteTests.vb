@@ -281,6 +281,13 @@ Public Class LayersPaletteTests
         ed.SetImpliedSelection(New ObjectId() {line})
         Dim grid As DataGridView = CType(Member(ctl, "DataGridViewLayertable"), DataGridView)
         Dim cell As DataGridViewCell = grid.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Tag) = "ST").Cells("EDGE")
+        ' A layer only in the standard: the objects stay where they are.
+        Dim woEdge As DataGridViewCell = grid.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Tag) = "WO").Cells("EDGE")
+        grid.ClearSelection()
+        woEdge.Selected = True
+        GetType(DataGridView).GetMethod("OnCellContentDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grid, New Object() {New DataGridViewCellEventArgs(woEdge.ColumnIndex, woEdge.RowIndex)})
+        Assert.Equal("AL_HIDD", EntityLayer(line))
+        Assert.Null(Layer("WO_EDGE"))
         grid.ClearSelection()
         cell.Selected = True
         GetType(DataGridView).GetMethod("OnCellContentDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grid, New Object() {New DataGridViewCellEventArgs(cell.ColumnIndex, cell.RowIndex)})
