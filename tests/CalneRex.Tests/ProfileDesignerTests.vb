@@ -158,6 +158,11 @@ Public Class ProfileDesignerTests
         Assert.Equal({"0,0|60,0|60,40|0,40", "2,2|58,2|58,38|2,38"}, outlines.Select(Function(p) String.Join("|", PdVertices(p))))
         Assert.Contains(Host.NotAvailable, Function(s) s.StartsWith("_move _l"))
         Assert.False(File.Exists(IO.Path.Combine(Home, "RR60x40.dwg")))
+        ' Turned by 90° (the preview's box): inserted turned.
+        CType(C(ctl, "CheckBox1"), CheckBox).Checked = True
+        Click(ctl, "Button2")
+        Assert.Equal({0.0, 90.0}, PdRefs("RR60x40").Select(Function(r) Math.Round(CDbl(r.Rotation) * 180 / Math.PI, 6)))
+        CType(C(ctl, "CheckBox1"), CheckBox).Checked = False
         ' Build: the tube's side along a picked baseline, its walls hidden, its axis dotted, in one block on AL_EDGE.
         Host.Input = Baseline("0,0", "500,0")
         Click(ctl, "Button3")
@@ -169,6 +174,11 @@ Public Class ProfileDesignerTests
         Assert.Equal({"0,20|500,20"}, lines.Where(Function(p) CStr(p.Layer) = "AL_CENT").Select(Function(p) String.Join("|", PdVertices(p))))
         Dim att As Dictionary(Of String, String) = PdAttributes(PdEntities(PdDoc().Blocks.Item(CStr(prf.Name)), "AcDbBlockReference").Single())
         Assert.Equal({"RR60x40", "AL_EDGE", "40"}, {att("PRF"), att("MAT"), att("THICK")})
+        ' The profile of a drawn block (its marker's PRF) is taken back into the designer.
+        Tree(ctl).SelectedNode = Tree(ctl).SelectedNode.Parent.Nodes(0)
+        Host.Input = New StringReader(CStr(prf.Handle) & vbLf)
+        Click(ctl, "Button4")
+        Assert.Equal("DWG202", CStr(Tree(ctl).SelectedNode.Tag))
         Assert.Empty(Host.Errors)
     End Sub
 
