@@ -314,9 +314,9 @@ Partial Public Class clsMacros
                 End If
             Else
                 txPath = InputFile
-                ' The name after the last backslash is used; with no backslash, InStrRev gives 0
+                ' The name after the last backslash or slash is used; with neither, InStrRev gives 0
                 ' and the whole path is the name.
-                txfile = Mid(txPath, InStrRev(txPath, "\") + 1, txPath.Length)
+                txfile = Mid(txPath, InStrRev(Replace(txPath, "/", "\"), "\") + 1, txPath.Length)
             End If
 
             ' A 12-digit timestamp in front of the name keeps copies apart, e.g. "draw.scr" is

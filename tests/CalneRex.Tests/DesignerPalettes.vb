@@ -63,8 +63,16 @@ Friend NotInheritable Class DesignerPalettes
         If p IsNot Nothing Then p.SetValue(Nothing, value) Else t.GetField(field, Flags).SetValue(Nothing, value)
     End Sub
 
-    ''' <summary>The steps of the palette commands after CheckRegistration, up to the palette window shown.</summary>
+    ''' <summary>
+    ''' The steps of the palette commands after CheckRegistration, up to the palette window shown: the control and
+    ''' palette are made once and reused later (OpenPaletteShort).
+    ''' </summary>
     Private Shared Function OpenPalette(className As String, ctlField As String, psField As String, cmd As String, guid As String) As Object
+        Dim cmds As Object = Activator.CreateInstance(Plugin.GetType("CalneRex.MBACommands", True))
+        If ModuleField("basInit", psField) IsNot Nothing Then
+            Calls(cmds, "OpenPaletteShort", ModuleField("basInit", psField))
+            Return ModuleField("basInit", ctlField)
+        End If
         Dim ctl As Object = Activator.CreateInstance(Plugin.GetType("CalneRex." & className, True))
         ctl.cev = ModuleField("Common", "ce")
         Translate(CType(ctl, Control))
@@ -97,6 +105,14 @@ Friend NotInheritable Class DesignerPalettes
             Part(ctl, "btnExecute").Visible = False
             Part(ctl, "btnXmlCancel").Visible = True
             Part(ctl, "btnXmlSend").Visible = True
+        Else
+            Part(ctl, "btnExecute").Visible = True
+            Part(ctl, "txtInput").Visible = False
+            Part(ctl, "txtInput").Text = ""
+            Part(ctl, "btnInputSave").Visible = False
+            Part(ctl, "btnInputCancel").Visible = False
+            Part(ctl, "btnXmlCancel").Visible = False
+            Part(ctl, "btnXmlSend").Visible = False
         End If
         CType(ModuleField("basInit", "psMacro"), PaletteSet).Visible = True
         ctl.ReloadWinSettings()

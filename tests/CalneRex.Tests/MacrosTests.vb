@@ -340,6 +340,62 @@ Public Class MacrosTests
     End Sub
 
     <Fact>
+    Public Sub InputMode_SavesTheHandedScript_XmlSendMode_HandsItsFrameFileToTheFrameDesigner()
+        If RanInChild(GetType(MacrosTests), AddressOf Installed) Then Return
+        Dim ds As DataSet = Shipped()
+        Add(ds, "tbCategory", "CategoryName", "Fassade")
+        Add(ds, "tbSubCategory", "CategoryID", 1, "SubCategoryIDF", 0, "SubCategoryName", "Rahmen")
+        ds.WriteXml(XmlFile, XmlWriteMode.WriteSchema)
+        Registry.SetValue("HKEY_CURRENT_USER\Software\CALDATEC\Macros", "Node", "1|1")
+        ' The frame designer's "save script" hands over its script (USERR1 1.1, USERS5 the file).
+        Dim scr As String = IO.Path.Combine(Home, "AntFrame.scr")
+        File.WriteAllText(scr, ";Rahmen" & vbLf)
+        File.WriteAllText(IO.Path.Combine(Home, "AntFrame.xml"), "<RsXml />")
+        Application.SetSystemVariable("USERR1", 1.1)
+        Application.SetSystemVariable("USERS5", scr)
+        Dim m As Object = P.Macros()
+        Try
+            Dim input As ToolStripTextBox = P.Part(m, "txtInput")
+            Assert.True(input.Available)
+            Assert.Equal(scr, input.Text)
+            Assert.False(P.Part(m, "btnExecute").Available)
+            Assert.Equal(0.0, CDbl(Application.GetSystemVariable("USERR1")))
+            P.Part(m, "btnInputSave").PerformClick()
+            Assert.False(input.Available)
+            Assert.True(P.Part(m, "btnExecute").Available)
+            Dim row As DataRow = Assert.Single(Saved().Tables("tbMacro").Rows.Cast(Of DataRow)())
+            Assert.Equal({"AntFrame.scr", "2", "1"}, {CStr(row("Name")), CStr(row("Type")), CStr(row("SubCategoryID"))})
+            Dim copied As String = MacroFolder & CStr(row("Filename"))
+            Assert.Equal(";Rahmen" & vbLf, File.ReadAllText(copied))
+            Dim xml As String = copied.Substring(0, copied.Length - 4) & ".xml"
+            Assert.True(File.Exists(xml))
+
+            ' "Get script" opens the manager in XML-send mode; sending hands the script's frame file to the
+            ' frame designer (TELVOVAN_Frame, which refuses here: no licence).
+            Application.SetSystemVariable("USERR1", 1.2)
+            P.Macros()
+            Assert.True(P.Part(m, "btnXmlSend").Available)
+            SelectItem(m, "AntFrame.scr")
+            Assert.True(P.Refused(Sub() P.Part(m, "btnXmlSend").PerformClick()))
+            Assert.Contains("TELVOVAN_FRAME", Host.CommandLog.Select(Function(c) c.ToUpperInvariant()))
+            Assert.Equal(xml, Application.GetSystemVariable("USERS5"))
+            Assert.Equal(1.2, CDbl(Application.GetSystemVariable("USERR1")))
+            Assert.False(P.Part(m, "btnXmlSend").Available)
+            Assert.True(P.Part(m, "btnExecute").Available)
+
+            ' A script without a frame file is not sent.
+            File.Delete(xml)
+            P.Macros()
+            SelectItem(m, "AntFrame.scr")
+            Dim said As List(Of String) = P.Answering(Sub() P.Part(m, "btnXmlSend").PerformClick(), Sub(f) P.Press(f, "OK"))
+            Assert.Equal({"Zu diesem Skript gibt es keine Rahmendaten (XML-Datei)"}, said.ToArray())
+            Assert.Empty(Host.Errors)
+        Finally
+            P.CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub MacroUpdate_MergesTheLockedEntriesOfMacrosUpdateXml_TheUsersOwnStay()
         If RanInChild(GetType(MacrosTests), AddressOf Installed) Then Return
         Dim ds As DataSet = Shipped()
