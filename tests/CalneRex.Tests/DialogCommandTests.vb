@@ -229,6 +229,8 @@ Public Class DialogCommandTests
                     lo.BeginInvoke(New Action(Sub() If lo.Visible Then CType(Get_(lo, "Command2"), Button).PerformClick()))
                 End If
             End Sub, 30)
+        ' Disposed here: a closed modal dialog left to the finalizer (with its message box as owned form) fails at exit.
+        lo.Dispose()
         Assert.Equal(2, seen.Count)
         Assert.EndsWith("eKeyNotFound: linetype STRICHPUNKT2", seen(1))
         Assert.Empty(Inserts("Bohrung Ø 10 mm"))

@@ -148,10 +148,12 @@ Public Class GirthTests
                                                 File.Copy(IO.Path.Combine(InstallDir, "Girth_Standard.xml"), GirthFile)
                                             End Sub) Then Return
         Dim shown As New List(Of String)
+        Dim table As Form = Nothing
         Dim msgs As List(Of String) = Answering(
             Sub() Run("MBA_GirthTable"),
             Sub(f)
                 If f.GetType().Name <> "frmGirthTable" Then Press(f, "Yes", "Ja") : Return
+                table = f
                 Dim methods As DataGridView = CType(Get_(f, "DataGridViewMethods"), DataGridView)
                 Dim values As DataGridView = CType(Get_(f, "DataGridViewValues"), DataGridView)
                 ' Method 2: its values only, with its type's picture.
@@ -164,6 +166,8 @@ Public Class GirthTests
                 CType(Get_(f, "ToolStripButtonDelete"), ToolStripButton).PerformClick()
                 f.BeginInvoke(New Action(AddressOf f.Close))
             End Sub)
+        ' Disposed here: a closed modal dialog left to the finalizer (with its message box as owned form) fails at exit.
+        table.Dispose()
         Assert.Equal({"2;2;2;2;2;2", "True"}, shown)
         Assert.Equal(2, msgs.Count)
         Assert.Contains("Änderungen speichern?", msgs(1))
