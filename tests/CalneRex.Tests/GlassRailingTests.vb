@@ -49,7 +49,7 @@ Public Class GlassRailingTests
     End Sub
 
     <Fact>
-    Public Sub GlassRailing_RestLeftRightOrBoth_AndTheSecondOptionWithOnePaneLess()
+    Public Sub GlassRailing_RestLeftRightOrBoth_SecondOptionWithOnePaneLess_InvalidEntryAndNoPoints()
         If RanInChild(GetType(GlassRailingTests)) Then Return
         Dim ctl As Object = OpenRailing()
         Click(Get_(ctl, "ToolStripButtonNew"), "0,0", "5000,0")
@@ -65,6 +65,16 @@ Public Class GlassRailingTests
         ' Panes narrower than a tenth of their height (H + X) cannot be drawn.
         CType(Get_(ctl, "ComboBox2"), ComboBox).SelectedIndex = 1
         Assert.False(CType(Get_(ctl, "ButtonDraw"), Button).Enabled)
+        ' A non-numeric entry becomes 0 when the box is left: no rest on the left, no gap.
+        Dim gap As TextBox = CType(Get_(ctl, "TextBox3"), TextBox)
+        gap.Text = "x"
+        Call_(ctl, "TextBox1_TextChanged", gap, EventArgs.Empty)
+        Assert.Equal("0", gap.Text)
+        method.SelectedIndex = 0
+        Assert.Equal({"5 x 1000"}, Splits(ctl))
+        ' No points picked (Enter): nothing to divide.
+        Click(Get_(ctl, "ToolStripButtonNew"), "")
+        Assert.Empty(Splits(ctl))
         Assert.Empty(Host.Errors)
     End Sub
 
