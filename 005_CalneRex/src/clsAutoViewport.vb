@@ -701,6 +701,8 @@ Public Class clsAutoViewport
                             ' CVPORT 1 means paper space itself is active. Switching into model
                             ' space lets the view and UCS below be set inside a viewport.
                             If VpNr < 2 Then curDocument.Editor.SwitchToModelSpace()
+                            ' The new viewport becomes the active one, so that the view and UCS below are its own.
+                            Zwa.Application.SetSystemVariable("CVPORT", NewV.Number)
                             Dim RcV As Zwd.ViewTableRecord = basCADComDotNET.GetViewTableRecord(V1)
                             Dim naP3 As Double = RcV.CenterPoint.X
                             Dim arP3 As Double = RcV.CenterPoint.Y
@@ -963,6 +965,7 @@ Public Class clsAutoViewport
         If Zwa.Application.GetSystemVariable("MEASUREMENT") = 0 Then
             Metric = False
         End If
+        basInit.AcInit()
         MyDocFullName = basCADComDotNET.GetCurrentDrawingFullname()
     End Sub
 

@@ -28,7 +28,7 @@ Partial Public Class clsLayouts
         If intID < 80 Then
             LiteMode = True
         Else
-            Dim SmallMode As String = basRegistry.read_value(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\TELVOVAN-Tools\clsLayouts\SmallMode")
+            Dim SmallMode As String = basRegistry.read_value(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\MBA-Tools\clsLayouts\SmallMode")
             ' The check ignores case, so the "True" written on the Yes path below also matches.
             If SmallMode.ToLower = "true" Then
                 LiteMode = True
@@ -54,7 +54,7 @@ Partial Public Class clsLayouts
                     ' database. Answering No leaves the panel with no data source loaded.
                     If MsgBox(txDbError & vbCr & txLightMode & vbCr & vbCr & txInfoSmallmode, MsgBoxStyle.SystemModal + MsgBoxStyle.YesNo, txTitle) = MsgBoxResult.Yes Then
                         LiteMode = True
-                        basRegistry.set_Key_Value(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\TELVOVAN-Tools\clsLayouts\SmallMode", "True")
+                        basRegistry.set_Key_Value(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\MBA-Tools\clsLayouts\SmallMode", "True")
                         ToolStripButtonSettings.BackColor = Color.Orange
                         GetDbToolsXml("")
                         Timer1.Interval = 3000

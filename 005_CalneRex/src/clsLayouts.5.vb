@@ -30,7 +30,7 @@ Partial Public Class clsLayouts
                     ' stands in as its folder and root, and the name is prefixed with it for all
                     ' later lookups.
                     If Not File.Exists(MyDwg) Then
-                        dirname = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile) & "\documents"
+                        dirname = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
                         dirroot = dirname
                         Activedwg = dirname & "\" & MyDwg
                     End If

@@ -1801,8 +1801,8 @@ Implements IDisposable
     ''' backslash is taken as the folder itself, so "D:\Jobs\A\" comes back unchanged. A file path
     ''' gives its containing folder: "D:\Jobs\A\x.dwg" gives "D:\Jobs\A\". For the "type@/path" form
     ''' only the part after "@/" is kept and a backslash is appended, so "Layout1@/D:\Jobs\x.dwg"
-    ''' gives "D:\Jobs\x.dwg\". A bare name with no backslash or slash falls back to the documents folder
-    ''' under the user profile.
+    ''' gives "D:\Jobs\x.dwg\". A bare name with no backslash or slash falls back to the user's documents
+    ''' folder.
     ''' </summary>
     Public Function SearchParent(ByVal ParentPath As String) As String
 
@@ -1817,7 +1817,7 @@ Implements IDisposable
             ParentPath = Mid(ParentPath, ParentPath.IndexOf("@/") + 3)
         Else
             If ParentPath.LastIndexOfAny("\/".ToCharArray) = -1 Then
-                ParentPath = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile) & "\documents"
+                ParentPath = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
             Else
                 ParentPath = Mid(ParentPath, 1, ParentPath.LastIndexOfAny("\/".ToCharArray))
             End If

@@ -1023,8 +1023,22 @@ namespace ZwSoft.ZwCAD.DatabaseServices
         public bool On { get { return on; } set { on = value; } }
         public bool Locked { get { return locked; } set { locked = value; } }
         public bool UcsPerViewport { get { return ucsPerViewport; } set { ucsPerViewport = value; } }
-        public bool NonRectClipOn { get { return nonRectClipOn; } set { nonRectClipOn = value; } }
-        public ObjectId NonRectClipEntityId { get { return db == null ? ObjectId.Null : db.Id(clipEntity); } set { clipEntity = value.h; } }
+        public bool NonRectClipOn { get { return nonRectClipOn; } set { nonRectClipOn = value; FitToClip(); } }
+        public ObjectId NonRectClipEntityId { get { return db == null ? ObjectId.Null : db.Id(clipEntity); } set { clipEntity = value.h; FitToClip(); } }
+
+        /// <summary>A clipped viewport takes the extents of its boundary (the scale of its view stays).</summary>
+        private void FitToClip()
+        {
+            var e = !nonRectClipOn || db == null || clipEntity == 0 ? null : db.GetByHandle(clipEntity) as Entity;
+            if (e == null) return;
+            var pts = e.ExtentPoints().ToList();
+            if (pts.Count == 0) return;
+            double scale = CustomScale;
+            double x0 = pts.Min(p => p.X), x1 = pts.Max(p => p.X), y0 = pts.Min(p => p.Y), y1 = pts.Max(p => p.Y);
+            center = new Point3d((x0 + x1) / 2, (y0 + y1) / 2, center.Z);
+            width = x1 - x0; height = y1 - y0;
+            if (height > 0) viewHeight = height / scale;
+        }
         public bool TransparentOn { get { return false; } set { } }
         public bool Visible2 { get { return on; } }
         public void UpdateDisplay() { }
