@@ -34,7 +34,7 @@ Partial Public Class clsLayouts
             ' Sub and a caught ZWCAD exception. Other exceptions still propagate after the
             ' restart.
             Timer1.Stop()
-            sInitials = basRegistry.read_value(basRegistry.RegistryRoot.CurrentUser, "Software\ANTLOG\Documents\Plugins\Initials")
+            sInitials = basRegistry.read_value(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\Documents\Plugins\Initials")
             ' Initials from the registry take priority. If they are empty, the upper-cased Windows
             ' user name is used.
             If sInitials <> "" Then
