@@ -80,12 +80,12 @@ Public Class LayoutsTests
     End Function
 
     ''' <summary>The attributes (tag, text) of the title block on a layout of the active drawing.</summary>
-    Private Shared Function TitleBlock(layout As String) As Dictionary(Of String, String)
+    Private Shared Function TitleBlock(layout As String, Optional block As String = "PK_CaldatecStandard") As Dictionary(Of String, String)
         Dim zd As ZWCAD.ZcadDocument = CType(Host.ActiveDocument.ZcadDocument, ZWCAD.ZcadDocument)
         Dim res As New Dictionary(Of String, String)
         For Each e As ZWCAD.ZcadEntity In zd.Layouts.Item(layout).Block
             Dim br As ZWCAD.ZcadBlockReference = TryCast(e, ZWCAD.ZcadBlockReference)
-            If br Is Nothing OrElse br.Name <> "PK_CaldatecStandard" Then Continue For
+            If br Is Nothing OrElse br.Name <> block Then Continue For
             For Each a As Object In CType(br.GetAttributes(), Object())
                 res(CStr(a.TagString)) = CStr(a.TextString)
             Next
@@ -453,6 +453,93 @@ Public Class LayoutsTests
         Assert.False(lv1.Enabled)
         Assert.False(CType(Member(ctl, "ToolStrip1"), ToolStrip).Enabled)
         Assert.Equal({"kollege"}, locks().Select(Function(r) CStr(r("Usr"))))
+        Assert.Empty(Host.Errors)
+    End Sub
+
+    <Fact>
+    Public Sub SettingsPage_ATitleBlockReadFromItsDrawing_AndAFormatFromAPageSetup_MakeTheNextNewLayout()
+        If RanInChild(GetType(LayoutsTests), Sub() Registry.SetValue("HKEY_CURRENT_USER\Software\CALDATEC\MBA-Tools\clsLayouts", "SmallMode", "True")) Then Return
+        Dim dir As String = Project()
+        ' A drawing made from the project template (its page setups), and a title block drawing of the customer.
+        Dim dwg As String = IO.Path.Combine(dir, "A-100.dwg")
+        File.Copy(IO.Path.Combine(InstallDir, "CALDATEC-MBA.dwg"), dwg)
+        Dim pkFile As String = IO.Path.Combine(Home, "PK_Kunde.dwg")
+        File.WriteAllLines(pkFile, {"ZWCAD-STANDIN-DRAWING 1",
+                                    "Polyline" & vbTab & "closed=1" & vbTab & "vertices=-120,0;0,0;0,30;-120,30",
+                                    "AttributeDefinition" & vbTab & "position=-115,20,0" & vbTab & "tag=PLANNR" & vbTab & "prompt=Plan" & vbTab & "height=3",
+                                    "AttributeDefinition" & vbTab & "position=-115,8,0" & vbTab & "tag=TITEL" & vbTab & "prompt=Titel" & vbTab & "height=3"})
+        Host.OpenDocument(dwg)
+        Dim ctl As Object = OpenLayouts()
+        Dim tags As New List(Of String)
+        Dim pages As New List(Of String)
+        Answering(Sub() Tool(ctl, "ToolStripButtonSettings"),
+                  Sub(f)
+                      If f.Name = "frmLayoutOptions" Then
+                          f.BeginInvoke(New Action(
+                              Sub()
+                                  ' The small mode's settings page: a new title block, made the default; a new format.
+                                  Dim tabs As TabControl = CType(Member(f, "TabControl1"), TabControl)
+                                  tabs.SelectedIndex = 1
+                                  Dim opt As Control = tabs.TabPages(1).Controls(0)
+                                  Click(CType(Member(opt, "ToolStripButtonAddHeader"), ToolStripItem))
+                                  Dim headers As ListView = CType(Member(opt, "ListViewHeaders"), ListView)
+                                  headers.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = "PK_Kunde.dwg").Checked = True
+                                  Click(CType(Member(opt, "ToolStripButtonAddFormat"), ToolStripItem))
+                                  CType(Member(f, "btnOK"), Button).PerformClick()
+                              End Sub))
+                      ElseIf f.Name = "frmHeader" Then
+                          f.BeginInvoke(New Action(
+                              Sub()
+                                  ' The title block file as the file selection gives it; its attributes read from it and
+                                  ' assigned to the layout fields (the field list of the project).
+                                  CType(Member(f, "TextBoxDwgFile"), TextBox).Text = pkFile
+                                  CType(Member(f, "TextBoxDescription"), TextBox).Text = "PK_Kunde.dwg"
+                                  CType(Member(f, "ButtonReadAtt"), Button).PerformClick()
+                                  Dim fields As ComboBox = CType(Member(f, "cbListViewCombo"), ComboBox)
+                                  For Each i As ListViewItem In CType(Member(f, "ListViewPKAttributes"), ListView).Items
+                                      tags.Add(i.Text)
+                                      i.SubItems(1).Text = CStr(fields.Items(If(i.Text = "PLANNR", 4, 5)))
+                                  Next
+                                  CType(Member(f, "OK_Button"), Button).PerformClick()
+                              End Sub))
+                      ElseIf f.Name = "frmFormats" Then
+                          f.BeginInvoke(New Action(
+                              Sub()
+                                  ' The format from a page setup of a drawing (here the current one).
+                                  CType(Member(f, "TextBoxTemplateFile"), TextBox).Text = dwg
+                                  CallMember(f, "FillComboPages")
+                                  Dim setups As ComboBox = CType(Member(f, "ComboBoxPages"), ComboBox)
+                                  pages.AddRange(setups.Items.Cast(Of Object)().Select(Function(o) CStr(o)))
+                                  setups.SelectedItem = "A2 Eingepasst"
+                                  CType(Member(f, "TextBoxName"), TextBox).Text = "A2 Kunde"
+                                  CType(Member(f, "TextBoxShortname"), TextBox).Text = "A2K"
+                                  CType(Member(f, "OK_Button"), Button).PerformClick()
+                              End Sub))
+                      Else
+                          f.Close()
+                      End If
+                  End Sub)
+        Assert.Equal({"PLANNR", "TITEL"}, tags)
+        Assert.Contains("A2 Eingepasst", pages)
+        Dim options As DataTable = ProjectDb(dir).Tables("tbPluginData")
+        Dim pk As DataRow = options.Select("Allocation = 'PK' and Item = 'PK_Kunde.dwg'").Single()
+        Assert.Equal(pkFile, pk("ValChar"))
+        Assert.True(CBool(pk("ValBoolean")))
+        Assert.False(CBool(options.Select("Allocation = 'PK' and Item = 'PK_CaldatecStandard.dwg'").Single()("ValBoolean")))
+        Assert.Equal({"4:PLANNR", "5:TITEL"}, options.Select("IDF = " & pk("ID").ToString(), "ValNumber").Select(Function(r) r("ValNumber").ToString() & ":" & CStr(r("ValChar"))))
+        Dim form As DataRow = options.Select("Allocation = 'FORM' and Item = 'A2 Kunde'").Single()
+        Assert.Equal({"A2 Eingepasst", "A2K", dwg}, {"Page", "Short", "Template"}.Select(Function(i) CStr(options.Select("IDF = " & form("ID").ToString() & " and Item = '" & i & "'").Single()("ValChar"))))
+        ' A new layout now takes the customer's title block (the default) and the new format.
+        NewLayout(ctl, "001", "A2 Kunde", New Dictionary(Of String, String) From {{"TITEL", "Schnitt A-A"}})
+        Assert.Equal({"001", "Schnitt A-A"}, {TitleBlock("001", "PK_Kunde")("PLANNR"), TitleBlock("001", "PK_Kunde")("TITEL")})
+        Dim zd As ZWCAD.ZcadDocument = CType(Host.ActiveDocument.ZcadDocument, ZWCAD.ZcadDocument)
+        Dim w, h As Double
+        zd.Layouts.Item("001").GetPaperSize(w, h)
+        Assert.Equal({420.0, 594.0}, {w, h})
+        Dim insert As ZWCAD.ZcadBlockReference = zd.Layouts.Item("001").Block.Cast(Of ZWCAD.ZcadEntity)().OfType(Of ZWCAD.ZcadBlockReference)().Single()
+        Assert.Equal({584.0, 10.0, 1.0}, {CType(insert.InsertionPoint, Double())(0), CType(insert.InsertionPoint, Double())(1), insert.XScaleFactor})
+        Dim doc As DataRow = ProjectDb(dir).Tables("tbDocuments").Select("Item = '001'").Single()
+        Assert.Equal({"A2 Kunde", pk("ID").ToString()}, {CStr(doc("ValChar")), doc("ValNumber").ToString()})
         Assert.Empty(Host.Errors)
     End Sub
 

@@ -269,7 +269,8 @@ namespace ZWCAD
     public class ZcadLayouts : ZcadTableCollection<ZcadLayout>
     {
         internal ZcadLayouts(ZcadDocument owner) : base(owner) { }
-        internal override IList<DBObject> Items() { return DrawingModel.Layouts(owner.Db).Cast<DBObject>().ToList(); }
+        /// <summary>In the order of the host's layout dictionary (sorted by name), not the tab order.</summary>
+        internal override IList<DBObject> Items() { return DrawingModel.Layouts(owner.Db).OrderBy(l => l.LayoutName, StringComparer.OrdinalIgnoreCase).Cast<DBObject>().ToList(); }
         internal override DBObject Find(string name) { return DrawingModel.FindLayout(owner.Db, name); }
         public ZcadLayout Add(string Name) { return V.Call(() => ComFactory.Wrap<ZcadLayout>(DrawingModel.CreateLayout(owner.Db, Name))); }
     }
