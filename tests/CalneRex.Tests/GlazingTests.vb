@@ -1,0 +1,164 @@
+Imports Microsoft.Win32
+Imports ZwSoft.ZwCAD.ApplicationServices
+Imports ZwSoft.ZwCAD.DatabaseServices
+Imports ZwcadStandin
+Imports P = CalneRex.Tests.DesignerPalettes
+
+''' <summary>
+''' Issue 14: the glazing palette (MBA_Glaze / GLAZING) on a temporary copy of the shipped glass data
+''' (Gls_Standard.xml, HKCU Glaze\xmlpath) and the library database the build makes.
+''' </summary>
+Public Class GlazingTests
+
+    Private Shared ReadOnly Property GlassFile As String
+        Get
+            Return IO.Path.Combine(Home, "Gls_Standard.xml")
+        End Get
+    End Property
+
+    Private Shared Sub Installed()
+        File.Copy(IO.Path.Combine(InstallDir, "Database", "Gls_Standard.xml"), GlassFile)
+        Registry.SetValue("HKEY_CURRENT_USER\Software\CALDATEC\Glaze", "xmlpath", GlassFile)
+        P.Library()
+    End Sub
+
+    Private Shared Function Nmr(g As Object, name As String) As NumericUpDown
+        Return CType(P.Part(g, name), NumericUpDown)
+    End Function
+
+    ''' <summary>The closed polylines on a layer, as "xmin,ymin-xmax,ymax" (their extents), sorted.</summary>
+    Private Shared Function Outlines(layer As String) As String()
+        Dim list As New List(Of String)
+        Using tr As Transaction = Db.TransactionManager.StartTransaction()
+            Dim bt As BlockTable = CType(tr.GetObject(Db.BlockTableId, OpenMode.ForRead), BlockTable)
+            For Each id As ObjectId In CType(tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForRead), BlockTableRecord)
+                Dim pl As Polyline = TryCast(tr.GetObject(id, OpenMode.ForRead), Polyline)
+                If pl Is Nothing OrElse pl.Layer <> layer OrElse pl.NumberOfVertices < 4 Then Continue For
+                Dim e As Extents3d = pl.GeometricExtents
+                list.Add(String.Format(Globalization.CultureInfo.InvariantCulture, "{0},{1}-{2},{3}", e.MinPoint.X, e.MinPoint.Y, e.MaxPoint.X, e.MaxPoint.Y))
+            Next
+        End Using
+        list.Sort()
+        Return list.ToArray()
+    End Function
+
+    ''' <summary>The names of the drawing's groups and how many objects each holds.</summary>
+    Private Shared Function Groups() As Dictionary(Of String, Integer)
+        Dim d As New Dictionary(Of String, Integer)
+        Using tr As Transaction = Db.TransactionManager.StartTransaction()
+            Dim gd As DBDictionary = CType(tr.GetObject(Db.GroupDictionaryId, OpenMode.ForRead), DBDictionary)
+            For Each e As DBDictionaryEntry In gd
+                d(e.Key) = CType(tr.GetObject(e.Value, OpenMode.ForRead), Group).NumEntities
+            Next
+        End Using
+        Return d
+    End Function
+
+    <Fact>
+    Public Sub GlassBuildUp_LiveTotal_OkDrawsTheSectionBetweenThePickedProfiles_WithRebatesAndSeals()
+        If RanInChild(GetType(GlazingTests), AddressOf Installed) Then Return
+        ' Two profiles of the library in the drawing (RR60x40, 80 high), 1000 apart.
+        Dim rr As String = IO.Path.Combine(Home, "RR60x40.dwg")
+        File.WriteAllText(rr, "ZWCAD-STANDIN-DRAWING 1" & vbLf & "Polyline" & vbTab & "closed=1" & vbTab & "vertices=0,0;60,0;60,80;0,80" & vbLf)
+        Run("-LAYER", "M", "AL_EDGE", "")
+        Dim ms As ZWCAD.ZcadModelSpace = CType(Host.ActiveDocument.ZcadDocument, ZWCAD.ZcadDocument).ModelSpace
+        Dim left As String = ms.InsertBlock(New Double() {0, 0, 0}, rr, 1, 1, 1, 0).Handle
+        Dim right As String = ms.InsertBlock(New Double() {1060, 0, 0}, rr, 1, 1, 1, 0).Handle
+        Dim g As Object = P.Glazing()
+        Try
+            ' The glass of the first start: category, glass, its panes and gaps (the data holds tenths).
+            Assert.Equal({"Isolierglas", "Iso-Klar  4/16/4 Float", "24"}, {P.Part(g, "cmbGlasCategory").Text, P.Part(g, "cmbGlasSelection").Text, P.Part(g, "txtTotal").Text})
+            Assert.Equal({4D, 16D, 4D, 0D}, {Nmr(g, "nmrAussen").Value, Nmr(g, "nmrLZR1").Value, Nmr(g, "nmrInnen1").Value, Nmr(g, "nmrLZR2").Value})
+            Assert.False(Nmr(g, "nmrInnen2").Enabled)
+            CType(P.Part(g, "cmbGlasCategory"), ComboBox).SelectedItem = "Einfachglas"
+            Assert.Equal({"Float 6", "VSG 8.4"}, CType(P.Part(g, "cmbGlasSelection"), ComboBox).Items.Cast(Of Object)().Select(Function(o) CStr(o)).ToArray())
+            CType(P.Part(g, "cmbGlasCategory"), ComboBox).SelectedItem = "Isolierglas"
+            CType(P.Part(g, "cmbGlasSelection"), ComboBox).SelectedItem = "Iso-Klar  4/16/4 Float"
+            ' The live total; a second gap opens the third pane, a gap of 0 closes the panes after it.
+            Nmr(g, "nmrLZR2").Value = 12
+            Assert.True(Nmr(g, "nmrInnen2").Enabled)
+            Nmr(g, "nmrInnen2").Value = 6
+            Assert.Equal("42", P.Part(g, "txtTotal").Text)
+            Nmr(g, "nmrLZR2").Value = 0
+            Assert.Equal({"24", "0", "False"}, {P.Part(g, "txtTotal").Text, CStr(Nmr(g, "nmrInnen2").Value), CStr(Nmr(g, "nmrInnen2").Enabled)})
+
+            ' Between profiles: pick the left and the right one; the rebate comes from the left profile's library data.
+            CType(P.Part(g, "rdbProfile"), RadioButton).Checked = True
+            Assert.True(P.Part(g, "grpProfile").Visible)
+            Host.Input = New StringReader(left & vbLf)
+            P.Part(g, "btnProfLinks").PerformClick()
+            Host.Input = New StringReader(right & vbLf)
+            P.Part(g, "btnProfRecht").PerformClick()
+            ' Height 40 (RR60x40's Param5), top 2 (Param10), rebate 40 - 2 - seals 3 and 5 - glass 24 = 6.
+            Assert.Equal({"40", "2", "6", "3", "5"}, {"TextBox3", "txtprofhoheC", "txtGlasfalzleiste", "txtAussendichtung", "txtInnendichtung"}.Select(Function(n) P.Part(g, n).Text).ToArray())
+            Assert.Empty(P.Answering(Sub() P.Part(g, "btnOK").PerformClick(), Sub(f) P.Press(f, "OK")))
+
+            ' The section: two panes of 4 with 16 between them, reaching 14 into each profile, starting 5 (top 2 +
+            ' outer seal 3) above the profiles' base; the rebates of the left profile's material at both ends.
+            Assert.Equal({"46,25-1074,29", "46,5-1074,9"}, Outlines("GL_CONT"))
+            Assert.Equal({"1060,34-1080,40", "40,34-60,40"}, Outlines("AL_EDGE"))
+            ' One group per insert holds everything drawn, with the glass marker (its name and thickness).
+            Assert.Equal(2, Groups().Count)
+            Dim marker As ZWCAD.ZcadBlockReference = Nothing
+            For Each e As Object In ms
+                If TypeOf e Is ZWCAD.ZcadBlockReference AndAlso CType(e, ZWCAD.ZcadBlockReference).Name = "telvovan_def2" Then marker = e
+            Next
+            Dim atts As Dictionary(Of String, String) = CType(marker.GetAttributes(), Object()).ToDictionary(Function(a) CStr(a.TagString), Function(a) CStr(a.TextString))
+            Assert.Equal({"Iso-Klar  4/16/4 Float", "24"}, {atts("PRF"), atts("THICK")})
+            Assert.Empty(Host.Errors)
+        Finally
+            P.CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PointInsert_DrawsTheGlassBetweenTwoPoints_OwnGlassTypes_NewSaveDeleteAndUndo()
+        If RanInChild(GetType(GlazingTests), AddressOf Installed) Then Return
+        Dim g As Object = P.Glazing()
+        Try
+            ' Point mode (the first start's choice): two points, the glass 14 beyond each and 5 above them.
+            Assert.True(CType(P.Part(g, "rdbPunk"), RadioButton).Checked)
+            Host.Input = New StringReader("100,100" & vbLf & "900,100" & vbLf)
+            Assert.Empty(P.Answering(Sub() P.Part(g, "btnPunkt").PerformClick(), Sub(f) P.Press(f, "OK")))
+            Assert.Equal({"86,105-914,109", "86,125-914,129"}, Outlines("GL_CONT"))
+
+            ' Own glass types (category "Eigen"): new, named, saved into the glass data.
+            Dim cat As ComboBox = P.Part(g, "cmbGlasCategory")
+            Dim sel As ComboBox = P.Part(g, "cmbGlasSelection")
+            cat.SelectedItem = "Eigen"
+            P.Part(g, "btnNew").PerformClick()
+            Assert.Equal({"Abbruch", "Speichern"}, {P.Part(g, "btnNew").Text, P.Part(g, "btnSave").Text})
+            sel.Text = "Eigenglas 6/14/6"
+            Nmr(g, "nmrAussen").Value = 6
+            Nmr(g, "nmrLZR1").Value = 14
+            Nmr(g, "nmrInnen1").Value = 6
+            P.Part(g, "btnSave").PerformClick()
+            Dim ds As New DataSet()
+            ds.ReadXml(GlassFile)
+            Dim own As DataRow = Assert.Single(ds.Tables("GLS_Eigen").Rows.Cast(Of DataRow)())
+            Assert.Equal({"Eigenglas 6/14/6", "60", "140", "60"}, {"Bez", "S1_Staerke", "Z1_Staerke", "S2_Staerke"}.Select(Function(c) CStr(own(c))).ToArray())
+            Assert.Equal({"Neu", "Eigenglas 6/14/6"}, {P.Part(g, "btnNew").Text, sel.Text})
+            ' A second new one with the same name is refused.
+            P.Part(g, "btnNew").PerformClick()
+            sel.Text = "Eigenglas 6/14/6"
+            Dim said As List(Of String) = P.Answering(Sub() P.Part(g, "btnSave").PerformClick(), Sub(f) P.Press(f, "OK"))
+            Assert.Equal({"Dieser Name wird bereits verwendet, bitte eine andere Bezeichnung eingeben. Der Eintrag wurde nicht gespeichert."}, said.ToArray())
+            ' Undo: leaving the new entry without saving.
+            sel.Text = ""
+            P.Part(g, "btnNew").PerformClick()
+            Assert.Equal("Neu", P.Part(g, "btnNew").Text)
+            ' An own glass is deleted with the same button.
+            cat.SelectedItem = "Isolierglas"
+            cat.SelectedItem = "Eigen"
+            Assert.Equal("Löschen", P.Part(g, "btnSave").Text)
+            P.Part(g, "btnSave").PerformClick()
+            ds = New DataSet()
+            ds.ReadXml(GlassFile)
+            Assert.Empty(ds.Tables("GLS_Eigen").Rows)
+            Assert.Empty(Host.Errors)
+        Finally
+            P.CloseAll()
+        End Try
+    End Sub
+
+End Class
