@@ -165,6 +165,66 @@ Public Class MacrosTests
     End Sub
 
     <Fact>
+    Public Sub Execute_RunsAScript_InsertsTheMacrosDrawings_LoadsALispFile()
+        If RanInChild(GetType(MacrosTests), AddressOf Installed) Then Return
+        Dim tuer As String = IO.Path.Combine(Home, "TUER.dwg")
+        File.WriteAllText(tuer, "ZWCAD-STANDIN-DRAWING 1" & vbLf & "Line" & vbTab & "start=0,0,0" & vbTab & "end=900,0,0" & vbLf)
+        File.WriteAllLines(MacroFolder & "1Layer.scr", {";Layer anlegen", "-Layer M MAKRO1 ", "x_lay"})
+        File.WriteAllText(MacroFolder & "1Hilfe.lsp", "(princ)")
+        Dim ds As DataSet = Shipped()
+        Add(ds, "tbCategory", "CategoryName", "Fassade")
+        Add(ds, "tbSubCategory", "CategoryID", 1, "SubCategoryIDF", 0, "SubCategoryName", "Pfosten")
+        Add(ds, "tbMacro", "Name", "Layer.scr", "Description", "", "SubCategoryID", 1, "Type", 2, "Filename", "1Layer.scr")
+        Add(ds, "tbMacro", "Name", "Riegel", "Description", "", "SubCategoryID", 1, "Type", 1, "Filename", "")
+        Add(ds, "tbMacro", "Name", "Hilfe.lsp", "Description", "", "SubCategoryID", 1, "Type", 3, "Filename", "1Hilfe.lsp")
+        ' The profile combination: a library drawing (category 3) and a drawing file, each with its offset,
+        ' mirroring, rotation and layer.
+        Add(ds, "tbProfile", "MacroID", 2, "Supplier", 3, "Dwg", "RR60x40.dwg", "DiffX", 10, "DiffY", 20, "MirrX", -1, "MirrY", 1, "Rotate", 90, "Layer", "AL_EDGE")
+        Add(ds, "tbProfile", "MacroID", 2, "Supplier", 0, "Dwg", tuer, "DiffX", 200, "DiffY", 0, "MirrX", 1, "MirrY", 1, "Rotate", 0, "Layer", "0")
+        ds.WriteXml(XmlFile, XmlWriteMode.WriteSchema)
+        Registry.SetValue("HKEY_CURRENT_USER\Software\CALDATEC\Macros", "Node", "1|1")
+        Dim m As Object = P.Macros()
+        Try
+            Dim said As New List(Of String)
+            ' A script runs in the drawing (SCRIPT).
+            SelectItem(m, "Layer.scr")
+            said.AddRange(P.Answering(Sub() P.Part(m, "btnExecute").PerformClick(), Sub(f) P.Press(f, "OK")))
+            Assert.NotNull(Layer("MAKRO1"))
+            Assert.Equal("XREF", CurrentLayer(), StringComparer.OrdinalIgnoreCase)
+            ' A profile combination: its script inserts the drawings at the picked point.
+            SelectItem(m, "Riegel")
+            Host.Input = New StringReader("100,50" & vbLf)
+            said.AddRange(P.Answering(Sub() P.Part(m, "btnExecute").PerformClick(), Sub(f) P.Press(f, "OK")))
+            Dim script As String() = File.ReadAllLines(IO.Path.Combine(IO.Path.GetTempPath(), "AntMacro.scr"))
+            Assert.Equal(2, script.Count(Function(l) l.StartsWith("_-Insert ")))
+            Dim inserts As New List(Of BlockReference)
+            Using tr As Transaction = Db.TransactionManager.StartTransaction()
+                Dim bt As BlockTable = CType(tr.GetObject(Db.BlockTableId, OpenMode.ForRead), BlockTable)
+                For Each id As ObjectId In CType(tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForRead), BlockTableRecord)
+                    Dim br As BlockReference = TryCast(tr.GetObject(id, OpenMode.ForRead), BlockReference)
+                    If br IsNot Nothing Then inserts.Add(br)
+                Next
+            End Using
+            Dim rr As BlockReference = inserts.Single(Function(b) b.Name = "RR60x40")
+            Assert.Equal({110.0, 70.0, -1.0, 1.0, 90.0}, {rr.Position.X, rr.Position.Y, rr.ScaleFactors.X, rr.ScaleFactors.Y, Math.Round(rr.Rotation * 180 / Math.PI, 6)})
+            Assert.Equal("AL_EDGE", rr.Layer)
+            Dim door As BlockReference = inserts.Single(Function(b) b.Name = "TUER")
+            Assert.Equal({300.0, 50.0, 0.0}, {door.Position.X, door.Position.Y, door.Rotation})
+            Assert.Equal("0", door.Layer)
+            ' The library drawing was written from the library database for the insert.
+            Assert.True(File.Exists(IO.Path.Combine(IO.Path.GetTempPath(), "RR60x40.dwg")))
+            ' A LISP file is loaded ((load ...): the stand-in has no LISP interpreter and reports it).
+            SelectItem(m, "Hilfe.lsp")
+            said.AddRange(P.Answering(Sub() P.Part(m, "btnExecute").PerformClick(), Sub(f) P.Press(f, "OK")))
+            Assert.Contains("(load """ & MacroFolder & "1Hilfe.lsp"")", Host.NotAvailable)
+            Assert.Empty(said)
+            Assert.Empty(Host.Errors)
+        Finally
+            P.CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub NewCategoryFolderMacroAndScript_Rename_Copy_Delete_SavedInMacrosXml()
         If RanInChild(GetType(MacrosTests), AddressOf Installed) Then Return
         Shipped().WriteXml(XmlFile, XmlWriteMode.WriteSchema)

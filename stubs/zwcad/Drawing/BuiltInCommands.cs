@@ -140,7 +140,8 @@ namespace ZwcadStandin
             }
         }
 
-        /// <summary>SCRIPT: runs the lines of a script file (found on the support path) as typed.</summary>
+        /// <summary>SCRIPT: runs the lines of a script file (found on the support path) as typed; lines starting with ";"
+        /// are comments.</summary>
         internal static void Script(Document doc)
         {
             CommandLine.Prompt("Enter script file name: ");
@@ -149,7 +150,7 @@ namespace ZwcadStandin
             f = f.Trim().Trim('"');
             string path = SupportPath.Find(f, doc == null ? null : doc.Database) ?? SupportPath.Find(f + ".scr", doc == null ? null : doc.Database);
             if (path == null) { Host.WriteLine("Cannot find script file " + f); return; }
-            Host.Execute(doc, System.IO.File.ReadAllText(path));
+            Host.Execute(doc, string.Join("\n", System.IO.File.ReadAllLines(path).Where(l => !l.TrimStart().StartsWith(";"))) + "\n");
         }
 
         /// <summary>-BOUNDARY: internal points; each closed outline around one becomes a polyline on the current layer.</summary>
