@@ -298,7 +298,7 @@ Public Class MacrosTests
     End Sub
 
     <Fact>
-    Public Sub LibraryLookup_AddsTheChosenDrawingAsAProfileRowOfTheMacro()
+    Public Sub LibraryLookup_AddsTheChosenDrawingAsAProfileRowOfTheMacro_AFileToo()
         If RanInChild(GetType(MacrosTests), AddressOf Installed) Then Return
         Dim m As Object = WithMacro()
         Try
@@ -309,8 +309,14 @@ Public Class MacrosTests
             Dim prf As DataRow = Assert.Single(Saved().Tables("tbProfile").Rows.Cast(Of DataRow)())
             Assert.Equal({"1", "3", "RR60x40.dwg", "0", "0", "-1", "1", "90", "AL_EDGE"},
                          {"MacroID", "Supplier", "Dwg", "DiffX", "DiffY", "MirrX", "MirrY", "Rotate", "Layer"}.Select(Function(c) CStr(prf(c))).ToArray())
+            ' A drawing file as a row (the CAD's file dialog; FILEDIA 0: the name at the command line).
+            Application.SetSystemVariable("FILEDIA", 0)
+            Host.Input = New StringReader(IO.Path.Combine(Home, "TUER.dwg") & vbLf)
+            P.Part(m, "ToolStripButtonAddFile").PerformClick()
+            Dim file As DataRow = Saved().Tables("tbProfile").Select("Supplier = 0").Single()
+            Assert.Equal({IO.Path.Combine(Home, "TUER.dwg"), "1", "0"}, {CStr(file("Dwg")), CStr(file("MirrX")), CStr(file("Rotate"))})
             ' The grid shows the macro's rows.
-            Assert.Equal(1, CType(P.Part(m, "DataGridView1"), DataGridView).Rows.Count)
+            Assert.Equal(2, CType(P.Part(m, "DataGridView1"), DataGridView).Rows.Count)
             Assert.Empty(Host.Errors)
         Finally
             P.CloseAll()
@@ -453,6 +459,19 @@ Public Class MacrosTests
         Finally
             P.CloseAll()
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub Commands_WithoutLicence_RefuseBeforeTheirPalettes()
+        If RanInChild(GetType(MacrosTests), AddressOf Installed) Then Return
+        For Each c As String In {"MACROMANAGER", "MBA_MACROUPDATE", "FRAME", "GLAZING"}
+            Assert.True(P.Refused(Sub() Run(c)), c)
+        Next
+        Assert.Null(ModuleField("basInit", "psMacro"))
+        Assert.Null(ModuleField("basInit", "psFrame"))
+        Assert.Null(ModuleField("basInit", "psGlaze"))
+        Assert.Empty(System.Windows.Forms.Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "frmMacroUpdate"))
+        Assert.Empty(Host.Errors)
     End Sub
 
     <Fact>
