@@ -109,7 +109,7 @@ Public Class AutoViewportTests
     End Sub
 
     <Fact>
-    Public Sub Mview_StartPointPickedOnTheLayout_VerticalChain_AndAFlatWindowIsRefused()
+    Public Sub Mview_StartPointPickedOnTheLayout_VerticalChainInATurnedUcs_AndAFlatWindowIsRefused()
         If RanInChild(GetType(AutoViewportTests)) Then Return
         Dim ctl As Object = OpenAutoViewport()
         Dim scale As ComboBox = CType(Member(ctl, "ComboBoxMst"), ComboBox)
@@ -119,14 +119,21 @@ Public Class AutoViewportTests
         CType(Member(ctl, "Button1"), Button).PerformClick()
         Assert.Equal("Layout1", LayoutManager.Current.CurrentLayout)
         Assert.Equal({"30", "40"}, {CType(Member(ctl, "TextBox1"), TextBox).Text, CType(Member(ctl, "TextBox2"), TextBox).Text})
-        ' Vertical section: the windows chain upwards in the first window's width.
+        ' Vertical section, picked in a UCS turned by 90 degrees: the windows chain upwards in the first window's
+        ' width, each viewport turned so that the UCS lies straight on the sheet.
         CType(Member(ctl, "RadioButton2"), RadioButton).Checked = True
+        Host.ActiveDocument.Editor.CurrentUserCoordinateSystem = Matrix3d.Rotation(Math.PI / 2, Vector3d.ZAxis, Point3d.Origin)
         Create(ctl, "10,10", "510,1010", "10,1010", "600,1510", "")
         Dim vps As List(Of Viewport) = Entities(Of Viewport)("Layout1").OrderBy(Function(v) v.CenterPoint.Y).ToList()
         Assert.Equal({40.0, 60.0, 20.0, 40.0}, {vps(0).CenterPoint.X, vps(0).CenterPoint.Y, vps(0).Width, vps(0).Height})
         Assert.Equal({40.0, 93.0, 20.0, 20.0}, {vps(1).CenterPoint.X, vps(1).CenterPoint.Y, vps(1).Width, vps(1).Height})
         Assert.Equal(260, vps(1).ViewCenter.X, 6)
         Assert.Equal(1260, vps(1).ViewCenter.Y, 6)
+        Assert.All(vps, Sub(v) Assert.Equal(-Math.PI / 2, v.TwistAngle, 9))
+        ' The marks in model space lie where the UCS points are: (10,10) of the UCS is (-10,10) of the world.
+        Dim first As Polyline = Entities(Of Polyline)("Model").First()
+        Assert.Equal(-10, first.GetPoint3dAt(0).X, 9)
+        Assert.Equal(10, first.GetPoint3dAt(0).Y, 9)
         ' A window without height is refused with the palette's message; nothing more is made.
         Dim seen As New List(Of String)
         Answering(Sub() Create(ctl, "10,10", "510,10"), Sub(f)

@@ -12,9 +12,10 @@ Public Class LayoutsTests
 
     ''' <summary>The project folder "1234_Tower" (number and name of the project) with empty drawings.</summary>
     Private Shared Function Project(ParamArray drawings As String()) As String
-        ' The title block and the templates are copied to %ProgramData%\CALDATEC\Documents on first use.
+        ' The title block and the templates are copied to %ProgramData%\CALDATEC\Documents on first use (and the
+        ' palette follows the layout template while a new layout takes its page setup from it).
         Dim docs As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "CALDATEC", "Documents")
-        For Each f As String In {"CALDATEC-MBA.dwg", "CALDATEC-MBA.dwt", "PK_CaldatecStandard.dwg"}
+        For Each f As String In {"CALDATEC-MBA.dwg", "CALDATEC-MBA.dwt", "PK_CaldatecStandard.dwg", "LayoutmanagerSmall.xml"}
             File.Delete(IO.Path.Combine(docs, f))
         Next
         Dim dir As String = IO.Path.Combine(Home, "Projekte", "1234_Tower")
