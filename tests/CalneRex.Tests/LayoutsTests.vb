@@ -183,6 +183,28 @@ Public Class LayoutsTests
         Assert.Equal("Meier Architekten", ds.Tables("tbFoldersAddrAllocation").Select("AllocId = 1").Single()("VisibleName"))
         ctl.Reload()
         Assert.Equal("Meier Architekten", lv1.Items(4).SubItems(1).Text)
+        ' Layout numbers belong to the project: a new layout here continues them, and a number another drawing of
+        ' the project has is refused.
+        Dim proposed As String = Nothing
+        Dim refused As New List(Of String)
+        Dim dialog As Form = Nothing
+        Answering(Sub() Tool(ctl, "ToolStripButtonNewLayout"),
+                  Sub(f)
+                      If f.Name = "frmNewLayout" Then
+                          dialog = f
+                          Dim name As TextBox = CType(Member(f, "TextBoxLayout"), TextBox)
+                          proposed = name.Text
+                          name.Text = "001"
+                          f.BeginInvoke(New Action(Sub() CType(Member(f, "OK_Button"), Button).PerformClick()))
+                      Else
+                          refused.Add(MessageText(f))
+                          f.Close()
+                          If refused.Count = 1 Then dialog.BeginInvoke(New Action(Sub() CType(Member(dialog, "Cancel_Button"), Button).PerformClick()))
+                      End If
+                  End Sub)
+        Assert.Equal("002", proposed)
+        Assert.NotEmpty(refused)
+        Assert.False(LayoutManager.Current.LayoutExists("001"))
         Assert.Empty(Host.Errors)
     End Sub
 
