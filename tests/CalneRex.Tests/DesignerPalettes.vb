@@ -203,7 +203,7 @@ Friend NotInheritable Class DesignerPalettes
 
     ''' <summary>
     ''' Runs action while a timer hands every form it opens (message boxes, dialogs) to answer, which clicks in it
-    ''' or closes it; returns the texts of the message boxes (their labels) and the titles of the other forms.
+    ''' or closes it; returns the texts of the message boxes and the titles of the other forms.
     ''' Forms still open after the time are closed and the test fails.
     ''' </summary>
     Shared Function Answering(action As Action, answer As Action(Of Form), Optional seconds As Integer = 60) As List(Of String)
@@ -233,6 +233,11 @@ Friend NotInheritable Class DesignerPalettes
         Finally
             tm.Stop()
             tm.Dispose()
+            ' The dialogs are done with: disposed here, as a closed modal dialog left to the finalizer can fail at the
+            ' child's exit.
+            For Each f As Form In handled
+                If Not f.IsDisposed Then f.Dispose()
+            Next
         End Try
         Assert.False(late, "the dialogs were not answered in time: " & String.Join(" | ", seen))
         Return seen
