@@ -4,19 +4,21 @@
 ''' </summary>
 Module basEncrypt
 
-    ''' <summary>Shifts every character by 10, the rule of DORNERIO's getEncryptString.</summary>
+    ''' <summary>Shifts every character by 10 in the ANSI code, the rule of DORNERIO's getEncryptString (so the
+    ''' text stays storable in the ANSI fields of Ant112.dat).</summary>
     Public Function Encrypt(ByVal text As String) As String
         Dim sb As New System.Text.StringBuilder
         For Each c As Char In If(text, "")
-            sb.Append(ChrW(AscW(c) + 10))
+            sb.Append(Chr(Asc(c) + 10))
         Next
         Return sb.ToString
     End Function
 
+    ''' <summary>The reverse of Encrypt; the padding of a fixed-length field (Ant112.dat) is no part of the text.</summary>
     Public Function Decrypt(ByVal text As String) As String
         Dim sb As New System.Text.StringBuilder
-        For Each c As Char In If(text, "")
-            sb.Append(ChrW(AscW(c) - 10))
+        For Each c As Char In If(text, "").TrimEnd(" "c, ChrW(0))
+            sb.Append(Chr(Asc(c) - 10))
         Next
         Return sb.ToString
     End Function

@@ -34,8 +34,8 @@ Public Class frmRegSplash
         BasReg = New basRegister
         BasReg.Main()
         If SplashClosed Or Me.IsDisposed Then
-            ' The registration form took over and ended the program inside its dialog; under Mono that quit may have
-            ' gone to the splash's window, gone with it, and the loop runs on: a window of this thread takes it.
+            ' The registration form took over and ended the program inside its dialog; under Mono that quit went to
+            ' the dialog's loop and the closed windows, and this loop runs on: a live window of this thread takes it.
             EndLoop()
         Else
             ButtonReset.Visible = (LabelInfo.Text <> "")
@@ -45,9 +45,9 @@ Public Class frmRegSplash
 
     Private Sub EndLoop()
         Dim ender As New Form
-        ender.CreateControl()
+        Dim window As IntPtr = ender.Handle ' its window (CreateControl makes none for a hidden form), which the quit needs
         My.Application.ApplicationContext.MainForm = ender
-        Application.Exit()
+        My.Application.ApplicationContext.ExitThread()
     End Sub
 
     Private Sub CloseTimer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles CloseTimer.Tick

@@ -3,8 +3,8 @@
 ' shapes on this machine and ALWAYS refuses: getnewSerialNumber issues no serial (its result is left out);
 ' getnewRegistration, adddoRegistration and refreshLicense answer with a SOAP fault. It listens on the address of
 ' the "regSoap" endpoint in TelreVia.exe.config (next to this folder), or on the URL given as argument, which must
-' be on this machine. One line per request goes to the console. With "--parent PID" it ends when that process
-' has ended (the tests start it so).
+' be on this machine. One line per request goes to the console. With "--parent PID" (with or without the URL)
+' it ends when that process has ended (the tests start it so).
 Imports System.IO
 Imports System.Net
 Imports System.Xml.Linq
@@ -17,8 +17,11 @@ Module RegService
 
     Function Main(ByVal args() As String) As Integer
         Dim url As String
-        If args.Length > 2 AndAlso args(1) = "--parent" Then
-            Dim parent As Integer = CInt(args(2))
+        Dim rest As New List(Of String)(args)
+        Dim at As Integer = rest.IndexOf("--parent")
+        If at >= 0 AndAlso at + 1 < rest.Count Then
+            Dim parent As Integer = CInt(rest(at + 1))
+            rest.RemoveRange(at, 2)
             Dim watch As New Threading.Thread(Sub()
                                                   Do
                                                       Threading.Thread.Sleep(500)
@@ -32,14 +35,14 @@ Module RegService
                                               End Sub) With {.IsBackground = True}
             watch.Start()
         End If
-        If args.Length > 0 Then
-            url = args(0)
+        If rest.Count > 0 Then
+            url = rest(0)
         Else
             Dim config As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "TelreVia.exe.config")
             url = XDocument.Load(config).Descendants("endpoint").First(Function(x) CStr(x.Attribute("name")) = "regSoap").Attribute("address").Value
         End If
         Dim uri As New Uri(url)
-        If Not uri.IsLoopback Then
+        If Not (uri.IsLoopback OrElse String.Equals(uri.Host, Dns.GetHostName(), StringComparison.OrdinalIgnoreCase)) Then
             Console.Error.WriteLine("RegService: " & url & " is not on this machine")
             Return 2
         End If
