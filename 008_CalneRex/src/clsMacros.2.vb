@@ -7,40 +7,21 @@ Imports MBA_Lib
 Partial Public Class clsMacros
     Inherits System.Windows.Forms.UserControl
 
-    Private dsMacro As DataSet
-    Private tvRoot As TreeNode
-    Private m_dts_SubCategory As DataSet
-    Private m_dts_Category As DataSet
-
-
-    Public Category As String
-    Public SubCategory As String
-
-    'Add Feature "Macro Locker"
-    Private Expert As Boolean
-    Private Node As String
-
     Private ActiveNode As TreeNode
 
     Private DwgFiles As Object()
 
-    Private dbMacPath As String
-
-    '03.03.2015: Change AcadApplication To "GcadApplication"
-    Private AutoCAD As GcadVbaLib.GcadApplication
-
 #Region "language"
 
-    Private txMacroManager As String
-    Private txName As String
-    Private txDescr As String
-    Private txID As String
-    Private txDate As String
-    Private txScriptError As String
-    Private txDwgNotFound As String
-    Private txInsertPoint As String
-    Private txLocked As String
-    Private txNoPoint As String
+    Private txName As String = "Name"
+    Private txDescr As String = "Beschreibung"
+    Private txID As String = "ID"
+    Private txDate As String = "Datum"
+    Private txScriptError As String = "Fehler beim Schreiben des Skripts: "
+    Private txDwgNotFound As String = "Zeichnung nicht gefunden"
+    Private txInsertPoint As String = "Einfügepunkt wählen: "
+    Private txLocked As String = "Dieser Eintrag ist gesperrt und kann nicht geändert werden"
+    Private txNoPoint As String = "Kein Punkt gewählt"
 
 #End Region
 
@@ -50,9 +31,6 @@ Partial Public Class clsMacros
     Friend WithEvents LargeIconsToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents SmallIconsToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents TileToolStripMenuItem As ToolStripMenuItem
-    Friend WithEvents ListView As ListView
-    Friend WithEvents ComboBox2 As ComboBox
-    Friend WithEvents ComboBox1 As ComboBox
 
     Private Sub DbUpdate()
         'TO INSERT NEW FIELD FOR DATABASE
@@ -88,7 +66,7 @@ Partial Public Class clsMacros
                     field_add = True
                 End If
 
-            Catch ex As GrxCAD.Runtime.Exception
+            Catch ex As ZwSoft.ZwCAD.Runtime.Exception
                 MsgBox("ErrorSubDbUpdate: " & Err.Description, vbSystemModal, txMacroManager)
             End Try
             ' The file is rewritten only when the schema changed, so a current file stays
@@ -349,7 +327,7 @@ Partial Public Class clsMacros
 
         ' Only top-level, not deleted subcategories, ordered by name; Category is concatenated
         ' into the filter and must be numeric text.
-        m_dts_SubCategory = g_obj_MD.SubCategoryManager.getAlldoSubCategorys("*", "CategoryIDF=" & Category & " AND Deleted=0 AND SubCategoryIDF=0", doSubCategoryManager.EnumdoSubCategoryOrder.SUBNAME)
+        m_dts_SubCategory = g_obj_MD.SubCategoryManager.getAlldoSubCategorys("*", "CategoryIDF=" & Category & " AND Deleted=0 AND SubCategoryIDF=0", doSubCategoryManager.EnumdoSubCategoryOrder.ByName)
 
         ComboBox2.Items.Clear()
 
@@ -391,7 +369,7 @@ Partial Public Class clsMacros
     ''' Writes AntMacro.scr to the temp folder and returns its path; returns "" when there is no
     ''' profile row or no point was picked.
     ''' </summary>
-    Private Function CreateMacro(ByVal AutoCAD As GcadVbaLib.GcadApplication, ByVal MacroID As Integer)
+    Private Function CreateMacro(ByVal AutoCAD As ZWCAD.ZcadApplication, ByVal MacroID As Integer)
         Dim i As Integer
         Dim r As Double
         Dim FileName As String
@@ -451,7 +429,7 @@ Partial Public Class clsMacros
 
                         test = AutoCAD.ActiveDocument.Utility.GetPoint(, txInsertPoint) 'MessageBox with optional 'Select the Insertion Point' - text
                         'If you use this Sub in AutoCAD then comment it out.
-                        test = AutoCAD.ActiveDocument.Utility.TranslateCoordinates(test, GcadVbaLib.GcCoordinateSystem.gcWorld, GcadVbaLib.GcCoordinateSystem.gcUCS, 0)
+                        test = AutoCAD.ActiveDocument.Utility.TranslateCoordinates(test, ZWCAD.ZcCoordinateSystem.zcWorld, ZWCAD.ZcCoordinateSystem.zcUCS, 0)
 
                         If IsNothing(test) Then
                             MsgBox(txNoPoint, vbSystemModal, txMacroManager)
@@ -602,7 +580,7 @@ Partial Public Class clsMacros
                     ' Closing flushes the writer so the returned script file is complete.
                     sw.Close()
 
-                Catch ex As GrxCAD.Runtime.Exception
+                Catch ex As ZwSoft.ZwCAD.Runtime.Exception
                     sw.Close()
                     MsgBox(txScriptError & Err.Description, vbCritical + vbSystemModal, txMacroManager)
                 End Try
