@@ -1,11 +1,9 @@
-Imports GcadVbaLib.GcCoordinateSystem
-Imports GcadVbaLib.GcSelect
+Imports ZWCAD.ZcCoordinateSystem
+Imports ZWCAD.ZcSelect
 
 Partial Public Class clsSection
     Inherits System.Windows.Forms.UserControl
 
-    Public WithEvents _Text2_1 As System.Windows.Forms.TextBox
-    Public WithEvents _Text1_1 As System.Windows.Forms.TextBox
 
     ''' <summary>
     ''' Runs one cut. The user picks the points of the cut line, and the set crossed by that line is
@@ -15,7 +13,7 @@ Partial Public Class clsSection
     ''' </summary>
     Private Sub ButtonSelect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonSelect.Click
 
-        Acad = GetObject(, "GCAD.Application")
+        Acad = GetObject(, "ZWCAD+.Application")
         myDoc = Acad.ActiveDocument
         Dim ViewPointU() As Double
         Dim ViewPointL() As Double
@@ -23,9 +21,9 @@ Partial Public Class clsSection
         ' in Finally for every later exit, including the early Returns.
         myDoc.SetVariable("PICKSTYLE", 0)
 
-        Dim secsel As GcadVbaLib.GcadSelectionSet = Nothing
-        Dim CurEnt As GcadVbaLib.GcadBlockReference = Nothing
-        Dim ent As GcadVbaLib.GcadEntity
+        Dim secsel As ZWCAD.ZcadSelectionSet = Nothing
+        Dim CurEnt As ZWCAD.ZcadBlockReference = Nothing
+        Dim ent As ZWCAD.ZcadEntity
 
         ObjDimList.Clear()
         ObjGlassList.Clear()
@@ -61,10 +59,10 @@ Partial Public Class clsSection
         If ptUser Is Nothing Then
         Else
 
-            Dim ptUserTrans As Double() = myDoc.Utility.TranslateCoordinates(ptUser, gcWorld, gcUCS, 0)
+            Dim ptUserTrans As Double() = myDoc.Utility.TranslateCoordinates(ptUser, zcWorld, zcUCS, 0)
             ' A UCS to UCS translation leaves the point as picked, so PT keeps the raw pick while
             ' ptUserTrans holds its world to UCS translation.
-            PT = myDoc.Utility.TranslateCoordinates(ptUser, gcUCS, gcUCS, 0)
+            PT = myDoc.Utility.TranslateCoordinates(ptUser, zcUCS, zcUCS, 0)
             ' SP1 and PT are the same array, so the rounding below changes SP1 too.
             SP1 = PT
             ReDim ViewPointL(2)
@@ -97,10 +95,10 @@ Partial Public Class clsSection
                     Try
 
                         SP2 = myDoc.Utility.GetPoint(ptUserTrans, txSecondPoint)
-                        Dim ptUser2Trans As Double() = myDoc.Utility.TranslateCoordinates(SP2, gcWorld, gcUCS, 0)
+                        Dim ptUser2Trans As Double() = myDoc.Utility.TranslateCoordinates(SP2, zcWorld, zcUCS, 0)
 
 
-                        SP2 = myDoc.Utility.TranslateCoordinates(SP2, gcUCS, gcUCS, 0)
+                        SP2 = myDoc.Utility.TranslateCoordinates(SP2, zcUCS, zcUCS, 0)
                         ' A Return here still runs Finally, so PICKSTYLE is restored.
                         If SP2 Is Nothing Then Return 'Exit Sub
                         SP2(0) = Math.Round(SP2(0), 4)
@@ -251,7 +249,7 @@ Partial Public Class clsSection
                 Dim ipoints(2), opoints(2) As Double
                 ' The name carries the time to the second. The set is deleted in Finally on every
                 ' path after this line.
-                secsel = myDoc.SelectionSets.Add("Sel" & Format(Now, "yymmddHHmmss"))
+                secsel = myDoc.SelectionSets.Add("Sel" & Strings.Format(Now, "yymmddHHmmss"))
 
                 ' With the checkbox off, only the cut line is drawn and the labels advance.
                 If CheckBox2_S_Y_N.Checked = True Then
@@ -260,9 +258,9 @@ Partial Public Class clsSection
 
                     If ViewPointL(0) = ViewPointU(0) Then
 
-                        secsel.SelectByPolygon(gcSelectionSetFence, ViewPointL)
+                        secsel.SelectByPolygon(zcSelectionSetFence, ViewPointL)
                     Else
-                        secsel.SelectByPolygon(gcSelectionSetFence, ViewPointU)
+                        secsel.SelectByPolygon(zcSelectionSetFence, ViewPointU)
                         bksw = False
                     End If
 
@@ -302,9 +300,9 @@ Partial Public Class clsSection
                     Dim TransPoint4 As Double()
 
 
-                    TransPoint2 = myDoc.Utility.TranslateCoordinates(TransPoint3, gcWorld, gcUCS, 0)
+                    TransPoint2 = myDoc.Utility.TranslateCoordinates(TransPoint3, zcWorld, zcUCS, 0)
 
-                    TransPoint4 = myDoc.Utility.TranslateCoordinates(TransPoint3, gcUCS, gcUCS, 0)
+                    TransPoint4 = myDoc.Utility.TranslateCoordinates(TransPoint3, zcUCS, zcUCS, 0)
 
                     TransPoint4(0) = Math.Round(TransPoint4(0), 4)
                     TransPoint4(1) = Math.Round(TransPoint4(1), 4)
@@ -327,7 +325,7 @@ Partial Public Class clsSection
 
                                 CurEnt = ent
 
-                                Dim myBlockColl As GcadVbaLib.GcadBlock = myDoc.Blocks.Item(CurEnt.Name)
+                                Dim myBlockColl As ZWCAD.ZcadBlock = myDoc.Blocks.Item(CurEnt.Name)
                                 If myBlockColl Is Nothing Then
                                     Debug.Print("")
                                 End If
@@ -335,7 +333,7 @@ Partial Public Class clsSection
                                 For XX As Integer = 0 To myBlockColl.Count - 1
                                     Dim blockItem As Object = myBlockColl(XX)
                                     If blockItem.ObjectName = "AcDbBlockReference" Or blockItem.Objectname = "AcDbBlockInsert" Then
-                                        ReadAttributes(CType(blockItem, GcadVbaLib.GcadBlockReference))
+                                        ReadAttributes(CType(blockItem, ZWCAD.ZcadBlockReference))
                                     End If
                                 Next
 
@@ -359,7 +357,7 @@ Partial Public Class clsSection
 
                                 CurEnt = ent
 
-                                Dim myBlockColl As GcadVbaLib.GcadBlock = myDoc.Blocks.Item(CurEnt.Name)
+                                Dim myBlockColl As ZWCAD.ZcadBlock = myDoc.Blocks.Item(CurEnt.Name)
                                 If myBlockColl Is Nothing Then
                                     Debug.Print("")
                                 End If
@@ -369,7 +367,7 @@ Partial Public Class clsSection
                                 For XX As Integer = 0 To myBlockColl.Count - 1
                                     Dim blockItem As Object = myBlockColl(XX)
                                     If blockItem.ObjectName = "AcDbBlockReference" Or blockItem.Objectname = "AcDbBlockInsert" Then
-                                        ReadAttributes(CType(blockItem, GcadVbaLib.GcadBlockReference))
+                                        ReadAttributes(CType(blockItem, ZWCAD.ZcadBlockReference))
                                     End If
                                 Next
 
@@ -498,7 +496,7 @@ Partial Public Class clsSection
     ''' sets the field BName from the NAME tag, and the last NAME tag wins. Any exception is
     ''' swallowed, which leaves BName unchanged.
     ''' </summary>
-    Private Sub ReadAttributes(ByVal BLK2 As GcadVbaLib.GcadBlockReference)
+    Private Sub ReadAttributes(ByVal BLK2 As ZWCAD.ZcadBlockReference)
         Dim Att As Object
         Dim obj1 As Object
 
