@@ -30,7 +30,9 @@ Public Class ChainTests
             Dim licence As Boolean = False
             Dim watcher As New Threading.Thread(Sub() licence = KillTelreVia(s.StartupDir, 120)) With {.IsBackground = True}
             watcher.Start()
-            Dim o As List(Of String) = s.Run(script:="OK")
+            ' Started from another folder, as "mono install/MIBEBEX.exe" from the repository's root: the CAD finds the
+            ' plug-in on its search path only, where the launcher puts its folder (the CAD's own folder zwcad\ lies inside it).
+            Dim o As List(Of String) = s.Run(script:="OK", workDir:=s.Root)
             watcher.Join(10000)
             Assert.Equal("SELECT|ZWCAD+ 2015||", o(0))
             Dim mnl As String = o.Single(Function(l) l.StartsWith("loading ")).Substring(8)

@@ -13,14 +13,16 @@ Public Class LauncherSetup
     Public ReadOnly XmlPath As String = IO.Path.Combine(Root, "LanguageM10.xml")
     Public ReadOnly Registry As New List(Of String)
 
-    ''' <param name="wholeInstall">copies every file of the install folder (the plug-in and its parts too)</param>
+    ''' <param name="wholeInstall">copies the whole install folder (the plug-in and its parts, the ZWCAD stand-in in zwcad\ too)</param>
     Public Sub New(Optional ByVal prefix As String = "PWT10", Optional ByVal storedXmlPath As Boolean = True, Optional ByVal wholeInstall As Boolean = False)
         IO.Directory.CreateDirectory(StartupDir)
         IO.Directory.CreateDirectory(CadDir)
         Dim files() As String = {"MIBEBEX.exe", "ANT_Trans.dll", "System.Resources.Extensions.dll", "System.Memory.dll", "System.Buffers.dll", "System.Runtime.CompilerServices.Unsafe.dll", "System.Numerics.Vectors.dll", "PowertoolsZc2015.mnl"}
-        If wholeInstall Then files = IO.Directory.GetFiles(IO.Path.Combine(Repo, "install")).Select(Function(f) IO.Path.GetFileName(f)).ToArray()
+        Dim install As String = IO.Path.Combine(Repo, "install")
+        If wholeInstall Then files = IO.Directory.GetFiles(install, "*", IO.SearchOption.AllDirectories).Select(Function(f) f.Substring(install.Length + 1)).ToArray()
         For Each f As String In files
-            IO.File.Copy(IO.Path.Combine(Repo, "install", f), IO.Path.Combine(StartupDir, f))
+            IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(IO.Path.Combine(StartupDir, f)))
+            IO.File.Copy(IO.Path.Combine(install, f), IO.Path.Combine(StartupDir, f))
         Next
         IO.File.Copy(IO.Path.Combine(Repo, "tests", "LauncherDriver", "bin", "LauncherDriver.exe"), IO.Path.Combine(StartupDir, "LauncherDriver.exe"))
         IO.File.WriteAllText(IO.Path.Combine(StartupDir, "LIMInfo.ini"), "[Installation]" & vbCrLf & "Prefix=" & prefix & vbCrLf)
@@ -40,9 +42,9 @@ Public Class LauncherSetup
         If withPlugin Then IO.File.WriteAllText(IO.Path.Combine(StartupDir, "MBA-ToolsZW2015.dll"), "")
     End Sub
 
-    ''' <summary>Installs the ZWCAD stand-in for this HOME as its install step does (registry keys, profile, menu).</summary>
+    ''' <summary>Installs the ZWCAD stand-in of the copied install folder (zwcad\ inside it) for this HOME as its install step does (registry keys, profile, menu).</summary>
     Public Sub InstallStandin()
-        Dim psi As New ProcessStartInfo("mono", """" & IO.Path.Combine(Repo, "install", "zwcad", "ZwHost.exe") & """ --install") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Dim psi As New ProcessStartInfo("mono", """" & IO.Path.Combine(StartupDir, "zwcad", "ZwHost.exe") & """ --install") With {.UseShellExecute = False, .RedirectStandardOutput = True}
         SetEnvironment(psi)
         Using p As Process = Process.Start(psi)
             p.StandardOutput.ReadToEnd()
@@ -69,8 +71,8 @@ Public Class LauncherSetup
     ''' Runs the launcher as a user starts it and returns the driver's lines (with the output of
     ''' what it starts, until that ends: its standard input is closed).
     ''' </summary>
-    Public Function Run(Optional ByVal args As String = "", Optional ByVal script As String = "CANCEL", Optional ByVal dump As String = "") As List(Of String)
-        Dim psi As New ProcessStartInfo("mono", "LauncherDriver.exe " & args) With {.WorkingDirectory = StartupDir, .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardInput = True}
+    Public Function Run(Optional ByVal args As String = "", Optional ByVal script As String = "CANCEL", Optional ByVal dump As String = "", Optional ByVal workDir As String = Nothing) As List(Of String)
+        Dim psi As New ProcessStartInfo("mono", """" & IO.Path.Combine(StartupDir, "LauncherDriver.exe") & """ " & args) With {.WorkingDirectory = If(workDir, StartupDir), .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardInput = True}
         SetEnvironment(psi)
         psi.EnvironmentVariables("DRIVER_TARGET") = "MIBEBEX.exe"
         psi.EnvironmentVariables("DRIVER_SCRIPT") = script

@@ -103,7 +103,6 @@ namespace ZwHost
         private static int Install()
         {
             string dir = Path.GetDirectoryName(Path.GetFullPath(typeof(Program).Assembly.Location));
-            string support = Path.Combine(dir, "Support");
             // the user's own support folder (menu file and its .mnl), as the host keeps it under the user's profile
             string userSupport = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "ZWSoft", "ZWCAD", "2015", CurVer, "Support");
             Directory.CreateDirectory(userSupport);
@@ -119,7 +118,7 @@ namespace ZwHost
                 k.SetValue("MenuFile", Path.Combine(userSupport, "ZWCAD.cuix"));
             using (var k = Registry.CurrentUser.CreateSubKey(product + @"\Profiles\" + ProfileName + @"\Config"))
             {
-                if (string.IsNullOrEmpty(Convert.ToString(k.GetValue("ZWCAD", "")))) k.SetValue("ZWCAD", userSupport + ";" + support + ";");
+                if (string.IsNullOrEmpty(Convert.ToString(k.GetValue("ZWCAD", "")))) k.SetValue("ZWCAD", userSupport + ";");
                 k.SetValue("PLOTSTYLETABLEPATH", Path.Combine(dir, "PlotStyles"));
             }
             Console.WriteLine("ZWCAD+ 2015 stand-in installed: " + dir + " (CurVer " + CurVer + ", profile " + ProfileName + ")");
