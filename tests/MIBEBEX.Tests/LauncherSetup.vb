@@ -52,6 +52,11 @@ Public Class LauncherSetup
         End Using
     End Sub
 
+    ''' <summary>The launcher's translation table as the build ships it (English, Español, no texts).</summary>
+    Public Sub CopyShippedLanguages()
+        IO.File.Copy(IO.Path.Combine(Repo, "001_MIBEBEX", "src", "Data", "LanguageM10.xml"), XmlPath)
+    End Sub
+
     ''' <summary>Writes the launcher's translation table: a header row with the language names and the given rows.</summary>
     Public Sub WriteLanguages(ByVal languages() As String, ParamArray rows()() As String)
         Dim ds As New DataSet("RsXml")

@@ -52,9 +52,9 @@ Public Class LauncherTests
     Public Sub Selection_ListsTheInstalledCadWithItsPluginAndTheLanguages()
         Using s As New LauncherSetup()
             s.InstallZwcad()
-            s.WriteLanguages({"English", "Français"})
+            s.CopyShippedLanguages()
             Dim o As List(Of String) = s.Run()
-            Assert.Equal({"SELECT|ZWCAD+ 2015|English,Français|English"}, o)
+            Assert.Equal({"SELECT|ZWCAD+ 2015|English,Español|English"}, o)
             Assert.False(s.CadStarted())
         End Using
     End Sub
@@ -71,8 +71,8 @@ Public Class LauncherTests
     Public Sub Ok_SavesTheChosenLanguageForThePlugin()
         Using s As New LauncherSetup()
             s.InstallZwcad()
-            s.WriteLanguages({"English", "Français"})
-            Dim o As List(Of String) = s.Run(script:="LANG=Français;OK", dump:="HKCU\Software\CALDATEC\Translations|Language")
+            s.CopyShippedLanguages()
+            Dim o As List(Of String) = s.Run(script:="LANG=Español;OK", dump:="HKCU\Software\CALDATEC\Translations|Language")
             Assert.Equal("REG|HKCU\Software\CALDATEC\Translations|Language|5", o.Last)
         End Using
     End Sub
