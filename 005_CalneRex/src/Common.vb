@@ -153,9 +153,17 @@ Module Common
                         End If
                     Next
                 End If
-                ' hier muss der Befehl ausgeführt werden 
                 If Cmd = "DrawProfileGeometry" Then
+                    basTelvovanProfilPtber.DrawProfileGeometry(CStr(alarg(0)), CStr(alarg(1)), CDbl(alarg(2)), CDbl(alarg(3)), CDbl(alarg(4)), CDbl(alarg(5)), CDbl(alarg(6)), CDbl(alarg(7)), CInt(alarg(8)), CDbl(alarg(9)), CDbl(alarg(10)))
                 ElseIf Cmd = "SaveAsDwg2000" Then
+                    Dim Doc2 As ZwSoft.ZwCAD.ApplicationServices.Document = ZwSoft.ZwCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument
+                    If Not Doc2 Is Nothing Then
+                        If Not Doc2.IsReadOnly Then
+                            Doc2.Database.SaveAs(Doc2.Name, True, ZwSoft.ZwCAD.DatabaseServices.DwgVersion.AC1015, Doc2.Database.SecurityParameters)
+                        Else
+                            Return False
+                        End If
+                    End If
                 Else
                     SendCommand(Cmd & vbCr)
                 End If

@@ -230,6 +230,8 @@ namespace ZwSoft.ZwCAD.DatabaseServices
             filename = Path.GetFullPath(path);
         }
 
+        /// <summary>The drawing's password/signature settings: the stand-in's drawings have none.</summary>
+        public object SecurityParameters { get { return null; } }
         public void SaveAs(string fileName, DwgVersion version) { SaveAs(fileName, false, version, null); }
         public void SaveAs(string fileName, bool bBakAndRename, DwgVersion version, object security)
         {
