@@ -25,8 +25,8 @@ Public Class LayersPaletteTests
         ctl.Start(0)
         ps.Visible = True
         ps.RolledUp = True
-        ' Timer2 (started by Start(0)) sees the drawing: loads the list and hooks the drawing's events.
-        CallMember(ctl, "Timer1_Elapsed", Nothing, EventArgs.Empty)
+        ' Timer2 (started by Start(0), 2.5 s) sees the drawing: loads the list and hooks the drawing's events.
+        Assert.True(PumpUntil(Function() List(ctl).Items.Count > 0, 15))
         Return ctl
     End Function
 
@@ -306,7 +306,6 @@ Public Class LayersPaletteTests
         AddLine("ST_EDGE")
         Dim first As Document = Application.DocumentManager.MdiActiveDocument
         Dim ctl As Object = OpenLayers()
-        Dim opened As Date = Now
         ' Objects picked in the drawing mark their layers; with none picked the current layer is marked.
         Dim ed As ZwSoft.ZwCAD.EditorInput.Editor = first.Editor
         ed.SetImpliedSelection(New ObjectId() {Db.GetObjectId(False, New Handle(Convert.ToInt64(h, 16)), 0)})
@@ -325,17 +324,16 @@ Public Class LayersPaletteTests
         Assert.Equal(Color.LightGray, Item(ctl, "AL_HIDD").ForeColor)
         Application.DocumentManager.MdiActiveDocument = first
         Assert.NotEqual(Color.LightGray, Item(ctl, "AL_HIDD").ForeColor)
-        ' A command that makes and sets a layer: after a quiet gap the list is read again (Timer3) and the
-        ' current layer shown once the command has ended (Timer4).
-        PumpUntil(Function() Now > opened.AddSeconds(2.2))
-        Run("x_lay")
-        Assert.Null(Item(ctl, "XREF"))
-        Assert.True(PumpUntil(Function() Item(ctl, "XREF") IsNot Nothing AndAlso CurrentLayerStrip(ctl, "CLAYER").Text.StartsWith("XREF ("), 15))
-        Assert.Equal(Color.LightBlue, Item(ctl, "XREF").BackColor)
+        ' A command that makes and sets a layer (the palette opened more than 2 s before, no layer changed since):
+        ' the list is read again (Timer3) and the current layer shown once the command has ended (Timer4).
+        Run("w_lay")
+        Assert.Null(Item(ctl, "WIPEOUT"))
+        Assert.True(PumpUntil(Function() Item(ctl, "WIPEOUT") IsNot Nothing AndAlso Item(ctl, "WIPEOUT").BackColor = Color.LightBlue, 15))
+        Assert.StartsWith("WIPEOUT (", CurrentLayerStrip(ctl, "CLAYER").Text)
         ' Only the current layer changed in a command: shown when it has ended and the layers were quiet (Timer4).
         Run("SETVAR", "CLAYER", "AL_HIDD")
         Assert.Equal("AL_HIDD", CurrentLayer())
-        Assert.StartsWith("XREF (", CurrentLayerStrip(ctl, "CLAYER").Text)
+        Assert.StartsWith("WIPEOUT (", CurrentLayerStrip(ctl, "CLAYER").Text)
         Assert.True(PumpUntil(Function() CurrentLayerStrip(ctl, "CLAYER").Text.StartsWith("AL_HIDD ("), 15))
         Assert.Equal(Color.LightBlue, Item(ctl, "AL_HIDD").BackColor)
         Assert.Empty(Host.Errors)
