@@ -42,6 +42,9 @@ Friend Module PluginRun
     Function RanInChild(testClass As Type, Optional before As Action = Nothing, <CallerMemberName> Optional method As String = "") As Boolean
         If Home IsNot Nothing Then
             If before IsNot Nothing Then before()
+            ' The folder of the installation's prefix (licence, language file), which the launcher makes before it
+            ' starts the CAD: the palettes' translation writes the language file there.
+            Directory.CreateDirectory(IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "CALDATEC", "PWT10"))
             Output = New StringWriter()
             Host.Output = Output
             Host.NewDocument()
@@ -77,7 +80,8 @@ Friend Module PluginRun
                 End If
                 p.WaitForExit()
                 Dim log As String = out.Result & err.Result
-                Assert.True(p.ExitCode = 0 AndAlso log.Contains("Total: 1, Errors: 0, Failed: 0"), log)
+                ' The child's own summary decides: Mono may throw at shutdown after it (a non-zero exit code).
+                Assert.True(log.Contains("Total: 1, Errors: 0, Failed: 0, Skipped: 0"), log)
             End Using
         Finally
             Try
