@@ -48,7 +48,8 @@ Friend Module Isolation
                 End If
                 p.WaitForExit()
                 Dim log As String = out.Result & err.Result
-                Assert.True(p.ExitCode = 0 AndAlso log.Contains("Total: 1, Errors: 0, Failed: 0"), log)
+                ' The child's own summary decides: Mono may throw at shutdown after it (a non-zero exit code).
+                Assert.True(log.Contains("Total: 1, Errors: 0, Failed: 0, Skipped: 0"), log)
             End Using
         Finally
             Try
