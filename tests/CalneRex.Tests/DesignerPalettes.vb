@@ -189,7 +189,7 @@ Friend NotInheritable Class DesignerPalettes
     End Function
 
     ''' <summary>A process started by this child run (this process among its first ancestors).</summary>
-    Private Shared Function IsOurs(pid As Integer) As Boolean
+    Friend Shared Function IsOurs(pid As Integer) As Boolean
         Try
             For i As Integer = 1 To 3
                 Dim stat As String = File.ReadAllText("/proc/" & pid & "/stat")

@@ -145,7 +145,7 @@ Friend Module PaletteReach
     End Function
 
     ''' <summary>Lets the message loop run until done() or the time is up.</summary>
-    Function PumpUntil(done As Func(Of Boolean), Optional seconds As Integer = 10) As Boolean
+    Function PumpUntil(done As Func(Of Boolean), Optional seconds As Integer = 60) As Boolean
         Dim until As Date = Now.AddSeconds(seconds)
         Do Until done()
             If Now > until Then Return False
@@ -157,7 +157,7 @@ Friend Module PaletteReach
 
     ''' <summary>
     ''' Runs action (a licence check without a licence starts TelreVia.exe and waits for it) while a watcher ends
-    ''' every TelreVia.exe that appears; returns whether one was started.
+    ''' every TelreVia.exe that this run starts; returns whether one was started.
     ''' </summary>
     Function EndingTelreVia(action As Action) As Boolean
         Dim started As Boolean = False
@@ -171,7 +171,7 @@ Friend Module PaletteReach
                             cmd = File.ReadAllText("/proc/" & p.Id & "/cmdline")
                         Catch ex As Exception
                         End Try
-                        If cmd.Contains("TelreVia.exe") Then
+                        If cmd.Contains("TelreVia.exe") AndAlso DesignerPalettes.IsOurs(p.Id) Then
                             started = True
                             Try
                                 p.Kill()

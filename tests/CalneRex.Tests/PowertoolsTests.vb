@@ -46,13 +46,13 @@ Public Class PowertoolsTests
         Opened.Clear()
     End Sub
 
-    ''' <summary>Kills every TelreVia.exe (the licence program a gated command starts) until stopped.</summary>
+    ''' <summary>Kills every TelreVia.exe this run starts (the licence program a gated command starts) until stopped.</summary>
     Private Shared Function KillTelreVia(stopped As Func(Of Boolean)) As Threading.Thread
         Dim t As New Threading.Thread(Sub()
                                           Do Until stopped()
                                               For Each p As Process In Process.GetProcesses()
                                                   Try
-                                                      If File.ReadAllText("/proc/" & p.Id & "/cmdline").Contains("TelreVia.exe") Then p.Kill()
+                                                      If File.ReadAllText("/proc/" & p.Id & "/cmdline").Contains("TelreVia.exe") AndAlso DesignerPalettes.IsOurs(p.Id) Then p.Kill()
                                                   Catch ex As Exception
                                                   End Try
                                               Next

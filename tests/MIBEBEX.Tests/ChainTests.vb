@@ -3,10 +3,9 @@ Imports Xunit
 ''' <summary>Launcher -> ZWCAD stand-in host -> plug-in, as a user starts the whole chain.</summary>
 Public Class ChainTests
 
-    ''' <summary>Kills the first TelreVia.exe started from the folder; True when one appeared in time.</summary>
-    Private Shared Function KillTelreVia(ByVal folder As String, ByVal seconds As Integer) As Boolean
-        Dim until As Date = Now.AddSeconds(seconds)
-        Do While Now < until
+    ''' <summary>Kills the first TelreVia.exe started from the folder; True when one appeared before stopped.</summary>
+    Private Shared Function KillTelreVia(ByVal folder As String, ByVal stopped As Func(Of Boolean)) As Boolean
+        Do Until stopped()
             For Each p As Process In Process.GetProcesses()
                 Dim cmd As String = ""
                 Try
@@ -27,11 +26,13 @@ Public Class ChainTests
     Public Sub Launcher_StartsTheStandinHost_WhichLoadsThePluginAndRunsItsStartCommand()
         Using s As New LauncherSetup(wholeInstall:=True)
             s.InstallStandin()
-            Dim licence As Boolean = False
-            Dim watcher As New Threading.Thread(Sub() licence = KillTelreVia(s.StartupDir, 120)) With {.IsBackground = True}
+            Dim licence As Boolean = False, ended As Boolean = False
+            Dim watcher As New Threading.Thread(Sub() licence = KillTelreVia(s.StartupDir, Function() ended)) With {.IsBackground = True}
             watcher.Start()
+            ' The run ends with the host, which waits for TelreVia.exe.
             Dim o As List(Of String) = s.Run(script:="OK")
-            watcher.Join(10000)
+            ended = True
+            watcher.Join()
             Assert.Equal("SELECT|ZWCAD+ 2015||", o(0))
             Dim mnl As String = o.Single(Function(l) l.StartsWith("loading ")).Substring(8)
             Assert.Equal({"(command ""netload"" ""MBA-ToolsZW2015.dll"")", "(command ""CALDATEC-POWERTOOLS"")"}, IO.File.ReadAllLines(mnl).Where(Function(l) l.StartsWith("(command")))
