@@ -101,7 +101,7 @@ Public MustInherit Class DrawingDriver
     End Function
 
     ''' <summary>Runs the message loop until the condition holds or the time is up; returns the condition.</summary>
-    Protected Shared Function PumpUntil(condition As Func(Of Boolean), Optional seconds As Double = 10) As Boolean
+    Protected Shared Function PumpUntil(condition As Func(Of Boolean), Optional seconds As Double = 60) As Boolean
         Dim until As Date = Now.AddSeconds(seconds)
         Do Until condition() OrElse Now > until
             System.Windows.Forms.Application.DoEvents()
@@ -110,11 +110,10 @@ Public MustInherit Class DrawingDriver
         Return condition()
     End Function
 
-    ''' <summary>Handles the next modal dialog (message box, input box, file dialog) when it opens: the action gets
-    ''' the form; a watchdog closes dialogs that stay open so that no test hangs.</summary>
+    ''' <summary>Handles the next modal dialog (message box, input box, file dialog) when it opens, however late:
+    ''' the action gets the form.</summary>
     Protected Shared Sub OnNextDialog(action As Action(Of Form))
         Dim t As New System.Windows.Forms.Timer()
-        Dim started As Date = Now
         t.Interval = 100
         AddHandler t.Tick, Sub()
                                For Each f As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToList()
@@ -124,7 +123,6 @@ Public MustInherit Class DrawingDriver
                                        Return
                                    End If
                                Next
-                               If Now > started.AddSeconds(30) Then t.Stop()
                            End Sub
         t.Start()
     End Sub

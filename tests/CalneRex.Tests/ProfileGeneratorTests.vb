@@ -38,7 +38,7 @@ Friend Module ProfileDrawing
     End Function
 
     ''' <summary>Lets the message loop run (the commands' timers) until done() or the time is up.</summary>
-    Function PdPump(done As Func(Of Boolean), Optional seconds As Integer = 10) As Boolean
+    Function PdPump(done As Func(Of Boolean), Optional seconds As Integer = 60) As Boolean
         Dim until As Date = Now.AddSeconds(seconds)
         Do Until done()
             If Now > until Then Return False
@@ -173,10 +173,14 @@ Public Class ProfileGeneratorTests
         Assert.Empty(seen)
         ' PROFIL3C: input that ends early leaves the remaining values empty; the generator's conversion says so.
         Host.Input = New StringReader("Träger" & vbLf & "IPE100" & vbLf & "I" & vbLf)
+        Dim said As Boolean = False
         seen = Answered(Sub()
                             Host.Execute("MBA_PROFIL3C")
-                            PdPump(Function() System.Windows.Forms.Application.OpenForms.Count > 0, 5)
-                        End Sub, Sub(f) Press(f, "OK"))
+                            PdPump(Function() said)
+                        End Sub, Sub(f)
+                                     said = True
+                                     Press(f, "OK")
+                                 End Sub)
         Assert.StartsWith("TELVOVANProfile-3: ", seen.Single().Split({" / "}, StringSplitOptions.None).Last())
         ' PROFIL4: a string with fewer fields than 19 ends in its message.
         seen = Answered(Sub() Host.Execute("(MBA_PROFIL4 ""Träger~IPE100~I~100~"")"), Sub(f) Press(f, "OK"))

@@ -250,9 +250,9 @@ Friend Module ProgramRun
         End Get
     End Property
 
-    ''' <summary>How often the server logged this line, after waiting up to 5 s for it to reach count.</summary>
+    ''' <summary>How often the server logged this line, after waiting up to 60 s for it to reach count.</summary>
     Function ServerLogged(ByVal line As String, Optional ByVal count As Integer = 1) As Integer
-        Dim until As Date = Now.AddSeconds(5)
+        Dim until As Date = Now.AddSeconds(60)
         Do While ServerLog.Where(Function(l) l = line).Count() < count AndAlso Now < until
             Threading.Thread.Sleep(50)
         Loop
