@@ -124,6 +124,19 @@ Public Class frmConvertUnit
             '"Multileader"
             If ListView1.Items(1).Checked Then
 
+                Dim acedoc As ZwSoft.ZwCAD.ApplicationServices.Document = ZwSoft.ZwCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument
+                Using acle As ZwSoft.ZwCAD.ApplicationServices.DocumentLock = acedoc.LockDocument()
+                    Using acTr As ZwSoft.ZwCAD.DatabaseServices.Transaction = acedoc.Database.TransactionManager.StartTransaction()
+                        Dim acMLeaderStyleTbl As ZwSoft.ZwCAD.DatabaseServices.DBDictionary = acTr.GetObject(acedoc.Database.MLeaderStyleDictionaryId, ZwSoft.ZwCAD.DatabaseServices.OpenMode.ForRead)
+                        For Each acEntry As ZwSoft.ZwCAD.DatabaseServices.DBDictionaryEntry In acMLeaderStyleTbl
+                            Dim acMLeaderStyleTblRec As ZwSoft.ZwCAD.DatabaseServices.MLeaderStyle = acTr.GetObject(acEntry.Value, ZwSoft.ZwCAD.DatabaseServices.OpenMode.ForWrite)
+                            acMLeaderStyleTblRec.ArrowSize = acMLeaderStyleTblRec.ArrowSize * Fac
+                            acMLeaderStyleTblRec.TextHeight = acMLeaderStyleTblRec.TextHeight * Fac
+                        Next
+                        acTr.Commit()
+                    End Using
+                End Using
+
             End If
 
             '"Textstyles"

@@ -1,3 +1,4 @@
+Imports ZwSoft.ZwCAD.DatabaseServices
 Imports ZwcadStandin
 
 ''' <summary>
@@ -24,13 +25,29 @@ Public Class DialogCommandTests
         cb.SelectedItem = cb.Items.Cast(Of Object)().First(Function(i) i.ToString() = text)
     End Sub
 
+    ''' <summary>Arrow size and text height of the multileader style of that name.</summary>
+    Private Shared Function MLeaderSizes(name As String) As Double()
+        Using tr As Transaction = Db.TransactionManager.StartTransaction()
+            Dim d As DBDictionary = CType(tr.GetObject(Db.MLeaderStyleDictionaryId, OpenMode.ForRead), DBDictionary)
+            Dim ml As MLeaderStyle = CType(tr.GetObject(d.GetAt(name), OpenMode.ForRead), MLeaderStyle)
+            Return {Math.Round(ml.ArrowSize, 9), Math.Round(ml.TextHeight, 9)}
+        End Using
+    End Function
+
     <Fact>
-    Public Sub ConvertUnit_MillimetreToMetre_ScalesDimensionStylesTextStylesVariablesAndModelSpace()
+    Public Sub ConvertUnit_MillimetreToMetre_ScalesDimensionStylesMultileaderStylesTextStylesVariablesAndModelSpace()
         If RanInChild(GetType(DialogCommandTests)) Then Return
         Dim ln As ZWCAD.ZcadLine = AcDoc.ModelSpace.AddLine(Pt(1000, 0), Pt(3000, 0))
         AcDoc.TextStyles.Item("Standard").Height = 250
         AcDoc.SetVariable("DIMTXT", 2.5)
         AcDoc.ActiveDimStyle.CopyFrom(AcDoc)
+        ' A multileader style beside the drawing's Standard (arrow size and text height 4).
+        Using tr As Transaction = Db.TransactionManager.StartTransaction()
+            Dim ml As New MLeaderStyle With {.ArrowSize = 2.5, .TextHeight = 3.5}
+            CType(tr.GetObject(Db.MLeaderStyleDictionaryId, OpenMode.ForWrite), DBDictionary).SetAt("ML_PS10", ml)
+            tr.AddNewlyCreatedDBObject(ml, True)
+            tr.Commit()
+        End Using
         Dim items As New List(Of String)
         Dim msgs As List(Of String) = Answering(Sub() Run("MBA_CONVERTUNIT"),
                                Sub(f)
@@ -50,6 +67,8 @@ Public Class DialogCommandTests
         Assert.Equal({3.0, 0, 0}, CType(ln.EndPoint, Double()).Select(Function(v) Math.Round(v, 9)))
         Assert.Equal(0.25, AcDoc.TextStyles.Item("Standard").Height, 9)
         Assert.Equal(0.0025, CDbl(AcDoc.GetVariable("DIMTXT")), 9)
+        Assert.Equal({0.004, 0.004}, MLeaderSizes("Standard"))
+        Assert.Equal({0.0025, 0.0035}, MLeaderSizes("ML_PS10"))
         Assert.Equal(6, CInt(AcDoc.GetVariable("INSUNITS")))
         Assert.Equal({0.001, 0.001}, CType(AcDoc.GetVariable("SNAPUNIT"), Double()).Take(2).Select(Function(v) Math.Round(v, 9)))
         Assert.Empty(Host.Errors)
