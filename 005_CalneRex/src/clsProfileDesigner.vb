@@ -538,8 +538,8 @@ Partial Public Class clsProfileDesigner
         '
         'SplitContainerTreeView
         '
-        Me.SplitContainerTreeView.Panel1.Controls.Add(Me.TreeViewFunctions)
         Me.SplitContainerTreeView.Panel2.Controls.Add(Me.SplitContainerTv2)
+        Me.SplitContainerTreeView.Panel2.Controls.Add(Me.TreeViewFunctions)
         Me.SplitContainerTreeView.Dock = System.Windows.Forms.DockStyle.Fill
         Me.SplitContainerTreeView.Location = New System.Drawing.Point(0, 0)
         Me.SplitContainerTreeView.Orientation = System.Windows.Forms.Orientation.Horizontal
@@ -550,10 +550,10 @@ Partial Public Class clsProfileDesigner
         '
         'TreeViewFunctions
         '
-        Me.TreeViewFunctions.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TreeViewFunctions.Dock = System.Windows.Forms.DockStyle.Top
         Me.TreeViewFunctions.HideSelection = False
         Me.TreeViewFunctions.Location = New System.Drawing.Point(0, 0)
-        Me.TreeViewFunctions.Size = New System.Drawing.Size(350, 70)
+        Me.TreeViewFunctions.Size = New System.Drawing.Size(350, 80)
         Me.TreeViewFunctions.Name = "TreeViewFunctions"
         Me.TreeViewFunctions.TabIndex = 0
         '

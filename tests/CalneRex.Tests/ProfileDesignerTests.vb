@@ -270,9 +270,11 @@ Public Class ProfileDesignerTests
         Assert.Empty(Host.Errors)
     End Sub
 
-    ''' <summary>A function of the designer's function tree (the page of the tool and, for bore and slot, its options).</summary>
+    ''' <summary>A function chosen in the designer's function tree, which the palette shows (the page of the tool and, for
+    ''' bore and slot, its options).</summary>
     Private Shared Sub Choose(ctl As Object, tag As String)
         Dim fn As TreeView = CType(C(ctl, "TreeViewFunctions"), TreeView)
+        Assert.True(fn.Visible)
         fn.SelectedNode = fn.Nodes(0).Nodes.Cast(Of TreeNode)().First(Function(n) CStr(n.Tag) = tag)
         CType(C(ctl, "TabControl1"), TabControl).SelectedIndex = 1
     End Sub
