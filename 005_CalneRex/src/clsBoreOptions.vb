@@ -537,12 +537,14 @@ L0:
                 End If
             End If
         End If
-        ' Each assignment that changes the text raises that box's TextChanged handler. The handler
-        ' sets inbearb and runs the recalculation again before this method returns.
+        ' Act is False while the boxes are written, so their TextChanged handlers do not start the
+        ' recalculation again from values only partly written.
+        Act = False
         Text1.Text = Math.Round(Anzahl, 2)
         Text2.Text = Math.Round(Ra1, 2)
         Text3.Text = Math.Round(xAnzahl, 2)
         Text4.Text = Math.Round(xra, 2)
+        Act = True
     End Sub
     Sub BerechnenRestLinksoderRechts()
 
@@ -630,24 +632,30 @@ L0:
         ' ends. That adds one gap and so one hole. The inbearb = 3 branch subtracts the same hole
         ' first, so a typed count stays as entered.
         If comboselect = 3 And Abstand + Abstand1 > 0 Then Anzahl1 = Anzahl1 + 1
+        Act = False
         Text1.Text = Math.Round(Abstand, 2)
         Text2.Text = Math.Round(Abstand1, 2)
         Text3.Text = Math.Round(Anzahl1, 2)
         Text4.Text = Math.Round(xAbstand1, 2)
+        Act = True
     End Sub
     Private Sub Text1_KeyDown() Handles Text1.TextChanged
+        If Not Act Then Exit Sub
         inbearb = 1
         ComboBox1_SelectedIndexChanged(Nothing, Nothing)
     End Sub
     Private Sub Text2__KeyDown() Handles Text2.TextChanged
+        If Not Act Then Exit Sub
         inbearb = 2
         ComboBox1_SelectedIndexChanged(Nothing, Nothing)
     End Sub
     Private Sub Text3_KeyDown() Handles Text3.TextChanged
+        If Not Act Then Exit Sub
         inbearb = 3
         ComboBox1_SelectedIndexChanged(Nothing, Nothing)
     End Sub
     Private Sub Text4_KeyDown() Handles Text4.TextChanged
+        If Not Act Then Exit Sub
         inbearb = 4
         ComboBox1_SelectedIndexChanged(Nothing, Nothing)
     End Sub

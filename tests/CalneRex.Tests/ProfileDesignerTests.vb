@@ -313,6 +313,19 @@ Public Class ProfileDesignerTests
         C(opts, "Text1").Text = "20"
         C(opts, "Text2").Text = "20"
         Assert.Equal("20 + 160 + 4 x 200 + 20", C(opts, "TextBoxDim").Text)
+        ' Over 1500 spread evenly, any left margin typed settles (the boxes the recalculation writes do not start it
+        ' again); "x" counts as 0.
+        CType(C(opts, "ComboBox1"), ComboBox).SelectedIndex = 0
+        Host.Input = New StringReader("0,0" & vbLf & "1500,0" & vbLf)
+        Click(opts, "BtnPoints")
+        Assert.Equal("50 + 7 x 200 + 50", C(opts, "TextBoxDim").Text)
+        CType(C(opts, "ComboBox1"), ComboBox).SelectedIndex = 1
+        C(opts, "Text1").Text = "20"
+        Assert.Equal("20 + 60 + 7 x 200 + 20", C(opts, "TextBoxDim").Text)
+        For Each margin As String In {"0", "5", "x"}
+            C(opts, "Text1").Text = margin
+        Next
+        Assert.Equal({"0", "0 + 100 + 7 x 200 + 0"}, {C(opts, "Text1").Text, C(opts, "TextBoxDim").Text})
         ' Slot along a vertical P1-P2: the slot blocks turn with the line.
         Choose(ctl, "Slot")
         Host.Input = New StringReader("0,0" & vbLf & "0,600" & vbLf)
