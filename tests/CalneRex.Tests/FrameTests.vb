@@ -12,19 +12,13 @@ Imports P = CalneRex.Tests.DesignerPalettes
 ''' </summary>
 Public Class FrameTests
 
-    ''' <summary>The registry of an installation: the library and the frame's category (Aluminiumprofile / Fassade).</summary>
-    Private Shared Sub Installed()
-        Registry.SetValue("HKEY_CURRENT_USER\Software\CALDATEC\Frame", "Category", "3")
-        Registry.SetValue("HKEY_CURRENT_USER\Software\CALDATEC\Frame", "SubCategory", "30")
-        P.Library()
-    End Sub
-
     ''' <summary>Answers the library dialog (frmLib): the drawing node of that name selected, then OK.</summary>
     Friend Shared Sub ChooseDrawing(f As Form, drawing As String)
         f.BeginInvoke(New Action(
             Sub()
                 Dim tv As TreeView = P.Find(f, "TreeView1")
                 For Each folder As TreeNode In tv.Nodes(0).Nodes
+                    If folder.Text = drawing Then tv.SelectedNode = folder : Exit For
                     If folder.Nodes.Count = 0 Then tv.SelectedNode = folder
                     Dim n As TreeNode = folder.Nodes.Cast(Of TreeNode)().FirstOrDefault(Function(x) x.Text = drawing)
                     If n IsNot Nothing Then tv.SelectedNode = n : Exit For
@@ -33,8 +27,8 @@ Public Class FrameTests
             End Sub))
     End Sub
 
-    Private Shared Function Click(frame As Object, button As String) As List(Of String)
-        Return P.Answering(Sub() CType(P.Part(frame, button), Button).PerformClick(), Sub(f) ChooseDrawing(f, "RR60x40"))
+    Private Shared Function Click(frame As Object, button As String, Optional drawing As String = "RP50x60") As List(Of String)
+        Return P.Answering(Sub() CType(P.Part(frame, button), Button).PerformClick(), Sub(f) ChooseDrawing(f, drawing))
     End Function
 
     ''' <summary>The block references of model space with the PRF attribute of their TELVOVAN_DEF2 marker.</summary>
@@ -64,21 +58,22 @@ Public Class FrameTests
 
     <Fact>
     Public Sub Draw_DrawsTheChosenProfilesAroundAndAcrossTheFrame_AndWritesTheScript()
-        If RanInChild(GetType(FrameTests), AddressOf Installed) Then Return
+        If RanInChild(GetType(FrameTests), AddressOf P.Library) Then Return
         ' A block of the library in the drawing (inserted from its file), to be picked as the left profile.
-        Dim rr As String = IO.Path.Combine(Home, "RR60x40.dwg")
-        File.WriteAllText(rr, "ZWCAD-STANDIN-DRAWING 1" & vbLf & "Line" & vbTab & "start=0,0,0" & vbTab & "end=60,0,0" & vbLf)
-        Dim picked As String = CType(Host.ActiveDocument.ZcadDocument, ZWCAD.ZcadDocument).ModelSpace.InsertBlock(New Double() {-500, -500, 0}, rr, 1, 1, 1, 0).Handle
+        Dim pf As String = IO.Path.Combine(Home, "P50x50.dwg")
+        File.WriteAllText(pf, "ZWCAD-STANDIN-DRAWING 1" & vbLf & "Line" & vbTab & "start=0,0,0" & vbTab & "end=50,0,0" & vbLf)
+        Dim picked As String = CType(Host.ActiveDocument.ZcadDocument, ZWCAD.ZcadDocument).ModelSpace.InsertBlock(New Double() {-500, -500, 0}, pf, 1, 1, 1, 0).Handle
         Dim fr As Object = P.Frame()
         Try
-            ' Category and system: another category lists its systems and is remembered.
+            ' Category and system: at first the frame's own (the library's Rahmenprofile / Rahmen 50); another category
+            ' lists its systems and is remembered.
             Dim cat As ComboBox = P.Part(fr, "ComboBox1")
-            Assert.Equal("Aluminiumprofile", cat.Text)
-            Assert.Equal("Fassade", CType(P.Part(fr, "ComboBox2"), ComboBox).Text)
+            Assert.Equal({"Rahmenprofile", "Rahmen 50"}, {cat.Text, CType(P.Part(fr, "ComboBox2"), ComboBox).Text})
             cat.SelectedItem = "Stahlprofile"
             Assert.Equal({"Träger", "Winkel"}, CType(P.Part(fr, "ComboBox2"), ComboBox).Items.Cast(Of Object)().Select(Function(o) CStr(o)).ToArray())
             Assert.Equal("2", Registry.GetValue("HKEY_CURRENT_USER\Software\CALDATEC\Frame", "Category", Nothing))
             cat.SelectedItem = "Aluminiumprofile"
+            Assert.Equal("Fassade", CType(P.Part(fr, "ComboBox2"), ComboBox).Text)
             ' Size and divisions; the field sizes follow.
             P.Part(fr, "txtBreite").Text = "1200"
             P.Part(fr, "txtHoehe").Text = "1500"
@@ -90,8 +85,8 @@ Public Class FrameTests
             P.Part(fr, "btPic5").PerformClick()
             Assert.Equal({2, 2}, {CInt(P.Part(fr, "OLk")), CInt(P.Part(fr, "MMk"))})
             ' The top profile from the library; the left, right and bottom take it too.
-            Assert.Equal({"Bibliothek"}, Click(fr, "btOb").ToArray())
-            Assert.Equal({"RR60x40", "RR60x40", "RR60x40", "RR60x40"}, {"txtOb1", "txtLi1", "txtRe1", "txtUn1"}.Select(Function(n) P.Part(fr, n).Text).ToArray())
+            Assert.Equal({"Bibliothek"}, Click(fr, "btOb", "P50x50").ToArray())
+            Assert.Equal({"P50x50", "P50x50", "P50x50", "P50x50"}, {"txtOb1", "txtLi1", "txtRe1", "txtUn1"}.Select(Function(n) P.Part(fr, n).Text).ToArray())
             ' The left profile by picking a library block in the drawing: the library opens on the block's drawing.
             P.Part(fr, "txtLi1").Text = ""
             Host.Input = New StringReader(picked & vbLf)
@@ -99,10 +94,10 @@ Public Class FrameTests
             P.Answering(Sub() P.Part(fr, "btLiS").PerformClick(),
                         Sub(f)
                             shown = CType(P.Find(f, "TreeView1"), TreeView).SelectedNode.Text
-                            ChooseDrawing(f, "RR60x40")
+                            ChooseDrawing(f, "P50x50")
                         End Sub)
-            Assert.Equal("RR60x40", shown)
-            Assert.Equal("RR60x40", P.Part(fr, "txtLi1").Text)
+            Assert.Equal("P50x50", shown)
+            Assert.Equal("P50x50", P.Part(fr, "txtLi1").Text)
             ' The bars take the top profile; the lower left corner is picked.
             P.Part(fr, "ButtonCopyP").PerformClick()
             Host.Input = New StringReader("100,50" & vbLf)
@@ -116,7 +111,7 @@ Public Class FrameTests
             ' Top, left, right, bottom, one horizontal bar running through, two vertical bars split at it.
             Assert.Equal(9, prfs.Count)
             Assert.All(prfs, Sub(t) Assert.Equal("AL_EDGE", t.Item1.Layer))
-            Assert.All(prfs, Sub(t) Assert.Equal("RR60x40", t.Item2))
+            Assert.All(prfs, Sub(t) Assert.Equal("P50x50", t.Item2))
             ' The top runs from the upper right corner to the left, the left (joined at the top) downwards.
             Dim top As BlockReference = prfs.First(Function(t) t.Item1.Position.Y = 1550 AndAlso Math.Abs(t.Item1.Rotation - Math.PI) < 0.000001).Item1
             Assert.Equal(1300.0, top.Position.X, 6)
@@ -132,7 +127,7 @@ Public Class FrameTests
             Dim xml As New DataSet()
             xml.ReadXml(IO.Path.Combine(IO.Path.GetTempPath(), "AntFrame.xml"))
             Dim r As DataRow = xml.Tables("Frame").Rows(0)
-            Assert.Equal({"RR60x40", "RR60x40", "2", "2", "1200", "3"}, {"TopName", "LeftName", "Olk", "Mmk", "Width", "SecH"}.Select(Function(c) CStr(r(c))).ToArray())
+            Assert.Equal({"P50x50", "P50x50", "2", "2", "1200", "3"}, {"TopName", "LeftName", "Olk", "Mmk", "Width", "SecH"}.Select(Function(c) CStr(r(c))).ToArray())
             Assert.Equal("1200", Registry.GetValue("HKEY_CURRENT_USER\Software\CALDATEC\Frame", "RaBreite", Nothing))
             Assert.Empty(Host.Errors)
         Finally
@@ -140,7 +135,7 @@ Public Class FrameTests
         End Try
     End Sub
 
-    ''' <summary>The frame of the first test: RR60x40 on every side and bar, lower left corner 100,50, without dimensions.</summary>
+    ''' <summary>The frame of the first test: RP50x60 (the frame's own system) on every side and bar, lower left corner 100,50, without dimensions.</summary>
     Private Shared Function Frame() As Object
         Dim fr As Object = P.Frame()
         Assert.Equal({"Bibliothek"}, Click(fr, "btOb").ToArray())
@@ -153,7 +148,7 @@ Public Class FrameTests
 
     <Fact>
     Public Sub ScriptSave_HandsTheFrameToTheMacroManager_ItsFrameFileSetsTheFrameAgain_ScriptGetAsksForIt()
-        If RanInChild(GetType(FrameTests), AddressOf Installed) Then Return
+        If RanInChild(GetType(FrameTests), AddressOf P.Library) Then Return
         Dim fr As Object = Frame()
         Try
             P.Part(fr, "btPic7").PerformClick()
@@ -179,7 +174,7 @@ Public Class FrameTests
             Application.SetSystemVariable("USERS5", xml)
             P.Frame()
             Assert.Equal(xml, P.Part(fr, "txtXmlFile").Text)
-            Assert.Equal({"RR60x40", "RR60x40", "RR60x40", "RR60x40", "RR60x40", "RR60x40"}, {"txtOb1", "txtLi1", "txtRe1", "txtUn1", "txtHo1", "txtVe1"}.Select(Function(n) P.Part(fr, n).Text).ToArray())
+            Assert.Equal({"RP50x60", "RP50x60", "RP50x60", "RP50x60", "RP50x60", "RP50x60"}, {"txtOb1", "txtLi1", "txtRe1", "txtUn1", "txtHo1", "txtVe1"}.Select(Function(n) P.Part(fr, n).Text).ToArray())
             Assert.Equal({"2", "OR2.bmp"}, {CStr(P.Part(fr, "ORk")), CStr(P.Part(fr, "btPic7").ImageKey)})
             Assert.True(CType(P.Part(fr, "chkKlinkung"), CheckBox).Checked)
             Assert.True(P.Part(fr, "btDraw").Enabled)
@@ -196,7 +191,7 @@ Public Class FrameTests
 
     <Fact>
     Public Sub LayersTab_DrawsTheProfilesAlongThePolylinesOfTheLayer_PointInField_TakesTheBoundary()
-        If RanInChild(GetType(FrameTests), AddressOf Installed) Then Return
+        If RanInChild(GetType(FrameTests), AddressOf P.Library) Then Return
         Dim ms As ZWCAD.ZcadModelSpace = CType(Host.ActiveDocument.ZcadDocument, ZWCAD.ZcadDocument).ModelSpace
         Dim bar As ZWCAD.ZcadLWPolyline = ms.AddLightWeightPolyline(New Double() {0, 0, 1000, 0})
         bar.Layer = "0"
@@ -214,7 +209,7 @@ Public Class FrameTests
             P.Part(fr, "ButtonLay1").PerformClick()
             Assert.Equal("RAHMEN", P.Part(fr, "TextBoxLay1").Text)
             Assert.Equal({"Bibliothek"}, Click(fr, "bt1").ToArray())
-            Assert.Equal("RR60x40", P.Part(fr, "txt1").Text)
+            Assert.Equal("RP50x60", P.Part(fr, "txt1").Text)
             Assert.True(P.Part(fr, "txt2").Enabled)
             ' Delete in a profile field empties it (txt1..txt6 KeyDown).
             Dim txt2 As TextBox = P.Part(fr, "txt2")
@@ -224,7 +219,7 @@ Public Class FrameTests
             ' Draw on the layers tab: a profile along every selected polyline of that layer.
             Host.Input = New StringReader("ALL" & vbLf)
             Assert.Empty(P.Answering(Sub() P.Part(fr, "btDraw").PerformClick(), Sub(f) P.Press(f, "OK")))
-            Dim prfs As List(Of Tuple(Of BlockReference, String)) = Profiles().Where(Function(t) t.Item2 = "RR60x40").ToList()
+            Dim prfs As List(Of Tuple(Of BlockReference, String)) = Profiles().Where(Function(t) t.Item2 = "RP50x60").ToList()
             Assert.Equal(2, prfs.Count)
             ' Along each polyline from its start: the horizontal one at 0°, the vertical one at 90°; the polyline on
             ' another layer gets none.

@@ -57,13 +57,13 @@ Public Class GlazingTests
     <Fact>
     Public Sub GlassBuildUp_LiveTotal_OkDrawsTheSectionBetweenThePickedProfiles_WithRebatesAndSeals()
         If RanInChild(GetType(GlazingTests), AddressOf Installed) Then Return
-        ' Two profiles of the library in the drawing (RR60x40, 80 high), 1000 apart.
-        Dim rr As String = IO.Path.Combine(Home, "RR60x40.dwg")
-        File.WriteAllText(rr, "ZWCAD-STANDIN-DRAWING 1" & vbLf & "Polyline" & vbTab & "closed=1" & vbTab & "vertices=0,0;60,0;60,80;0,80" & vbLf)
+        ' Two profiles of the library in the drawing (P50x50), 1000 apart.
+        Dim pf As String = IO.Path.Combine(Home, "P50x50.dwg")
+        File.WriteAllText(pf, "ZWCAD-STANDIN-DRAWING 1" & vbLf & "Polyline" & vbTab & "closed=1" & vbTab & "vertices=0,0;50,0;50,50;0,50" & vbLf)
         Run("-LAYER", "M", "AL_EDGE", "")
         Dim ms As ZWCAD.ZcadModelSpace = CType(Host.ActiveDocument.ZcadDocument, ZWCAD.ZcadDocument).ModelSpace
-        Dim left As String = ms.InsertBlock(New Double() {0, 0, 0}, rr, 1, 1, 1, 0).Handle
-        Dim right As String = ms.InsertBlock(New Double() {1060, 0, 0}, rr, 1, 1, 1, 0).Handle
+        Dim left As String = ms.InsertBlock(New Double() {0, 0, 0}, pf, 1, 1, 1, 0).Handle
+        Dim right As String = ms.InsertBlock(New Double() {1050, 0, 0}, pf, 1, 1, 1, 0).Handle
         Dim g As Object = P.Glazing()
         Try
             ' The glass of the first start: category, glass, its panes and gaps (the data holds tenths).
@@ -89,14 +89,14 @@ Public Class GlazingTests
             P.Part(g, "btnProfLinks").PerformClick()
             Host.Input = New StringReader(right & vbLf)
             P.Part(g, "btnProfRecht").PerformClick()
-            ' Height 40 (RR60x40's Param5), top 2 (Param10), rebate 40 - 2 - seals 3 and 5 - glass 24 = 6.
-            Assert.Equal({"40", "2", "6", "3", "5"}, {"TextBox3", "txtprofhoheC", "txtGlasfalzleiste", "txtAussendichtung", "txtInnendichtung"}.Select(Function(n) P.Part(g, n).Text).ToArray())
+            ' Height 50 (P50x50's Param5), top 2 (Param10), rebate 50 - 2 - seals 3 and 5 - glass 24 = 16.
+            Assert.Equal({"50", "2", "16", "3", "5"}, {"TextBox3", "txtprofhoheC", "txtGlasfalzleiste", "txtAussendichtung", "txtInnendichtung"}.Select(Function(n) P.Part(g, n).Text).ToArray())
             Assert.Empty(P.Answering(Sub() P.Part(g, "btnOK").PerformClick(), Sub(f) P.Press(f, "OK")))
 
             ' The section: two panes of 4 with 16 between them, reaching 14 into each profile, starting 5 (top 2 +
             ' outer seal 3) above the profiles' base; the rebates of the left profile's material at both ends.
-            Assert.Equal({"46,25-1074,29", "46,5-1074,9"}, Outlines("GL_CONT"))
-            Assert.Equal({"1060,34-1080,40", "40,34-60,40"}, Outlines("AL_EDGE"))
+            Assert.Equal({"36,25-1064,29", "36,5-1064,9"}, Outlines("GL_CONT"))
+            Assert.Equal({"1050,34-1070,50", "30,34-50,50"}, Outlines("AL_EDGE"))
             ' One group per insert holds everything drawn, with the glass marker (its name and thickness).
             Assert.Equal(2, Groups().Count)
             Dim marker As ZWCAD.ZcadBlockReference = Nothing

@@ -96,8 +96,8 @@ Public Class ProfileDesignerTests
         Dim tv As TreeView = Tree(ctl)
         ' Categories with drawings, by name; USERI2 opened subcategory 21 (HEA) at its first drawing, with the
         ' drawings' pictures in the tree.
-        Assert.Equal({"Aluminiumprofile", "Stahlprofile", "System"}, tv.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Name))
-        Dim hea As TreeNode = tv.Nodes(1).Nodes(0).Nodes(0)
+        Assert.Equal({"Aluminiumprofile", "Rahmenprofile", "Stahlprofile", "System"}, tv.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Name))
+        Dim hea As TreeNode = tv.Nodes(2).Nodes(0).Nodes(0)
         Assert.Equal({"HEA", "2|21"}, {hea.Name, CStr(hea.Tag)})
         Assert.Equal({"HEA100", "HEA120"}, hea.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
         Assert.Equal("DWG101", CStr(tv.SelectedNode.Tag))
@@ -179,6 +179,17 @@ Public Class ProfileDesignerTests
         Host.Input = New StringReader(CStr(prf.Handle) & vbLf)
         Click(ctl, "Button4")
         Assert.Equal("DWG202", CStr(Tree(ctl).SelectedNode.Tag))
+        ' A steel beam: HEA120 built the same way, on the steel layers (ST_), its web's axis between the flanges.
+        Dim hea As TreeNode = Tree(ctl).Nodes.Find("HEA", True).Single()
+        Tree(ctl).SelectedNode = hea
+        Tree(ctl).SelectedNode = hea.Nodes.Cast(Of TreeNode)().First(Function(n) CStr(n.Tag) = "DWG102")
+        Host.Input = Baseline("0,-300", "500,-300")
+        Click(ctl, "Button3")
+        Dim beam As Object = PdRefs("PR_").Single(Function(r) CStr(r.Name) <> CStr(prf.Name))
+        Assert.Equal("ST_EDGE", CStr(beam.Layer))
+        lines = PdEntities(PdDoc().Blocks.Item(CStr(beam.Name)), "AcDbPolyline")
+        Assert.Contains(lines, Function(p) PdVertices(p).SequenceEqual({"500,114", "500,0", "0,0", "0,114", "500,114"}))
+        Assert.Equal({"0,57|500,57"}, lines.Where(Function(p) CStr(p.Layer) = "ST_CENT").Select(Function(p) String.Join("|", PdVertices(p))))
         Assert.Empty(Host.Errors)
     End Sub
 
@@ -259,14 +270,16 @@ Public Class ProfileDesignerTests
         Assert.Contains(PdEntities(PdDoc().Blocks.Item(CStr(prf.Name)), "AcDbPolyline"), Function(p) PdVertices(p).SequenceEqual({"300,60", "300,0", "0,0", "0,60", "300,60"}))
         Dim att As Dictionary(Of String, String) = PdAttributes(PdEntities(PdDoc().Blocks.Item(CStr(prf.Name)), "AcDbBlockReference").Single())
         Assert.Equal({"4", "1", "60"}, {att("ATT1"), att("ATT2"), att("THICK")})
-        ' MBA_Profile2: the drawing named at its prompt, in the orientation given.
+        ' MBA_Profile2: the drawing named at its prompt (a steel beam), in the orientation given, on the steel layers.
         Dim named As Object = PluginNew("clsProfileDesigner")
         Translated(CType(named, Control))
         Host.Input = Baseline("0,-400", "300,-400")
-        named.Profile2("RR60x40", 1)
+        named.Profile2("IPE100", 1)
         Dim second As Object = PdRefs("PR_").Single(Function(r) CStr(r.Name) <> CStr(prf.Name))
-        Assert.Equal(-400.0, CType(second.InsertionPoint, Double())(1))
-        Assert.Contains(PdEntities(PdDoc().Blocks.Item(CStr(second.Name)), "AcDbPolyline"), Function(p) PdVertices(p).SequenceEqual({"300,40", "300,0", "0,0", "0,40", "300,40"}))
+        Assert.Equal({"-400", "ST_EDGE"}, {CStr(CType(second.InsertionPoint, Double())(1)), CStr(second.Layer)})
+        Dim lines As List(Of Object) = PdEntities(PdDoc().Blocks.Item(CStr(second.Name)), "AcDbPolyline")
+        Assert.Contains(lines, Function(p) PdVertices(p).SequenceEqual({"300,100", "300,0", "0,0", "0,100", "300,100"}))
+        Assert.Equal({"0,50|300,50"}, lines.Where(Function(p) CStr(p.Layer) = "ST_CENT").Select(Function(p) String.Join("|", PdVertices(p))))
         Assert.Empty(Host.Errors)
     End Sub
 

@@ -165,7 +165,7 @@ Public Class SectionTests
         Assert.Equal({50.0, 50, 0}, {CDbl(CType(Part(ctl, "Pa4"), ArrayList)(0)), CDbl(CType(Part(ctl, "Pa5"), ArrayList)(0)), CDbl(CType(Part(ctl, "Pa8"), ArrayList)(0))})
         ' Their drawings are inserted from the library at the picked point's height, under their own X.
         Assert.Equal({"0,-300", "600,-300"}, Placed("P50x50"))
-        Assert.Equal("Pfosten_50", CStr(InModel("AcDbBlockReference").First(Function(b) CStr(b.Name) = "P50x50").Layer))
+        Assert.Equal("AL_EDGE", CStr(InModel("AcDbBlockReference").First(Function(b) CStr(b.Name) = "P50x50").Layer))
         ' The section line keeps all three points.
         Assert.Equal({-100.0, 500, 0, 300, 450, 0, 700, 500, 0}, CType(InModel("AcDb2dPolyline").Single().Coordinates, Double()))
         Assert.Empty(Host.Errors)

@@ -291,7 +291,7 @@ Public Class CrudTests
             got.SV_French = "S355J2 (FR)"
             Assert.True(m.editddotbParamSubst(got))
             Assert.Equal("S355J2 (FR)", m.searchdotbParamSubst("ParamNr=3 AND ParamValue='S355'").SV_French)
-            Assert.Equal(5, db.MD.getAllParameterSubstitute().Tables(0).Rows.Count)
+            Assert.Equal(2, db.MD.getAllParameterSubstitute().Tables(0).Rows.Count)
         End Using
     End Sub
 

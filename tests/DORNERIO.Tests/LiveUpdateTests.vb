@@ -85,7 +85,7 @@ Public Class LiveUpdateTests
             Assert.Equal(0L, db.Scalar("SELECT COUNT(*) FROM tbParameterDescriptionLang WHERE descriptionIDP IN (5105, 5201)"))
             Assert.Equal(1L, db.Scalar("SELECT COUNT(*) FROM tbDrawingParameters WHERE DrawingParametersIDP=1201"))
             ' Everything else stays.
-            Assert.Equal(8L, db.Scalar("SELECT COUNT(*) FROM tbDrawingLibrary"))
+            Assert.Equal(10L, db.Scalar("SELECT COUNT(*) FROM tbDrawingLibrary"))
             Assert.Equal(3L, db.Scalar("SELECT COUNT(*) FROM [2|21D]"))
             Assert.Empty(db.Dialogs)
         End Using

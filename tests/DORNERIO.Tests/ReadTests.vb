@@ -19,8 +19,8 @@ Public Class ReadTests
         Using db As New DbLIM(type)
             ' Categories that hold undeleted drawings, by name (category 4 has none).
             Dim cats As DataTable = db.MD.CategoryManager.getAllCategory_PDTreeview().Tables(0)
-            Assert.Equal({"Aluminiumprofile", "Stahlprofile", "System"}, Column(cats, "CategoryName"))
-            Assert.Equal({"3", "2", "1"}, Column(cats, "CategoryIDP"))
+            Assert.Equal({"Aluminiumprofile", "Rahmenprofile", "Stahlprofile", "System"}, Column(cats, "CategoryName"))
+            Assert.Equal({"3", "47", "2", "1"}, Column(cats, "CategoryIDP"))
 
             ' Subcategories as clsFrame/frmLib ask for them: by name, or by id.
             Dim byName As DataTable = db.MD.SubCategoryManager.getAlldoSubCategorys("*", "CategoryIDF=2 AND Deleted=0", SubOrder.Name).Tables(0)
@@ -33,7 +33,7 @@ Public Class ReadTests
             Dim drawings As DataTable = list.Tables("DrawingList")
             Assert.Equal({"HEA100.dwg", "HEA120.dwg"}, Column(drawings, "NameOfDrawing"))
             Assert.Equal("Breitflanschträger HEA 120", drawings.Rows(1)("German"))
-            Assert.Equal(114.0, CDbl(drawings.Rows(1)("Param4")))
+            Assert.Equal(114.0, CDbl(drawings.Rows(1)("Param5")))
             Assert.Equal({"101", "102", "104"}, Column(list.Tables("DWG"), "DrawingID"))
             Assert.Contains("DWG HEA120.dwg", Text(list.Tables("DWG").Rows(1)(3)))
             Assert.Equal({"12", "12"}, Column(list.Tables("PDF"), "PageNumber"))
@@ -46,14 +46,14 @@ Public Class ReadTests
             Assert.Equal("I-Träger IPE 100", one.Tables("DrawingList").Rows(0)("German"))
             Assert.Contains("DWG IPE100.dwg", Text(one.Tables(1).Rows(0)(3)))
             Dim named As DataSet = db.MD.DrawingLIBManager.getDrawingList_PD("HEA120.dwg")
-            Assert.Equal("HEA", named.Tables("DrawingList").Rows(0)("Param1"))
+            Assert.Equal("ST", named.Tables("DrawingList").Rows(0)("Param1"))
             Assert.Contains("DWG HEA120.dwg", Text(named.Tables(1).Rows(0)(3)))
 
             ' Parameter names per language and the substitutes, as clsSection looks them up.
             Dim languages As DataTable = db.MD.ParameterLanguageManager.getParameterLanguageList().Tables(0)
-            Assert.Equal("Größe", languages.Select("ParamNr=2")(0)("German"))
+            Assert.Equal("Linientyp", languages.Select("ParamNr=2")(0)("German"))
             Dim substitutes As DataTable = db.MD.getAllParameterSubstitute().Tables(0)
-            Assert.Equal("HE-A", substitutes.Select("ParamNr=1 AND ParamValue='HEA'")(0)("SubValue"))
+            Assert.Equal("EDGE", substitutes.Select("ParamNr=2 AND ParamValue='1'")(0)("SubValue"))
         End Using
     End Sub
 

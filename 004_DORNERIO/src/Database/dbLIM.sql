@@ -20,6 +20,8 @@ INSERT INTO tbCategory VALUES (1, 'System', 'interne Vorlagen', NULL, 0, 1, '202
 INSERT INTO tbCategory VALUES (2, 'Stahlprofile', 'warmgewalzte Profile', NULL, 0, 1, '2024-01-15 00:00:00');
 INSERT INTO tbCategory VALUES (3, 'Aluminiumprofile', 'Fassadenprofile', NULL, 0, 1, '2024-02-01 00:00:00');
 INSERT INTO tbCategory VALUES (4, 'Schrauben', 'ohne Zeichnungen', NULL, 0, 1, '2024-02-01 00:00:00');
+-- The frame designer's default category and system (clsFrame: Category 47, SubCategory 1144).
+INSERT INTO tbCategory VALUES (47, 'Rahmenprofile', 'Rahmendesigner', NULL, 0, 1, '2024-02-15 00:00:00');
 
 CREATE TABLE tbCategory_PDF (CategoryIDF int, PDFFileName text(255));
 INSERT INTO tbCategory_PDF VALUES (2, 'Stahlbau.pdf');
@@ -34,6 +36,7 @@ INSERT INTO tbSubCategory VALUES (23, 'Winkel', 'gleichschenklig', 2, 0, 0, 1, '
 INSERT INTO tbSubCategory VALUES (30, 'Fassade', '', 3, 0, 0, 1, '2024-02-01 00:00:00');
 INSERT INTO tbSubCategory VALUES (31, 'Pfosten', '', 3, 30, 0, 1, '2024-02-01 00:00:00');
 INSERT INTO tbSubCategory VALUES (40, 'Sechskant', '', 4, 0, 0, 1, '2024-02-01 00:00:00');
+INSERT INTO tbSubCategory VALUES (1144, 'Rahmen 50', 'Bautiefe 50', 47, 0, 0, 1, '2024-02-15 00:00:00');
 
 CREATE TABLE tbDrawingLibrary (DrawingIDP int PRIMARY KEY, CategoryIDF int, SubCategoryIDF int, NameOfDrawing text(255),
     Remarks text(255), DrawingSize int, Deleted tinyint DEFAULT 0, Published tinyint DEFAULT 0, sortorder float, Extra1 text(255),
@@ -46,24 +49,30 @@ INSERT INTO tbDrawingLibrary VALUES (104, 2, 21, 'HEA140.dwg', 'zurückgezogen',
 INSERT INTO tbDrawingLibrary VALUES (105, 2, 23, 'L50x5.dwg', 'noch nicht freigegeben', 18, 0, 0, 10500, '', '', '2024-01-20 00:00:00');
 INSERT INTO tbDrawingLibrary VALUES (201, 3, 31, 'P50x50.dwg', '', 19, 0, 1, 20100, '', '', '2024-02-01 00:00:00');
 INSERT INTO tbDrawingLibrary VALUES (202, 3, 31, 'RR60x40.dwg', '', 19, 0, 1, 20200, '', '', '2024-02-01 00:00:00');
+INSERT INTO tbDrawingLibrary VALUES (203, 47, 1144, 'RP50x60.dwg', '', 19, 0, 1, 20300, '', '', '2024-02-15 00:00:00');
+INSERT INTO tbDrawingLibrary VALUES (204, 47, 1144, 'RP50x80.dwg', '', 19, 0, 1, 20400, '', '', '2024-02-15 00:00:00');
 
--- Param1 type, Param2 size, Param3 material, Param4..7 height/width/web/flange, Param8 standard,
--- Param9/10 notes, Param11..20 further values, Param21/22 texts.
+-- The profiles' parameters as the plug-in reads them (profile designer, frame, glazing, section): Param1 material
+-- code (the layers <Param1>_EDGE, <Param1>_CENT ...), 2 line type (tbParamSubst: 1 = EDGE), 3 designation,
+-- 4 width, 5 height, 6 weight kg/m, 7 Ix cm4, 8 the section's type code, 10 flange or wall thickness (text, read
+-- with the German decimal comma; the glazing's profile top), 11 web thickness, 12 radius, 13 surface,
+-- 14..16 W1..W3, 17/18 tab depth left/right (the glazing's rebate width), 19/20 glass engagement left/right,
+-- 21 form (I beam, L angle, R rectangular tube; empty = VKT).
 CREATE TABLE tbDrawingParameters (DrawingParametersIDP int PRIMARY KEY, DrawingLibraryIDF int, Param1 text(50),
     Param2 float, Param3 text(50), Param4 real, Param5 real, Param6 real, Param7 real, Param8 text(50),
     Param9 text(50), Param10 text(50), Param11 float, Param12 float, Param13 float, Param14 float,
     Param15 float, Param16 float, Param17 float, Param18 float, Param19 float, Param20 float,
     Param21 text(50), Param22 text(50), LastUpdateDate datetime);
 INSERT INTO tbDrawingParameters VALUES (1001, 1, 'Rahmen', 3, '', 297, 420, 0, 0, 'DIN 476', '', '', 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, '', '', '2024-01-10 00:00:00');
-INSERT INTO tbDrawingParameters VALUES (1101, 101, 'HEA', 100, 'S235', 96, 100, 5, 8, 'DIN 1025-3', '', '', 16.7, 21.2, 0, 0, 0, 0, 0, 0, 0, 0, '', '', '2024-01-15 00:00:00');
-INSERT INTO tbDrawingParameters VALUES (1102, 102, 'HEA', 120, 'S235', 114, 120, 5, 8, 'DIN 1025-3', '', '', 19.9, 25.3, 0, 0, 0, 0, 0, 0, 0, 0, '', '', '2024-01-15 00:00:00');
-INSERT INTO tbDrawingParameters VALUES (1103, 103, 'IPE', 100, 'S235', 100, 55, 4.1, 5.7, 'DIN 1025-5', '', '', 8.1, 10.3, 0, 0, 0, 0, 0, 0, 0, 0, '', '', '2024-01-16 00:00:00');
-INSERT INTO tbDrawingParameters VALUES (1104, 104, 'HEA', 140, 'S235', 133, 140, 5.5, 8.5, 'DIN 1025-3', '', '', 24.7, 31.4, 0, 0, 0, 0, 0, 0, 0, 0, '', '', '2024-01-17 00:00:00');
-INSERT INTO tbDrawingParameters VALUES (1105, 105, 'L', 50, 'S235', 50, 50, 5, 5, 'DIN EN 10056', '', '', 3.77, 4.8, 0, 0, 0, 0, 0, 0, 0, 0, '', '', '2024-01-20 00:00:00');
-INSERT INTO tbDrawingParameters VALUES (1201, 201, 'Pfosten', 50, 'EN AW-6060', 50, 50, 2, 2, '', '', '', 1.2, 0, 0, 0, 0, 0, 0, 0, 0, 0, '', '', '2024-02-01 00:00:00');
--- As the profile designer reads them: Param1 material, 2 line type, 3 name, 4 width, 5 height, 6 weight,
--- 10 wall/flange, 11 web, 12 radius, 21 form (R = rectangular tube).
+INSERT INTO tbDrawingParameters VALUES (1101, 101, 'ST', 1, 'HEA 100', 100, 96, 16.7, 349.2, '', '', '8', 5, 12, 0, 0, 0, 0, 0, 0, 0, 0, 'I', '', '2024-01-15 00:00:00');
+INSERT INTO tbDrawingParameters VALUES (1102, 102, 'ST', 1, 'HEA 120', 120, 114, 19.9, 606.2, '', '', '8', 5, 12, 0, 0, 0, 0, 0, 0, 0, 0, 'I', '', '2024-01-15 00:00:00');
+INSERT INTO tbDrawingParameters VALUES (1103, 103, 'ST', 1, 'IPE 100', 55, 100, 8.1, 171, '', '', '5,7', 4.1, 7, 0, 0, 0, 0, 0, 0, 0, 0, 'I', '', '2024-01-16 00:00:00');
+INSERT INTO tbDrawingParameters VALUES (1104, 104, 'ST', 1, 'HEA 140', 140, 133, 24.7, 1033, '', '', '8,5', 5.5, 12, 0, 0, 0, 0, 0, 0, 0, 0, 'I', '', '2024-01-17 00:00:00');
+INSERT INTO tbDrawingParameters VALUES (1105, 105, 'ST', 1, 'L 50x5', 50, 50, 3.77, 10.96, '', '', '5', 5, 7, 0, 0, 0, 0, 0, 0, 0, 0, 'L', '', '2024-01-20 00:00:00');
+INSERT INTO tbDrawingParameters VALUES (1201, 201, 'AL', 1, 'Pfosten 50x50x2', 50, 50, 1.2, 0, '', '', '2', 2, 0, 0, 0, 0, 0, 0, 0, 0, 0, 'R', '', '2024-02-01 00:00:00');
 INSERT INTO tbDrawingParameters VALUES (1202, 202, 'AL', 1, 'Rechteckrohr 60x40x2', 60, 40, 1.2, 0, '', '', '2', 2, 0, 0, 0, 0, 0, 0, 0, 0, 0, 'R', '', '2024-02-01 00:00:00');
+INSERT INTO tbDrawingParameters VALUES (1203, 203, 'AL', 1, 'Rahmenprofil 50x60x2', 50, 60, 1.14, 0, '', '', '2', 2, 0, 0, 0, 0, 0, 0, 0, 0, 0, 'R', '', '2024-02-15 00:00:00');
+INSERT INTO tbDrawingParameters VALUES (1204, 204, 'AL', 1, 'Rahmenprofil 50x80x2', 50, 80, 1.36, 0, '', '', '2', 2, 0, 0, 0, 0, 0, 0, 0, 0, 0, 'R', '', '2024-02-15 00:00:00');
 
 CREATE TABLE tbParameterDescriptionLang (descriptionIDP int PRIMARY KEY, drawingparameterIDF int, German text(255),
     English text(255), French text(255), Italian text(255), LastUpdateDate datetime);
@@ -75,6 +84,8 @@ INSERT INTO tbParameterDescriptionLang VALUES (5104, 1104, 'Breitflanschträger 
 INSERT INTO tbParameterDescriptionLang VALUES (5105, 1105, 'Winkel L 50x5', 'Angle L 50x5', 'Cornière L 50x5', 'Angolare L 50x5', '2024-01-20 00:00:00');
 INSERT INTO tbParameterDescriptionLang VALUES (5201, 1201, 'Fassadenpfosten 50x50', 'Mullion 50x50', 'Montant 50x50', 'Montante 50x50', '2024-02-01 00:00:00');
 INSERT INTO tbParameterDescriptionLang VALUES (5202, 1202, 'Rechteckrohr 60x40x2', 'Rectangular tube 60x40x2', 'Tube rectangulaire 60x40x2', 'Tubo rettangolare 60x40x2', '2024-02-01 00:00:00');
+INSERT INTO tbParameterDescriptionLang VALUES (5203, 1203, 'Rahmenprofil 50x60x2', 'Frame profile 50x60x2', 'Profilé de cadre 50x60x2', 'Profilo telaio 50x60x2', '2024-02-15 00:00:00');
+INSERT INTO tbParameterDescriptionLang VALUES (5204, 1204, 'Rahmenprofil 50x80x2', 'Frame profile 50x80x2', 'Profilé de cadre 50x80x2', 'Profilo telaio 50x80x2', '2024-02-15 00:00:00');
 
 CREATE TABLE tbDrawingLibrary_PDF (DrawingLibraryPDFIDP int PRIMARY KEY, DrawingLibraryIDF int, PDFFileName text(255),
     PageNumber smallint, BookMark text(255), Folder text(255), LastUpdateDate datetime);
@@ -88,19 +99,16 @@ INSERT INTO tbPDFAlias VALUES (1, 'Stahlbau.pdf', 'Stahlbau-Katalog', '2023-11-3
 
 CREATE TABLE tbParamSubst (ParamNr smallint, ParamValue text(255), SubValue text(255), SV_German text(255),
     SV_French text(255), SV_Italian text(255), LastUpdateDate datetime, PRIMARY KEY (ParamNr, ParamValue, SubValue));
-INSERT INTO tbParamSubst VALUES (1, 'HEA', 'HE-A', 'HE-A', 'HE-A', 'HE-A', '2024-01-15 00:00:00');
-INSERT INTO tbParamSubst VALUES (1, 'IPE', 'I-PE', 'I-PE', 'I-PE', 'I-PE', '2024-01-15 00:00:00');
-INSERT INTO tbParamSubst VALUES (3, 'S235', 'S235JR', 'S235JR', 'S235JR', 'S235JR', '2024-01-15 00:00:00');
 -- The profile designer's line type (Param2) 1: the material's edge layer (<Param1>_EDGE).
 INSERT INTO tbParamSubst VALUES (2, '1', 'EDGE', 'EDGE', 'EDGE', 'EDGE', '2024-02-01 00:00:00');
 
 CREATE TABLE tbParamLanguage (ParamNr smallint PRIMARY KEY, German text(255), English text(255), French text(255),
     Italian text(255));
-INSERT INTO tbParamLanguage VALUES (1, 'Typ', 'Type', 'Type', 'Tipo');
-INSERT INTO tbParamLanguage VALUES (2, 'Größe', 'Size', 'Taille', 'Misura');
-INSERT INTO tbParamLanguage VALUES (3, 'Werkstoff', 'Material', 'Matériau', 'Materiale');
-INSERT INTO tbParamLanguage VALUES (4, 'Höhe', 'Height', 'Hauteur', 'Altezza');
-INSERT INTO tbParamLanguage VALUES (5, 'Breite', 'Width', 'Largeur', 'Larghezza');
+INSERT INTO tbParamLanguage VALUES (1, 'Material', 'Material', 'Matériau', 'Materiale');
+INSERT INTO tbParamLanguage VALUES (2, 'Linientyp', 'Line type', 'Type de ligne', 'Tipo di linea');
+INSERT INTO tbParamLanguage VALUES (3, 'Bezeichnung', 'Designation', 'Désignation', 'Designazione');
+INSERT INTO tbParamLanguage VALUES (4, 'Breite', 'Width', 'Largeur', 'Larghezza');
+INSERT INTO tbParamLanguage VALUES (5, 'Höhe', 'Height', 'Hauteur', 'Altezza');
 
 CREATE TABLE tbSupplierExclusion (FirstThreeNumbers int, SupplierNumbers text(255), LastUpdateDate datetime);
 INSERT INTO tbSupplierExclusion VALUES (105, '101;102', '2024-01-15 00:00:00');
@@ -160,3 +168,12 @@ INSERT INTO [3|31D] VALUES (202, 3, 31, CAST('ZWCAD-STANDIN-DRAWING 1
 # DWG RR60x40.dwg: Rechteckrohr 60 x 40 x 2 (stand-in drawing data)
 Polyline	layer=0	closed=1	vertices=0,0;60,0;60,40;0,40
 Polyline	layer=0	closed=1	vertices=2,2;58,2;58,38;2,38' AS BLOB));
+CREATE TABLE [47|1144D] (DrawingID int, CategoryID int, SubCategoryID int, BinaryDrawingDWG image);
+INSERT INTO [47|1144D] VALUES (203, 47, 1144, CAST('ZWCAD-STANDIN-DRAWING 1
+# DWG RP50x60.dwg: Rahmenprofil 50 x 60 x 2 (stand-in drawing data)
+Polyline	layer=0	closed=1	vertices=0,0;50,0;50,60;0,60
+Polyline	layer=0	closed=1	vertices=2,2;48,2;48,58;2,58' AS BLOB));
+INSERT INTO [47|1144D] VALUES (204, 47, 1144, CAST('ZWCAD-STANDIN-DRAWING 1
+# DWG RP50x80.dwg: Rahmenprofil 50 x 80 x 2 (stand-in drawing data)
+Polyline	layer=0	closed=1	vertices=0,0;50,0;50,80;0,80
+Polyline	layer=0	closed=1	vertices=2,2;48,2;48,78;2,78' AS BLOB));
