@@ -149,6 +149,37 @@ Err_Handler: '
 
 
     Function deletedotbDrawingLibrary_PDF(a_lng_DrawingLibraryPDFIDP As Integer) As Boolean
+        On Error GoTo Err_Handler
+
+        Dim l_str_Delete As String = "Delete from tbDrawingLibrary_PDF Where DrawingLibraryPDFIDP = @DrawingLibraryPDFIDP"
+        Dim l_lng_Transaction As Long
+        Dim l_cmd_OLEDBCommand As System.Data.OleDb.OleDbCommand
+        Dim l_cmd_SQLCommand As SqlClient.SqlCommand
+
+        Select Case DATABASE_NAME
+            Case DATABASENAME.mdbUserDatabase
+                l_lng_Transaction = OleDb.generalOLEDB.BeginTransaction
+                l_cmd_OLEDBCommand = New System.Data.OleDb.OleDbCommand(l_str_Delete, OleDb.generalOLEDB.m_cn_OLEDBConnection, OleDb.generalOLEDB.m_trn_Transaction)
+                l_cmd_OLEDBCommand.Parameters.AddWithValue("@DrawingLibraryPDFIDP", a_lng_DrawingLibraryPDFIDP)
+                l_cmd_OLEDBCommand.ExecuteNonQuery()
+                OleDb.generalOLEDB.CommitTransaction(l_lng_Transaction)
+            Case DATABASENAME.sqlUserDatabase
+                l_lng_Transaction = SQL.generalSQL.BeginTransaction
+                l_cmd_SQLCommand = New SqlClient.SqlCommand(l_str_Delete, SQL.generalSQL.m_cn_SQLConnection, SQL.generalSQL.m_trn_Transaction)
+                l_cmd_SQLCommand.Parameters.AddWithValue("@DrawingLibraryPDFIDP", a_lng_DrawingLibraryPDFIDP)
+                l_cmd_SQLCommand.ExecuteNonQuery()
+                SQL.generalSQL.CommitTransaction(l_lng_Transaction)
+        End Select
+        Return True
+Err_Handler:
+        Select Case DATABASE_NAME
+            Case DATABASENAME.mdbUserDatabase
+                If l_lng_Transaction > 0 Then Call OleDb.generalOLEDB.RollBackTransaction(l_lng_Transaction)
+            Case DATABASENAME.sqlUserDatabase
+                If l_lng_Transaction > 0 Then Call SQL.generalSQL.RollBackTransaction(l_lng_Transaction)
+        End Select
+        deletedotbDrawingLibrary_PDF = False
+        Err.Raise(Err.Number, "tbDrawingLibrary_PDF", Err.Description)
     End Function
 
     'This function allocate memory for the object.

@@ -247,6 +247,36 @@ ErrorHandler:
         Err.Raise(Err.Number, "tbPDFAlias", Err.Description)
     End Function
     Public Function deletedotbPDFAlias(ByVal a_lng_PDFAliasIDP As Integer) As Boolean
+        On Error GoTo ErrorHandler
+        Dim l_str_SQL As String = "Delete from tbPDFAlias Where PDFAliasIDP = @PDFAliasIDP"
+        Dim l_Transaction As Long
+        Dim l_cmmd_oledb_Command As System.Data.OleDb.OleDbCommand
+        Dim l_cmmd_SQL_Command As SqlClient.SqlCommand
+
+        Select Case DATABASE_NAME
+            Case enm_AdminConfig_OLEDB
+                l_Transaction = OleDb.generalOLEDB.BeginTransaction
+                l_cmmd_oledb_Command = New System.Data.OleDb.OleDbCommand(l_str_SQL, OleDb.generalOLEDB.m_cn_OLEDBConnection, OleDb.generalOLEDB.m_trn_Transaction)
+                l_cmmd_oledb_Command.Parameters.AddWithValue("@PDFAliasIDP", a_lng_PDFAliasIDP)
+                l_cmmd_oledb_Command.ExecuteNonQuery()
+                OleDb.generalOLEDB.CommitTransaction(l_Transaction)
+            Case enm_AdminConfig_SQL
+                l_Transaction = SQL.generalSQL.BeginTransaction
+                l_cmmd_SQL_Command = New SqlClient.SqlCommand(l_str_SQL, SQL.generalSQL.m_cn_SQLConnection, SQL.generalSQL.m_trn_Transaction)
+                l_cmmd_SQL_Command.Parameters.AddWithValue("@PDFAliasIDP", a_lng_PDFAliasIDP)
+                l_cmmd_SQL_Command.ExecuteNonQuery()
+                SQL.generalSQL.CommitTransaction(l_Transaction)
+        End Select
+        Return True
+ErrorHandler:
+        Select Case DATABASE_NAME
+            Case enm_AdminConfig_OLEDB
+                If l_Transaction > 0 Then OleDb.generalOLEDB.RollBackTransaction(l_Transaction)
+            Case enm_AdminConfig_SQL
+                If l_Transaction > 0 Then SQL.generalSQL.RollBackTransaction(l_Transaction)
+        End Select
+        deletedotbPDFAlias = False
+        Err.Raise(Err.Number, "tbPDFAlias", Err.Description)
     End Function
     Public Function getNewdotbPDFAlias() As dotbPDFAlias
         getNewdotbPDFAlias = New dotbPDFAlias

@@ -337,7 +337,37 @@ errHandler:
         Err.Raise(Err.Number, "tbParamSubst", Err.Description)
     End Function
     Public Function deletedotbParamSubst(ByVal a_lng_ParamNr As Short) As Boolean
+        On Error GoTo errHandler
 
+        Dim lng_transactionID As Long
+        Dim strSql As String = "Delete from tbParamSubst Where ParamNr = @ParamNr"
+        Dim cmd_SQLCommand As System.Data.SqlClient.SqlCommand
+        Dim cmd_OLEDBCommand As System.Data.OleDb.OleDbCommand
+
+        Select Case DATABASE_NAME
+            Case general.DATABASENAME.dbOLEDB
+                lng_transactionID = DORNERIO.OleDb.generalOLEDB.BeginTransaction
+                cmd_OLEDBCommand = New System.Data.OleDb.OleDbCommand(strSql, DORNERIO.OleDb.generalOLEDB.m_cn_OLEDBConnection, DORNERIO.OleDb.generalOLEDB.m_trn_Transaction)
+                cmd_OLEDBCommand.Parameters.AddWithValue("@ParamNr", a_lng_ParamNr)
+                cmd_OLEDBCommand.ExecuteNonQuery()
+                DORNERIO.OleDb.generalOLEDB.CommitTransaction(lng_transactionID)
+            Case general.DATABASENAME.dbSQL
+                lng_transactionID = DORNERIO.SQL.generalSQL.BeginTransaction
+                cmd_SQLCommand = New System.Data.SqlClient.SqlCommand(strSql, DORNERIO.SQL.generalSQL.m_cn_SQLConnection, DORNERIO.SQL.generalSQL.m_trn_Transaction)
+                cmd_SQLCommand.Parameters.AddWithValue("@ParamNr", a_lng_ParamNr)
+                cmd_SQLCommand.ExecuteNonQuery()
+                DORNERIO.SQL.generalSQL.CommitTransaction(lng_transactionID)
+        End Select
+        Return True
+errHandler:
+        Select Case DATABASE_NAME
+            Case general.DATABASENAME.dbOLEDB
+                If lng_transactionID > 0 Then DORNERIO.OleDb.generalOLEDB.RollBackTransaction(lng_transactionID)
+            Case general.DATABASENAME.dbSQL
+                If lng_transactionID > 0 Then DORNERIO.SQL.generalSQL.RollBackTransaction(lng_transactionID)
+        End Select
+        deletedotbParamSubst = False
+        Err.Raise(Err.Number, "tbParamSubst", Err.Description)
     End Function
 
 

@@ -182,7 +182,36 @@ ErrorHandler:
 	''' <returns>True for success delete; False if the delete code was not run</returns>
 	''' -----------------------------------------------------------------------------
 	Public Function deletedotbParameterDescriptionLang(ByVal a_lng_descriptionIDP As Int32) As Boolean
+		Dim l_lng_transaction As Long
+		Dim l_str_Command As String = "Delete from tbParameterDescriptionLang Where descriptionIDP = @descriptionIDP"
+		Dim p_OleCommand As OleDbCommand
+		Dim p_SqlCommand As SqlCommand
 
+		On Error GoTo ErrorHandler
+		Select Case DATABASE_NAME
+			Case DATABASENAME.Access
+				l_lng_transaction = OleDb.BeginTransaction()
+				p_OleCommand = New OleDbCommand(l_str_Command, OleDb.m_cn_OLEDBConnection, OleDb.m_trn_Transaction)
+				p_OleCommand.Parameters.AddWithValue("@descriptionIDP", a_lng_descriptionIDP)
+				p_OleCommand.ExecuteNonQuery()
+				OleDb.CommitTransaction(l_lng_transaction)
+			Case DATABASENAME.SQL
+				l_lng_transaction = sql.BeginTransaction()
+				p_SqlCommand = New SqlCommand(l_str_Command, sql.m_cn_SQLConnection, sql.m_trn_Transaction)
+				p_SqlCommand.Parameters.AddWithValue("@descriptionIDP", a_lng_descriptionIDP)
+				p_SqlCommand.ExecuteNonQuery()
+				sql.CommitTransaction(l_lng_transaction)
+		End Select
+		Return True
+ErrorHandler: 
+		Select Case DATABASE_NAME
+			Case DATABASENAME.Access
+				If l_lng_transaction > 0 Then OleDb.RollBackTransaction(l_lng_transaction)
+			Case DATABASENAME.SQL
+				If l_lng_transaction > 0 Then sql.RollBackTransaction(l_lng_transaction)
+		End Select
+		deletedotbParameterDescriptionLang = False
+		Err.Raise(Err.Number, "tbParameterDescriptionLang", Err.Description)
 	End Function
 
 	''' -----------------------------------------------------------------------------

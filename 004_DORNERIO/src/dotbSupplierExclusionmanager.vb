@@ -149,7 +149,37 @@ EditErr:
 
     Public Function deletedotbSupplierExclusion(ByVal a_lng_FirstThreeNumbers As Short) As Boolean
         'Implements the procedure to delete the dotbSupplierExclusion
+        On Error GoTo DeleteErr
 
+        Dim a_lng_TransactionID As Long
+        Dim a_str_SQLString As String = "Delete from tbSupplierExclusion Where FirstThreeNumbers = @FirstThreeNumbers"
+        Dim a_cmm_Delete As OleDbCommand
+        Dim a_cmm_SQLDelete As SqlClient.SqlCommand
+
+        Select Case DATABASE_NAME
+            Case DATABASENAME.OLEDB
+                a_lng_TransactionID = DORNERIO.OleDb.generalOLEDB.BeginTransaction()
+                a_cmm_Delete = New OleDbCommand(a_str_SQLString, m_cn_OLEDBConnection, DORNERIO.OleDb.generalOLEDB.m_trn_Transaction)
+                a_cmm_Delete.Parameters.AddWithValue("@FirstThreeNumbers", a_lng_FirstThreeNumbers)
+                a_cmm_Delete.ExecuteNonQuery()
+                DORNERIO.OleDb.generalOLEDB.CommitTransaction(a_lng_TransactionID)
+            Case DATABASENAME.SQL
+                a_lng_TransactionID = DORNERIO.SQL.generalSQL.BeginTransaction()
+                a_cmm_SQLDelete = New SqlClient.SqlCommand(a_str_SQLString, m_cn_SQLConnection, DORNERIO.SQL.generalSQL.m_trn_Transaction)
+                a_cmm_SQLDelete.Parameters.AddWithValue("@FirstThreeNumbers", a_lng_FirstThreeNumbers)
+                a_cmm_SQLDelete.ExecuteNonQuery()
+                DORNERIO.SQL.generalSQL.CommitTransaction(a_lng_TransactionID)
+        End Select
+        Return True
+DeleteErr:
+        Select Case DATABASE_NAME
+            Case DATABASENAME.OLEDB
+                If a_lng_TransactionID > 0 Then Call DORNERIO.OleDb.generalOLEDB.RollBackTransaction(a_lng_TransactionID)
+            Case DATABASENAME.SQL
+                If a_lng_TransactionID > 0 Then Call DORNERIO.SQL.generalSQL.RollBackTransaction(a_lng_TransactionID)
+        End Select
+        deletedotbSupplierExclusion = False
+        Err.Raise(Err.Number, "tbSupplierExclusion", Err.Description)
     End Function
 
     Public Function getNewdotbSupplierExclusion() As dotbSupplierExclusion

@@ -222,6 +222,10 @@ Public Class CrudTests
             Assert.True(m.editddotbParameterDescriptionLang(got))
             Assert.Equal("Cornière", m.searchdotbParameterDescriptionLang("German='Winkelstahl'").French)
             Assert.Equal(1, m.getAlldotbParameterDescriptionLang("*", "drawingparameterIDF=1105 AND English='Angle'").Tables(0).Rows.Count)
+
+            Assert.True(m.deletedotbParameterDescriptionLang(5106))
+            Assert.Null(m.getdotbParameterDescriptionLang(5106))
+            Assert.NotNull(m.getdotbParameterDescriptionLang(5105))
         End Using
     End Sub
 
@@ -269,6 +273,13 @@ Public Class CrudTests
             Assert.Equal(2, am.searchdotbPDFAlias("AliasName='Aluminium-Katalog'").PDFAliasIDP)
             Dim perCategory As DataTable = am.getAllPDFAlias_CategoryWise(3).Tables(0)
             Assert.Equal({"Alu.pdf", "Aluminium-Katalog"}, {CStr(perCategory.Rows(0)("FileName")), CStr(perCategory.Rows(0)("Alias"))})
+
+            Assert.True(m.deletedotbDrawingLibrary_PDF(id))
+            Assert.Null(m.getdotbDrawingLibrary_PDF(id))
+            Assert.NotNull(m.getdotbDrawingLibrary_PDF(3))
+            Assert.True(am.deletedotbPDFAlias(2))
+            Assert.Null(am.getdotbPDFAlias(2))
+            Assert.NotNull(am.getdotbPDFAlias(1))
         End Using
     End Sub
 
@@ -292,6 +303,11 @@ Public Class CrudTests
             Assert.True(m.editddotbParamSubst(got))
             Assert.Equal("S355J2 (FR)", m.searchdotbParamSubst("ParamNr=3 AND ParamValue='S355'").SV_French)
             Assert.Equal(2, db.MD.getAllParameterSubstitute().Tables(0).Rows.Count)
+
+            ' Deleting by parameter number removes that number's substitutes, the others stay.
+            Assert.True(m.deletedotbParamSubst(3))
+            Assert.Null(m.getdotbParamSubst(3, "S355", "S355J2"))
+            Assert.NotNull(m.getdotbParamSubst(2, "1", "EDGE"))
         End Using
     End Sub
 
@@ -314,6 +330,10 @@ Public Class CrudTests
             Assert.Equal(104, m.searchdotbSupplierExclusion("SupplierNumbers='103;105'").FirstThreeNumbers)
             Assert.Equal(2, m.getAllSupplierExclusion().Tables(0).Rows.Count)
             Assert.Equal(Day, m.getMaxCount_SupplierExclusion())
+
+            Assert.True(m.deletedotbSupplierExclusion(104))
+            Assert.Null(m.getdotbSupplierExclusion(104))
+            Assert.NotNull(m.getdotbSupplierExclusion(105))
         End Using
     End Sub
 
