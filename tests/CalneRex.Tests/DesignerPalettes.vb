@@ -159,33 +159,7 @@ Friend NotInheritable Class DesignerPalettes
     ''' program the refusal starts (TelreVia.exe, waited for); True when it was started.
     ''' </summary>
     Shared Function Refused(action As Action) As Boolean
-        Dim started As Boolean = False
-        Dim stop_ As Boolean = False
-        Dim watcher As New Threading.Thread(Sub()
-                                                Do Until stop_ OrElse started
-                                                    For Each p As Process In Process.GetProcesses()
-                                                        Dim cmd As String = ""
-                                                        Try
-                                                            cmd = File.ReadAllText("/proc/" & p.Id & "/cmdline")
-                                                        Catch ex As Exception
-                                                        End Try
-                                                        If cmd.Contains("TelreVia.exe") AndAlso IsOurs(p.Id) Then
-                                                            p.Kill()
-                                                            started = True
-                                                        End If
-                                                    Next
-                                                    Threading.Thread.Sleep(100)
-                                                Loop
-                                            End Sub)
-        watcher.IsBackground = True
-        watcher.Start()
-        Try
-            action()
-        Finally
-            stop_ = True
-            watcher.Join(5000)
-        End Try
-        Return started
+        Return EndingTelreVia(action)
     End Function
 
     ''' <summary>A process started by this child run (this process among its first ancestors).</summary>
