@@ -15,7 +15,7 @@ Public Class DialogCommandTests
     ''' <summary>What a gated command does behind its licence check: the form (or class) made and translated.</summary>
     Private Shared Function Translated(className As String) As Object
         Dim o As Object = NewOf(className)
-        TranslateAsCommand(o)
+        Translate(o)
         Return o
     End Function
 
@@ -49,14 +49,14 @@ Public Class DialogCommandTests
             tr.Commit()
         End Using
         Dim items As New List(Of String)
-        Dim msgs As List(Of String) = Answering(Sub() Run("MBA_CONVERTUNIT"),
+        Dim msgs As List(Of String) = Answered(Sub() Run("MBA_CONVERTUNIT"),
                                Sub(f)
                                    Assert.Equal("frmConvertUnit", f.GetType().Name)
-                                   items.AddRange(CType(Get_(f, "ComboBoxDestination"), ComboBox).Items.Cast(Of Object)().Select(Function(i) i.ToString()))
-                                   Choose(Get_(f, "ComboBoxCurrent"), "Millimeter")
-                                   Choose(Get_(f, "ComboBoxDestination"), "Meter")
+                                   items.AddRange(CType(Member(f, "ComboBoxDestination"), ComboBox).Items.Cast(Of Object)().Select(Function(i) i.ToString()))
+                                   Choose(Member(f, "ComboBoxCurrent"), "Millimeter")
+                                   Choose(Member(f, "ComboBoxDestination"), "Meter")
                                    f.BeginInvoke(New Action(Sub()
-                                                                CType(Get_(f, "ButtonStart"), Button).PerformClick()
+                                                                CType(Member(f, "ButtonStart"), Button).PerformClick()
                                                                 f.Close()
                                                             End Sub))
                                End Sub, 20)
@@ -122,11 +122,11 @@ Public Class DialogCommandTests
     Private Shared Function Divide(p1 As String, p2 As String, fill As Action(Of Form)) As List(Of String)
         Dim frm As Object = Translated("frmLO1")
         Host.Input = New StringReader(p1 & vbLf & p2 & vbLf)
-        Return Answering(Sub() Call_(frm, "Main"),
+        Return Answered(Sub() CallMember(frm, "Main"),
                          Sub(f)
                              If f.GetType().Name <> "frmLO1" Then Press(f, "OK") : Return
                              fill(f)
-                             f.BeginInvoke(New Action(Sub() CType(Get_(f, "Command1"), Button).PerformClick()))
+                             f.BeginInvoke(New Action(Sub() CType(Member(f, "Command1"), Button).PerformClick()))
                          End Sub, 30)
     End Function
 
@@ -165,17 +165,17 @@ Public Class DialogCommandTests
         Dim preview As New List(Of String)
         Dim seen As List(Of String) = Divide("0,0", "1000,0",
             Sub(f)
-                preview.Add(Get_(f, "Text5").Text)
-                Get_(f, "Text4").Text = "4"
-                Get_(f, "Text2").Text = "100"
-                Get_(f, "Text1").Text = "0"
-                Get_(f, "Text6").Text = "10"
-                CType(Get_(f, "Check1"), CheckBox).Checked = False
-                preview.Add(Get_(f, "Label5").Text)
-                preview.Add(Get_(f, "Text3").Text)
-                preview.Add(CStr(Painted(Get_(f, "ShapeContainer3"), 5, 30).ToArgb() = Color.Red.ToArgb()))
-                preview.Add(CStr(Painted(Get_(f, "ShapeContainer5"), 5, 30).ToArgb() = Color.Red.ToArgb()))
-                preview.Add(CStr(Painted(Get_(f, "ShapeContainer1"), 10, 50).ToArgb() = Color.Yellow.ToArgb()))
+                preview.Add(Member(f, "Text5").Text)
+                Member(f, "Text4").Text = "4"
+                Member(f, "Text2").Text = "100"
+                Member(f, "Text1").Text = "0"
+                Member(f, "Text6").Text = "10"
+                CType(Member(f, "Check1"), CheckBox).Checked = False
+                preview.Add(Member(f, "Label5").Text)
+                preview.Add(Member(f, "Text3").Text)
+                preview.Add(CStr(Painted(Member(f, "ShapeContainer3"), 5, 30).ToArgb() = Color.Red.ToArgb()))
+                preview.Add(CStr(Painted(Member(f, "ShapeContainer5"), 5, 30).ToArgb() = Color.Red.ToArgb()))
+                preview.Add(CStr(Painted(Member(f, "ShapeContainer1"), 10, 50).ToArgb() = Color.Yellow.ToArgb()))
             End Sub)
         Assert.True(seen.Count = 1, String.Join(vbLf, seen))
         Assert.Equal({"1000,000", "4 x 200", "100", "True", "False", "True"}, preview)
@@ -190,11 +190,11 @@ Public Class DialogCommandTests
         ' Slots 8 x 30 turned by 90°, dimensioned: 600 long, margins 100, 2 divisions of 200: 3 slots, 5 dimensions.
         Assert.Empty(Divide("0,500", "600,500",
             Sub(f)
-                Get_(f, "Text4").Text = "2"
-                Get_(f, "Text2").Text = "100"
-                Get_(f, "Text1").Text = "0"
-                CType(Get_(f, "_Option2_1"), RadioButton).Checked = True
-                Assert.True(CType(Get_(f, "_Option1_2"), RadioButton).Checked)
+                Member(f, "Text4").Text = "2"
+                Member(f, "Text2").Text = "100"
+                Member(f, "Text1").Text = "0"
+                CType(Member(f, "_Option2_1"), RadioButton).Checked = True
+                Assert.True(CType(Member(f, "_Option1_2"), RadioButton).Checked)
             End Sub).Skip(1))
         Dim slots As List(Of ZWCAD.ZcadBlockReference) = Inserts("Langloch 8x30")
         Assert.Equal({"100;500", "300;500", "500;500"}, slots.Select(AddressOf Xy))
@@ -203,27 +203,27 @@ Public Class DialogCommandTests
         ' Threaded holes M8 at the divisions of a vertical distance.
         Assert.Empty(Divide("2000,0", "2000,400",
             Sub(f)
-                Get_(f, "Text4").Text = "2"
-                Get_(f, "Text2").Text = "100"
-                Get_(f, "Text1").Text = "0"
-                CType(Get_(f, "Check1"), CheckBox).Checked = False
-                CType(Get_(f, "cmbBorhole"), ComboBox).SelectedItem = "8"
-                Assert.True(CType(Get_(f, "_Option1_1"), RadioButton).Checked)
+                Member(f, "Text4").Text = "2"
+                Member(f, "Text2").Text = "100"
+                Member(f, "Text1").Text = "0"
+                CType(Member(f, "Check1"), CheckBox).Checked = False
+                CType(Member(f, "cmbBorhole"), ComboBox).SelectedItem = "8"
+                Assert.True(CType(Member(f, "_Option1_1"), RadioButton).Checked)
             End Sub).Skip(1))
         Assert.Equal({"2000;100", "2000;200", "2000;300"}, Inserts("Gewinde M8").Select(AddressOf Xy))
         ' A block of the drawing (the centre mark zp), turned by the angle entered.
         AcDoc.ModelSpace.InsertBlock(Pt(-100, -100), IO.Path.Combine(InstallDir, "zp.dwg"), 1, 1, 1, 0)
         Assert.Empty(Divide("0,-500", "300,-500",
             Sub(f)
-                Get_(f, "Text4").Text = "3"
-                Get_(f, "Text2").Text = "0"
-                Get_(f, "Text1").Text = "0"
-                CType(Get_(f, "Check1"), CheckBox).Checked = False
-                CType(Get_(f, "_Option1_3"), RadioButton).Checked = True
-                Dim blocks As ComboBox = CType(Get_(f, "Combo1"), ComboBox)
+                Member(f, "Text4").Text = "3"
+                Member(f, "Text2").Text = "0"
+                Member(f, "Text1").Text = "0"
+                CType(Member(f, "Check1"), CheckBox).Checked = False
+                CType(Member(f, "_Option1_3"), RadioButton).Checked = True
+                Dim blocks As ComboBox = CType(Member(f, "Combo1"), ComboBox)
                 Assert.Contains("zp", blocks.Items.Cast(Of Object)().Select(Function(i) i.ToString()))
                 blocks.SelectedItem = "zp"
-                Get_(f, "txtWinkel").Text = "90"
+                Member(f, "txtWinkel").Text = "90"
             End Sub).Skip(1))
         Dim marks As List(Of ZWCAD.ZcadBlockReference) = Inserts("zp").Skip(1).ToList()
         Assert.Equal({"0;-500", "100;-500", "200;-500", "300;-500"}, marks.Select(AddressOf Xy))
@@ -237,15 +237,15 @@ Public Class DialogCommandTests
         Dim frm As Object = Translated("frmLO1")
         Dim lo As Form = Nothing
         Host.Input = New StringReader("0,0" & vbLf & "1000,0" & vbLf)
-        Dim seen As List(Of String) = Answering(Sub() Call_(frm, "Main"),
+        Dim seen As List(Of String) = Answered(Sub() CallMember(frm, "Main"),
             Sub(f)
                 If f.GetType().Name = "frmLO1" Then
                     lo = f
-                    f.BeginInvoke(New Action(Sub() CType(Get_(f, "Command1"), Button).PerformClick()))
+                    f.BeginInvoke(New Action(Sub() CType(Member(f, "Command1"), Button).PerformClick()))
                 Else
                     Press(f, "OK")
                     ' The dialog is still open after the message: Abbrechen closes it.
-                    lo.BeginInvoke(New Action(Sub() If lo.Visible Then CType(Get_(lo, "Command2"), Button).PerformClick()))
+                    lo.BeginInvoke(New Action(Sub() If lo.Visible Then CType(Member(lo, "Command2"), Button).PerformClick()))
                 End If
             End Sub, 30)
         ' Disposed here: a closed modal dialog left to the finalizer (with its message box as owned form) fails at exit.
@@ -279,31 +279,31 @@ Public Class DialogCommandTests
         Dim an As Form = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType().Name = "frmAN")
         Assert.True(an.Visible)
         Assert.Equal("CALDATEC - AN", an.Text)
-        CType(Get_(an, "ButtonClose"), Button).PerformClick()
+        CType(Member(an, "ButtonClose"), Button).PerformClick()
         Dim fb As Form = CType(Translated("frmFB"), Form)
         fb.Show()
         Assert.Equal("CALDATEC - FB", fb.Text)
-        CType(Get_(fb, "ButtonClose"), Button).PerformClick()
+        CType(Member(fb, "ButtonClose"), Button).PerformClick()
         Application.DoEvents()
         Assert.DoesNotContain(Application.OpenForms.Cast(Of Form)(), Function(f) f.GetType().Name = "frmAN" OrElse f.GetType().Name = "frmFB")
         ' MBA_KO / MBP_KU: marks at floor level, 2800 above and 150 below, reference at y 0 = level 0, in metres.
         Dim marks As ZWCAD.ZcadBlockReference() = {Mark(0, 0), Mark(100, 2800), Mark(200, -150)}
         Dim ko As Form = CType(Translated("frmKOUpdate"), Form)
         ko.Show()
-        Click(Get_(ko, "ButtonUpdate"))
+        Click(Member(ko, "ButtonUpdate"))
         Assert.Equal({"±0.000", "+2.800", "-0.150"}, marks.Select(AddressOf Kote))
-        Assert.Equal("3 Koten aktualisiert", Get_(ko, "LabelResult").Text)
+        Assert.Equal("3 Koten aktualisiert", Member(ko, "LabelResult").Text)
         ' Reference picked at y 2800 = level 3,50, two decimals: the picked marks only.
-        Get_(ko, "TextBoxRefLevel").Text = "3,50"
-        Get_(ko, "TextBoxDecimals").Text = "2"
-        Click(Get_(ko, "ButtonPickRef"), "50,2800")
-        Assert.Equal("2800", Get_(ko, "TextBoxRefY").Text)
-        CType(Get_(ko, "RadioButtonSelection"), RadioButton).Checked = True
-        Click(Get_(ko, "ButtonUpdate"), marks(0).Handle & " " & marks(2).Handle)
+        Member(ko, "TextBoxRefLevel").Text = "3,50"
+        Member(ko, "TextBoxDecimals").Text = "2"
+        Click(Member(ko, "ButtonPickRef"), "50,2800")
+        Assert.Equal("2800", Member(ko, "TextBoxRefY").Text)
+        CType(Member(ko, "RadioButtonSelection"), RadioButton).Checked = True
+        Click(Member(ko, "ButtonUpdate"), marks(0).Handle & " " & marks(2).Handle)
         Assert.Equal({"+0.70", "+2.800", "+0.55"}, marks.Select(AddressOf Kote))
         ' Invalid entries get the form's message and change nothing.
-        Get_(ko, "TextBoxFactor").Text = "x"
-        Assert.Equal({"CALDATEC - Koten aktualisieren / OK / Bitte gültige Zahlen eingeben"}, Answering(Sub() Click(Get_(ko, "ButtonUpdate")), Sub(f) Press(f, "OK")))
+        Member(ko, "TextBoxFactor").Text = "x"
+        Assert.Equal({"CALDATEC - Koten aktualisieren / OK / Bitte gültige Zahlen eingeben"}, Answered(Sub() Click(Member(ko, "ButtonUpdate")), Sub(f) Press(f, "OK")))
         Assert.Equal({"+0.70", "+2.800", "+0.55"}, marks.Select(AddressOf Kote))
         ko.Close()
         Assert.Empty(Host.Errors)
@@ -311,7 +311,7 @@ Public Class DialogCommandTests
 
     ''' <summary>MBA_FU1/2/3 behind their licence check: New basFu, TranslateForm, Main(type).</summary>
     Private Shared Sub CallFu(type As Integer)
-        Call_(Translated("basFu"), "Main", type)
+        CallMember(Translated("basFu"), "Main", type)
     End Sub
 
     Private Shared Function Groups() As List(Of ZWCAD.ZcadGroup)

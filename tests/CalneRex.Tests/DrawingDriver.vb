@@ -5,28 +5,10 @@ Imports ZwSoft.ZwCAD.Geometry
 Imports ZwcadStandin
 
 ''' <summary>
-''' Helpers of the command and palette tests (issues 7 and 8): the plug-in's module methods, a layout viewport,
-''' a block to pick, the message loop, modal dialogs and tool strip clicks as a user makes them.
+''' Helpers of the command and palette tests (issues 7 and 8): a layout viewport, a block to pick, modal dialogs
+''' and tool strip clicks as a user makes them.
 ''' </summary>
 Public MustInherit Class DrawingDriver
-
-    ''' <summary>Calls a method of one of the plug-in's modules (e.g. Common.psdimmake).</summary>
-    Protected Shared Function CallModule(moduleName As String, method As String, ParamArray args As Object()) As Object
-        Dim t As Type = Plugin.GetType("CalneRex." & moduleName, True)
-        Dim types As Type() = args.Select(Function(a) a.GetType()).ToArray()
-        Dim m As MethodInfo = t.GetMethod(method, BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static, Nothing, types, Nothing)
-        If m Is Nothing Then m = t.GetMethod(method, BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static)
-        Dim full As Object() = args
-        If m.GetParameters().Length > args.Length Then
-            full = m.GetParameters().Select(Function(p, i) If(i < args.Length, args(i), p.DefaultValue)).ToArray()
-        End If
-        Return m.Invoke(Nothing, full)
-    End Function
-
-    ''' <summary>A new instance of one of the plug-in's classes (a palette control, a form).</summary>
-    Protected Shared Function NewPluginObject(className As String) As Object
-        Return Activator.CreateInstance(Plugin.GetType("CalneRex." & className, True))
-    End Function
 
     ''' <summary>Switches to Layout1, adds a floating viewport at the scale and makes it active (CVPORT).</summary>
     Protected Shared Function MakeViewport(scale As Double) As ObjectId
@@ -100,16 +82,6 @@ Public MustInherit Class DrawingDriver
         Return com.ModelSpace.InsertBlock(New Double() {x, y, 0}, IO.Path.Combine(InstallDir, "schnittlinie.dwg"), 1, 1, 1, rotation).Handle
     End Function
 
-    ''' <summary>Runs the message loop until the condition holds or the time is up; returns the condition.</summary>
-    Protected Shared Function PumpUntil(condition As Func(Of Boolean), Optional seconds As Double = 60) As Boolean
-        Dim until As Date = Now.AddSeconds(seconds)
-        Do Until condition() OrElse Now > until
-            System.Windows.Forms.Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop
-        Return condition()
-    End Function
-
     ''' <summary>Handles the next modal dialog (message box, input box, file dialog) when it opens, however late:
     ''' the action gets the form.</summary>
     Protected Shared Sub OnNextDialog(action As Action(Of Form))
@@ -129,23 +101,14 @@ Public MustInherit Class DrawingDriver
 
     ''' <summary>Types the text into the dialog's text box and presses its OK button (an input box).</summary>
     Protected Shared Sub AnswerInputBox(f As Form, text As String)
-        Dim box As Control = Descendants(f).First(Function(c) TypeOf c Is TextBox)
+        Dim box As Control = All(f).First(Function(c) TypeOf c Is TextBox)
         box.Text = text
-        CType(Descendants(f).First(Function(c) TypeOf c Is Button AndAlso c.Text = "OK"), Button).PerformClick()
+        CType(All(f).First(Function(c) TypeOf c Is Button AndAlso c.Text = "OK"), Button).PerformClick()
     End Sub
-
-    Protected Shared Function Descendants(c As Control) As IEnumerable(Of Control)
-        Dim all As New List(Of Control)
-        For Each x As Control In c.Controls
-            all.Add(x)
-            all.AddRange(Descendants(x))
-        Next
-        Return all
-    End Function
 
     ''' <summary>The tool strip item of that name somewhere on the control.</summary>
     Protected Shared Function StripItem(owner As Control, name As String) As ToolStripItem
-        Return Descendants(owner).OfType(Of ToolStrip)().SelectMany(Function(s) s.Items.Cast(Of ToolStripItem)()).First(Function(i) i.Name = name)
+        Return All(owner).OfType(Of ToolStrip)().SelectMany(Function(s) s.Items.Cast(Of ToolStripItem)()).First(Function(i) i.Name = name)
     End Function
 
     ''' <summary>A left click on the item as the mouse makes it: move over it, press and release on its strip (raises

@@ -16,19 +16,19 @@ Public Class FrameTests
     Friend Shared Sub ChooseDrawing(f As Form, drawing As String)
         f.BeginInvoke(New Action(
             Sub()
-                Dim tv As TreeView = P.Find(f, "TreeView1")
+                Dim tv As TreeView = Find(f, "TreeView1")
                 For Each folder As TreeNode In tv.Nodes(0).Nodes
                     If folder.Text = drawing Then tv.SelectedNode = folder : Exit For
                     If folder.Nodes.Count = 0 Then tv.SelectedNode = folder
                     Dim n As TreeNode = folder.Nodes.Cast(Of TreeNode)().FirstOrDefault(Function(x) x.Text = drawing)
                     If n IsNot Nothing Then tv.SelectedNode = n : Exit For
                 Next
-                CType(P.Find(f, "OK_Button"), Button).PerformClick()
+                CType(Find(f, "OK_Button"), Button).PerformClick()
             End Sub))
     End Sub
 
     Private Shared Function Click(frame As Object, button As String, Optional drawing As String = "RP50x60") As List(Of String)
-        Return P.Answering(Sub() CType(P.Part(frame, button), Button).PerformClick(), Sub(f) ChooseDrawing(f, drawing))
+        Return P.Answering(Sub() CType(Member(frame, button), Button).PerformClick(), Sub(f) ChooseDrawing(f, drawing))
     End Function
 
     ''' <summary>The block references of model space with the PRF attribute of their TELVOVAN_DEF2 marker.</summary>
@@ -67,44 +67,44 @@ Public Class FrameTests
         Try
             ' Category and system: at first the frame's own (the library's Rahmenprofile / Rahmen 50); another category
             ' lists its systems and is remembered.
-            Dim cat As ComboBox = P.Part(fr, "ComboBox1")
-            Assert.Equal({"Rahmenprofile", "Rahmen 50"}, {cat.Text, CType(P.Part(fr, "ComboBox2"), ComboBox).Text})
+            Dim cat As ComboBox = Member(fr, "ComboBox1")
+            Assert.Equal({"Rahmenprofile", "Rahmen 50"}, {cat.Text, CType(Member(fr, "ComboBox2"), ComboBox).Text})
             cat.SelectedItem = "Stahlprofile"
-            Assert.Equal({"Träger", "Winkel"}, CType(P.Part(fr, "ComboBox2"), ComboBox).Items.Cast(Of Object)().Select(Function(o) CStr(o)).ToArray())
+            Assert.Equal({"Träger", "Winkel"}, CType(Member(fr, "ComboBox2"), ComboBox).Items.Cast(Of Object)().Select(Function(o) CStr(o)).ToArray())
             Assert.Equal("2", Registry.GetValue("HKEY_CURRENT_USER\Software\CALDATEC\Frame", "Category", Nothing))
             cat.SelectedItem = "Aluminiumprofile"
-            Assert.Equal("Fassade", CType(P.Part(fr, "ComboBox2"), ComboBox).Text)
+            Assert.Equal("Fassade", CType(Member(fr, "ComboBox2"), ComboBox).Text)
             ' Size and divisions; the field sizes follow.
-            P.Part(fr, "txtBreite").Text = "1200"
-            P.Part(fr, "txtHoehe").Text = "1500"
-            P.Part(fr, "txtTeilungH").Text = "3"
-            P.Part(fr, "txtTeilungV").Text = "2"
-            Assert.Equal({"400", "750"}, {P.Part(fr, "txtMassH").Text, P.Part(fr, "txtMassV").Text})
+            Member(fr, "txtBreite").Text = "1200"
+            Member(fr, "txtHoehe").Text = "1500"
+            Member(fr, "txtTeilungH").Text = "3"
+            Member(fr, "txtTeilungV").Text = "2"
+            Assert.Equal({"400", "750"}, {Member(fr, "txtMassH").Text, Member(fr, "txtMassV").Text})
             ' Corner and joint types: upper left joined (2), the horizontal bars running through (2).
-            P.Part(fr, "btPic1").PerformClick()
-            P.Part(fr, "btPic5").PerformClick()
-            Assert.Equal({2, 2}, {CInt(P.Part(fr, "OLk")), CInt(P.Part(fr, "MMk"))})
+            Member(fr, "btPic1").PerformClick()
+            Member(fr, "btPic5").PerformClick()
+            Assert.Equal({2, 2}, {CInt(Member(fr, "OLk")), CInt(Member(fr, "MMk"))})
             ' The top profile from the library; the left, right and bottom take it too.
             Assert.Equal({"Bibliothek"}, Click(fr, "btOb", "P50x50").ToArray())
-            Assert.Equal({"P50x50", "P50x50", "P50x50", "P50x50"}, {"txtOb1", "txtLi1", "txtRe1", "txtUn1"}.Select(Function(n) P.Part(fr, n).Text).ToArray())
+            Assert.Equal({"P50x50", "P50x50", "P50x50", "P50x50"}, {"txtOb1", "txtLi1", "txtRe1", "txtUn1"}.Select(Function(n) Member(fr, n).Text).ToArray())
             ' The left profile by picking a library block in the drawing: the library opens on the block's drawing.
-            P.Part(fr, "txtLi1").Text = ""
+            Member(fr, "txtLi1").Text = ""
             Host.Input = New StringReader(picked & vbLf)
             Dim shown As String = Nothing
-            P.Answering(Sub() P.Part(fr, "btLiS").PerformClick(),
+            P.Answering(Sub() Member(fr, "btLiS").PerformClick(),
                         Sub(f)
-                            shown = CType(P.Find(f, "TreeView1"), TreeView).SelectedNode.Text
+                            shown = CType(Find(f, "TreeView1"), TreeView).SelectedNode.Text
                             ChooseDrawing(f, "P50x50")
                         End Sub)
             Assert.Equal("P50x50", shown)
-            Assert.Equal("P50x50", P.Part(fr, "txtLi1").Text)
+            Assert.Equal("P50x50", Member(fr, "txtLi1").Text)
             ' The bars take the top profile; the lower left corner is picked.
-            P.Part(fr, "ButtonCopyP").PerformClick()
+            Member(fr, "ButtonCopyP").PerformClick()
             Host.Input = New StringReader("100,50" & vbLf)
-            P.Part(fr, "btnGetPoint").PerformClick()
-            CType(P.Part(fr, "chkDimensions"), CheckBox).Checked = False
-            Assert.True(P.Part(fr, "btDraw").Enabled)
-            Assert.Empty(P.Answering(Sub() P.Part(fr, "btDraw").PerformClick(), Sub(f) P.Press(f, "OK")))
+            Member(fr, "btnGetPoint").PerformClick()
+            CType(Member(fr, "chkDimensions"), CheckBox).Checked = False
+            Assert.True(Member(fr, "btDraw").Enabled)
+            Assert.Empty(P.Answering(Sub() Member(fr, "btDraw").PerformClick(), Sub(f) P.Press(f, "OK")))
 
             ' The drawing: every side and bar a profile (block with its definition marker) on the material's layer.
             Dim prfs As List(Of Tuple(Of BlockReference, String)) = Profiles().Where(Function(t) t.Item2 <> "").ToList()
@@ -139,10 +139,10 @@ Public Class FrameTests
     Private Shared Function Frame() As Object
         Dim fr As Object = P.Frame()
         Assert.Equal({"Bibliothek"}, Click(fr, "btOb").ToArray())
-        P.Part(fr, "ButtonCopyP").PerformClick()
+        Member(fr, "ButtonCopyP").PerformClick()
         Host.Input = New StringReader("100,50" & vbLf)
-        P.Part(fr, "btnGetPoint").PerformClick()
-        CType(P.Part(fr, "chkDimensions"), CheckBox).Checked = False
+        Member(fr, "btnGetPoint").PerformClick()
+        CType(Member(fr, "chkDimensions"), CheckBox).Checked = False
         Return fr
     End Function
 
@@ -151,11 +151,11 @@ Public Class FrameTests
         If RanInChild(GetType(FrameTests), AddressOf P.Library) Then Return
         Dim fr As Object = Frame()
         Try
-            P.Part(fr, "btPic7").PerformClick()
-            CType(P.Part(fr, "chkKlinkung"), CheckBox).Checked = True
+            Member(fr, "btPic7").PerformClick()
+            CType(Member(fr, "chkKlinkung"), CheckBox).Checked = True
             ' Save: the script and frame file are written and handed to the macro manager (USERS5, USERR1 1.1),
             ' whose command refuses here (no licence).
-            Assert.True(P.Refused(Sub() P.Part(fr, "btnScriptSave").PerformClick()))
+            Assert.True(P.Refused(Sub() Member(fr, "btnScriptSave").PerformClick()))
             Dim scr As String = IO.Path.Combine(IO.Path.GetTempPath(), "AntFrame.scr")
             Assert.Equal(scr, Application.GetSystemVariable("USERS5"))
             Assert.Equal(1.1, CDbl(Application.GetSystemVariable("USERR1")))
@@ -168,20 +168,20 @@ Public Class FrameTests
             Assert.True(File.Exists(xml))
 
             ' Reset, then the frame file handed back (USERR1 1.2, USERS5: as the macro manager sends it).
-            P.Part(fr, "btnReset").PerformClick()
-            Assert.Equal("", P.Part(fr, "txtLi1").Text)
+            Member(fr, "btnReset").PerformClick()
+            Assert.Equal("", Member(fr, "txtLi1").Text)
             Application.SetSystemVariable("USERR1", 1.2)
             Application.SetSystemVariable("USERS5", xml)
             P.Frame()
-            Assert.Equal(xml, P.Part(fr, "txtXmlFile").Text)
-            Assert.Equal({"RP50x60", "RP50x60", "RP50x60", "RP50x60", "RP50x60", "RP50x60"}, {"txtOb1", "txtLi1", "txtRe1", "txtUn1", "txtHo1", "txtVe1"}.Select(Function(n) P.Part(fr, n).Text).ToArray())
-            Assert.Equal({"2", "OR2.bmp"}, {CStr(P.Part(fr, "ORk")), CStr(P.Part(fr, "btPic7").ImageKey)})
-            Assert.True(CType(P.Part(fr, "chkKlinkung"), CheckBox).Checked)
-            Assert.True(P.Part(fr, "btDraw").Enabled)
+            Assert.Equal(xml, Member(fr, "txtXmlFile").Text)
+            Assert.Equal({"RP50x60", "RP50x60", "RP50x60", "RP50x60", "RP50x60", "RP50x60"}, {"txtOb1", "txtLi1", "txtRe1", "txtUn1", "txtHo1", "txtVe1"}.Select(Function(n) Member(fr, n).Text).ToArray())
+            Assert.Equal({"2", "OR2.bmp"}, {CStr(Member(fr, "ORk")), CStr(Member(fr, "btPic7").ImageKey)})
+            Assert.True(CType(Member(fr, "chkKlinkung"), CheckBox).Checked)
+            Assert.True(Member(fr, "btDraw").Enabled)
             Assert.Equal(0.0, CDbl(Application.GetSystemVariable("USERR1")))
 
             ' Get: the macro manager is asked for a frame (XML-send mode, USERR1 1.2).
-            Assert.True(P.Refused(Sub() P.Part(fr, "btnScriptGet").PerformClick()))
+            Assert.True(P.Refused(Sub() Member(fr, "btnScriptGet").PerformClick()))
             Assert.Equal(1.2, CDbl(Application.GetSystemVariable("USERR1")))
             Assert.Empty(Host.Errors)
         Finally
@@ -204,21 +204,21 @@ Public Class FrameTests
         Dim fr As Object = P.Frame()
         Try
             ' Layers tab: the layer of a picked object, its profile from the library.
-            CType(P.Part(fr, "TabControl1"), TabControl).SelectedIndex = 1
+            CType(Member(fr, "TabControl1"), TabControl).SelectedIndex = 1
             Host.Input = New StringReader(b1.Handle & vbLf)
-            P.Part(fr, "ButtonLay1").PerformClick()
-            Assert.Equal("RAHMEN", P.Part(fr, "TextBoxLay1").Text)
+            Member(fr, "ButtonLay1").PerformClick()
+            Assert.Equal("RAHMEN", Member(fr, "TextBoxLay1").Text)
             Assert.Equal({"Bibliothek"}, Click(fr, "bt1").ToArray())
-            Assert.Equal("RP50x60", P.Part(fr, "txt1").Text)
-            Assert.True(P.Part(fr, "txt2").Enabled)
+            Assert.Equal("RP50x60", Member(fr, "txt1").Text)
+            Assert.True(Member(fr, "txt2").Enabled)
             ' Delete in a profile field empties it (txt1..txt6 KeyDown).
-            Dim txt2 As TextBox = P.Part(fr, "txt2")
+            Dim txt2 As TextBox = Member(fr, "txt2")
             txt2.Text = "x"
-            P.Calls(txt2, "OnKeyDown", New KeyEventArgs(Keys.Delete))
+            CallMember(txt2, "OnKeyDown", New KeyEventArgs(Keys.Delete))
             Assert.Equal("", txt2.Text)
             ' Draw on the layers tab: a profile along every selected polyline of that layer.
             Host.Input = New StringReader("ALL" & vbLf)
-            Assert.Empty(P.Answering(Sub() P.Part(fr, "btDraw").PerformClick(), Sub(f) P.Press(f, "OK")))
+            Assert.Empty(P.Answering(Sub() Member(fr, "btDraw").PerformClick(), Sub(f) P.Press(f, "OK")))
             Dim prfs As List(Of Tuple(Of BlockReference, String)) = Profiles().Where(Function(t) t.Item2 = "RP50x60").ToList()
             Assert.Equal(2, prfs.Count)
             ' Along each polyline from its start: the horizontal one at 0°, the vertical one at 90°; the polyline on
@@ -229,13 +229,13 @@ Public Class FrameTests
             ' distance, gives corner, width and height.
             Run("p_lay")
             Run("-LAYER", "S", "0", "")
-            CType(P.Part(fr, "TabControl1"), TabControl).SelectedIndex = 0
+            CType(Member(fr, "TabControl1"), TabControl).SelectedIndex = 0
             Host.Input = New StringReader("5500,400" & vbLf)
-            Assert.Empty(P.Answering(Sub() P.Part(fr, "btnGetPoint2").PerformClick(), Sub(f) P.Press(f, "OK")))
-            Assert.Equal({"1", "1", "1", "0"}, {"txtTeilungH", "txtTeilungV", "txtPoint2", "txtPoint1"}.Select(Function(n) P.Part(fr, n).Text).ToArray())
+            Assert.Empty(P.Answering(Sub() Member(fr, "btnGetPoint2").PerformClick(), Sub(f) P.Press(f, "OK")))
+            Assert.Equal({"1", "1", "1", "0"}, {"txtTeilungH", "txtTeilungV", "txtPoint2", "txtPoint1"}.Select(Function(n) Member(fr, n).Text).ToArray())
             ' The offset copy is larger (a positive offset distance), its lower left corner the frame's corner.
-            Assert.Equal({"30", "1060", "860"}, {"txtOffset", "txtBreite", "txtHoehe"}.Select(Function(n) P.Part(fr, n).Text).ToArray())
-            Dim corner As Object() = P.Part(fr, "P1")
+            Assert.Equal({"30", "1060", "860"}, {"txtOffset", "txtBreite", "txtHoehe"}.Select(Function(n) Member(fr, n).Text).ToArray())
+            Dim corner As Object() = Member(fr, "P1")
             Assert.Equal({4970.0, -30.0}, {CDbl(corner(0)), CDbl(corner(1))})
             Assert.Empty(Host.Errors)
         Finally

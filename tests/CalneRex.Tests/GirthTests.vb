@@ -50,7 +50,7 @@ Public Class GirthTests
     End Function
 
     Private Shared Function Items(ctl As Object) As Dictionary(Of String, String)
-        Return CType(Get_(ctl, "ListView1"), ListView).Items.Cast(Of ListViewItem)().ToDictionary(Function(i) CStr(i.Tag), Function(i) i.SubItems(1).Text)
+        Return CType(Member(ctl, "ListView1"), ListView).Items.Cast(Of ListViewItem)().ToDictionary(Function(i) CStr(i.Tag), Function(i) i.SubItems(1).Text)
     End Function
 
     <Fact>
@@ -59,23 +59,23 @@ Public Class GirthTests
         Dim ctl As Object = OpenGirth()
         ' The template was copied to the installation's file and the methods listed.
         Assert.True(File.Exists(GirthFile))
-        Dim grid As DataGridView = CType(Get_(ctl, "DataGridViewMethods"), DataGridView)
+        Dim grid As DataGridView = CType(Member(ctl, "DataGridViewMethods"), DataGridView)
         Assert.Equal(3, grid.Rows.Cast(Of DataGridViewRow)().Count(Function(r) Not r.IsNewRow))
-        Assert.True(CType(Get_(ctl, "ToolStripButtonSelect"), ToolStripButton).Enabled)
+        Assert.True(CType(Member(ctl, "ToolStripButtonSelect"), ToolStripButton).Enabled)
         ' An L-shaped sheet of 1,5 mm, inner radius 2: legs 50 and 40, 1000 long.
         SheetBlock("BL1_1-1", New Double() {100, 100, 0}, 1000, 50, "2;0,50;0,0;0,0;40,0", "150,150;0,0", "200", "ST_EDGE")
-        Click(Get_(ctl, "ToolStripButtonSelect"), "100,120")
-        Assert.True(CType(Get_(ctl, "ButtonDraw"), Button).Enabled, Get_(ctl, "LabelInfotext").Text)
+        Click(Member(ctl, "ToolStripButtonSelect"), "100,120")
+        Assert.True(CType(Member(ctl, "ButtonDraw"), Button).Enabled, Member(ctl, "LabelInfotext").Text)
         Dim info As Dictionary(Of String, String) = Items(ctl)
         Assert.Equal("Blech BL1_1-1", info("PRF"))
         Assert.Equal("ST_EDGE", info("MAT"))
         Assert.Equal("1,5", info("BLTH"))
         Assert.Equal("2", info("RAD"))
         ' The methods of the sheet's material are offered.
-        Assert.Equal("ST*", Get_(ctl, "TextBoxFilter").Text)
+        Assert.Equal("ST*", Member(ctl, "TextBoxFilter").Text)
         Assert.Equal(2, grid.Rows.Count)
         ' Method 1 (K-factor 0,4 at 90°): 50 + (2 + 0,4 x 1,5) x pi/2 + 40.
-        Assert.Empty(Answering(Sub() Click(Get_(ctl, "ButtonDraw"), "0,0"), Sub(f) f.Close(), 20))
+        Assert.Empty(Answered(Sub() Click(Member(ctl, "ButtonDraw"), "0,0"), Sub(f) f.Close(), 20))
         Dim girth As ZWCAD.ZcadBlockReference = Entities("AcDbBlockReference").Cast(Of ZWCAD.ZcadBlockReference)().Single(Function(r) r.Name.StartsWith("SGIR"))
         Assert.Equal("ST_EDGE", girth.Layer)
         Dim atts As Dictionary(Of String, String) = CType(girth.GetAttributes(), Object()).ToDictionary(Function(a) CStr(a.TagString), Function(a) CStr(a.TextString))
@@ -105,37 +105,37 @@ Public Class GirthTests
     Public Sub Girth_PolylineOnWrongLayer_EmptyPick_ScaledBlock_ThicknessWithoutValues_AxisOnDef_GetTheirMessages()
         If RanInChild(GetType(GirthTests), AddressOf Installed) Then Return
         Dim ctl As Object = OpenGirth()
-        Dim note As Label = CType(Get_(ctl, "LabelInfotext"), Label)
-        Dim draw As Button = CType(Get_(ctl, "ButtonDraw"), Button)
+        Dim note As Label = CType(Member(ctl, "LabelInfotext"), Label)
+        Dim draw As Button = CType(Member(ctl, "ButtonDraw"), Button)
         ' A closed polyline of its own (not a sheet of the sheet tool): no valid object.
         AcDoc.ModelSpace.AddLightWeightPolyline(New Double() {0, 0, 100, 0, 100, 50, 0, 50}).Closed = True
-        Click(Get_(ctl, "ToolStripButtonSelect"), "50,0")
+        Click(Member(ctl, "ToolStripButtonSelect"), "50,0")
         Assert.Equal("Kein gültiges Objekt gewählt", note.Text)
-        Assert.Equal("Kein Objekt ausgewählt", CType(Get_(ctl, "ToolStripStatusLabelObjects"), ToolStripStatusLabel).Text)
+        Assert.Equal("Kein Objekt ausgewählt", CType(Member(ctl, "ToolStripStatusLabelObjects"), ToolStripStatusLabel).Text)
         Assert.False(draw.Enabled)
         ' Nothing picked (Enter).
-        Click(Get_(ctl, "ButtonCloseNote"))
-        Click(Get_(ctl, "ToolStripButtonSelect"), "")
+        Click(Member(ctl, "ButtonCloseNote"))
+        Click(Member(ctl, "ToolStripButtonSelect"), "")
         Assert.Equal("Kein gültiges Objekt gewählt", note.Text)
         ' A sheet stretched unevenly is refused with its message.
         Dim sheet As ZWCAD.ZcadBlockReference = SheetBlock("BL2_1-1", New Double() {0, 500, 0}, 1000, 50, "2;0,50;0,0;0,0;40,0", "150,150;0,0", "200", "ST_EDGE")
         sheet.XScaleFactor = 2
         Assert.Equal({"CALDATEC - Abwicklung / OK / Ungleichmässig skalierter Block ist nicht zulässig!"},
-                     Answering(Sub() Click(Get_(ctl, "ToolStripButtonSelect"), "0,520"), Sub(f) Press(f, "OK")))
+                     Answered(Sub() Click(Member(ctl, "ToolStripButtonSelect"), "0,520"), Sub(f) Press(f, "OK")))
         Assert.False(draw.Enabled)
         ' A 3 mm sheet: the table has no value for it; Draw says so and draws nothing.
         SheetBlock("BL3_1-1", New Double() {0, 1000, 0}, 1000, 50, "2;0,50;0,0;0,0;40,0", "300,300;0,0", "200", "ST_EDGE")
-        Click(Get_(ctl, "ToolStripButtonSelect"), "0,1020")
+        Click(Member(ctl, "ToolStripButtonSelect"), "0,1020")
         Assert.True(draw.Enabled)
         Dim before As Integer = AcDoc.ModelSpace.Count
         Assert.Equal({"CALDATEC - Abwicklung / OK / Fehler beim Laden der Daten"},
-                     Answering(Sub() Click(draw, "0,0"), Sub(f) Press(f, "OK")))
+                     Answered(Sub() Click(draw, "0,0"), Sub(f) Press(f, "OK")))
         Assert.Equal(before, AcDoc.ModelSpace.Count)
         ' A sheet whose axis lies on TELVOVAN_DEF only: its length is used with a warning, the pattern is drawn.
         SheetBlock("BL4_1-1", New Double() {0, 1500, 0}, 800, 50, "2;0,50;0,0;0,0;40,0", "150,150;0,0", "200", "ST_EDGE", "TELVOVAN_DEF")
-        Click(Get_(ctl, "ToolStripButtonSelect"), "0,1520")
+        Click(Member(ctl, "ToolStripButtonSelect"), "0,1520")
         Assert.Equal({"CALDATEC - Abwicklung / OK / Achtung: Objekt ist unvollständig, bitte Länge kontrollieren"},
-                     Answering(Sub() Click(draw, "0,0"), Sub(f) Press(f, "OK")))
+                     Answered(Sub() Click(draw, "0,0"), Sub(f) Press(f, "OK")))
         Dim girth As ZWCAD.ZcadBlockReference = Entities("AcDbBlockReference").Cast(Of ZWCAD.ZcadBlockReference)().Single(Function(r) r.Name.StartsWith("SGIR"))
         Assert.Contains(CType(girth.GetAttributes(), Object()), Function(a) CStr(a.TagString) = "BREITE" AndAlso CStr(a.TextString) = "800")
         Assert.Empty(Host.Errors)
@@ -149,21 +149,21 @@ Public Class GirthTests
                                             End Sub) Then Return
         Dim shown As New List(Of String)
         Dim table As Form = Nothing
-        Dim msgs As List(Of String) = Answering(
+        Dim msgs As List(Of String) = Answered(
             Sub() Run("MBA_GirthTable"),
             Sub(f)
                 If f.GetType().Name <> "frmGirthTable" Then Press(f, "Yes", "Ja") : Return
                 table = f
-                Dim methods As DataGridView = CType(Get_(f, "DataGridViewMethods"), DataGridView)
-                Dim values As DataGridView = CType(Get_(f, "DataGridViewValues"), DataGridView)
+                Dim methods As DataGridView = CType(Member(f, "DataGridViewMethods"), DataGridView)
+                Dim values As DataGridView = CType(Member(f, "DataGridViewValues"), DataGridView)
                 ' Method 2: its values only, with its type's picture.
                 methods.CurrentCell = methods.Rows(1).Cells(1)
                 shown.Add(String.Join(";", values.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) CStr(r.Cells("MethodID").Value))))
-                shown.Add(CStr(CType(Get_(f, "PanelHelp"), Panel).BackgroundImage IsNot Nothing))
+                shown.Add(CStr(CType(Member(f, "PanelHelp"), Panel).BackgroundImage IsNot Nothing))
                 ' Method 3 deleted with its values; closing asks to save.
                 methods.ClearSelection()
                 methods.Rows(2).Selected = True
-                CType(Get_(f, "ToolStripButtonDelete"), ToolStripButton).PerformClick()
+                CType(Member(f, "ToolStripButtonDelete"), ToolStripButton).PerformClick()
                 f.BeginInvoke(New Action(AddressOf f.Close))
             End Sub)
         ' Disposed here: a closed modal dialog left to the finalizer (with its message box as owned form) fails at exit.

@@ -13,7 +13,7 @@ Public Class GlassRailingTests
     End Function
 
     Private Shared Function Splits(ctl As Object) As String()
-        Return CType(Get_(ctl, "ComboBox2"), ComboBox).Items.Cast(Of Object)().Select(Function(i) i.ToString()).ToArray()
+        Return CType(Member(ctl, "ComboBox2"), ComboBox).Items.Cast(Of Object)().Select(Function(i) i.ToString()).ToArray()
     End Function
 
     <Fact>
@@ -21,12 +21,12 @@ Public Class GlassRailingTests
         If RanInChild(GetType(GlassRailingTests)) Then Return
         Dim ctl As Object = OpenRailing()
         ' A glass type of the data set is chosen.
-        Dim glass As ComboBox = CType(Get_(ctl, "cmbGlasSelection"), ComboBox)
+        Dim glass As ComboBox = CType(Member(ctl, "cmbGlasSelection"), ComboBox)
         Assert.NotEmpty(glass.Items)
         ' A run of 5000 from 0,0 along +X; panes 1200 wide, gaps 10, 1000 high, 100 set in: distributed, 5 x 992.
-        Click(Get_(ctl, "ToolStripButtonNew"), "0,0", "5000,0")
+        Click(Member(ctl, "ToolStripButtonNew"), "0,0", "5000,0")
         Assert.Equal({"5 x 992"}, Splits(ctl))
-        Dim draw As Button = CType(Get_(ctl, "ButtonDraw"), Button)
+        Dim draw As Button = CType(Member(ctl, "ButtonDraw"), Button)
         Assert.True(draw.Enabled)
         Dim before As List(Of ZWCAD.ZcadEntity) = AcDoc.ModelSpace.Cast(Of ZWCAD.ZcadEntity)().ToList()
         Click(draw)
@@ -52,8 +52,8 @@ Public Class GlassRailingTests
     Public Sub GlassRailing_RestLeftRightOrBoth_SecondOptionWithOnePaneLess_InvalidEntryAndNoPoints()
         If RanInChild(GetType(GlassRailingTests)) Then Return
         Dim ctl As Object = OpenRailing()
-        Click(Get_(ctl, "ToolStripButtonNew"), "0,0", "5000,0")
-        Dim method As ComboBox = CType(Get_(ctl, "ComboBox1"), ComboBox)
+        Click(Member(ctl, "ToolStripButtonNew"), "0,0", "5000,0")
+        Dim method As ComboBox = CType(Member(ctl, "ComboBox1"), ComboBox)
         method.SelectedIndex = 1
         Assert.Equal({"160 + 4 x 1200"}, Splits(ctl))
         method.SelectedIndex = 2
@@ -61,19 +61,19 @@ Public Class GlassRailingTests
         ' Rests on both sides narrower than a pane: the split with one full pane less comes first.
         method.SelectedIndex = 3
         Assert.Equal({"680 + 3 x 1200 + 680", "75 + 4 x 1200 + 75"}, Splits(ctl))
-        Assert.True(CType(Get_(ctl, "ButtonDraw"), Button).Enabled)
+        Assert.True(CType(Member(ctl, "ButtonDraw"), Button).Enabled)
         ' Panes narrower than a tenth of their height (H + X) cannot be drawn.
-        CType(Get_(ctl, "ComboBox2"), ComboBox).SelectedIndex = 1
-        Assert.False(CType(Get_(ctl, "ButtonDraw"), Button).Enabled)
+        CType(Member(ctl, "ComboBox2"), ComboBox).SelectedIndex = 1
+        Assert.False(CType(Member(ctl, "ButtonDraw"), Button).Enabled)
         ' A non-numeric entry becomes 0 when the box is left: no rest on the left, no gap.
-        Dim gap As TextBox = CType(Get_(ctl, "TextBox3"), TextBox)
+        Dim gap As TextBox = CType(Member(ctl, "TextBox3"), TextBox)
         gap.Text = "x"
-        Call_(ctl, "TextBox1_TextChanged", gap, EventArgs.Empty)
+        CallMember(ctl, "TextBox1_TextChanged", gap, EventArgs.Empty)
         Assert.Equal("0", gap.Text)
         method.SelectedIndex = 0
         Assert.Equal({"5 x 1000"}, Splits(ctl))
         ' No points picked (Enter): nothing to divide.
-        Click(Get_(ctl, "ToolStripButtonNew"), "")
+        Click(Member(ctl, "ToolStripButtonNew"), "")
         Assert.Empty(Splits(ctl))
         Assert.Empty(Host.Errors)
     End Sub

@@ -23,7 +23,7 @@ Public Class GlazingTests
     End Sub
 
     Private Shared Function Nmr(g As Object, name As String) As NumericUpDown
-        Return CType(P.Part(g, name), NumericUpDown)
+        Return CType(Member(g, name), NumericUpDown)
     End Function
 
     ''' <summary>The closed polylines on a layer, as "xmin,ymin-xmax,ymax" (their extents), sorted.</summary>
@@ -67,31 +67,31 @@ Public Class GlazingTests
         Dim g As Object = P.Glazing()
         Try
             ' The glass of the first start: category, glass, its panes and gaps (the data holds tenths).
-            Assert.Equal({"Isolierglas", "Iso-Klar  4/16/4 Float", "24"}, {P.Part(g, "cmbGlasCategory").Text, P.Part(g, "cmbGlasSelection").Text, P.Part(g, "txtTotal").Text})
+            Assert.Equal({"Isolierglas", "Iso-Klar  4/16/4 Float", "24"}, {Member(g, "cmbGlasCategory").Text, Member(g, "cmbGlasSelection").Text, Member(g, "txtTotal").Text})
             Assert.Equal({4D, 16D, 4D, 0D}, {Nmr(g, "nmrAussen").Value, Nmr(g, "nmrLZR1").Value, Nmr(g, "nmrInnen1").Value, Nmr(g, "nmrLZR2").Value})
             Assert.False(Nmr(g, "nmrInnen2").Enabled)
-            CType(P.Part(g, "cmbGlasCategory"), ComboBox).SelectedItem = "Einfachglas"
-            Assert.Equal({"Float 6", "VSG 8.4"}, CType(P.Part(g, "cmbGlasSelection"), ComboBox).Items.Cast(Of Object)().Select(Function(o) CStr(o)).ToArray())
-            CType(P.Part(g, "cmbGlasCategory"), ComboBox).SelectedItem = "Isolierglas"
-            CType(P.Part(g, "cmbGlasSelection"), ComboBox).SelectedItem = "Iso-Klar  4/16/4 Float"
+            CType(Member(g, "cmbGlasCategory"), ComboBox).SelectedItem = "Einfachglas"
+            Assert.Equal({"Float 6", "VSG 8.4"}, CType(Member(g, "cmbGlasSelection"), ComboBox).Items.Cast(Of Object)().Select(Function(o) CStr(o)).ToArray())
+            CType(Member(g, "cmbGlasCategory"), ComboBox).SelectedItem = "Isolierglas"
+            CType(Member(g, "cmbGlasSelection"), ComboBox).SelectedItem = "Iso-Klar  4/16/4 Float"
             ' The live total; a second gap opens the third pane, a gap of 0 closes the panes after it.
             Nmr(g, "nmrLZR2").Value = 12
             Assert.True(Nmr(g, "nmrInnen2").Enabled)
             Nmr(g, "nmrInnen2").Value = 6
-            Assert.Equal("42", P.Part(g, "txtTotal").Text)
+            Assert.Equal("42", Member(g, "txtTotal").Text)
             Nmr(g, "nmrLZR2").Value = 0
-            Assert.Equal({"24", "0", "False"}, {P.Part(g, "txtTotal").Text, CStr(Nmr(g, "nmrInnen2").Value), CStr(Nmr(g, "nmrInnen2").Enabled)})
+            Assert.Equal({"24", "0", "False"}, {Member(g, "txtTotal").Text, CStr(Nmr(g, "nmrInnen2").Value), CStr(Nmr(g, "nmrInnen2").Enabled)})
 
             ' Between profiles: pick the left and the right one; the rebate comes from the left profile's library data.
-            CType(P.Part(g, "rdbProfile"), RadioButton).Checked = True
-            Assert.True(P.Part(g, "grpProfile").Visible)
+            CType(Member(g, "rdbProfile"), RadioButton).Checked = True
+            Assert.True(Member(g, "grpProfile").Visible)
             Host.Input = New StringReader(left & vbLf)
-            P.Part(g, "btnProfLinks").PerformClick()
+            Member(g, "btnProfLinks").PerformClick()
             Host.Input = New StringReader(right & vbLf)
-            P.Part(g, "btnProfRecht").PerformClick()
+            Member(g, "btnProfRecht").PerformClick()
             ' Height 50 (P50x50's Param5), top 2 (Param10), rebate 50 - 2 - seals 3 and 5 - glass 24 = 16.
-            Assert.Equal({"50", "2", "16", "3", "5"}, {"TextBox3", "txtprofhoheC", "txtGlasfalzleiste", "txtAussendichtung", "txtInnendichtung"}.Select(Function(n) P.Part(g, n).Text).ToArray())
-            Assert.Empty(P.Answering(Sub() P.Part(g, "btnOK").PerformClick(), Sub(f) P.Press(f, "OK")))
+            Assert.Equal({"50", "2", "16", "3", "5"}, {"TextBox3", "txtprofhoheC", "txtGlasfalzleiste", "txtAussendichtung", "txtInnendichtung"}.Select(Function(n) Member(g, n).Text).ToArray())
+            Assert.Empty(P.Answering(Sub() Member(g, "btnOK").PerformClick(), Sub(f) P.Press(f, "OK")))
 
             ' The section: two panes of 4 with 16 between them, reaching 14 into each profile, starting 5 (top 2 +
             ' outer seal 3) above the profiles' base; the rebates of the left profile's material at both ends.
@@ -117,41 +117,41 @@ Public Class GlazingTests
         Dim g As Object = P.Glazing()
         Try
             ' Point mode (the first start's choice): two points, the glass 14 beyond each and 5 above them.
-            Assert.True(CType(P.Part(g, "rdbPunk"), RadioButton).Checked)
+            Assert.True(CType(Member(g, "rdbPunk"), RadioButton).Checked)
             Host.Input = New StringReader("100,100" & vbLf & "900,100" & vbLf)
-            Assert.Empty(P.Answering(Sub() P.Part(g, "btnPunkt").PerformClick(), Sub(f) P.Press(f, "OK")))
+            Assert.Empty(P.Answering(Sub() Member(g, "btnPunkt").PerformClick(), Sub(f) P.Press(f, "OK")))
             Assert.Equal({"86,105-914,109", "86,125-914,129"}, Outlines("GL_CONT"))
 
             ' Own glass types (category "Eigen"): new, named, saved into the glass data.
-            Dim cat As ComboBox = P.Part(g, "cmbGlasCategory")
-            Dim sel As ComboBox = P.Part(g, "cmbGlasSelection")
+            Dim cat As ComboBox = Member(g, "cmbGlasCategory")
+            Dim sel As ComboBox = Member(g, "cmbGlasSelection")
             cat.SelectedItem = "Eigen"
-            P.Part(g, "btnNew").PerformClick()
-            Assert.Equal({"Abbruch", "Speichern"}, {P.Part(g, "btnNew").Text, P.Part(g, "btnSave").Text})
+            Member(g, "btnNew").PerformClick()
+            Assert.Equal({"Abbruch", "Speichern"}, {Member(g, "btnNew").Text, Member(g, "btnSave").Text})
             sel.Text = "Eigenglas 6/14/6"
             Nmr(g, "nmrAussen").Value = 6
             Nmr(g, "nmrLZR1").Value = 14
             Nmr(g, "nmrInnen1").Value = 6
-            P.Part(g, "btnSave").PerformClick()
+            Member(g, "btnSave").PerformClick()
             Dim ds As New DataSet()
             ds.ReadXml(GlassFile)
             Dim own As DataRow = Assert.Single(ds.Tables("GLS_Eigen").Rows.Cast(Of DataRow)())
             Assert.Equal({"Eigenglas 6/14/6", "60", "140", "60"}, {"Bez", "S1_Staerke", "Z1_Staerke", "S2_Staerke"}.Select(Function(c) CStr(own(c))).ToArray())
-            Assert.Equal({"Neu", "Eigenglas 6/14/6"}, {P.Part(g, "btnNew").Text, sel.Text})
+            Assert.Equal({"Neu", "Eigenglas 6/14/6"}, {Member(g, "btnNew").Text, sel.Text})
             ' A second new one with the same name is refused.
-            P.Part(g, "btnNew").PerformClick()
+            Member(g, "btnNew").PerformClick()
             sel.Text = "Eigenglas 6/14/6"
-            Dim said As List(Of String) = P.Answering(Sub() P.Part(g, "btnSave").PerformClick(), Sub(f) P.Press(f, "OK"))
+            Dim said As List(Of String) = P.Answering(Sub() Member(g, "btnSave").PerformClick(), Sub(f) P.Press(f, "OK"))
             Assert.Equal({"Dieser Name wird bereits verwendet, bitte eine andere Bezeichnung eingeben. Der Eintrag wurde nicht gespeichert."}, said.ToArray())
             ' Undo: leaving the new entry without saving.
             sel.Text = ""
-            P.Part(g, "btnNew").PerformClick()
-            Assert.Equal("Neu", P.Part(g, "btnNew").Text)
+            Member(g, "btnNew").PerformClick()
+            Assert.Equal("Neu", Member(g, "btnNew").Text)
             ' An own glass is deleted with the same button.
             cat.SelectedItem = "Isolierglas"
             cat.SelectedItem = "Eigen"
-            Assert.Equal("Löschen", P.Part(g, "btnSave").Text)
-            P.Part(g, "btnSave").PerformClick()
+            Assert.Equal("Löschen", Member(g, "btnSave").Text)
+            Member(g, "btnSave").PerformClick()
             ds = New DataSet()
             ds.ReadXml(GlassFile)
             Assert.Empty(ds.Tables("GLS_Eigen").Rows)

@@ -65,17 +65,7 @@ Public Class LabelsTests
 
     ''' <summary>The palette as MBA_OBJNAME builds it behind its licence check (level 2).</summary>
     Private Shared Function OpenLabels() As Object
-        Dim ctl As Object = NewOf("clsObjName")
-        ctl.cev = ModuleField("Common", "ce")
-        Translate(ctl)
-        Dim ps As New PaletteSet("Beschriften", "MBA_OBJNAME", New Guid("e8855010-337d-41c0-b0a1-936b851650f8"))
-        SetModuleField("basInit", "psObjname", ps)
-        SetModuleField("basInit", "myCtrlObjname", ctl)
-        ps.MinimumSize = New Size(360, 400)
-        ctl.Dock = DockStyle.None
-        ps.Add("Beschriften", CType(ctl, Control))
-        ps.Visible = True
-        Return ctl
+        Return OpenPalette("clsObjName", "Beschriften", "MBA_OBJNAME", "e8855010-337d-41c0-b0a1-936b851650f8", "psObjname", "myCtrlObjname", New Size(360, 400))
     End Function
 
     Private Shared Function Shown(ctl As Object) As Dictionary(Of String, String)

@@ -64,12 +64,12 @@ Public Class MacrosTests
     End Function
 
     Private Shared Function Item(m As Object, text As String) As ListViewItem
-        Return CType(P.Part(m, "ListView"), ListView).Items.Cast(Of ListViewItem)().First(Function(i) i.Text = text)
+        Return CType(Member(m, "ListView"), ListView).Items.Cast(Of ListViewItem)().First(Function(i) i.Text = text)
     End Function
 
     ''' <summary>Selects one list item as a click does.</summary>
     Private Shared Sub SelectItem(m As Object, text As String)
-        Dim lv As ListView = P.Part(m, "ListView")
+        Dim lv As ListView = Member(m, "ListView")
         lv.SelectedItems.Clear()
         Item(m, text).Selected = True
     End Sub
@@ -100,15 +100,15 @@ Public Class MacrosTests
     Shared Sub ChooseInLibrary(f As Form, folder As String, drawing As String, ParamArray toggles As String())
         f.BeginInvoke(New Action(
             Sub()
-                Dim tv As TreeView = P.Find(f, "TreeView1")
+                Dim tv As TreeView = Find(f, "TreeView1")
                 Dim dir As TreeNode = tv.Nodes(0).Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = folder)
                 tv.SelectedNode = dir
                 tv.SelectedNode = dir.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = drawing)
                 For Each t As String In toggles
-                    Dim c As CheckBox = P.Find(f, t)
+                    Dim c As CheckBox = Find(f, t)
                     c.Checked = Not c.Checked
                 Next
-                CType(P.Find(f, "OK_Button"), Button).PerformClick()
+                CType(Find(f, "OK_Button"), Button).PerformClick()
             End Sub))
     End Sub
 
@@ -129,7 +129,7 @@ Public Class MacrosTests
 
         Dim m As Object = P.Macros()
         Try
-            Dim tv As TreeView = P.Part(m, "TreeView")
+            Dim tv As TreeView = Member(m, "TreeView")
             Dim root As TreeNode = tv.Nodes(0)
             Assert.Equal("CALDATEC-MBA Makro-Manager", root.Text)
             Dim riegel As TreeNode = Node(Node(Node(root, "Fassade"), "Pfosten"), "Riegel")
@@ -140,23 +140,23 @@ Public Class MacrosTests
             Assert.Equal("hard driveLocked", Node(root, "Werksnormen").ImageKey)
             Assert.Equal("ClosedFolderLocked", Node(Node(root, "Werksnormen"), "Stahl").ImageKey)
             ' The list: the selected folder's macros only, with their headers and type icons.
-            Dim lv As ListView = P.Part(m, "ListView")
+            Dim lv As ListView = Member(m, "ListView")
             Assert.Equal({"Name", "Beschreibung", "ID", "Datum"}, lv.Columns.Cast(Of ColumnHeader)().Select(Function(c) c.Text).ToArray())
             Assert.Equal({"Achsen.scr", "Riegel 60"}, lv.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).OrderBy(Function(t) t).ToArray())
             Assert.Equal("Ico_Scr", Item(m, "Achsen.scr").ImageKey)
             Assert.Equal("Lim2Locked", Item(m, "Riegel 60").ImageKey)
             Assert.Equal({"Achsen zeichnen", "1"}, {Item(m, "Achsen.scr").SubItems(1).Text, Item(m, "Achsen.scr").SubItems(2).Text})
             ' The library's category and system from the registry (dbLIM).
-            Assert.Equal("Aluminiumprofile", CType(P.Part(m, "ComboBox1"), ComboBox).Text)
-            Assert.Equal("Fassade", CType(P.Part(m, "ComboBox2"), ComboBox).Text)
+            Assert.Equal("Aluminiumprofile", CType(Member(m, "ComboBox1"), ComboBox).Text)
+            Assert.Equal("Fassade", CType(Member(m, "ComboBox2"), ComboBox).Text)
             ' Selecting a macro shows it; a locked one cannot be edited, a script has no profile rows to copy.
             SelectItem(m, "Riegel 60")
-            Assert.Equal("Riegel mit Deckel", CType(P.Part(m, "txtBBezeichnung"), TextBox).Text)
-            Assert.False(CType(P.Part(m, "txtBDatei"), TextBox).Enabled)
-            Assert.False(CType(P.Part(m, "DataGridView1"), DataGridView).Enabled)
+            Assert.Equal("Riegel mit Deckel", CType(Member(m, "txtBBezeichnung"), TextBox).Text)
+            Assert.False(CType(Member(m, "txtBDatei"), TextBox).Enabled)
+            Assert.False(CType(Member(m, "DataGridView1"), DataGridView).Enabled)
             SelectItem(m, "Achsen.scr")
-            Assert.True(CType(P.Part(m, "txtBDatei"), TextBox).Enabled)
-            Assert.False(CType(P.Part(m, "btnCopyMacro"), ToolStripButton).Enabled)
+            Assert.True(CType(Member(m, "txtBDatei"), TextBox).Enabled)
+            Assert.False(CType(Member(m, "btnCopyMacro"), ToolStripButton).Enabled)
             Assert.Equal(XmlFile, Registry.GetValue("HKEY_CURRENT_USER\Software\CALDATEC\Macros", "xmlpath", Nothing))
             Assert.Empty(Host.Errors)
         Finally
@@ -188,13 +188,13 @@ Public Class MacrosTests
             Dim said As New List(Of String)
             ' A script runs in the drawing (SCRIPT).
             SelectItem(m, "Layer.scr")
-            said.AddRange(P.Answering(Sub() P.Part(m, "btnExecute").PerformClick(), Sub(f) P.Press(f, "OK")))
+            said.AddRange(P.Answering(Sub() Member(m, "btnExecute").PerformClick(), Sub(f) P.Press(f, "OK")))
             Assert.NotNull(Layer("MAKRO1"))
             Assert.Equal("XREF", CurrentLayer(), StringComparer.OrdinalIgnoreCase)
             ' A profile combination: its script inserts the drawings at the picked point.
             SelectItem(m, "Riegel")
             Host.Input = New StringReader("100,50" & vbLf)
-            said.AddRange(P.Answering(Sub() P.Part(m, "btnExecute").PerformClick(), Sub(f) P.Press(f, "OK")))
+            said.AddRange(P.Answering(Sub() Member(m, "btnExecute").PerformClick(), Sub(f) P.Press(f, "OK")))
             Dim script As String() = File.ReadAllLines(IO.Path.Combine(IO.Path.GetTempPath(), "AntMacro.scr"))
             Assert.Equal(2, script.Count(Function(l) l.StartsWith("_-Insert ")))
             Dim inserts As New List(Of BlockReference)
@@ -215,7 +215,7 @@ Public Class MacrosTests
             Assert.True(File.Exists(IO.Path.Combine(IO.Path.GetTempPath(), "RR60x40.dwg")))
             ' A LISP file is loaded ((load ...): the stand-in has no LISP interpreter and reports it).
             SelectItem(m, "Hilfe.lsp")
-            said.AddRange(P.Answering(Sub() P.Part(m, "btnExecute").PerformClick(), Sub(f) P.Press(f, "OK")))
+            said.AddRange(P.Answering(Sub() Member(m, "btnExecute").PerformClick(), Sub(f) P.Press(f, "OK")))
             Assert.Contains("(load """ & MacroFolder & "1Hilfe.lsp"")", Host.NotAvailable)
             Assert.Empty(said)
             Assert.Empty(Host.Errors)
@@ -230,33 +230,33 @@ Public Class MacrosTests
         Shipped().WriteXml(XmlFile, XmlWriteMode.WriteSchema)
         Dim m As Object = P.Macros()
         Try
-            Dim tv As TreeView = P.Part(m, "TreeView")
-            Dim lv As ListView = P.Part(m, "ListView")
+            Dim tv As TreeView = Member(m, "TreeView")
+            Dim lv As ListView = Member(m, "ListView")
             Dim said As List(Of String) = P.Answering(
                 Sub()
                     tv.SelectedNode = tv.Nodes(0)
-                    P.Part(m, "btnNewCategory").PerformClick()
+                    Member(m, "btnNewCategory").PerformClick()
                     Dim cat As TreeNode = tv.SelectedNode
                     Assert.Equal("Neuer Ordner", cat.Text)
                     ' A name with "." is refused and the label opens again.
                     TypeLabel(tv, cat, "Fassade.1")
                     TypeLabel(tv, cat, "Fassade")
                     Assert.Equal("Fassade", cat.Text)
-                    P.Part(m, "btnNewFolder").PerformClick()
+                    Member(m, "btnNewFolder").PerformClick()
                     Dim folder As TreeNode = tv.SelectedNode
                     Assert.Same(cat, folder.Parent)
                     TypeLabel(tv, folder, "Pfosten")
-                    P.Part(m, "btnNewMacro").PerformClick()
-                    P.Part(m, "btnCreateDoc").PerformClick()
+                    Member(m, "btnNewMacro").PerformClick()
+                    Member(m, "btnCreateDoc").PerformClick()
                     SelectItem(m, "Profilkombination")
-                    P.Part(m, "btnCopyMacro").PerformClick()
+                    Member(m, "btnCopyMacro").PerformClick()
                     Assert.Equal(3, lv.Items.Count)
                     SelectItem(m, "Kopie von Profilkombination")
-                    P.Part(m, "btnDelete").PerformClick()
+                    Member(m, "btnDelete").PerformClick()
                 End Sub,
                 Sub(f)
                     If f.GetType().Name = "frmNewFile" Then
-                        CType(P.Find(f, "TextBox1"), TextBox).Text = "Achsen"
+                        CType(Find(f, "TextBox1"), TextBox).Text = "Achsen"
                         P.Press(f, "OK")
                     Else
                         P.Press(f, "Yes", "OK")
@@ -283,7 +283,7 @@ Public Class MacrosTests
             Dim said2 As List(Of String) = P.Answering(
                 Sub()
                     tv.SelectedNode = Node(tv.Nodes(0), "Fassade")
-                    CType(P.Part(m, "mnuDelete"), ToolStripMenuItem).PerformClick()
+                    CType(Member(m, "mnuDelete"), ToolStripMenuItem).PerformClick()
                 End Sub,
                 Sub(f) P.Press(f, "Yes"))
             Assert.Equal({"Soll der Ordner mit allen Unterordnern und Makros gelöscht werden?"}, said2.ToArray())
@@ -303,7 +303,7 @@ Public Class MacrosTests
         Dim m As Object = WithMacro()
         Try
             ' The library of the registry's category and system; rotated (CheckBox1) and mirrored (CheckBox2).
-            Dim said As List(Of String) = P.Answering(Sub() P.Part(m, "btnGridviewAdd").PerformClick(),
+            Dim said As List(Of String) = P.Answering(Sub() Member(m, "btnGridviewAdd").PerformClick(),
                                                       Sub(f) ChooseInLibrary(f, "Pfosten", "RR60x40", "CheckBox1", "CheckBox2"))
             Assert.Equal({"Bibliothek"}, said.ToArray())
             Dim prf As DataRow = Assert.Single(Saved().Tables("tbProfile").Rows.Cast(Of DataRow)())
@@ -312,11 +312,11 @@ Public Class MacrosTests
             ' A drawing file as a row (the CAD's file dialog; FILEDIA 0: the name at the command line).
             Application.SetSystemVariable("FILEDIA", 0)
             Host.Input = New StringReader(IO.Path.Combine(Home, "TUER.dwg") & vbLf)
-            P.Part(m, "ToolStripButtonAddFile").PerformClick()
+            Member(m, "ToolStripButtonAddFile").PerformClick()
             Dim file As DataRow = Saved().Tables("tbProfile").Select("Supplier = 0").Single()
             Assert.Equal({IO.Path.Combine(Home, "TUER.dwg"), "1", "0"}, {CStr(file("Dwg")), CStr(file("MirrX")), CStr(file("Rotate"))})
             ' The grid shows the macro's rows.
-            Assert.Equal(2, CType(P.Part(m, "DataGridView1"), DataGridView).Rows.Count)
+            Assert.Equal(2, CType(Member(m, "DataGridView1"), DataGridView).Rows.Count)
             Assert.Empty(Host.Errors)
         Finally
             P.CloseAll()
@@ -337,10 +337,10 @@ Public Class MacrosTests
         Try
             Host.Input = New StringReader("100,20" & vbLf & "ALL" & vbLf)
             Dim said As List(Of String) = P.Answering(
-                Sub() P.Part(m, "ToolStripButtonReadFromDwg").PerformClick(),
+                Sub() Member(m, "ToolStripButtonReadFromDwg").PerformClick(),
                 Sub(f)
                     ' The blocks not found in the library: the user names the drawing file of each.
-                    Dim lv As ListView = P.Find(f, "ListViewBlocks")
+                    Dim lv As ListView = Find(f, "ListViewBlocks")
                     Assert.Equal({"TUER.dwg"}, lv.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray())
                     lv.Items(0).SubItems(1).Text = tuer
                     P.Press(f, "OK")
@@ -368,30 +368,30 @@ Public Class MacrosTests
         End Using
         Dim m As Object = WithMacro()
         Try
-            Dim pb As PictureBox = P.Part(m, "PictureBox1")
+            Dim pb As PictureBox = Member(m, "PictureBox1")
             ' Open: the file dialog of the CAD (FILEDIA 0: the file name at the command line).
             Application.SetSystemVariable("FILEDIA", 0)
             Host.Input = New StringReader(png & vbLf)
-            P.Part(m, "ToolStripButtonOpenImage").PerformClick()
+            Member(m, "ToolStripButtonOpenImage").PerformClick()
             Dim pic As Byte() = CType(Saved().Tables("tbMacro").Rows(0)("Picture"), Byte())
             Using ms As New MemoryStream(pic), img As Image = Image.FromStream(ms)
                 Assert.Equal(New Size(80, 50), img.Size)
                 Assert.Equal(Imaging.ImageFormat.Jpeg.Guid, img.RawFormat.Guid)
             End Using
             Assert.Equal(New Size(80, 50), pb.Image.Size)
-            P.Part(m, "ToolStripButtonZoom").PerformClick()
+            Member(m, "ToolStripButtonZoom").PerformClick()
             Assert.Equal(PictureBoxSizeMode.Zoom, pb.SizeMode)
-            P.Part(m, "ToolStripButtonScale1").PerformClick()
+            Member(m, "ToolStripButtonScale1").PerformClick()
             Assert.Equal(PictureBoxSizeMode.CenterImage, pb.SizeMode)
-            P.Part(m, "ToolStripButtonDeleteImage").PerformClick()
+            Member(m, "ToolStripButtonDeleteImage").PerformClick()
             Assert.True(IsDBNull(Saved().Tables("tbMacro").Rows(0)("Picture")))
             Assert.Null(pb.Image)
             ' Add: a rectangle of the screen, dragged on the rubber band window and ended with Enter.
             Dim said As List(Of String) = P.Answering(
-                Sub() P.Part(m, "ToolStripButtonAddImage").PerformClick(),
+                Sub() Member(m, "ToolStripButtonAddImage").PerformClick(),
                 Sub(f)
-                    P.SetPart(f, "_Rectangle", New Rectangle(10, 20, 60, 40))
-                    f.BeginInvoke(New Action(Sub() P.Calls(f, "OnKeyUp", New KeyEventArgs(Keys.Enter))))
+                    SetMember(f, "_Rectangle", New Rectangle(10, 20, 60, 40))
+                    f.BeginInvoke(New Action(Sub() CallMember(f, "OnKeyUp", New KeyEventArgs(Keys.Enter))))
                 End Sub)
             Assert.Single(said)
             pic = CType(Saved().Tables("tbMacro").Rows(0)("Picture"), Byte())
@@ -421,14 +421,14 @@ Public Class MacrosTests
         Application.SetSystemVariable("USERS5", scr)
         Dim m As Object = P.Macros()
         Try
-            Dim input As ToolStripTextBox = P.Part(m, "txtInput")
+            Dim input As ToolStripTextBox = Member(m, "txtInput")
             Assert.True(input.Available)
             Assert.Equal(scr, input.Text)
-            Assert.False(P.Part(m, "btnExecute").Available)
+            Assert.False(Member(m, "btnExecute").Available)
             Assert.Equal(0.0, CDbl(Application.GetSystemVariable("USERR1")))
-            P.Part(m, "btnInputSave").PerformClick()
+            Member(m, "btnInputSave").PerformClick()
             Assert.False(input.Available)
-            Assert.True(P.Part(m, "btnExecute").Available)
+            Assert.True(Member(m, "btnExecute").Available)
             Dim row As DataRow = Assert.Single(Saved().Tables("tbMacro").Rows.Cast(Of DataRow)())
             Assert.Equal({"AntFrame.scr", "2", "1"}, {CStr(row("Name")), CStr(row("Type")), CStr(row("SubCategoryID"))})
             Dim copied As String = MacroFolder & CStr(row("Filename"))
@@ -440,20 +440,20 @@ Public Class MacrosTests
             ' frame designer (TELVOVAN_Frame, which refuses here: no licence).
             Application.SetSystemVariable("USERR1", 1.2)
             P.Macros()
-            Assert.True(P.Part(m, "btnXmlSend").Available)
+            Assert.True(Member(m, "btnXmlSend").Available)
             SelectItem(m, "AntFrame.scr")
-            Assert.True(P.Refused(Sub() P.Part(m, "btnXmlSend").PerformClick()))
+            Assert.True(P.Refused(Sub() Member(m, "btnXmlSend").PerformClick()))
             Assert.Contains("TELVOVAN_FRAME", Host.CommandLog.Select(Function(c) c.ToUpperInvariant()))
             Assert.Equal(xml, Application.GetSystemVariable("USERS5"))
             Assert.Equal(1.2, CDbl(Application.GetSystemVariable("USERR1")))
-            Assert.False(P.Part(m, "btnXmlSend").Available)
-            Assert.True(P.Part(m, "btnExecute").Available)
+            Assert.False(Member(m, "btnXmlSend").Available)
+            Assert.True(Member(m, "btnExecute").Available)
 
             ' A script without a frame file is not sent.
             File.Delete(xml)
             P.Macros()
             SelectItem(m, "AntFrame.scr")
-            Dim said As List(Of String) = P.Answering(Sub() P.Part(m, "btnXmlSend").PerformClick(), Sub(f) P.Press(f, "OK"))
+            Dim said As List(Of String) = P.Answering(Sub() Member(m, "btnXmlSend").PerformClick(), Sub(f) P.Press(f, "OK"))
             Assert.Equal({"Zu diesem Skript gibt es keine Rahmendaten (XML-Datei)"}, said.ToArray())
             Assert.Empty(Host.Errors)
         Finally
@@ -508,7 +508,7 @@ Public Class MacrosTests
             Dim said As List(Of String) = P.Answering(
                 Sub()
                     Dim frm As Form = Activator.CreateInstance(Plugin.GetType("CalneRex.frmMacroUpdate", True))
-                    P.Translate(frm)
+                    Translate(frm)
                     frm.Show()
                 End Sub,
                 Sub(f)

@@ -59,17 +59,7 @@ Public Class ObjectExplorerTests
 
     ''' <summary>The palette as MBA_OBJEXPLORER builds it behind its licence check (level 3).</summary>
     Private Shared Function OpenExplorer() As Object
-        Dim ctl As Object = NewOf("clsObjectExplorer")
-        ctl.cev = ModuleField("Common", "ce")
-        Translate(ctl)
-        Dim ps As New PaletteSet("Objektexplorer", "MBA_OBJEXPLORER", New Guid("0F90FBE3-AE00-471F-855C-68F8F69906DE"))
-        SetModuleField("basInit", "psObjExp", ps)
-        SetModuleField("basInit", "myCtrlObjExp", ctl)
-        ps.MinimumSize = New Size(290, 550)
-        ctl.Dock = DockStyle.None
-        ps.Add("Objektexplorer", CType(ctl, Control))
-        ps.Visible = True
-        Return ctl
+        Return OpenPalette("clsObjectExplorer", "Objektexplorer", "MBA_OBJEXPLORER", "0F90FBE3-AE00-471F-855C-68F8F69906DE", "psObjExp", "myCtrlObjExp", New Size(290, 550))
     End Function
 
     Private Shared Function Tree(ctl As Object) As TreeView

@@ -13,7 +13,7 @@ Public Class PowertoolsTests
 
     ''' <summary>The palette control in a PaletteSet as MBACommands makes it (the control gets the event relay).</summary>
     Private Shared Function OpenPalette(className As String, title As String, cmd As String, guid As String, field As String) As UserControl
-        Dim ctl As Object = NewPluginObject(className)
+        Dim ctl As Object = NewOf(className)
         ctl.cev = ModuleField("Common", "ce")
         SetInitField("myCtrl" & field, ctl)
         Dim ps As New PaletteSet(title, cmd, New Guid(guid))
@@ -164,7 +164,7 @@ Public Class PowertoolsTests
     End Sub
 
     Private Shared Function VarList(v As Control) As ListView
-        Return CType(Descendants(v).First(Function(c) c.Name = "ListViewVariables"), ListView)
+        Return CType(All(v).First(Function(c) c.Name = "ListViewVariables"), ListView)
     End Function
 
     Private Shared Function Row(v As Control, name As String) As ListViewItem
@@ -192,7 +192,7 @@ Public Class PowertoolsTests
         Assert.Equal("2", Row(v, "LUPREC").SubItems(2).Text)
         Assert.Equal("", Row(v, "DIMSCALE").SubItems(2).Text)
         Assert.Equal({"ATTDIA", "LUPREC"}, Differing(v))
-        Assert.Contains("22", Descendants(v).First(Function(c) c.Name = "LabelCount").Text)
+        Assert.Contains("22", All(v).First(Function(c) c.Name = "LabelCount").Text)
         ' Only the differing rows.
         ClickStripItem(StripItem(v, "ToolStripButtonDiff"))
         Assert.Equal(2, VarList(v).Items.Count)
@@ -263,9 +263,9 @@ Public Class PowertoolsTests
 
     ''' <summary>Types the path into a file dialog's name box and presses Save/Open.</summary>
     Private Shared Sub ChooseFile(f As Form, path As String)
-        Dim boxes As List(Of ComboBox) = Descendants(f).OfType(Of ComboBox)().Where(Function(c) c.GetType() Is GetType(ComboBox)).ToList()
+        Dim boxes As List(Of ComboBox) = All(f).OfType(Of ComboBox)().Where(Function(c) c.GetType() Is GetType(ComboBox)).ToList()
         boxes(1).Text = path
-        CType(Descendants(f).First(Function(c) TypeOf c Is Button AndAlso (c.Text = "Save" OrElse c.Text = "Open")), Button).PerformClick()
+        CType(All(f).First(Function(c) TypeOf c Is Button AndAlso (c.Text = "Save" OrElse c.Text = "Open")), Button).PerformClick()
     End Sub
 
     ''' <summary>The text of a message box (Mono's message box form keeps it in a field).</summary>

@@ -18,21 +18,12 @@ Public Class ProfileDesignerTests
     End Sub
 
     Private Shared Function C(ctl As Object, name As String) As Object
-        Return Part(ctl, name)
+        Return Member(ctl, name)
     End Function
 
     ''' <summary>The palette as MBA_Profile builds it behind its licence check (level 2), with its presets.</summary>
     Private Shared Function OpenProfile() As Object
-        Dim ctl As Object = PluginNew("clsProfileDesigner")
-        ctl.cev = ModuleField("Common", "ce")
-        Translated(CType(ctl, Control))
-        Dim ps As New PaletteSet("CALDATEC - Profildesigner", "MBA_Profile", New Guid("e7414b85-bef0-4fcf-be7b-0149a3c55d12"))
-        SetModuleVar("basInit", "psProfile", ps)
-        SetModuleVar("basInit", "myCtrlProfile", ctl)
-        ps.MinimumSize = New Size(350, 600)
-        ctl.Dock = DockStyle.None
-        ps.Add("CALDATEC - Profildesigner", CType(ctl, Control))
-        ps.Visible = True
+        Dim ctl As Object = OpenPalette("clsProfileDesigner", "CALDATEC - Profildesigner", "MBA_Profile", "e7414b85-bef0-4fcf-be7b-0149a3c55d12", "psProfile", "myCtrlProfile", New Size(350, 600))
         ' Sheet mode (USERI5 above 0) opens the fill page; USERI2 preselects a subcategory, USERS2 jumps to a drawing
         ' (USERI5 = 2 draws it at once).
         Dim flat As Integer = CInt(Application.GetSystemVariable("USERI5"))
@@ -133,7 +124,7 @@ Public Class ProfileDesignerTests
         ' Elsewhere in the tree, a click on the favourite jumps to its subcategory's first drawing.
         tv.SelectedNode = hea
         lv.Items(0).Selected = True
-        Invoke(ctl, "ListViewFavorites_MouseClick", lv, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+        CallMember(ctl, "ListViewFavorites_MouseClick", lv, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
         Assert.Equal("DWG201", CStr(tv.SelectedNode.Tag))
         ' Deleting asks first.
         lv.Items(0).Selected = True
@@ -261,8 +252,8 @@ Public Class ProfileDesignerTests
         sel.Delete()
         ' MBA_FastDraw: a designer of its own draws the profile of that block's drawing along a new baseline, turned as
         ' the block (orientation 5: the width 60 across).
-        Dim fast As Object = PluginNew("clsProfileDesigner")
-        Translated(CType(fast, Control))
+        Dim fast As Object = NewOf("clsProfileDesigner")
+        Translate(CType(fast, Control))
         Host.Input = Baseline("0,-200", "300,-200")
         fast.FastDraw()
         Assert.True(PdPump(Function() PdRefs("PR_").Count = 1))
@@ -271,8 +262,8 @@ Public Class ProfileDesignerTests
         Dim att As Dictionary(Of String, String) = PdAttributes(PdEntities(PdDoc().Blocks.Item(CStr(prf.Name)), "AcDbBlockReference").Single())
         Assert.Equal({"4", "1", "60"}, {att("ATT1"), att("ATT2"), att("THICK")})
         ' MBA_Profile2: the drawing named at its prompt (a steel beam), in the orientation given, on the steel layers.
-        Dim named As Object = PluginNew("clsProfileDesigner")
-        Translated(CType(named, Control))
+        Dim named As Object = NewOf("clsProfileDesigner")
+        Translate(CType(named, Control))
         Host.Input = Baseline("0,-400", "300,-400")
         named.Profile2("IPE100", 1)
         Dim second As Object = PdRefs("PR_").Single(Function(r) CStr(r.Name) <> CStr(prf.Name))

@@ -18,22 +18,11 @@ Public Class ScrewdesignerTests
 
     ''' <summary>The palette as MBA_Screwdesigner builds it behind its licence check (level 1).</summary>
     Private Shared Function OpenScrew() As Object
-        Dim ctl As Object = PluginNew("clsScrewdesigner")
-        ctl.cev = ModuleField("Common", "ce")
-        Translated(CType(ctl, Control))
-        Dim ps As New PaletteSet("Schraubendesigner", "MBA_Screwdesigner", New Guid("b1602eca-80f2-46a5-8a55-5204d3620c02"))
-        SetModuleVar("basInit", "psScrew", ps)
-        SetModuleVar("basInit", "myCtrlScrew", ctl)
-        ps.MinimumSize = New Size(300, 400)
-        ctl.Dock = DockStyle.None
-        ps.Add("Schraubendesigner", CType(ctl, Control))
-        ps.Visible = True
-        Application.DoEvents()
-        Return ctl
+        Return OpenPalette("clsScrewdesigner", "Schraubendesigner", "MBA_Screwdesigner", "b1602eca-80f2-46a5-8a55-5204d3620c02", "psScrew", "myCtrlScrew", New Size(300, 400))
     End Function
 
     Private Shared Function C(ctl As Object, name As String) As Object
-        Return Part(ctl, name)
+        Return Member(ctl, name)
     End Function
 
     Private Shared Function Items(combo As Object) As String()
@@ -48,7 +37,7 @@ Public Class ScrewdesignerTests
         lv.SelectedItems.Clear()
         it.Selected = True
         lv.FocusedItem = it
-        Invoke(ctl, "ListView_Click")
+        CallMember(ctl, "ListView_Click")
     End Sub
 
     ''' <summary>The catalogue's part: from the top of the list through its group and subgroup.</summary>
@@ -230,8 +219,8 @@ Public Class ScrewdesignerTests
         Dim page As New List(Of String)
         Answered(Sub() Click(C(ctl, "Katalog")),
                  Sub(f)
-                     Dim g As DataGridView = CType(Part(f, "DataGridViewCatalog"), DataGridView)
-                     page.Add(String.Join("|", {CStr(Part(f, "Schraubenname").Text), CStr(Part(f, "MAterial").Text), CStr(Part(f, "Oberfläche").Text)}))
+                     Dim g As DataGridView = CType(Member(f, "DataGridViewCatalog"), DataGridView)
+                     page.Add(String.Join("|", {CStr(Member(f, "Schraubenname").Text), CStr(Member(f, "MAterial").Text), CStr(Member(f, "Oberfläche").Text)}))
                      For Each r As DataGridViewRow In g.Rows
                          page.Add(r.HeaderCell.Value & ":" & String.Join(" ", r.Cells.Cast(Of DataGridViewCell)().Select(Function(x) x.Value)))
                      Next
@@ -259,7 +248,7 @@ Public Class ScrewdesignerTests
         Click(C(ctl, "ButtonFinish"))
         Assert.False(CType(C(ctl, "Check_kopf"), CheckBox).Visible)
         Assert.Equal("0", C(ctl, "Klemmlänge").Text)
-        Assert.Equal(0.0, CType(Part(ctl, "P2"), Double())(0))
+        Assert.Equal(0.0, CType(Member(ctl, "P2"), Double())(0))
         Closed()
     End Sub
 

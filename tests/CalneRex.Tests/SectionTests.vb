@@ -12,11 +12,11 @@ Public Class SectionTests
 
     ''' <summary>The palette as MBA_SECTION (and MBA_SBH, MBA_SBV) builds it behind its licence check (level 1).</summary>
     Private Shared Function OpenSection() As Object
-        Dim ctl As Object = PluginNew("clsSection")
-        SetPart(ctl, "cev", ModuleField("Common", "ce"))
+        Dim ctl As Object = NewOf("clsSection")
+        SetMember(ctl, "cev", ModuleField("Common", "ce"))
         Dim ps As New PaletteSet("Schnittgenerierung", "MBA_SECTION", New Guid("02670f65-90b0-4fe5-a9f7-af1d67bd8b01"))
-        SetModuleVar("basInit", "psSection", ps)
-        SetModuleVar("basInit", "myCtrlSection", ctl)
+        SetModuleField("basInit", "psSection", ps)
+        SetModuleField("basInit", "myCtrlSection", ctl)
         ps.MinimumSize = New Size(290, 550)
         ctl.Dock = DockStyle.None
         ps.Add("Schnittgenerierung", CType(ctl, Control))
@@ -97,14 +97,14 @@ Public Class SectionTests
     ''' <summary>Runs a click of the palette's "Zeichnen" with the prompts' answers; fails on any dialog.</summary>
     Private Shared Sub Draw(ctl As Object, ParamArray answers As String())
         Host.Input = New StringReader(String.Join(vbLf, answers) & vbLf)
-        Dim said As List(Of String) = Answered(Sub() CType(Part(ctl, "ButtonSelect"), Button).PerformClick(), Sub(f) Press(f, "OK"))
+        Dim said As List(Of String) = Answered(Sub() CType(Member(ctl, "ButtonSelect"), Button).PerformClick(), Sub(f) Press(f, "OK"))
         Assert.True(said.Count = 0, String.Join(vbLf, said))
     End Sub
 
     ''' <summary>Runs a click of "Zeichnen" with the prompts' answers; returns the dialogs' texts (answered OK).</summary>
     Private Shared Function DrawSaying(ctl As Object, ParamArray answers As String()) As List(Of String)
         Host.Input = New StringReader(String.Join(vbLf, answers) & vbLf)
-        Return Answered(Sub() CType(Part(ctl, "ButtonSelect"), Button).PerformClick(), Sub(f) Press(f, "OK"))
+        Return Answered(Sub() CType(Member(ctl, "ButtonSelect"), Button).PerformClick(), Sub(f) Press(f, "OK"))
     End Function
 
     ''' <summary>An office drawing: the section line's linetype loaded, a layer for the dimension style's dimensions.</summary>
@@ -152,17 +152,17 @@ Public Class SectionTests
         Profile("PR_Pfosten", "P50x50", 1000, 50, "4", 90, Pts(0, 0, 0), Pts(600, 0, 0), Pts(1200, 0, 0))
         Dim ctl As Object = OpenSection()
         Draw(ctl, "-100,500", "300,450", "700,500", "", "0,-300")
-        Dim read As List(Of String()) = CType(Part(ctl, "ObjectList"), ArrayList).Cast(Of String())().ToList()
+        Dim read As List(Of String()) = CType(Member(ctl, "ObjectList"), ArrayList).Cast(Of String())().ToList()
         Assert.True(read.Count = 2, String.Join(vbLf, read.Select(Function(r) String.Join("|", r))))
         ' Per profile: the marker's attributes (NAME, THICK, PRF, ATT1, ATT2), then the insert's rotation and position.
         Assert.Equal({"PR_Pfosten", "50", "P50x50", "4", "0", "90", "0", "0"}, {read(0)(1), read(0)(2), read(0)(5), read(0)(6), read(0)(7), read(0)(10), read(0)(13), read(0)(14)})
         Assert.Equal("600", read(1)(13))
         ' Each looked up in the library: the drawing and its parameters (OLF 50, WID 50, type 0).
-        Assert.Equal(201, CInt(CType(Part(ctl, "m_dts_DrawingListDWGBMP"), DataSet).Tables(0).Rows(0)("DrawingIDP")))
+        Assert.Equal(201, CInt(CType(Member(ctl, "m_dts_DrawingListDWGBMP"), DataSet).Tables(0).Rows(0)("DrawingIDP")))
         For Each pa As String In {"Pa4", "Pa5", "Pa8"}
-            Assert.Equal(2, CType(Part(ctl, pa), ArrayList).Count)
+            Assert.Equal(2, CType(Member(ctl, pa), ArrayList).Count)
         Next
-        Assert.Equal({50.0, 50, 0}, {CDbl(CType(Part(ctl, "Pa4"), ArrayList)(0)), CDbl(CType(Part(ctl, "Pa5"), ArrayList)(0)), CDbl(CType(Part(ctl, "Pa8"), ArrayList)(0))})
+        Assert.Equal({50.0, 50, 0}, {CDbl(CType(Member(ctl, "Pa4"), ArrayList)(0)), CDbl(CType(Member(ctl, "Pa5"), ArrayList)(0)), CDbl(CType(Member(ctl, "Pa8"), ArrayList)(0))})
         ' Their drawings are inserted from the library at the picked point's height, under their own X.
         Assert.Equal({"0,-300", "600,-300"}, Placed("P50x50"))
         Assert.Equal("AL_EDGE", CStr(InModel("AcDbBlockReference").First(Function(b) CStr(b.Name) = "P50x50").Layer))
@@ -190,12 +190,12 @@ Public Class SectionTests
         Assert.True(Marks().All(Function(b) Letter(b) = "A" AndAlso CStr(b.Layer) = "VI_TEXT" AndAlso CDbl(b.XScaleFactor) = 7))
         Assert.Equal({7, 3}, {Groups("SE").Single().Count, Groups("SN").Single().Count})
         ' The next section is B.
-        Assert.Equal({"B", "B"}, {CStr(Part(ctl, "_Text1_1").Text), CStr(Part(ctl, "_Text2_1").Text)})
+        Assert.Equal({"B", "B"}, {CStr(Member(ctl, "_Text1_1").Text), CStr(Member(ctl, "_Text2_1").Text)})
         ' Clear widths, looking up, not centred: the sections turn over and sit half a profile further.
         ClearSections()
-        CType(Part(ctl, "RadioButton2_Licht"), RadioButton).Checked = True
-        CType(Part(ctl, "Button_H_down"), Button).PerformClick()
-        CType(Part(ctl, "CheckBox_zentrieren"), CheckBox).Checked = False
+        CType(Member(ctl, "RadioButton2_Licht"), RadioButton).Checked = True
+        CType(Member(ctl, "Button_H_down"), Button).PerformClick()
+        CType(Member(ctl, "CheckBox_zentrieren"), CheckBox).Checked = False
         Draw(ctl, "-100,400", "700,400", "", "0,-600")
         Assert.Equal({"0,-625", "600,-625"}, Placed("P50x50"))
         Assert.True(InModel("AcDbBlockReference").Where(Function(b) CStr(b.Name) = "P50x50").All(Function(b) CDbl(b.XScaleFactor) = -1))
@@ -206,7 +206,7 @@ Public Class SectionTests
         ' A glass pane between the mullions, without dimensions: the glazing draws its build-up (outline, hatch).
         ClearSections()
         Glass("GL1_1", 550, 1000, "6;16;6;0;0", Pts(25, 0, 0))
-        CType(Part(ctl, "chkDimensions"), CheckBox).Checked = False
+        CType(Member(ctl, "chkDimensions"), CheckBox).Checked = False
         Draw(ctl, "-100,500", "700,500", "", "0,-300")
         Assert.Empty(InModel("AcDbRotatedDimension"))
         Assert.Equal(2, Placed("P50x50").Length)
@@ -242,10 +242,10 @@ Public Class SectionTests
         Profile("PR_Pfosten", "P50x50", 1000, 50, "4", 90, Pts(0, 0, 0))
         Dim ctl As Object = OpenSection()
         ' Without "Schnitt erzeugen" the palette labels a section: its line and the two marks at the picked ends.
-        CType(Part(ctl, "CheckBox2_S_Y_N"), CheckBox).Checked = False
-        Part(ctl, "_Text1_1").Text = "C"
-        Part(ctl, "_Text2_1").Text = "D"
-        Part(ctl, "Text3").Text = "5"
+        CType(Member(ctl, "CheckBox2_S_Y_N"), CheckBox).Checked = False
+        Member(ctl, "_Text1_1").Text = "C"
+        Member(ctl, "_Text2_1").Text = "D"
+        Member(ctl, "Text3").Text = "5"
         Draw(ctl, "-100,500", "100,480", "200,500", "")
         Assert.Empty(Placed("P50x50"))
         Assert.Equal({"-100,500"}, Placed("SB_L"))
@@ -255,7 +255,7 @@ Public Class SectionTests
         Assert.Equal(3, Groups("SN").Single().Count)
         Assert.Empty(Groups("SE"))
         ' Different letters go on as the next pair: E and F.
-        Assert.Equal({"E", "F"}, {CStr(Part(ctl, "_Text1_1").Text), CStr(Part(ctl, "_Text2_1").Text)})
+        Assert.Equal({"E", "F"}, {CStr(Member(ctl, "_Text1_1").Text), CStr(Member(ctl, "_Text2_1").Text)})
         Closed()
     End Sub
 
@@ -267,7 +267,7 @@ Public Class SectionTests
         ' One point only: nothing is drawn, the letters stay.
         Assert.Empty(DrawSaying(ctl, "0,0", ""))
         Assert.Empty(InModel("AcDb2dPolyline"))
-        Assert.Equal("A", CStr(Part(ctl, "_Text1_1").Text))
+        Assert.Equal("A", CStr(Member(ctl, "_Text1_1").Text))
         ' A block without a profile marker on the line.
         Dim blk As ZWCAD.ZcadBlock = Doc().Blocks.Add(Pts(0, 0, 0), "Tuer")
         blk.AddLine(Pts(-10, 0, 0), Pts(10, 0, 0))

@@ -14,16 +14,16 @@ Public Class StairsTests
         If RanInChild(GetType(StairsTests)) Then Return
         Dim ctl As Object = OpenStairs()
         ' Floor height 2800, slab 150: 16 risers of 175 by the default, going 280 by 2h + g = 630.
-        Get_(ctl, "TextBoxHeight").Text = "2800"
-        Get_(ctl, "TextBoxRisers").Text = ""
-        Get_(ctl, "TextBoxGoing").Text = ""
-        Get_(ctl, "TextBoxThickness").Text = "150"
-        Click(Get_(ctl, "ButtonCalc"))
+        Member(ctl, "TextBoxHeight").Text = "2800"
+        Member(ctl, "TextBoxRisers").Text = ""
+        Member(ctl, "TextBoxGoing").Text = ""
+        Member(ctl, "TextBoxThickness").Text = "150"
+        Click(Member(ctl, "ButtonCalc"))
         Assert.Equal({"16", "280", "175", "280", "630", "32,01°", "4200"},
-                     {Get_(ctl, "TextBoxRisers").Text, Get_(ctl, "TextBoxGoing").Text, Get_(ctl, "LabelRiseValue").Text, Get_(ctl, "LabelGoingValue").Text,
-                      Get_(ctl, "LabelStepValue").Text, Get_(ctl, "LabelPitchValue").Text, Get_(ctl, "LabelRunValue").Text})
+                     {Member(ctl, "TextBoxRisers").Text, Member(ctl, "TextBoxGoing").Text, Member(ctl, "LabelRiseValue").Text, Member(ctl, "LabelGoingValue").Text,
+                      Member(ctl, "LabelStepValue").Text, Member(ctl, "LabelPitchValue").Text, Member(ctl, "LabelRunValue").Text})
         ' Drawn from 100,100 along +X: one closed outline, the 16 risers and 15 treads in steps of 175 and 280.
-        Click(Get_(ctl, "ButtonDraw"), "100,100", "1000,100")
+        Click(Member(ctl, "ButtonDraw"), "100,100", "1000,100")
         Dim flight As ZWCAD.ZcadLWPolyline = Entities("AcDbPolyline").Cast(Of ZWCAD.ZcadLWPolyline)().Single()
         Assert.True(flight.Closed)
         Dim c As Double() = CType(flight.Coordinates, Double())
@@ -52,14 +52,14 @@ Public Class StairsTests
         If RanInChild(GetType(StairsTests)) Then Return
         Dim ctl As Object = OpenStairs()
         Dim invalid As String = "CALDATEC - Treppen / OK / Bitte gültige Werte eingeben (Zahlen grösser 0)"
-        Get_(ctl, "TextBoxHeight").Text = ""
-        Assert.Equal({invalid}, Answering(Sub() Click(Get_(ctl, "ButtonDraw"), "0,0", "100,0"), Sub(f) Press(f, "OK")))
-        Get_(ctl, "TextBoxHeight").Text = "2800"
-        Get_(ctl, "TextBoxRisers").Text = "15,5"
-        Assert.Equal({invalid}, Answering(Sub() Click(Get_(ctl, "ButtonCalc")), Sub(f) Press(f, "OK")))
-        Get_(ctl, "TextBoxRisers").Text = "16"
-        Get_(ctl, "TextBoxGoing").Text = "-280"
-        Assert.Equal({invalid}, Answering(Sub() Click(Get_(ctl, "ButtonDraw"), "0,0", "100,0"), Sub(f) Press(f, "OK")))
+        Member(ctl, "TextBoxHeight").Text = ""
+        Assert.Equal({invalid}, Answered(Sub() Click(Member(ctl, "ButtonDraw"), "0,0", "100,0"), Sub(f) Press(f, "OK")))
+        Member(ctl, "TextBoxHeight").Text = "2800"
+        Member(ctl, "TextBoxRisers").Text = "15,5"
+        Assert.Equal({invalid}, Answered(Sub() Click(Member(ctl, "ButtonCalc")), Sub(f) Press(f, "OK")))
+        Member(ctl, "TextBoxRisers").Text = "16"
+        Member(ctl, "TextBoxGoing").Text = "-280"
+        Assert.Equal({invalid}, Answered(Sub() Click(Member(ctl, "ButtonDraw"), "0,0", "100,0"), Sub(f) Press(f, "OK")))
         Assert.Equal(0, AcDoc.ModelSpace.Count)
         Assert.Empty(Host.Errors)
     End Sub
