@@ -5,10 +5,6 @@ Imports ZwcadStandin
 ''' <summary>Issue 11, jobs 2-4: the labels palette (MBA_OBJNAME, clsObjName), the quick labels and the position update.</summary>
 Public Class LabelsTests
 
-    Private Shared Function ComDoc() As ZWCAD.ZcadDocument
-        Return CType(Application.DocumentManager.MdiActiveDocument.ZcadDocument, ZWCAD.ZcadDocument)
-    End Function
-
     Private Shared Function Pt(x As Double, y As Double) As Double()
         Return New Double() {x, y, 0}
     End Function
@@ -38,29 +34,11 @@ Public Class LabelsTests
     ''' <summary>The blocks of the drawing whose names start with prefix.</summary>
     Friend Shared Function BlocksNamed(prefix As String) As List(Of ZWCAD.ZcadBlock)
         Dim l As New List(Of ZWCAD.ZcadBlock)
-        Dim bs As ZWCAD.ZcadBlocks = ComDoc().Blocks
+        Dim bs As ZWCAD.ZcadBlocks = PdDoc().Blocks
         For i As Integer = 0 To bs.Count - 1
             If CStr(bs.Item(i).Name).StartsWith(prefix) Then l.Add(bs.Item(i))
         Next
         Return l
-    End Function
-
-    ''' <summary>The entities of a block (or space) with the given object name.</summary>
-    Friend Shared Function EntitiesOf(blk As Object, objectName As String) As List(Of Object)
-        Dim l As New List(Of Object)
-        For Each e As Object In blk
-            If CStr(e.ObjectName) = objectName Then l.Add(e)
-        Next
-        Return l
-    End Function
-
-    ''' <summary>Tag -&gt; text of a block reference's attributes.</summary>
-    Friend Shared Function Attributes(ref As Object) As Dictionary(Of String, String)
-        Dim d As New Dictionary(Of String, String)
-        For Each a As Object In CType(ref.GetAttributes(), Object())
-            d(CStr(a.TagString)) = CStr(a.TextString)
-        Next
-        Return d
     End Function
 
     ''' <summary>The palette as MBA_OBJNAME builds it behind its licence check (level 2).</summary>
@@ -80,7 +58,7 @@ Public Class LabelsTests
     Public Sub LabelsPalette_ShowsThePositionData_AndDrawsPositionAndDescriptionLabels()
         If RanInChild(GetType(LabelsTests)) Then Return
         Dim h As String() = ObjectExplorerTests.MakeDrawing("Plan")
-        Dim dwg As String = CStr(ComDoc().FullName)
+        Dim dwg As String = CStr(PdDoc().FullName)
         WritePosDb(dwg, Row(h(0), "12", "Stütze", "Stütze HEA 100 feuerverzinkt", "S235", "2", "2500"))
         Dim ctl As Object = OpenLabels()
         Assert.Equal("Positionsdatei: Plan_PosDB.xml", CType(Member(ctl, "ToolStripStatusLabelFile"), ToolStripItem).Text)
@@ -100,20 +78,20 @@ Public Class LabelsTests
         Click(CType(Member(ctl, "ToolStripButtonPos"), ToolStripItem))
         Dim label As ZWCAD.ZcadBlock = BlocksNamed("$'Pos" & h(0) & "-").Single()
         Assert.Equal("$'Pos" & h(0) & "-1", CStr(label.Name))
-        Dim mt As String = CStr(EntitiesOf(label, "AcDbMText").Single().TextString)
+        Dim mt As String = CStr(PdEntities(label, "AcDbMText").Single().TextString)
         Assert.StartsWith("\C4;12 \C4; \C3;Stütze\P\C3;-S235\C4; 2\C3;-2500", mt)
-        Dim part As Object = EntitiesOf(label, "AcDbBlockReference").Single()
+        Dim part As Object = PdEntities(label, "AcDbBlockReference").Single()
         Assert.Equal("TELVOVANPosPart3b", CStr(part.Name))
-        Dim atts As Dictionary(Of String, String) = Attributes(part)
+        Dim atts As Dictionary(Of String, String) = PdAttributes(part)
         Assert.Equal("12", atts("POS. NR."))
         Assert.Equal(h(0), atts("REFERENZ"))
         Assert.Equal("Ja", atts("STÜCKLISTE"))
-        Assert.Single(EntitiesOf(ComDoc().ModelSpace, "AcDbBlockReference").Where(Function(r) CStr(r.Name) = CStr(label.Name)))
+        Assert.Single(PdEntities(PdDoc().ModelSpace, "AcDbBlockReference").Where(Function(r) CStr(r.Name) = CStr(label.Name)))
         ' Description label with the long description.
         CType(Member(ctl, "RadioButtonDescrLong"), RadioButton).Checked = True
         Host.Input = New StringReader("300,0" & vbLf & "250,40" & vbLf)
         Click(CType(Member(ctl, "ToolStripButtonLeader"), ToolStripItem))
-        Assert.Single(EntitiesOf(ComDoc().ModelSpace, "AcDbMText").Where(Function(t) CStr(t.TextString) = "Stütze HEA 100 feuerverzinkt"))
+        Assert.Single(PdEntities(PdDoc().ModelSpace, "AcDbMText").Where(Function(t) CStr(t.TextString) = "Stütze HEA 100 feuerverzinkt"))
         ' An object without position data: no position label, its own name as description.
         Host.Input = New StringReader(h(2) & vbLf)
         Click(CType(Member(ctl, "ToolStripButtonSelect"), ToolStripItem))
@@ -122,7 +100,7 @@ Public Class LabelsTests
         CType(Member(ctl, "RadioButtonDescr"), RadioButton).Checked = True
         Host.Input = New StringReader("50,100" & vbLf & "90,140" & vbLf)
         Click(CType(Member(ctl, "ToolStripButtonLeader"), ToolStripItem))
-        Assert.Single(EntitiesOf(ComDoc().ModelSpace, "AcDbMText").Where(Function(t) CStr(t.TextString) = "SC_M12"))
+        Assert.Single(PdEntities(PdDoc().ModelSpace, "AcDbMText").Where(Function(t) CStr(t.TextString) = "SC_M12"))
         Assert.Empty(Host.Errors)
     End Sub
 
@@ -130,29 +108,29 @@ Public Class LabelsTests
     Public Sub FastTextLeaderAndPos_LabelAPickedObject()
         If RanInChild(GetType(LabelsTests)) Then Return
         Dim h As String() = ObjectExplorerTests.MakeDrawing("Plan")
-        WritePosDb(CStr(ComDoc().FullName), Row(h(0), "12", "Stütze"))
+        WritePosDb(CStr(PdDoc().FullName), Row(h(0), "12", "Stütze"))
         ' Each command makes a new clsObjName behind its licence check (level 2), as MBA_FastText/Leader/Pos do.
         Host.Input = New StringReader(h(0) & vbLf & "40,60" & vbLf)
         NewOf("clsObjName").FastText()
-        Assert.Single(EntitiesOf(ComDoc().ModelSpace, "AcDbMText").Where(Function(t) CStr(t.TextString) = "Stütze" AndAlso CType(t.InsertionPoint, Double())(1) = 60))
+        Assert.Single(PdEntities(PdDoc().ModelSpace, "AcDbMText").Where(Function(t) CStr(t.TextString) = "Stütze" AndAlso CType(t.InsertionPoint, Double())(1) = 60))
         Host.Input = New StringReader(h(2) & vbLf & "120,160" & vbLf)
         NewOf("clsObjName").FastLeader()
-        Assert.Single(EntitiesOf(ComDoc().ModelSpace, "AcDbMText").Where(Function(t) CStr(t.TextString) = "SC_M12"))
-        Assert.Equal(2, EntitiesOf(ComDoc().ModelSpace, "AcDbLine").Count - 1)
+        Assert.Single(PdEntities(PdDoc().ModelSpace, "AcDbMText").Where(Function(t) CStr(t.TextString) = "SC_M12"))
+        Assert.Equal(2, PdEntities(PdDoc().ModelSpace, "AcDbLine").Count - 1)
         ' The bubble holds the position number of the file, or the one typed for an object without.
         Host.Input = New StringReader(h(0) & vbLf & "30,80" & vbLf)
         NewOf("clsObjName").FastPos()
         Dim bubble As ZWCAD.ZcadBlock = BlocksNamed("$'Pos" & h(0) & "-K").Single()
-        Assert.Equal("12", Attributes(EntitiesOf(bubble, "AcDbBlockReference").Single())("POS"))
-        Assert.Equal(2, EntitiesOf(bubble, "AcDbCircle").Count)
+        Assert.Equal("12", PdAttributes(PdEntities(bubble, "AcDbBlockReference").Single())("POS"))
+        Assert.Equal(2, PdEntities(bubble, "AcDbCircle").Count)
         Host.Input = New StringReader(h(1) & vbLf & "330,80" & vbLf & "7" & vbLf)
         NewOf("clsObjName").FastPos()
-        Assert.Equal("7", Attributes(EntitiesOf(BlocksNamed("$'Pos" & h(1) & "-K").Single(), "AcDbBlockReference").Single())("POS"))
+        Assert.Equal("7", PdAttributes(PdEntities(BlocksNamed("$'Pos" & h(1) & "-K").Single(), "AcDbBlockReference").Single())("POS"))
         ' Cancelled at the object prompt: nothing is drawn.
-        Dim count As Integer = EntitiesOf(ComDoc().ModelSpace, "AcDbBlockReference").Count
+        Dim count As Integer = PdEntities(PdDoc().ModelSpace, "AcDbBlockReference").Count
         Host.Input = New StringReader("ESC" & vbLf)
         NewOf("clsObjName").FastPos()
-        Assert.Equal(count, EntitiesOf(ComDoc().ModelSpace, "AcDbBlockReference").Count)
+        Assert.Equal(count, PdEntities(PdDoc().ModelSpace, "AcDbBlockReference").Count)
         Assert.Empty(Host.Errors)
     End Sub
 
@@ -160,15 +138,15 @@ Public Class LabelsTests
     Public Sub PosUpdateLabel_RewritesTheLabelsFromThePositionFile()
         If RanInChild(GetType(LabelsTests)) Then Return
         Dim h As String() = ObjectExplorerTests.MakeDrawing("Plan")
-        Dim dwg As String = CStr(ComDoc().FullName)
+        Dim dwg As String = CStr(PdDoc().FullName)
         WritePosDb(dwg, Row(h(0), "12", "Stütze", "", "S235", "2", "2500"), Row(h(1), "13", "Riegel", "", "S355", "1", "1800"))
         ' As the object explorer labels objects: its clsObjName on the drawing, the position file read.
         Dim labels As Object = NewOf("clsObjName")
-        labels.myApp = ComDoc().Application
-        labels.myDoc = ComDoc()
+        labels.myApp = PdDoc().Application
+        labels.myDoc = PdDoc()
         labels.ReadPosXml("", False)
         For Each i As Integer In {0, 1}
-            labels.objname(New Object() {ComDoc().HandleToObject(h(i))})
+            labels.objname(New Object() {PdDoc().HandleToObject(h(i))})
             labels.Pos_Create(Pt(10, 10), Pt(60, 70), True)
         Next
         Host.Input = New StringReader(h(0) & vbLf & "30,80" & vbLf)
@@ -178,27 +156,27 @@ Public Class LabelsTests
         File.Move(posDb, posDb & ".away")
         Dim frm0 As Form = CType(NewOf("frmPosUpdate"), Form)
         Assert.Empty(Answering(Sub() CallMember(frm0, "PosUpdate"), Sub(f) f.Close()))
-        Assert.Equal("12", Attributes(EntitiesOf(BlocksNamed("$'Pos" & h(0) & "-1").Single(), "AcDbBlockReference").Single())("POS. NR."))
+        Assert.Equal("12", PdAttributes(PdEntities(BlocksNamed("$'Pos" & h(0) & "-1").Single(), "AcDbBlockReference").Single())("POS. NR."))
         ' The part list changed: new numbers, a new material and length for 12, a new description for 13.
         WritePosDb(dwg, Row(h(0), "112", "Stütze", "", "S355", "2", "2600"), Row(h(1), "113", "Riegel oben", "", "S355", "1", "1800"))
         Dim frm As Form = CType(NewOf("frmPosUpdate"), Form)
         Translate(frm)
         CallMember(frm, "PosUpdate")
         Dim p1 As ZWCAD.ZcadBlock = BlocksNamed("$'Pos" & h(0) & "-1").Single()
-        Dim a1 As Dictionary(Of String, String) = Attributes(EntitiesOf(p1, "AcDbBlockReference").Single())
+        Dim a1 As Dictionary(Of String, String) = PdAttributes(PdEntities(p1, "AcDbBlockReference").Single())
         Assert.Equal("112", a1("POS. NR."))
         Assert.Equal("S355", a1("MATERIAL"))
         Assert.Equal("2600", a1("LÄNGE"))
         Assert.Equal(h(0), a1("REFERENZ"))
-        Assert.StartsWith("\C4;112 \C4; \C3;Stütze\P\C3;-S355\C4; 2\C3;-2600", CStr(EntitiesOf(p1, "AcDbMText").Single().TextString))
+        Assert.StartsWith("\C4;112 \C4; \C3;Stütze\P\C3;-S355\C4; 2\C3;-2600", CStr(PdEntities(p1, "AcDbMText").Single().TextString))
         Dim p2 As ZWCAD.ZcadBlock = BlocksNamed("$'Pos" & h(1) & "-1").Single()
-        Assert.Equal("Riegel oben", Attributes(EntitiesOf(p2, "AcDbBlockReference").Single())("BEZEICHNUNG"))
-        Assert.StartsWith("\C4;113 \C4; \C3;Riegel oben\P", CStr(EntitiesOf(p2, "AcDbMText").Single().TextString))
-        Assert.Equal("112", Attributes(EntitiesOf(BlocksNamed("$'Pos" & h(0) & "-K").Single(), "AcDbBlockReference").Single())("POS"))
+        Assert.Equal("Riegel oben", PdAttributes(PdEntities(p2, "AcDbBlockReference").Single())("BEZEICHNUNG"))
+        Assert.StartsWith("\C4;113 \C4; \C3;Riegel oben\P", CStr(PdEntities(p2, "AcDbMText").Single().TextString))
+        Assert.Equal("112", PdAttributes(PdEntities(BlocksNamed("$'Pos" & h(0) & "-K").Single(), "AcDbBlockReference").Single())("POS"))
         ' The progress went through every block of the drawing.
         Dim bar As ProgressBar = CType(Member(frm, "ProgressBar1"), ProgressBar)
         Assert.Equal(bar.Maximum, bar.Value)
-        Assert.Equal(CInt(ComDoc().Blocks.Count), bar.Maximum)
+        Assert.Equal(CInt(PdDoc().Blocks.Count), bar.Maximum)
         Assert.False(frm.Visible)
         Assert.Empty(Host.Errors)
     End Sub

@@ -43,7 +43,7 @@ Public Class LayersPaletteTests
     End Function
 
     Private Shared Sub Press(c As Control, key As Keys)
-        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, New Object() {New KeyEventArgs(key)})
+        Raise(c, "OnKeyDown", New KeyEventArgs(key))
     End Sub
 
     Private Shared Sub DoubleClickOn(ctl As Object, name As String)
@@ -52,7 +52,7 @@ Public Class LayersPaletteTests
         lv.SelectedItems.Clear()
         it.Selected = True
         lv.FocusedItem = it
-        GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(lv, New Object() {EventArgs.Empty})
+        Raise(lv, "OnDoubleClick", EventArgs.Empty)
     End Sub
 
     Private Shared Function EntityLayer(id As ObjectId) As String
@@ -285,16 +285,16 @@ Public Class LayersPaletteTests
         Dim woEdge As DataGridViewCell = grid.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Tag) = "WO").Cells("EDGE")
         grid.ClearSelection()
         woEdge.Selected = True
-        GetType(DataGridView).GetMethod("OnCellContentDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grid, New Object() {New DataGridViewCellEventArgs(woEdge.ColumnIndex, woEdge.RowIndex)})
+        Raise(grid, "OnCellContentDoubleClick", New DataGridViewCellEventArgs(woEdge.ColumnIndex, woEdge.RowIndex))
         Assert.Equal("AL_HIDD", EntityLayer(line))
         Assert.Null(Layer("WO_EDGE"))
         grid.ClearSelection()
         cell.Selected = True
-        GetType(DataGridView).GetMethod("OnCellContentDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grid, New Object() {New DataGridViewCellEventArgs(cell.ColumnIndex, cell.RowIndex)})
+        Raise(grid, "OnCellContentDoubleClick", New DataGridViewCellEventArgs(cell.ColumnIndex, cell.RowIndex))
         Assert.Equal("ST_EDGE", EntityLayer(line))
         ed.SetImpliedSelection(New ObjectId() {})
         cell.Selected = True
-        GetType(DataGridView).GetMethod("OnCellContentDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grid, New Object() {New DataGridViewCellEventArgs(cell.ColumnIndex, cell.RowIndex)})
+        Raise(grid, "OnCellContentDoubleClick", New DataGridViewCellEventArgs(cell.ColumnIndex, cell.RowIndex))
         Assert.Equal("ST_EDGE", CurrentLayer())
         Assert.Empty(Host.Errors)
     End Sub

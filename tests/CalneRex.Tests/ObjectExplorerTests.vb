@@ -19,10 +19,6 @@ Public Class ObjectExplorerTests
     End Sub
 
     ''' <summary>The active drawing as the plug-in's COM calls see it.</summary>
-    Private Shared Function ComDoc() As ZWCAD.ZcadDocument
-        Return CType(Application.DocumentManager.MdiActiveDocument.ZcadDocument, ZWCAD.ZcadDocument)
-    End Function
-
     Private Shared Function Pt(x As Double, y As Double) As Double()
         Return New Double() {x, y, 0}
     End Function
@@ -33,7 +29,7 @@ Public Class ObjectExplorerTests
     ''' Returns the handles: profile 1, profile 2, screw, group member, line.
     ''' </summary>
     Friend Shared Function MakeDrawing(name As String) As String()
-        Dim d As ZWCAD.ZcadDocument = ComDoc()
+        Dim d As ZWCAD.ZcadDocument = PdDoc()
         Dim prf As ZWCAD.ZcadBlock = d.Blocks.Add(Pt(0, 0), "PRF1")
         prf.AddLine(Pt(0, 0), Pt(100, 0))
         prf.AddLine(Pt(100, 0), Pt(100, 50))
@@ -106,7 +102,7 @@ Public Class ObjectExplorerTests
     End Function
 
     Private Shared Function Ent(handle As String) As ZWCAD.ZcadEntity
-        Return CType(ComDoc().HandleToObject(handle), ZWCAD.ZcadEntity)
+        Return CType(PdDoc().HandleToObject(handle), ZWCAD.ZcadEntity)
     End Function
 
     Private Shared Function Managed(handle As String) As Entity
@@ -154,7 +150,7 @@ Public Class ObjectExplorerTests
         ' Fast search: the hits in the combo, back and forward go round them.
         Dim search As ToolStripComboBox = CType(Member(ctl, "ToolStripComboBoxSearch"), ToolStripComboBox)
         search.Text = "PRF1"
-        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(search.ComboBox, New Object() {New KeyEventArgs(Keys.Enter)})
+        Raise(search.ComboBox, "OnKeyDown", New KeyEventArgs(Keys.Enter))
         Assert.Equal(2, search.Items.Count)
         Assert.Equal(h(0), CStr(Tree(ctl).SelectedNode.Tag))
         Click(CType(Member(ctl, "ToolStripButtonFor"), ToolStripItem))
@@ -177,34 +173,25 @@ Public Class ObjectExplorerTests
         Dim lv As ListView = CType(Member(ctl, "ListViewProperties"), ListView)
         lv.SelectedItems.Clear()
         lv.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = caption).Selected = True
-        GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(lv, New Object() {EventArgs.Empty})
+        Raise(lv, "OnDoubleClick", EventArgs.Empty)
     End Sub
-
-    Private Shared Function AllControls(c As Control) As List(Of Control)
-        Dim l As New List(Of Control)
-        For Each ch As Control In c.Controls
-            l.Add(ch)
-            l.AddRange(AllControls(ch))
-        Next
-        Return l
-    End Function
 
     <Fact>
     Public Sub PropertyDialogs_EditLayerColourLinetypeVisibilityAndAttributes()
         If RanInChild(GetType(ObjectExplorerTests)) Then Return
         Dim h As String() = MakeDrawing("Plan")
-        ComDoc().Layers.Add("ST_EDGE")
-        ComDoc().Linetypes.Load("HIDDEN", IO.Path.Combine(InstallDir, "zwcad", "Support", "acadiso.lin"))
+        PdDoc().Layers.Add("ST_EDGE")
+        PdDoc().Linetypes.Load("HIDDEN", IO.Path.Combine(InstallDir, "zwcad", "Support", "acadiso.lin"))
         Dim ctl As Object = OpenExplorer()
         Reload(ctl)
         Tree(ctl).SelectedNode = NodeOf(ctl, h(0))
         ' Layer: the layer dialog lists the drawing's layers.
         Dim seen As List(Of String) = Answering(Sub() EditProperty(ctl, "Layer"),
             Sub(f)
-                Dim lb As ListBox = AllControls(f).OfType(Of ListBox)().First()
+                Dim lb As ListBox = All(f).OfType(Of ListBox)().First()
                 Assert.Equal("0", CStr(lb.SelectedItem))
                 lb.SelectedItem = "ST_EDGE"
-                AllControls(f).OfType(Of Button)().First(Function(b) b.Name = "OK_Button").PerformClick()
+                All(f).OfType(Of Button)().First(Function(b) b.Name = "OK_Button").PerformClick()
             End Sub)
         Assert.Single(seen)
         Assert.Equal("ST_EDGE", Ent(h(0)).Layer)
@@ -212,23 +199,23 @@ Public Class ObjectExplorerTests
         ' Colour and linetype: the host's dialogs.
         Answering(Sub() EditProperty(ctl, "Farbe"),
             Sub(f)
-                CType(AllControls(f).First(Function(c) c.Name = "ColorIndex"), NumericUpDown).Value = 3
-                AllControls(f).OfType(Of Button)().First(Function(b) b.Name = "OK").PerformClick()
+                CType(All(f).First(Function(c) c.Name = "ColorIndex"), NumericUpDown).Value = 3
+                All(f).OfType(Of Button)().First(Function(b) b.Name = "OK").PerformClick()
             End Sub)
         Assert.Equal(3S, Managed(h(0)).ColorIndex)
         Answering(Sub() EditProperty(ctl, "Linientyp"),
             Sub(f)
-                CType(AllControls(f).First(Function(c) c.Name = "Linetypes"), ListBox).SelectedItem = "HIDDEN"
-                AllControls(f).OfType(Of Button)().First(Function(b) b.Name = "OK").PerformClick()
+                CType(All(f).First(Function(c) c.Name = "Linetypes"), ListBox).SelectedItem = "HIDDEN"
+                All(f).OfType(Of Button)().First(Function(b) b.Name = "OK").PerformClick()
             End Sub)
         Assert.Equal("HIDDEN", Managed(h(0)).Linetype)
         ' An attribute: typed in an input box.
         Answering(Sub() EditProperty(ctl, "PRF"),
             Sub(f)
-                Dim box As TextBox = AllControls(f).OfType(Of TextBox)().First()
+                Dim box As TextBox = All(f).OfType(Of TextBox)().First()
                 Assert.Equal("HEA 100", box.Text)
                 box.Text = "HEB 120"
-                AllControls(f).OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+                All(f).OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
             End Sub)
         Assert.Equal("HEB 120", CStr(CType(CType(Ent(h(0)), ZWCAD.ZcadBlockReference).GetAttributes(), Object())(0).TextString))
         Assert.Equal("HEB 120", Properties(ctl)("PRF"))
@@ -262,7 +249,7 @@ Public Class ObjectExplorerTests
     Public Sub Filter_BlockList_IdenticalBlocks_AndPositionLabels()
         If RanInChild(GetType(ObjectExplorerTests)) Then Return
         Dim h As String() = MakeDrawing("Plan")
-        LabelsTests.WritePosDb(CStr(ComDoc().FullName), LabelsTests.Row(h(0), "12", "Stütze", "", "S235", "2", "2500"))
+        LabelsTests.WritePosDb(CStr(PdDoc().FullName), LabelsTests.Row(h(0), "12", "Stütze", "", "S235", "2", "2500"))
         Dim ctl As Object = OpenExplorer()
         Reload(ctl)
         ' The filter dialog: only one kind of object, then only the objects picked in the drawing.
@@ -288,7 +275,7 @@ Public Class ObjectExplorerTests
         ' The fast search also finds objects by their part-list data (position file).
         Dim search As ToolStripComboBox = CType(Member(ctl, "ToolStripComboBoxSearch"), ToolStripComboBox)
         search.Text = "Stütze"
-        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(search.ComboBox, New Object() {New KeyEventArgs(Keys.Enter)})
+        Raise(search.ComboBox, "OnKeyDown", New KeyEventArgs(Keys.Enter))
         Assert.Equal(1, search.Items.Count)
         Assert.Equal(h(0), CStr(Tree(ctl).SelectedNode.Tag))
         ' The list of blocks and groups: one row per block name with its count and position data.
@@ -305,7 +292,7 @@ Public Class ObjectExplorerTests
         Click(CType(Member(list, "ToolStripButtonSelectAll"), ToolStripItem))
         Host.Input = New StringReader("0,-200" & vbLf)
         Click(CType(Member(list, "ToolStripButton1"), ToolStripItem))
-        Dim table As Object = LabelsTests.EntitiesOf(ComDoc().ModelSpace, "AcDbTable").Single()
+        Dim table As Object = PdEntities(PdDoc().ModelSpace, "AcDbTable").Single()
         Assert.Equal(5, CInt(table.Rows))
         Assert.Contains("PRF1", Enumerable.Range(2, 3).Select(Function(r) CStr(table.GetText(r, 0))))
         list.Close()
@@ -319,7 +306,7 @@ Public Class ObjectExplorerTests
         Click(CType(Member(ctl, "ToolStripButtonLabelPos"), ToolStripItem))
         Assert.Single(LabelsTests.BlocksNamed("$'Pos" & h(0) & "-"))
         Assert.Empty(LabelsTests.BlocksNamed("$'Pos" & h(1) & "-"))
-        Assert.Single(LabelsTests.EntitiesOf(ComDoc().ModelSpace, "AcDbMText").Where(Function(t) CStr(t.TextString) = "HEA 100"))
+        Assert.Single(PdEntities(PdDoc().ModelSpace, "AcDbMText").Where(Function(t) CStr(t.TextString) = "HEA 100"))
         Assert.Empty(Host.Errors)
     End Sub
 

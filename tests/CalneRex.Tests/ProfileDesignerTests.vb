@@ -256,7 +256,7 @@ Public Class ProfileDesignerTests
         Translate(CType(fast, Control))
         Host.Input = Baseline("0,-200", "300,-200")
         fast.FastDraw()
-        Assert.True(PdPump(Function() PdRefs("PR_").Count = 1))
+        Assert.True(PumpUntil(Function() PdRefs("PR_").Count = 1))
         Dim prf As Object = PdRefs("PR_").Single()
         Assert.Contains(PdEntities(PdDoc().Blocks.Item(CStr(prf.Name)), "AcDbPolyline"), Function(p) PdVertices(p).SequenceEqual({"300,60", "300,0", "0,0", "0,60", "300,60"}))
         Dim att As Dictionary(Of String, String) = PdAttributes(PdEntities(PdDoc().Blocks.Item(CStr(prf.Name)), "AcDbBlockReference").Single())

@@ -37,17 +37,6 @@ Friend Module ProfileDrawing
         Return Enumerable.Range(0, c.Length \ 2).Select(Function(i) Math.Round(c(2 * i), 1).ToString(Globalization.CultureInfo.InvariantCulture) & "," & Math.Round(c(2 * i + 1), 1).ToString(Globalization.CultureInfo.InvariantCulture)).ToArray()
     End Function
 
-    ''' <summary>Lets the message loop run (the commands' timers) until done() or the time is up.</summary>
-    Function PdPump(done As Func(Of Boolean), Optional seconds As Integer = 60) As Boolean
-        Dim until As Date = Now.AddSeconds(seconds)
-        Do Until done()
-            If Now > until Then Return False
-            System.Windows.Forms.Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop
-        Return True
-    End Function
-
 End Module
 
 ''' <summary>Issue 15: the profile generator (MBA_PROFIL3a, MBA_PROFIL3C, MBA_PROFIL4, MBA_Sheet3) on the stand-in's drawing.</summary>
@@ -85,7 +74,7 @@ Public Class ProfileGeneratorTests
         Host.Execute("(MBA_PROFIL3a ""Träger"" ""IPE100"" ""I"" 100 55 4.1 5.7 0 1 1 ""ST"" ""0"" ""0"" ""0"" 0 0 0 0 0)")
         ' The profile is drawn on the timer's tick, after the LISP call has returned.
         Assert.Empty(PdRefs("PR_"))
-        Assert.True(PdPump(Function() PdRefs("PR_").Count = 2))
+        Assert.True(PumpUntil(Function() PdRefs("PR_").Count = 2))
         AssertIpeAlongTheBaseline()
         Assert.NotNull(Layer("ST_CONT"))
         Assert.NotNull(Layer("ST_MAT_HIDD"))
@@ -100,7 +89,7 @@ Public Class ProfileGeneratorTests
         Dim values As String() = {"Träger", "IPE100", "I", "100", "55", "4,1", "5,7", "0", "1", "1", "ST", "0", "0", "0", "0", "0", "0", "0", "0"}
         Host.Input = New StringReader(String.Join(vbLf, values) & vbLf & Baseline)
         Host.Execute("MBA_PROFIL3C")
-        Assert.True(PdPump(Function() PdRefs("PR_").Count = 2))
+        Assert.True(PumpUntil(Function() PdRefs("PR_").Count = 2))
         AssertIpeAlongTheBaseline()
         For Each r As Object In PdRefs("PR_")
             r.Delete()
@@ -141,7 +130,7 @@ Public Class ProfileGeneratorTests
         ' The sheet is picked on its section (the group brings its side point and data), then the baseline.
         Host.Input = New StringReader("50,0" & vbLf & vbLf & "0,-300" & vbLf & "500,-300" & vbLf & vbLf)
         Host.Execute("MBA_Sheet3")
-        Assert.True(PdPump(Function() PdRefs("BL_").Count = 1))
+        Assert.True(PumpUntil(Function() PdRefs("BL_").Count = 1))
         Dim sheetRef As Object = PdRefs("BL_").Single()
         Assert.Equal({0.0, -300.0}, CType(sheetRef.InsertionPoint, Double()).Take(2))
         Assert.Equal("ST_EDGE", CStr(sheetRef.Layer))
@@ -168,7 +157,7 @@ Public Class ProfileGeneratorTests
         ' PROFIL3a: fewer than 19 values start nothing and say nothing.
         Dim seen As List(Of String) = Answered(Sub()
                                                    Host.Execute("(MBA_PROFIL3a ""Träger"" ""IPE100"" ""I"" 100 55)")
-                                                   PdPump(Function() False, 1)
+                                                   PumpUntil(Function() False, 1)
                                                End Sub, Sub(f) Press(f, "OK"))
         Assert.Empty(seen)
         ' PROFIL3C: input that ends early leaves the remaining values empty; the generator's conversion says so.
@@ -176,7 +165,7 @@ Public Class ProfileGeneratorTests
         Dim said As Boolean = False
         seen = Answered(Sub()
                             Host.Execute("MBA_PROFIL3C")
-                            PdPump(Function() said)
+                            PumpUntil(Function() said)
                         End Sub, Sub(f)
                                      said = True
                                      Press(f, "OK")

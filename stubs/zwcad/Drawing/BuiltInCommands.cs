@@ -173,7 +173,6 @@ namespace ZwcadStandin
             }
         }
 
-        /// <summary>ZOOM: Center (point, height), Extents/All, Window (two corners) or a scale factor.</summary>
         /// <summary>-INSERT: a block of the drawing or a drawing file (quoted path, or name found on the support path, as
         /// ZcadBlock.InsertBlock resolves it), insertion point (Enter asks again, as the CAD does), X scale (Enter 1),
         /// Y scale (Enter = X), rotation in degrees (Enter 0); the insert goes into the current space.</summary>
@@ -214,6 +213,7 @@ namespace ZwcadStandin
             }
         }
 
+        /// <summary>ZOOM: Center (point, height), Extents/All, Window (two corners) or a scale factor.</summary>
         internal static void Zoom(Document doc)
         {
             if (doc == null) return;
