@@ -46,24 +46,6 @@ Public Class PowertoolsTests
         Opened.Clear()
     End Sub
 
-    ''' <summary>Kills every TelreVia.exe this run starts (the licence program a gated command starts) until stopped.</summary>
-    Private Shared Function KillTelreVia(stopped As Func(Of Boolean)) As Threading.Thread
-        Dim t As New Threading.Thread(Sub()
-                                          Do Until stopped()
-                                              For Each p As Process In Process.GetProcesses()
-                                                  Try
-                                                      If File.ReadAllText("/proc/" & p.Id & "/cmdline").Contains("TelreVia.exe") AndAlso DesignerPalettes.IsOurs(p.Id) Then p.Kill()
-                                                  Catch ex As Exception
-                                                  End Try
-                                              Next
-                                              Threading.Thread.Sleep(100)
-                                          Loop
-                                      End Sub)
-        t.IsBackground = True
-        t.Start()
-        Return t
-    End Function
-
     Private Shared Function Combo(pt As Control) As ToolStripComboBox
         Return CType(StripItem(pt, "ToolStripComboBoxMsst"), ToolStripComboBox)
     End Function
@@ -101,14 +83,13 @@ Public Class PowertoolsTests
         If RanInChild(GetType(PowertoolsTests)) Then Return
         UseThisThreadAsHostThread()
         Dim pt As UserControl = OpenPowertools()
-        Dim done As Boolean = False
-        KillTelreVia(Function() done)
-        ' 1:50 (TELVOVAN_PSDIMMAKE 0.02) and the Layers palette button.
-        ClickStripItem(StripItem(pt, "ToolStripButtonDims7"))
-        Assert.True(PumpUntil(Function() Host.NotAvailable.Contains("0.02"), 60))
-        ClickStripItem(StripItem(pt, "ToolStripButton4"))
-        Assert.True(PumpUntil(Function() Host.CommandLog.Contains("TELVOVAN_LAYERS"), 60))
-        done = True
+        EndingTelreVia(Sub()
+                           ' 1:50 (TELVOVAN_PSDIMMAKE 0.02) and the Layers palette button.
+                           ClickStripItem(StripItem(pt, "ToolStripButtonDims7"))
+                           Assert.True(PumpUntil(Function() Host.NotAvailable.Contains("0.02"), 60))
+                           ClickStripItem(StripItem(pt, "ToolStripButton4"))
+                           Assert.True(PumpUntil(Function() Host.CommandLog.Contains("TELVOVAN_LAYERS"), 60))
+                       End Sub)
         Assert.Contains("TELVOVAN_PSDIMMAKE", Host.CommandLog)
         Assert.Null(ModuleField("basInit", "psLayers"))
         Assert.Equal("ISO-25", CStr(Application.GetSystemVariable("DIMSTYLE")))
