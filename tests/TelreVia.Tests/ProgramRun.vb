@@ -201,16 +201,33 @@ Friend Module ProgramRun
         psi.EnvironmentVariables("MONO_IOMAP") = "all"
         psi.EnvironmentVariables(DirVar) = dir
         psi.EnvironmentVariables(PhaseVar) = p.ToString()
+        Dim output As New Text.StringBuilder
+        Dim logged As Func(Of String) = Function()
+                                            SyncLock output
+                                                Return output.ToString()
+                                            End SyncLock
+                                        End Function
         Using child As Process = Process.Start(psi)
-            Dim out = child.StandardOutput.ReadToEndAsync()
-            Dim err = child.StandardError.ReadToEndAsync()
-            If Not child.WaitForExit(PhaseTimeout) Then
-                child.Kill()
-                child.WaitForExit()
-                Assert.Fail("phase " & p & ": child test run timed out" & vbLf & out.Result & err.Result)
-            End If
+            Dim add As DataReceivedEventHandler = Sub(s, e)
+                                                      If e.Data IsNot Nothing Then SyncLock output : output.AppendLine(e.Data) : End SyncLock
+                                                  End Sub
+            AddHandler child.OutputDataReceived, add
+            AddHandler child.ErrorDataReceived, add
+            child.BeginOutputReadLine()
+            child.BeginErrorReadLine()
+            Dim until As Date = Now.AddMilliseconds(PhaseTimeout)
+            Do Until child.WaitForExit(5000)
+                If Now > until Then
+                    child.Kill()
+                    child.WaitForExit()
+                    Assert.Fail("phase " & p & ": child test run timed out" & vbLf & logged())
+                End If
+                ' Mono at times stays in its shutdown after the run has ended (its main thread waits for threads that
+                ' have already ended); a SIGQUIT wakes it, it prints a thread dump and ends as usual.
+                If logged().Contains("Total: 1,") Then Mono.Unix.Native.Syscall.kill(child.Id, Mono.Unix.Native.Signum.SIGQUIT)
+            Loop
             child.WaitForExit()
-            Dim log As String = out.Result & err.Result
+            Dim log As String = logged()
             ' The child's own summary decides: Mono may throw at shutdown after it (a non-zero exit code).
             Assert.True(log.Contains("Total: 1, Errors: 0, Failed: 0, Skipped: 0"), "phase " & p & ": " & log)
         End Using
