@@ -57,6 +57,7 @@ Module basProxy
         If Dir(v_txt_file_path1 + "\Ant112.dat", FileAttribute.Normal) <> "" Then
             ' File number 1 is fixed here, so no other code may hold it open at the same time.
             FileOpen(1, v_txt_file_path1 + "\Ant112.dat", OpenMode.Random, , , Len(v_New_Proxy))
+            Try
             ' Only record 1 is read. An empty file skips the loop and the function returns a
             ' default record.
             Do While Not EOF(1)
@@ -65,6 +66,10 @@ Module basProxy
                 Return v_New_Proxy
             Loop
             FileClose(1)
+            Catch
+                FileClose(1)
+                Throw
+            End Try
         End If
     End Function
 
@@ -79,6 +84,7 @@ Module basProxy
         If File.Exists(v_txt_file_path1 + "\Ant112.dat") Then
             FileOpen(1, v_txt_file_path1 + "\Ant112.dat", OpenMode.Random, , , Len(v_Proxy))
             Dim v_File_R As New FileInfo(v_txt_file_path1 + "\Ant112.dat")
+            Try
             v_Proxy.ServerName = basEncrypt.Encrypt(a_str_ServerName)
             v_Proxy.ServerPort = a_int_ServerPort
             v_Proxy.UserName = basEncrypt.Encrypt(a_str_UserName)
@@ -92,6 +98,10 @@ Module basProxy
             ' the stored settings.
             FilePut(1, v_Proxy)
             FileClose(1)
+            Catch
+                FileClose(1)
+                Throw
+            End Try
             ' Timestamps are set after FileClose so closing cannot change them again.
             v_File_R.CreationTime = v_File1_Date
             v_File_R.LastWriteTime = v_File1_Date
