@@ -112,13 +112,16 @@ Public Class transLang
 
         ComboLanguage.Items.Clear()
         'Fill combo with list of languages from column names
-        Dim row As DataRow = RsXml.Tables(0).Rows(0)
-        For i As Integer = 3 To RsXml.Tables(0).Columns.Count - 1
-            ComboLanguage.Items.Add(row(i).ToString)
-        Next
-        ' myLang must be a column index of 3 or more within this table. For example, myLang 4
-        ' selects item 1, which is column 4.
-        ComboLanguage.SelectedIndex = myLang - 3    'First col is Module, second Comp, 3rd is en_us (COMMAND)
+        ' A file that cannot be read leaves no table (Init has shown its errors); the combo then stays empty.
+        If RsXml.Tables.Count > 0 Then
+            Dim row As DataRow = RsXml.Tables(0).Rows(0)
+            For i As Integer = 3 To RsXml.Tables(0).Columns.Count - 1
+                ComboLanguage.Items.Add(row(i).ToString)
+            Next
+            ' myLang must be a column index of 3 or more within this table. For example, myLang 4
+            ' selects item 1, which is column 4.
+            ComboLanguage.SelectedIndex = myLang - 3    'First col is Module, second Comp, 3rd is en_us (COMMAND)
+        End If
         xmlPath = xS
 
         RsXml = Nothing
@@ -137,13 +140,15 @@ Public Class transLang
         ' calls therefore keep both strips at alpha 100 of 255, letting the background image show
         ' through.
         ToolStrip1.BackColor = Color.FromArgb(100, ToolStrip1.BackColor)
-        ToolStrip2.BackColor = Color.FromArgb(100, ToolStrip1.BackColor)
+        ToolStrip2.BackColor = Color.FromArgb(100, ToolStrip2.BackColor)
         RsXml = Nothing                     'Declare new dataset
         RsXml = New DataSet("RsXml")        'Define new DataSet even if ich has no records
         Prog = sender
-        If Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Translations") Is Nothing Then
-            basRegistry.create_Sub_Key(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\Translations")
-        End If
+        Using transKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Translations")
+            If transKey Is Nothing Then
+                basRegistry.create_Sub_Key(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\Translations")
+            End If
+        End Using
 
         'xmlPath Bestimmen
         If Not xmlpath2 = "" Then
@@ -769,9 +774,11 @@ Public Class transLang
     End Sub
 
     Private Sub SaveSettings()
-        If Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Translations") Is Nothing Then
-            basRegistry.create_Sub_Key(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\Translations")
-        End If
+        Using transKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Translations")
+            If transKey Is Nothing Then
+                basRegistry.create_Sub_Key(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\Translations")
+            End If
+        End Using
         basRegistry.set_Key_Value(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\Translations\" & "PosH", Left)
         basRegistry.set_Key_Value(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\Translations\" & "PosV", Top)
         basRegistry.set_Key_Value(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\Translations\" & "Width", Width)
