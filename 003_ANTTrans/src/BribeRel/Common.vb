@@ -95,23 +95,23 @@ Module Common
                         ' matches a reference of "A123". The first matching row wins.
                         If InStr(DataRow.Item("Referenz"), ObjectID) > 0 Then
                             found = True
-                            retval(1) = DataRow.Item("ZusatzText")
-                            retval(0) = DataRow.Item("PositionsNummer")
-                            retval(2) = DataRow.Item("Bezeichnung")
-                            retval(3) = DataRow.Item("BezLang")
-                            retval(4) = DataRow.Item("Material")
-                            retval(5) = DataRow.Item("Stück")
-                            retval(6) = DataRow.Item("Länge")
-                            retval(7) = DataRow.Item("WinkelLinks")
-                            retval(8) = DataRow.Item("WinkelRechts")
-                            retval(9) = DataRow.Item("Gewicht")
-                            retval(10) = DataRow.Item("Oberfläche")
-                            retval(11) = DataRow.Item("Bemerkung")
-                            retval(12) = DataRow.Item("Hauptposition")
-                            retval(13) = DataRow.Item("Breite")
-                            retval(14) = DataRow.Item("Höhe")
-                            retval(15) = DataRow.Item("Tiefe")
-                            retval(16) = DataRow.Item("ImportInStückliste")
+                            retval(1) = Convert.ToString(DataRow.Item("ZusatzText"))
+                            retval(0) = Convert.ToString(DataRow.Item("PositionsNummer"))
+                            retval(2) = Convert.ToString(DataRow.Item("Bezeichnung"))
+                            retval(3) = Convert.ToString(DataRow.Item("BezLang"))
+                            retval(4) = Convert.ToString(DataRow.Item("Material"))
+                            retval(5) = Convert.ToString(DataRow.Item("Stück"))
+                            retval(6) = Convert.ToString(DataRow.Item("Länge"))
+                            retval(7) = Convert.ToString(DataRow.Item("WinkelLinks"))
+                            retval(8) = Convert.ToString(DataRow.Item("WinkelRechts"))
+                            retval(9) = Convert.ToString(DataRow.Item("Gewicht"))
+                            retval(10) = Convert.ToString(DataRow.Item("Oberfläche"))
+                            retval(11) = Convert.ToString(DataRow.Item("Bemerkung"))
+                            retval(12) = Convert.ToString(DataRow.Item("Hauptposition"))
+                            retval(13) = Convert.ToString(DataRow.Item("Breite"))
+                            retval(14) = Convert.ToString(DataRow.Item("Höhe"))
+                            retval(15) = Convert.ToString(DataRow.Item("Tiefe"))
+                            retval(16) = Convert.ToString(DataRow.Item("ImportInStückliste"))
                             Exit For
                         End If
                         i = i + 1
@@ -157,8 +157,11 @@ Module Common
         Dim ValueName As String = "Software\CALDATEC\" & ProgName & "\" & Cn & "\" & Name
         ' Erzeuge einen SubKey in der Registery
         Dim RegKey As String = "Software\CALDATEC\" & ProgName & "\" & Cn   ' access this key
-        If Microsoft.Win32.Registry.CurrentUser.OpenSubKey(RegKey) Is Nothing Then
+        Dim ExistingKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(RegKey)
+        If ExistingKey Is Nothing Then
             create_Sub_Key(RegistryRoot.CurrentUser, RegKey)  ' create this key if it doesn't exist
+        Else
+            ExistingKey.Close()
         End If
         ' Speichern des Wertes im SubKey
         set_Key_Value(RegistryRoot.CurrentUser, ValueName, Value)
@@ -211,6 +214,14 @@ Module Common
         Dim ValueName As String = "Software\CALDATEC\" & ProgName & "\" & Cn & "\" & Name
         Return read_value(RegistryRoot.CurrentUser, ValueName)
     End Function
+    Private Function FindNodeByTag(ByVal Nodes As TreeNodeCollection, ByVal TagValue As String) As TreeNode
+        For Each N As TreeNode In Nodes
+            If N.Tag IsNot Nothing AndAlso N.Tag.ToString = TagValue Then Return N
+            Dim Found As TreeNode = FindNodeByTag(N.Nodes, TagValue)
+            If Found IsNot Nothing Then Return Found
+        Next
+        Return Nothing
+    End Function
     Public Sub ReadControls(C As System.Windows.Forms.Control)
         Dim Value As String
         If TypeOf C Is SplitContainer Then 'Typ wenn SpliterContainer
@@ -229,9 +240,11 @@ Module Common
         ElseIf TypeOf C Is TreeView Then 'Typ wenn TreeView
             Dim TV As TreeView = CType(C, TreeView)
             Value = ReadKey(TV.Name, "Tag")
-            ' Needs a selected node when this runs. With none, SelectedNode is Nothing and setting
-            ' its Tag throws.
-            If Value <> "" Then TV.SelectedNode.Tag = Value
+            ' Selects the node whose Tag matches the saved value, so the nodes must be loaded
+            ' before this runs.
+            Dim SavedNode As TreeNode = Nothing
+            If Value <> "" Then SavedNode = FindNodeByTag(TV.Nodes, Value)
+            If SavedNode IsNot Nothing Then TV.SelectedNode = SavedNode
         ElseIf TypeOf C Is ComboBox Then 'Typ wenn ComboBox
             Dim CB As ComboBox = CType(C, ComboBox)
             Value = ReadKey(CB.Name, "Index")
@@ -295,7 +308,8 @@ Module Common
             For x As Int32 = 0 To DG.Columns.Count - 1
                 Dim SqlNewRow As System.Data.DataRow = SqlDs.Tables(0).NewRow
                 SqlNewRow.Item(1) = DG.Columns(x).Name
-                SqlNewRow.Item(0) = ReadKey(DG.Name, DG.Columns(x).Name + "I")
+                Value = ReadKey(DG.Name, DG.Columns(x).Name + "I")
+                If Value <> "" Then SqlNewRow.Item(0) = Value
                 SqlDs.Tables(0).Rows.Add(SqlNewRow)
             Next
             For x As Int32 = 0 To DG.Columns.Count - 1
