@@ -55,17 +55,16 @@ Public Class LiveUpdate
             With a_obj_DrawingLibrary
                 SQLcom.Parameters.AddWithValue("@SubCategoryIDF", CLng(.SubCategoryIDF))
                 SQLcom.Parameters.AddWithValue("@CategoryIDF", CLng(.CategoryIDF))
-                SQLcom.Parameters.AddWithValue("@NameOfDrawing", general.RepSingleQt(.NameOfDrawing) & "")
-                SQLcom.Parameters.AddWithValue("@Remarks", general.RepSingleQt(.Remarks) & "")
+                SQLcom.Parameters.AddWithValue("@NameOfDrawing", .NameOfDrawing & "")
+                SQLcom.Parameters.AddWithValue("@Remarks", .Remarks & "")
                 SQLcom.Parameters.AddWithValue("@Published", .Published)
                 SQLcom.Parameters.AddWithValue("@DrawingSize", .DrawingSize)
                 SQLcom.Parameters.AddWithValue("@extra2", .Extra2 & "")
                 SQLcom.Parameters.AddWithValue("@SortOrder", .SortOrder)
                 SQLcom.Parameters.AddWithValue("@Deleted", .Deleted)
                 SQLcom.Parameters.AddWithValue("@Extra1", .Extra1 & "")
-                ' The value sent is the text from Format in day.month.year form, with a two-digit
-                ' day and month and a four-digit year, not a Date value.
-                SQLcom.Parameters.AddWithValue("@LastUpdateDate", Data.SqlDbType.Date).Value = Format(.LastUpdateDate, "dd.MM.yyyy")
+                ' The value sent is the date part of LastUpdateDate as a Date value, not text.
+                SQLcom.Parameters.AddWithValue("@LastUpdateDate", Data.SqlDbType.Date).Value = CDate(.LastUpdateDate).Date
             End With
 
             SQLcom.ExecuteNonQuery()
@@ -80,15 +79,15 @@ Public Class LiveUpdate
                 ' eleven SET values first, with DrawingIDP already placed in the WHERE text.
                 oledbcom.Parameters.AddWithValue("@SubCategoryIDF", CLng(.SubCategoryIDF))
                 oledbcom.Parameters.AddWithValue("@CategoryIDF", CLng(.CategoryIDF))
-                oledbcom.Parameters.AddWithValue("@NameOfDrawing", general.RepSingleQt(.NameOfDrawing) & "")
-                oledbcom.Parameters.AddWithValue("@Remarks", general.RepSingleQt(.Remarks) & "")
+                oledbcom.Parameters.AddWithValue("@NameOfDrawing", .NameOfDrawing & "")
+                oledbcom.Parameters.AddWithValue("@Remarks", .Remarks & "")
                 oledbcom.Parameters.AddWithValue("@Published", .Published)
                 oledbcom.Parameters.AddWithValue("@DrawingSize", .DrawingSize)
                 oledbcom.Parameters.AddWithValue("@extra2", .Extra2 & "")
                 oledbcom.Parameters.AddWithValue("@SortOrder", .SortOrder)
                 oledbcom.Parameters.AddWithValue("@Deleted", .Deleted)
                 oledbcom.Parameters.AddWithValue("@Extra1", .Extra1 & "")
-                oledbcom.Parameters.AddWithValue("@LastUpdateDate", Data.OleDb.OleDbType.Date).Value = Format(.LastUpdateDate, "dd.MM.yyyy")
+                oledbcom.Parameters.AddWithValue("@LastUpdateDate", Data.OleDb.OleDbType.Date).Value = CDate(.LastUpdateDate).Date
             End With
 
             oledbcom.ExecuteNonQuery()
@@ -143,15 +142,15 @@ ErrHandler:
                     oledbcom.Parameters.AddWithValue("@DrawingIDP", CDbl(.DrawingIDP))
                     oledbcom.Parameters.AddWithValue("@SubCategoryIDF", CLng(.SubCategoryIDF))
                     oledbcom.Parameters.AddWithValue("@CategoryIDF", CLng(.CategoryIDF))
-                    oledbcom.Parameters.AddWithValue("@NameOfDrawing", general.RepSingleQt(.NameOfDrawing) & "")
-                    oledbcom.Parameters.AddWithValue("@Remarks", general.RepSingleQt(.Remarks) & "")
+                    oledbcom.Parameters.AddWithValue("@NameOfDrawing", .NameOfDrawing & "")
+                    oledbcom.Parameters.AddWithValue("@Remarks", .Remarks & "")
                     oledbcom.Parameters.AddWithValue("@Published", .Published)
                     oledbcom.Parameters.AddWithValue("@DrawingSize", .DrawingSize)
                     oledbcom.Parameters.AddWithValue("@extra2", .Extra2 & "")
                     oledbcom.Parameters.AddWithValue("@SortOrder", .SortOrder)
                     oledbcom.Parameters.AddWithValue("@Deleted", .Deleted)
                     oledbcom.Parameters.AddWithValue("@Extra1", .Extra1 & "")
-                    oledbcom.Parameters.AddWithValue("@LastUpdateDate", Data.OleDb.OleDbType.Date).Value = Format(.LastUpdateDate, "dd.MM.yyyy")
+                    oledbcom.Parameters.AddWithValue("@LastUpdateDate", Data.OleDb.OleDbType.Date).Value = CDate(.LastUpdateDate).Date
                 End With
                 oledbcom.ExecuteNonQuery()
                 OleDb.generalOLEDB.CommitTransaction(lng_Transaction)
@@ -165,15 +164,15 @@ ErrHandler:
                     SQLcom.Parameters.AddWithValue("@DrawingIDP", CDbl(.DrawingIDP))
                     SQLcom.Parameters.AddWithValue("@SubCategoryIDF", CLng(.SubCategoryIDF))
                     SQLcom.Parameters.AddWithValue("@CategoryIDF", CLng(.CategoryIDF))
-                    SQLcom.Parameters.AddWithValue("@NameOfDrawing", general.RepSingleQt(.NameOfDrawing) & "")
-                    SQLcom.Parameters.AddWithValue("@Remarks", general.RepSingleQt(.Remarks) & "")
+                    SQLcom.Parameters.AddWithValue("@NameOfDrawing", .NameOfDrawing & "")
+                    SQLcom.Parameters.AddWithValue("@Remarks", .Remarks & "")
                     SQLcom.Parameters.AddWithValue("@Published", .Published)
                     SQLcom.Parameters.AddWithValue("@DrawingSize", .DrawingSize)
                     SQLcom.Parameters.AddWithValue("@extra2", .Extra2 & "")
                     SQLcom.Parameters.AddWithValue("@SortOrder", .SortOrder)
                     SQLcom.Parameters.AddWithValue("@Deleted", .Deleted)
                     SQLcom.Parameters.AddWithValue("@Extra1", .Extra1 & "")
-                    SQLcom.Parameters.AddWithValue("@LastUpdateDate", Data.SqlDbType.Date).Value = Format(.LastUpdateDate, "dd.MM.yyyy")
+                    SQLcom.Parameters.AddWithValue("@LastUpdateDate", Data.SqlDbType.Date).Value = CDate(.LastUpdateDate).Date
                 End With
                 SQLcom.ExecuteNonQuery()
                 SQL.generalSQL.CommitTransaction(lng_Transaction)
@@ -243,16 +242,16 @@ ErrHandler:
                             ' Not every category and subcategory pair has its own table, so rows
                             ' there are only removed when the table exists.
                             If SQL.generalSQL.IsTableExist(str_TableName) Then
-                                strSQL = "Delete [" & str_TableName & "].* from [" & str_TableName & "] where DrawingID=" & dbl_ID
+                                strSQL = "Delete from [" & str_TableName & "] where DrawingID=" & dbl_ID
                                 SQL.generalSQL.Execute(strSQL)
                             End If
-                            strSQL = "Delete tbParameterDescriptionLang.* FROM tbParameterDescriptionLang WHERE tbParameterDescriptionLang.descriptionIDP = (SELECT tbParameterDescriptionLang.descriptionIDP FROM tbDrawingParameters INNER JOIN tbParameterDescriptionLang ON tbDrawingParameters.DrawingParametersIDP = tbParameterDescriptionLang.drawingparameterIDF WHERE tbDrawingParameters.DrawingLibraryIDF=" & dbl_ID & ")"
+                            strSQL = "Delete FROM tbParameterDescriptionLang WHERE tbParameterDescriptionLang.descriptionIDP IN (SELECT tbParameterDescriptionLang.descriptionIDP FROM tbDrawingParameters INNER JOIN tbParameterDescriptionLang ON tbDrawingParameters.DrawingParametersIDP = tbParameterDescriptionLang.drawingparameterIDF WHERE tbDrawingParameters.DrawingLibraryIDF=" & dbl_ID & ")"
                             SQL.generalSQL.Execute(strSQL)
-                            strSQL = "DELETE tbDrawingParameters.* FROM tbDrawingParameters WHERE tbDrawingParameters.DrawingLibraryIDF =" & dbl_ID
+                            strSQL = "DELETE FROM tbDrawingParameters WHERE tbDrawingParameters.DrawingLibraryIDF =" & dbl_ID
                             SQL.generalSQL.Execute(strSQL)
-                            strSQL = "DELETE tbDrawingLibrary_PDF.* FROM tbDrawingLibrary_PDF WHERE tbDrawingLibrary_PDF.DrawingLibraryIDF= " & dbl_ID
+                            strSQL = "DELETE FROM tbDrawingLibrary_PDF WHERE tbDrawingLibrary_PDF.DrawingLibraryIDF= " & dbl_ID
                             SQL.generalSQL.Execute(strSQL)
-                            strSQL = "delete tbDrawingLibrary.* from tbDrawingLibrary where tbDrawingLibrary.DrawingIDP = " & dbl_ID
+                            strSQL = "delete from tbDrawingLibrary where tbDrawingLibrary.DrawingIDP = " & dbl_ID
                             SQL.generalSQL.Execute(strSQL)
 
                         Else
@@ -260,7 +259,7 @@ ErrHandler:
                                 strSQL = "Delete [" & str_TableName & "].* from [" & str_TableName & "] where DrawingID=" & dbl_ID
                                 OleDb.generalOLEDB.Execute(strSQL)
                             End If
-                            strSQL = "Delete tbParameterDescriptionLang.* FROM tbParameterDescriptionLang WHERE tbParameterDescriptionLang.descriptionIDP = (SELECT tbParameterDescriptionLang.descriptionIDP FROM tbDrawingParameters INNER JOIN tbParameterDescriptionLang ON tbDrawingParameters.DrawingParametersIDP = tbParameterDescriptionLang.drawingparameterIDF WHERE tbDrawingParameters.DrawingLibraryIDF=" & dbl_ID & ")"
+                            strSQL = "Delete tbParameterDescriptionLang.* FROM tbParameterDescriptionLang WHERE tbParameterDescriptionLang.descriptionIDP IN (SELECT tbParameterDescriptionLang.descriptionIDP FROM tbDrawingParameters INNER JOIN tbParameterDescriptionLang ON tbDrawingParameters.DrawingParametersIDP = tbParameterDescriptionLang.drawingparameterIDF WHERE tbDrawingParameters.DrawingLibraryIDF=" & dbl_ID & ")"
                             OleDb.generalOLEDB.Execute(strSQL)
                             strSQL = "DELETE tbDrawingParameters.* FROM tbDrawingParameters WHERE tbDrawingParameters.DrawingLibraryIDF =" & dbl_ID
                             OleDb.generalOLEDB.Execute(strSQL)
@@ -306,6 +305,7 @@ ErrHandler:
                                 .Remarks = a_dts_DrawingData.Tables(0).Rows(lng_count).Item("Remarks") & ""
                                 .SubCategoryIDF = basGeneralServer.FixNullLong(a_dts_DrawingData.Tables(0).Rows(lng_count).Item("SubCategoryIDF"), 0)
                                 .LastUpdateDate = CDate(a_dts_DrawingData.Tables(0).Rows(lng_count).Item("LastUpdateDate"))
+                                .SortOrder = basGeneralServer.FixNullLong(a_dts_DrawingData.Tables(0).Rows(lng_count).Item("SortOrder"), 0)
                             End With
 
                             AdddoDrawingLibrary(obj_DrawingLib)
@@ -325,9 +325,9 @@ ErrHandler:
                     If basGeneralServer.FixNullLong(a_dts_DrawingData.Tables(1).Rows(lng_count).Item("Deleted"), 0) = 1 Then
                         dbl_ID = CDbl(a_dts_drawingdata.Tables(1).Rows(lng_count).Item("DrawingParametersIDP"))
                         If blnIsSQL Then
-                            strSQL = "DELETE tbParameterDescriptionLang.* FROM tbParameterDescriptionLang WHERE tbParameterDescriptionLang.drawingparameterIDF=" & dbl_ID
+                            strSQL = "DELETE FROM tbParameterDescriptionLang WHERE tbParameterDescriptionLang.drawingparameterIDF=" & dbl_ID
                             SQL.generalSQL.Execute(strSQL)
-                            strSQL = "DELETE tbDrawingParameters.* FROM tbDrawingParameters WHERE tbDrawingParameters.DrawingParametersIDP=" & dbl_ID
+                            strSQL = "DELETE FROM tbDrawingParameters WHERE tbDrawingParameters.DrawingParametersIDP=" & dbl_ID
                             SQL.generalSQL.Execute(strSQL)
                         Else
                             strSQL = "DELETE tbParameterDescriptionLang.* FROM tbParameterDescriptionLang WHERE tbParameterDescriptionLang.drawingparameterIDF=" & dbl_ID
@@ -413,7 +413,7 @@ ErrHandler:
                     ' of any parameter delete in the same package.
                     If basGeneralServer.FixNullLong(a_dts_drawingdata.Tables(2).Rows(lng_count).Item("Deleted"), 0) = 1 Then
                         dbl_ID = CDbl(a_dts_drawingdata.Tables(2).Rows(lng_count).Item("descriptionIDP"))
-                        strSQL = "DELETE tbParameterDescriptionLang.* FROM tbParameterDescriptionLang WHERE tbParameterDescriptionLang.descriptionIDP = " & dbl_ID
+                        strSQL = "DELETE FROM tbParameterDescriptionLang WHERE tbParameterDescriptionLang.descriptionIDP = " & dbl_ID
                         If blnIsSQL Then
                             SQL.generalSQL.Execute(strSQL)
                         Else
