@@ -33,7 +33,7 @@ Module generalOLEDB
 
         Exit Function
 errhandler:
-        If m_bln_Transaction Then m_trn_Transaction.Rollback()
+        If m_bln_Transaction Then m_trn_Transaction.Rollback() : m_bln_Transaction = False
         If m_cn_OLEDBConnection.State = 1 Then m_cn_OLEDBConnection.Close()
         Err.Raise(Err.Number, "getValue", Err.Description)
 
@@ -79,7 +79,7 @@ errhandler:
         Exit Function
 
 errhandler:
-        If m_bln_Transaction Then m_trn_Transaction.Rollback()
+        If m_bln_Transaction Then m_trn_Transaction.Rollback() : m_bln_Transaction = False
         If m_cn_OLEDBConnection.State = 1 Then m_cn_OLEDBConnection.Close()
         Err.Raise(Err.Number, "GetNextKey", Err.Description)
 
@@ -113,7 +113,7 @@ errhandler:
         Exit Function
 
 errhandler:
-        If m_bln_Transaction Then m_trn_Transaction.Rollback()
+        If m_bln_Transaction Then m_trn_Transaction.Rollback() : m_bln_Transaction = False
         If m_cn_OLEDBConnection.State = 1 Then m_cn_OLEDBConnection.Close()
         Err.Raise(Err.Number, "IsRecordExist", Err.Description)
 
@@ -154,7 +154,7 @@ errhandler:
         Exit Function
 
 errhandler:
-        If m_bln_Transaction Then m_trn_Transaction.Rollback()
+        If m_bln_Transaction Then m_trn_Transaction.Rollback() : m_bln_Transaction = False
         If m_cn_OLEDBConnection.State = 1 Then m_cn_OLEDBConnection.Close()
         Err.Raise(Err.Number, "GetNextKey", Err.Description)
     End Function
@@ -232,7 +232,7 @@ errhandler:
         Exit Sub
 
 errhandler:
-        If m_bln_Transaction Then m_trn_Transaction.Rollback()
+        If m_bln_Transaction Then m_trn_Transaction.Rollback() : m_bln_Transaction = False
         If m_cn_OLEDBConnection.State = 1 Then m_cn_OLEDBConnection.Close()
         Err.Raise(Err.Number, "Execute", Err.Description)
     End Sub
@@ -255,6 +255,7 @@ errhandler:
             l_tbl_Table = m_cn_OLEDBConnection.GetOleDbSchemaTable(OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "Table"})
         Else
             Dim l_cn_OleDbConnection As New OleDbConnection(CONNECTION_STRING)
+            m_cn_OLEDBConnection = l_cn_OleDbConnection
             l_cn_OleDbConnection.Open()
             l_tbl_Table = l_cn_OleDbConnection.GetOleDbSchemaTable(OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "Table"})
             l_cn_OleDbConnection.Close()
@@ -267,7 +268,7 @@ errhandler:
         Next i
         Exit Function
 errhandler:
-        If m_bln_Transaction Then m_trn_Transaction.Rollback()
+        If m_bln_Transaction Then m_trn_Transaction.Rollback() : m_bln_Transaction = False
         If m_cn_OLEDBConnection.State = 1 Then m_cn_OLEDBConnection.Close()
         Err.Raise(Err.Number, "IsTableExist", Err.Description)
         Return False
@@ -289,7 +290,7 @@ errhandler:
         End If
         Exit Function
 errhandler:
-        If m_bln_Transaction Then m_trn_Transaction.Rollback()
+        If m_bln_Transaction Then m_trn_Transaction.Rollback() : m_bln_Transaction = False
         If m_cn_OLEDBConnection.State = 1 Then m_cn_OLEDBConnection.Close()
         Err.Raise(Err.Number, "MakeTable", Err.Description)
     End Function
