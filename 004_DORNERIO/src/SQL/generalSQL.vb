@@ -44,7 +44,9 @@ error_:
         ' this statement.
         If m_bln_Transaction Then
             m_trn_Transaction.Rollback()
+            m_bln_Transaction = False
         End If
+        If Not IsNothing(m_cn_SQLConnection) Then m_cn_SQLConnection.Close()
         Err.Raise(Err.Number, "GetNextKey", Err.Description)
     End Function
     ''' <summary>
@@ -124,7 +126,9 @@ error_:
 error_:
         If m_bln_Transaction Then
             m_trn_Transaction.Rollback()
+            m_bln_Transaction = False
         End If
+        If Not IsNothing(m_cn_SQLConnection) Then m_cn_SQLConnection.Close()
         Err.Raise(Err.Number, "IsRecordExist", Err.Description)
     End Function
     Public Function getNextKey(ByVal a_str_TableName As String) As Long
@@ -173,7 +177,9 @@ error_:
 error_:
         If m_bln_Transaction Then
             m_trn_Transaction.Rollback()
+            m_bln_Transaction = False
         End If
+        If Not IsNothing(m_cn_SQLConnection) Then m_cn_SQLConnection.Close()
         Err.Raise(Err.Number, "GetNextKey", Err.Description)
     End Function
     ''' <summary>
@@ -252,9 +258,11 @@ error_:
         Exit Sub
 
 error_:
-        If Not IsNothing(m_trn_Transaction) Then
+        If m_bln_Transaction Then
             m_trn_Transaction.Rollback()
+            m_bln_Transaction = False
         End If
+        If Not IsNothing(m_cn_SQLConnection) Then m_cn_SQLConnection.Close()
 
         Err.Raise(Err.Number, "Execute", Err.Description)
     End Sub
@@ -318,11 +326,14 @@ error_:
             m_cn_SQLConnection.Close()
         End If
 
+        MakeTable = True
         Exit Function
 error_:
         If m_bln_Transaction Then
             m_trn_Transaction.Rollback()
+            m_bln_Transaction = False
         End If
+        If Not IsNothing(m_cn_SQLConnection) Then m_cn_SQLConnection.Close()
         Err.Raise(Err.Number, "MakeTable", Err.Description)
 
     End Function
