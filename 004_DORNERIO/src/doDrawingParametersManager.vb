@@ -85,17 +85,17 @@ Public Class doDrawingParametersManager
             l_cmd_Command = New System.Data.OleDb.OleDbCommand(l_str_Insert, generalOLEDB.m_cn_OLEDBConnection, generalOLEDB.m_trn_Transaction)
             l_cmd_Command.Parameters.AddWithValue("@DrawingParametersIDP", a_obj_doDrawingParameters.DrawingParametersIDP)
             l_cmd_Command.Parameters.AddWithValue("@DrawingLibraryIDF", a_obj_doDrawingParameters.DrawingLibraryIDF)
-            l_cmd_Command.Parameters.AddWithValue("@Param1", RepSingleQt(a_obj_doDrawingParameters.Param1) & "")
+            l_cmd_Command.Parameters.AddWithValue("@Param1", a_obj_doDrawingParameters.Param1 & "")
             l_cmd_Command.Parameters.AddWithValue("@Param2", a_obj_doDrawingParameters.Param2)
-            l_cmd_Command.Parameters.AddWithValue("@Param3", RepSingleQt(a_obj_doDrawingParameters.Param3) & "")
+            l_cmd_Command.Parameters.AddWithValue("@Param3", a_obj_doDrawingParameters.Param3 & "")
             l_cmd_Command.Parameters.AddWithValue("@Param4", a_obj_doDrawingParameters.Param4)
             l_cmd_Command.Parameters.AddWithValue("@Param5", a_obj_doDrawingParameters.Param5)
             l_cmd_Command.Parameters.AddWithValue("@Param6", a_obj_doDrawingParameters.Param6)
             l_cmd_Command.Parameters.AddWithValue("@Param7", a_obj_doDrawingParameters.Param7)
-            l_cmd_Command.Parameters.AddWithValue("@Param8", RepSingleQt(a_obj_doDrawingParameters.Param8) & "")
-            l_cmd_Command.Parameters.AddWithValue("@Param9", RepSingleQt(a_obj_doDrawingParameters.Param9) & "")
-            l_cmd_Command.Parameters.AddWithValue("@Param10", RepSingleQt(a_obj_doDrawingParameters.Param10) & "")
-            l_cmd_Command.Parameters.AddWithValue("@lastupdatedate", System.Data.OleDb.OleDbType.Date).Value = Format(a_obj_doDrawingParameters.LastUpdateDate, "dd.MM.yyyy")
+            l_cmd_Command.Parameters.AddWithValue("@Param8", a_obj_doDrawingParameters.Param8 & "")
+            l_cmd_Command.Parameters.AddWithValue("@Param9", a_obj_doDrawingParameters.Param9 & "")
+            l_cmd_Command.Parameters.AddWithValue("@Param10", a_obj_doDrawingParameters.Param10 & "")
+            l_cmd_Command.Parameters.Add("@lastupdatedate", System.Data.OleDb.OleDbType.Date).Value = a_obj_doDrawingParameters.LastUpdateDate
 
             l_cmd_Command.Parameters.AddWithValue("@Param11", FixNullDouble(a_obj_doDrawingParameters.Param11, 0R))
             l_cmd_Command.Parameters.AddWithValue("@Param12", FixNullDouble(a_obj_doDrawingParameters.Param12, 0R))
@@ -107,7 +107,7 @@ Public Class doDrawingParametersManager
             l_cmd_Command.Parameters.AddWithValue("@Param18", FixNullDouble(a_obj_doDrawingParameters.Param18, 0R))
             l_cmd_Command.Parameters.AddWithValue("@Param19", FixNullDouble(a_obj_doDrawingParameters.Param19, 0R))
             l_cmd_Command.Parameters.AddWithValue("@Param20", FixNullDouble(a_obj_doDrawingParameters.Param20, 0R))
-            l_cmd_Command.Parameters.AddWithValue("@Param21", RepSingleQt(a_obj_doDrawingParameters.Param21) & "")
+            l_cmd_Command.Parameters.AddWithValue("@Param21", a_obj_doDrawingParameters.Param21 & "")
 
             l_cmd_Command.ExecuteNonQuery()
 
@@ -173,17 +173,17 @@ Public Class doDrawingParametersManager
             l_cmd_Command = New SqlClient.SqlCommand(l_str_Insert, generalSQL.m_cn_SQLConnection, generalSQL.m_trn_Transaction)
             l_cmd_Command.Parameters.AddWithValue("@DrawingParametersIDP", a_obj_doDrawingParameters.DrawingParametersIDP)
             l_cmd_Command.Parameters.AddWithValue("@DrawingLibraryIDF", a_obj_doDrawingParameters.DrawingLibraryIDF)
-            l_cmd_Command.Parameters.AddWithValue("@Param1", RepSingleQt(a_obj_doDrawingParameters.Param1) & "")
+            l_cmd_Command.Parameters.AddWithValue("@Param1", a_obj_doDrawingParameters.Param1 & "")
             l_cmd_Command.Parameters.AddWithValue("@Param2", a_obj_doDrawingParameters.Param2)
-            l_cmd_Command.Parameters.AddWithValue("@Param3", RepSingleQt(a_obj_doDrawingParameters.Param3) & "")
+            l_cmd_Command.Parameters.AddWithValue("@Param3", a_obj_doDrawingParameters.Param3 & "")
             l_cmd_Command.Parameters.AddWithValue("@Param4", a_obj_doDrawingParameters.Param4)
             l_cmd_Command.Parameters.AddWithValue("@Param5", a_obj_doDrawingParameters.Param5)
             l_cmd_Command.Parameters.AddWithValue("@Param6", a_obj_doDrawingParameters.Param6)
             l_cmd_Command.Parameters.AddWithValue("@Param7", a_obj_doDrawingParameters.Param7)
-            l_cmd_Command.Parameters.AddWithValue("@Param8", RepSingleQt(a_obj_doDrawingParameters.Param8) & "")
-            l_cmd_Command.Parameters.AddWithValue("@Param9", RepSingleQt(a_obj_doDrawingParameters.Param9) & "")
-            l_cmd_Command.Parameters.AddWithValue("@Param10", RepSingleQt(a_obj_doDrawingParameters.Param10) & "")
-            l_cmd_Command.Parameters.AddWithValue("@lastupdatedate", SqlDbType.Date).Value = Format(a_obj_doDrawingParameters.LastUpdateDate, "dd.MM.yyyy")
+            l_cmd_Command.Parameters.AddWithValue("@Param8", a_obj_doDrawingParameters.Param8 & "")
+            l_cmd_Command.Parameters.AddWithValue("@Param9", a_obj_doDrawingParameters.Param9 & "")
+            l_cmd_Command.Parameters.AddWithValue("@Param10", a_obj_doDrawingParameters.Param10 & "")
+            l_cmd_Command.Parameters.Add("@lastupdatedate", SqlDbType.DateTime).Value = a_obj_doDrawingParameters.LastUpdateDate
 
             l_cmd_Command.Parameters.AddWithValue("@Param11", FixNullDouble(a_obj_doDrawingParameters.Param11, 0R))
             l_cmd_Command.Parameters.AddWithValue("@Param12", FixNullDouble(a_obj_doDrawingParameters.Param12, 0R))
@@ -195,7 +195,7 @@ Public Class doDrawingParametersManager
             l_cmd_Command.Parameters.AddWithValue("@Param18", FixNullDouble(a_obj_doDrawingParameters.Param18, 0R))
             l_cmd_Command.Parameters.AddWithValue("@Param19", FixNullDouble(a_obj_doDrawingParameters.Param19, 0R))
             l_cmd_Command.Parameters.AddWithValue("@Param20", FixNullDouble(a_obj_doDrawingParameters.Param20, 0R))
-            l_cmd_Command.Parameters.AddWithValue("@Param21", RepSingleQt(a_obj_doDrawingParameters.Param21) & "")
+            l_cmd_Command.Parameters.AddWithValue("@Param21", a_obj_doDrawingParameters.Param21 & "")
 
             l_cmd_Command.ExecuteNonQuery()
 
@@ -232,7 +232,6 @@ Error_Renamed:
 
       Select Case DATABASE_NAME
          Case DATABASENAME.Access
-            Dim l_str_Date As String
             Dim l_cmd_Command As System.Data.OleDb.OleDbCommand
 
             l_str_SQL = "Update tbDrawingParameters set " & _
@@ -260,22 +259,20 @@ Error_Renamed:
                         "[Param21]=@Param21 " & _
                         "Where DrawingParametersIDP = " & a_obj_doDrawingParameters.DrawingParametersIDP
 
-            l_str_Date = Format(a_obj_doDrawingParameters.LastUpdateDate, "dd.MM.yyyy")
-
             l_lng_TransactionID = generalOLEDB.BeginTransaction()
 
             l_cmd_Command = New System.Data.OleDb.OleDbCommand(l_str_SQL, generalOLEDB.m_cn_OLEDBConnection, generalOLEDB.m_trn_Transaction)
-            l_cmd_Command.Parameters.AddWithValue("@Param1", RepSingleQt(a_obj_doDrawingParameters.Param1) & "")
+            l_cmd_Command.Parameters.AddWithValue("@Param1", a_obj_doDrawingParameters.Param1 & "")
             l_cmd_Command.Parameters.AddWithValue("@Param2", FixNullDouble(a_obj_doDrawingParameters.Param2, 0R))
-            l_cmd_Command.Parameters.AddWithValue("@Param3", RepSingleQt(a_obj_doDrawingParameters.Param3) & "")
+            l_cmd_Command.Parameters.AddWithValue("@Param3", a_obj_doDrawingParameters.Param3 & "")
             l_cmd_Command.Parameters.AddWithValue("@Param4", FixNullDouble(a_obj_doDrawingParameters.Param4, 0R))
             l_cmd_Command.Parameters.AddWithValue("@Param5", FixNullDouble(a_obj_doDrawingParameters.Param5, 0R))
             l_cmd_Command.Parameters.AddWithValue("@Param6", FixNullDouble(a_obj_doDrawingParameters.Param6, 0R))
             l_cmd_Command.Parameters.AddWithValue("@Param7", FixNullDouble(a_obj_doDrawingParameters.Param7, 0R))
-            l_cmd_Command.Parameters.AddWithValue("@Param8", FixNullDouble(a_obj_doDrawingParameters.Param8, 0R))
-            l_cmd_Command.Parameters.AddWithValue("@Param9", RepSingleQt(a_obj_doDrawingParameters.Param9) & "")
-            l_cmd_Command.Parameters.AddWithValue("@Param10", FixNullDouble(a_obj_doDrawingParameters.Param10, 0R))
-            l_cmd_Command.Parameters.AddWithValue("@lastupdatedate", l_str_Date)
+            l_cmd_Command.Parameters.AddWithValue("@Param8", a_obj_doDrawingParameters.Param8 & "")
+            l_cmd_Command.Parameters.AddWithValue("@Param9", a_obj_doDrawingParameters.Param9 & "")
+            l_cmd_Command.Parameters.AddWithValue("@Param10", a_obj_doDrawingParameters.Param10 & "")
+            l_cmd_Command.Parameters.Add("@lastupdatedate", System.Data.OleDb.OleDbType.Date).Value = a_obj_doDrawingParameters.LastUpdateDate
             l_cmd_Command.Parameters.AddWithValue("@Param11", FixNullDouble(a_obj_doDrawingParameters.Param11, 0R))
             l_cmd_Command.Parameters.AddWithValue("@Param12", FixNullDouble(a_obj_doDrawingParameters.Param12, 0R))
             l_cmd_Command.Parameters.AddWithValue("@Param13", FixNullDouble(a_obj_doDrawingParameters.Param13, 0R))
@@ -286,7 +283,7 @@ Error_Renamed:
             l_cmd_Command.Parameters.AddWithValue("@Param18", FixNullDouble(a_obj_doDrawingParameters.Param18, 0R))
             l_cmd_Command.Parameters.AddWithValue("@Param19", FixNullDouble(a_obj_doDrawingParameters.Param19, 0R))
             l_cmd_Command.Parameters.AddWithValue("@Param20", FixNullDouble(a_obj_doDrawingParameters.Param20, 0R))
-            l_cmd_Command.Parameters.AddWithValue("@Param21", RepSingleQt(a_obj_doDrawingParameters.Param21) & "")
+            l_cmd_Command.Parameters.AddWithValue("@Param21", a_obj_doDrawingParameters.Param21 & "")
 
             l_cmd_Command.ExecuteNonQuery()
 
@@ -294,7 +291,6 @@ Error_Renamed:
 
          Case DATABASENAME.SQLServer
 
-            Dim l_str_Date As String
             Dim l_cmd_Command As SqlClient.SqlCommand
 
             l_str_SQL = "Update tbDrawingParameters set " & _
@@ -322,22 +318,20 @@ Error_Renamed:
                         "[Param21]=@Param21 " & _
                         "Where DrawingParametersIDP = " & a_obj_doDrawingParameters.DrawingParametersIDP
 
-            l_str_Date = Format(a_obj_doDrawingParameters.LastUpdateDate, "dd.MM.yyyy")
-
             l_lng_TransactionID = generalSQL.BeginTransaction()
 
             l_cmd_Command = New SqlClient.SqlCommand(l_str_SQL, generalSQL.m_cn_SQLConnection, generalSQL.m_trn_Transaction)
-            l_cmd_Command.Parameters.AddWithValue("@Param1", RepSingleQt(a_obj_doDrawingParameters.Param1) & "")
+            l_cmd_Command.Parameters.AddWithValue("@Param1", a_obj_doDrawingParameters.Param1 & "")
             l_cmd_Command.Parameters.AddWithValue("@Param2", FixNullDouble(a_obj_doDrawingParameters.Param2, 0R))
-            l_cmd_Command.Parameters.AddWithValue("@Param3", RepSingleQt(a_obj_doDrawingParameters.Param3) & "")
+            l_cmd_Command.Parameters.AddWithValue("@Param3", a_obj_doDrawingParameters.Param3 & "")
             l_cmd_Command.Parameters.AddWithValue("@Param4", FixNullDouble(a_obj_doDrawingParameters.Param4, 0R))
             l_cmd_Command.Parameters.AddWithValue("@Param5", FixNullDouble(a_obj_doDrawingParameters.Param5, 0R))
             l_cmd_Command.Parameters.AddWithValue("@Param6", FixNullDouble(a_obj_doDrawingParameters.Param6, 0R))
             l_cmd_Command.Parameters.AddWithValue("@Param7", FixNullDouble(a_obj_doDrawingParameters.Param7, 0R))
-            l_cmd_Command.Parameters.AddWithValue("@Param8", FixNullDouble(a_obj_doDrawingParameters.Param8, 0R))
-            l_cmd_Command.Parameters.AddWithValue("@Param9", RepSingleQt(a_obj_doDrawingParameters.Param9) & "")
-            l_cmd_Command.Parameters.AddWithValue("@Param10", FixNullDouble(a_obj_doDrawingParameters.Param10, 0R))
-            l_cmd_Command.Parameters.AddWithValue("@lastupdatedate", l_str_Date)
+            l_cmd_Command.Parameters.AddWithValue("@Param8", a_obj_doDrawingParameters.Param8 & "")
+            l_cmd_Command.Parameters.AddWithValue("@Param9", a_obj_doDrawingParameters.Param9 & "")
+            l_cmd_Command.Parameters.AddWithValue("@Param10", a_obj_doDrawingParameters.Param10 & "")
+            l_cmd_Command.Parameters.Add("@lastupdatedate", SqlDbType.DateTime).Value = a_obj_doDrawingParameters.LastUpdateDate
             l_cmd_Command.Parameters.AddWithValue("@Param11", FixNullDouble(a_obj_doDrawingParameters.Param11, 0R))
             l_cmd_Command.Parameters.AddWithValue("@Param12", FixNullDouble(a_obj_doDrawingParameters.Param12, 0R))
             l_cmd_Command.Parameters.AddWithValue("@Param13", FixNullDouble(a_obj_doDrawingParameters.Param13, 0R))
@@ -348,7 +342,7 @@ Error_Renamed:
             l_cmd_Command.Parameters.AddWithValue("@Param18", FixNullDouble(a_obj_doDrawingParameters.Param18, 0R))
             l_cmd_Command.Parameters.AddWithValue("@Param19", FixNullDouble(a_obj_doDrawingParameters.Param19, 0R))
             l_cmd_Command.Parameters.AddWithValue("@Param20", FixNullDouble(a_obj_doDrawingParameters.Param20, 0R))
-            l_cmd_Command.Parameters.AddWithValue("@Param21", RepSingleQt(a_obj_doDrawingParameters.Param21) & "")
+            l_cmd_Command.Parameters.AddWithValue("@Param21", a_obj_doDrawingParameters.Param21 & "")
 
             l_cmd_Command.ExecuteNonQuery()
 
@@ -547,6 +541,18 @@ Error_Renamed:
          .Param8 = l_dst_Result.Tables(0).Rows(0).Item("Param8") & ""
          .Param9 = l_dst_Result.Tables(0).Rows(0).Item("Param9") & ""
          .Param10 = l_dst_Result.Tables(0).Rows(0).Item("Param10") & ""
+         .Param11 = FixNullDouble(l_dst_Result.Tables(0).Rows(0).Item("Param11"), 0)
+         .Param12 = FixNullDouble(l_dst_Result.Tables(0).Rows(0).Item("Param12"), 0)
+         .Param13 = FixNullDouble(l_dst_Result.Tables(0).Rows(0).Item("Param13"), 0)
+         .Param14 = FixNullDouble(l_dst_Result.Tables(0).Rows(0).Item("Param14"), 0)
+         .Param15 = FixNullDouble(l_dst_Result.Tables(0).Rows(0).Item("Param15"), 0)
+         .Param16 = FixNullDouble(l_dst_Result.Tables(0).Rows(0).Item("Param16"), 0)
+         .Param17 = FixNullDouble(l_dst_Result.Tables(0).Rows(0).Item("Param17"), 0)
+         .Param18 = FixNullDouble(l_dst_Result.Tables(0).Rows(0).Item("Param18"), 0)
+         .Param19 = FixNullDouble(l_dst_Result.Tables(0).Rows(0).Item("Param19"), 0)
+         .Param20 = FixNullDouble(l_dst_Result.Tables(0).Rows(0).Item("Param20"), 0)
+         .Param21 = l_dst_Result.Tables(0).Rows(0).Item("Param21") & ""
+         If Not IsDBNull(l_dst_Result.Tables(0).Rows(0).Item("lastupdatedate")) Then .LastUpdateDate = CDate(l_dst_Result.Tables(0).Rows(0).Item("lastupdatedate"))
          .Mode = EnumColEditMode.None
          Dim l_mng_dotbParameterDescriptionLang As New dotbParameterDescriptionLangmanager
          .m_obj_ParameterDescriptionLang = l_mng_dotbParameterDescriptionLang.searchdotbParameterDescriptionLang("DrawingParameterIDF=" & l_obj_doDrawingParameters.DrawingParametersIDP)

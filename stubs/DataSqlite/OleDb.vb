@@ -130,6 +130,10 @@ Namespace Global.System.Data.OleDb
             Return CType(AddNew(parameterName, value), OleDbParameter)
         End Function
 
+        Public Overloads Function Add(ByVal parameterName As String, ByVal type As OleDbType) As OleDbParameter
+            Return CType(AddNew(parameterName, Nothing), OleDbParameter)
+        End Function
+
         Friend Overrides Function NewParameter() As Global.DataSqlite.BridgeParameter
             Return New OleDbParameter()
         End Function

@@ -113,6 +113,10 @@ Namespace Global.System.Data.SqlClient
             Return CType(AddNew(parameterName, value), SqlParameter)
         End Function
 
+        Public Overloads Function Add(ByVal parameterName As String, ByVal type As SqlDbType) As SqlParameter
+            Return CType(AddNew(parameterName, Nothing), SqlParameter)
+        End Function
+
         Friend Overrides Function NewParameter() As Global.DataSqlite.BridgeParameter
             Return New SqlParameter()
         End Function
