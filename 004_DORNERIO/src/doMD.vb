@@ -99,6 +99,7 @@ ErrorHandler:
         If OleDb.generalOLEDB.IsTableExist("tbSupplierExclusion") = False Then
             OleDb.generalOLEDB.MakeTable("Create Table [tbSupplierExclusion] (FirstThreeNumbers int, SupplierNumbers text(255), LastUpdateDate datetime)")
         End If
+        CreateTableSuppExclusion = True
 
 
         Exit Function
