@@ -30,12 +30,20 @@ Public Class doSubCategoryManager
             End If
             For l_lng_index = 0 To a_dts_SubCategoryList.Tables(0).Rows.Count - 1
                 If FixNullLong(a_dts_SubCategoryList.Tables(0).Rows(l_lng_index).Item("deleted"), 0) = 1 Then
-                    l_str_Query = "DELETE tbDrawingLibrary.*, tbDrawingParameters.*, tbParameterDescriptionLang.*, tbDrawingLibrary_PDF.*, tbDrawingLibrary.SubCategoryIDF FROM (((tbSubCategory INNER JOIN tbDrawingLibrary ON tbSubCategory.SubCategoryIDP = tbDrawingLibrary.SubCategoryIDF) INNER JOIN tbDrawingLibrary_PDF ON tbDrawingLibrary.DrawingIDP = tbDrawingLibrary_PDF.DrawingLibraryIDF) INNER JOIN tbDrawingParameters ON tbDrawingLibrary.DrawingIDP = tbDrawingParameters.DrawingLibraryIDF) INNER JOIN tbParameterDescriptionLang ON tbDrawingParameters.DrawingParametersIDP = tbParameterDescriptionLang.drawingparameterIDF                     WHERE tbDrawingLibrary.SubCategoryIDF=" & FixNullLong(a_dts_SubCategoryList.Tables(0).Rows(l_lng_index).Item("SubCategoryIDF"), 0)
+                    Dim l_lng_SubCatID As Long = FixNullLong(a_dts_SubCategoryList.Tables(0).Rows(l_lng_index).Item("SubCategoryIDP"), 0)
+                    l_str_Query = "DELETE tbDrawingLibrary.*, tbDrawingParameters.*, tbParameterDescriptionLang.*, tbDrawingLibrary_PDF.*, tbDrawingLibrary.SubCategoryIDF FROM (((tbSubCategory INNER JOIN tbDrawingLibrary ON tbSubCategory.SubCategoryIDP = tbDrawingLibrary.SubCategoryIDF) INNER JOIN tbDrawingLibrary_PDF ON tbDrawingLibrary.DrawingIDP = tbDrawingLibrary_PDF.DrawingLibraryIDF) INNER JOIN tbDrawingParameters ON tbDrawingLibrary.DrawingIDP = tbDrawingParameters.DrawingLibraryIDF) INNER JOIN tbParameterDescriptionLang ON tbDrawingParameters.DrawingParametersIDP = tbParameterDescriptionLang.drawingparameterIDF                     WHERE tbDrawingLibrary.SubCategoryIDF=" & l_lng_SubCatID
                     If l_bol_usesql Then
-                        DORNERIO.SQL.generalSQL.Execute(l_str_Query)
+                        l_str_Query = "DELETE FROM tbParameterDescriptionLang WHERE drawingparameterIDF IN (SELECT tbDrawingParameters.DrawingParametersIDP FROM tbDrawingParameters INNER JOIN tbDrawingLibrary ON tbDrawingParameters.DrawingLibraryIDF = tbDrawingLibrary.DrawingIDP WHERE tbDrawingLibrary.SubCategoryIDF=@SubCategoryIDP); " & _
+                                      "DELETE FROM tbDrawingParameters WHERE DrawingLibraryIDF IN (SELECT DrawingIDP FROM tbDrawingLibrary WHERE SubCategoryIDF=@SubCategoryIDP); " & _
+                                      "DELETE FROM tbDrawingLibrary_PDF WHERE DrawingLibraryIDF IN (SELECT DrawingIDP FROM tbDrawingLibrary WHERE SubCategoryIDF=@SubCategoryIDP); " & _
+                                      "DELETE FROM tbDrawingLibrary WHERE SubCategoryIDF=@SubCategoryIDP"
+                        Dim l_cmd_Delete As New SqlClient.SqlCommand(l_str_Query, SQL.generalSQL.m_cn_SQLConnection, SQL.generalSQL.m_trn_Transaction)
+                        l_cmd_Delete.Parameters.AddWithValue("@SubCategoryIDP", l_lng_SubCatID)
+                        l_cmd_Delete.ExecuteNonQuery()
                     Else
                         DORNERIO.OleDb.generalOLEDB.Execute(l_str_Query)
                     End If
+                    deletedoSubCategory(l_lng_SubCatID)
                 Else
                     Debug.Print(a_dts_SubCategoryList.Tables(0).Rows(l_lng_index).Item("LastUpdateDate"))
                     l_obj_SubCat = getdoSubCategory(a_dts_SubCategoryList.Tables(0).Rows(l_lng_index).Item("SubCategoryIDP"))
@@ -133,7 +141,7 @@ h:
                     l_cmd_OleDbCommand.Parameters.AddWithValue("@SubCategoryIDF", a_obj_doSubCategory.SubCategoryIDF)
                     l_cmd_OleDbCommand.Parameters.AddWithValue("@Deleted", a_obj_doSubCategory.Deleted)
                     l_cmd_OleDbCommand.Parameters.AddWithValue("@Published", a_obj_doSubCategory.Published)
-                    l_cmd_OleDbCommand.Parameters.AddWithValue("@LastUpdateDate", System.Data.OleDb.OleDbType.Date).Value = Format(a_obj_doSubCategory.LastUpdateDate, "dd.MM.yyyy")
+                    l_cmd_OleDbCommand.Parameters.Add("@LastUpdateDate", System.Data.OleDb.OleDbType.Date).Value = a_obj_doSubCategory.LastUpdateDate
                     l_cmd_OleDbCommand.ExecuteNonQuery()
                     OleDb.generalOLEDB.CommitTransaction(l_lng_trans)
 
@@ -165,7 +173,7 @@ h:
                     l_cmd_Command.Parameters.AddWithValue("@SubCategoryIDF", a_obj_doSubCategory.SubCategoryIDF)
                     l_cmd_Command.Parameters.AddWithValue("@Deleted", a_obj_doSubCategory.Deleted)
                     l_cmd_Command.Parameters.AddWithValue("@Published", a_obj_doSubCategory.Published)
-                    l_cmd_Command.Parameters.AddWithValue("@LastUpdateDate", System.Data.SqlDbType.Date).Value = Format(a_obj_doSubCategory.LastUpdateDate, "dd.MM.yyyy")
+                    l_cmd_Command.Parameters.Add("@LastUpdateDate", System.Data.SqlDbType.DateTime).Value = a_obj_doSubCategory.LastUpdateDate
                     l_cmd_Command.ExecuteNonQuery()
                     SQL.generalSQL.CommitTransaction(l_lng_trans)
             End Select
@@ -210,13 +218,13 @@ ErrHandler:
                                        " Where SubCategoryIDP =" & a_obj_doSubCategory.SubCategoryIDP
                     l_lng_trans = OleDb.generalOLEDB.BeginTransaction
                     l_cmd_OleDbCommand = New System.Data.OleDb.OleDbCommand(l_str_Query, OleDb.generalOLEDB.m_cn_OLEDBConnection, OleDb.generalOLEDB.m_trn_Transaction)
-                    l_cmd_OleDbCommand.Parameters.AddWithValue("@Name", general.RepSingleQt(a_obj_doSubCategory.Name))
-                    l_cmd_OleDbCommand.Parameters.AddWithValue("@Remarks", general.RepSingleQt(a_obj_doSubCategory.Remarks) & " ")
+                    l_cmd_OleDbCommand.Parameters.AddWithValue("@Name", a_obj_doSubCategory.Name & "")
+                    l_cmd_OleDbCommand.Parameters.AddWithValue("@Remarks", a_obj_doSubCategory.Remarks & " ")
                     l_cmd_OleDbCommand.Parameters.AddWithValue("@CategoryIDF", general.RepSingleQt(a_obj_doSubCategory.CategoryIDF))
                     l_cmd_OleDbCommand.Parameters.AddWithValue("@SubCategoryIDF", general.RepSingleQt(a_obj_doSubCategory.SubCategoryIDF))
                     l_cmd_OleDbCommand.Parameters.AddWithValue("@Deleted", general.RepSingleQt(a_obj_doSubCategory.Deleted))
                     l_cmd_OleDbCommand.Parameters.AddWithValue("@Published", general.RepSingleQt(a_obj_doSubCategory.Published))
-                    l_cmd_OleDbCommand.Parameters.AddWithValue("@LastUpdateDate", System.Data.OleDb.OleDbType.Date).Value = Format(a_obj_doSubCategory.LastUpdateDate, "dd.MM.yyyy")
+                    l_cmd_OleDbCommand.Parameters.Add("@LastUpdateDate", System.Data.OleDb.OleDbType.Date).Value = a_obj_doSubCategory.LastUpdateDate
                     l_cmd_OleDbCommand.ExecuteNonQuery()
                     OleDb.generalOLEDB.CommitTransaction(l_lng_trans)
                     editdoSubCategory = True
@@ -232,13 +240,13 @@ ErrHandler:
                                        " Where SubCategoryIDP =" & a_obj_doSubCategory.SubCategoryIDP
                     l_lng_trans = SQL.generalSQL.BeginTransaction
                     l_cmd_Command = New SqlClient.SqlCommand(l_str_Query, SQL.generalSQL.m_cn_SQLConnection, SQL.generalSQL.m_trn_Transaction)
-                    l_cmd_Command.Parameters.AddWithValue("@Name", general.RepSingleQt(a_obj_doSubCategory.Name & ""))
-                    l_cmd_Command.Parameters.AddWithValue("@Remarks", general.RepSingleQt(a_obj_doSubCategory.Remarks) & "")
+                    l_cmd_Command.Parameters.AddWithValue("@Name", a_obj_doSubCategory.Name & "")
+                    l_cmd_Command.Parameters.AddWithValue("@Remarks", a_obj_doSubCategory.Remarks & "")
                     l_cmd_Command.Parameters.AddWithValue("@CategoryIDF", general.RepSingleQt(a_obj_doSubCategory.CategoryIDF))
                     l_cmd_Command.Parameters.AddWithValue("@SubCategoryIDF", general.RepSingleQt(a_obj_doSubCategory.SubCategoryIDF))
                     l_cmd_Command.Parameters.AddWithValue("@Deleted", general.RepSingleQt(a_obj_doSubCategory.Deleted))
                     l_cmd_Command.Parameters.AddWithValue("@Published", general.RepSingleQt(a_obj_doSubCategory.Published))
-                    l_cmd_Command.Parameters.AddWithValue("@LastUpdateDate", System.Data.SqlDbType.Date).Value = Format(a_obj_doSubCategory.LastUpdateDate, "dd.MM.yyyy")
+                    l_cmd_Command.Parameters.Add("@LastUpdateDate", System.Data.SqlDbType.DateTime).Value = a_obj_doSubCategory.LastUpdateDate
                     l_cmd_Command.ExecuteNonQuery()
                     SQL.generalSQL.CommitTransaction(l_lng_trans)
                     editdoSubCategory = True
