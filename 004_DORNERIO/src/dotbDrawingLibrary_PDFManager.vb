@@ -36,7 +36,7 @@ Public Class dotbDrawingLibrary_PDFmanager
                     l_cmd_OLEDBCommand.Parameters.AddWithValue("@PageNumber", .PageNumber)
                     l_cmd_OLEDBCommand.Parameters.AddWithValue("@BookMark", .BookMark & "")
                     l_cmd_OLEDBCommand.Parameters.AddWithValue("@Folder", .Folder & "")
-                    l_cmd_OLEDBCommand.Parameters.AddWithValue("@LastUpdateDate", System.Data.OleDb.OleDbType.Date).Value = Format(.LastUpdateDate, "dd.MM.yyyy")
+                    l_cmd_OLEDBCommand.Parameters.Add("@LastUpdateDate", System.Data.OleDb.OleDbType.Date).Value = .LastUpdateDate
                     l_cmd_OLEDBCommand.ExecuteNonQuery()
                     OleDb.generalOLEDB.CommitTransaction(l_lng_Transaction)
 
@@ -50,7 +50,7 @@ Public Class dotbDrawingLibrary_PDFmanager
                     l_cmd_SQLCommand.Parameters.AddWithValue("@PageNumber", .PageNumber)
                     l_cmd_SQLCommand.Parameters.AddWithValue("@BookMark", .BookMark & "")
                     l_cmd_SQLCommand.Parameters.AddWithValue("@Folder", .Folder & "")
-                    l_cmd_SQLCommand.Parameters.AddWithValue("@LastUpdateDate", SqlDbType.Date).Value = Format(.LastUpdateDate, "dd.MM.yyyy")
+                    l_cmd_SQLCommand.Parameters.Add("@LastUpdateDate", SqlDbType.DateTime).Value = .LastUpdateDate
                     l_cmd_SQLCommand.ExecuteNonQuery()
                     SQL.generalSQL.CommitTransaction(l_lng_Transaction)
 
@@ -102,7 +102,7 @@ Err_Handler: '
                     l_cmd_OLEDBCommand.Parameters.AddWithValue("@PageNumber", .PageNumber)
                     l_cmd_OLEDBCommand.Parameters.AddWithValue("@BookMark", .BookMark & "")
                     l_cmd_OLEDBCommand.Parameters.AddWithValue("@Folder", .Folder & "")
-                    l_cmd_OLEDBCommand.Parameters.AddWithValue("@LastUpdateDate", System.Data.OleDb.OleDbType.Date).Value = Format(.LastUpdateDate, "dd.MM.yyyy")
+                    l_cmd_OLEDBCommand.Parameters.Add("@LastUpdateDate", System.Data.OleDb.OleDbType.Date).Value = .LastUpdateDate
                     l_cmd_OLEDBCommand.ExecuteNonQuery()
                     OleDb.generalOLEDB.CommitTransaction(l_lng_Transaction)
                     editddotbDrawingLibrary_PDF = True
@@ -119,7 +119,7 @@ Err_Handler: '
                     l_cmd_SQLCommand.Parameters.AddWithValue("@PageNumber", .PageNumber)
                     l_cmd_SQLCommand.Parameters.AddWithValue("@BookMark", .BookMark & "")
                     l_cmd_SQLCommand.Parameters.AddWithValue("@Folder", .Folder & "")
-                    l_cmd_SQLCommand.Parameters.AddWithValue("@LastUpdateDate", SqlDbType.Date).Value = Format(.LastUpdateDate, "dd.MM.yyyy")
+                    l_cmd_SQLCommand.Parameters.Add("@LastUpdateDate", SqlDbType.DateTime).Value = .LastUpdateDate
                     l_cmd_SQLCommand.ExecuteNonQuery()
                     SQL.generalSQL.CommitTransaction(l_lng_Transaction)
                     editddotbDrawingLibrary_PDF = True
@@ -280,7 +280,7 @@ Err_Handler:
 
         Dim l_str_Select As String
 
-        l_str_Select = "SELECT DISTINCT (UCASE(tbDrawingLibrary_PDF.PDFFileName)) , tbCategory.CategoryName " _
+        l_str_Select = "SELECT DISTINCT (" & If(DATABASE_NAME = DATABASENAME.sqlUserDatabase, "UPPER", "UCASE") & "(tbDrawingLibrary_PDF.PDFFileName)) , tbCategory.CategoryName " _
                      & "FROM (tbCategory RIGHT JOIN tbDrawingLibrary ON tbCategory.CategoryIDP = tbDrawingLibrary.CategoryIDF) INNER JOIN tbDrawingLibrary_PDF ON tbDrawingLibrary.DrawingIDP = tbDrawingLibrary_PDF.DrawingLibraryIDF"
 
         If a_lng_CategoryID > 0 And a_lng_SubCategoryID > 0 Then
@@ -452,12 +452,20 @@ Err_Handler:
         ' Make sure the dataset is not nothing
         If IsNothing(a_dts_DrawingPDFList) = False Then
             If a_dts_DrawingPDFList.Tables(0).Rows.Count > 0 Then
-                l_lng_Transaction = OleDb.generalOLEDB.BeginTransaction
+                If DATABASE_NAME = DATABASENAME.sqlUserDatabase Then
+                    l_lng_Transaction = SQL.generalSQL.BeginTransaction
+                Else
+                    l_lng_Transaction = OleDb.generalOLEDB.BeginTransaction
+                End If
 
                 For l_lng_loopCounter = 0 To a_dts_DrawingPDFList.Tables(0).Rows.Count - 1
                     If FixNullLong(a_dts_DrawingPDFList.Tables(0).Rows(l_lng_loopCounter).Item("deleted"), 0) = 1 Then  'this means to delete the item from the table
-                        l_str_delete = "DELETE tbDrawingLibrary_PDF.* FROM(tbDrawingLibrary_PDF) WHERE tbDrawingLibrary_PDF.DrawingLibraryPDFIDP=" & CLng(a_dts_DrawingPDFList.Tables(0).Rows(l_lng_loopCounter).Item("DrawingLibraryPDFIDP"))
-                        OleDb.generalOLEDB.Execute(l_str_delete) 'Execut the query
+                        l_str_delete = "DELETE FROM tbDrawingLibrary_PDF WHERE tbDrawingLibrary_PDF.DrawingLibraryPDFIDP=" & CLng(a_dts_DrawingPDFList.Tables(0).Rows(l_lng_loopCounter).Item("DrawingLibraryPDFIDP"))
+                        If DATABASE_NAME = DATABASENAME.sqlUserDatabase Then
+                            SQL.generalSQL.Execute(l_str_delete)
+                        Else
+                            OleDb.generalOLEDB.Execute(l_str_delete) 'Execut the query
+                        End If
                     Else
                         l_obj_DrawingPDF = getdotbDrawingLibrary_PDF(a_dts_DrawingPDFList.Tables(0).Rows(l_lng_loopCounter).Item("DrawingLibraryPDFIDP"))
 
@@ -492,7 +500,11 @@ Err_Handler:
 
                 Next l_lng_loopCounter
 
-                OleDb.generalOLEDB.CommitTransaction(l_lng_Transaction)
+                If DATABASE_NAME = DATABASENAME.sqlUserDatabase Then
+                    SQL.generalSQL.CommitTransaction(l_lng_Transaction)
+                Else
+                    OleDb.generalOLEDB.CommitTransaction(l_lng_Transaction)
+                End If
             End If
         End If
 
