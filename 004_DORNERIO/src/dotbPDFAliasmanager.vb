@@ -26,15 +26,25 @@ Public Class dotbPDFAliasmanager
         Dim l_Transaction As Long
 
         If a_dts_PDFAlias.Tables(0).Rows.Count > 0 Then
-            l_Transaction = OleDb.generalOLEDB.BeginTransaction
+            Select Case DATABASE_NAME
+                Case enm_AdminConfig_OLEDB
+                    l_Transaction = OleDb.generalOLEDB.BeginTransaction
+                Case enm_AdminConfig_SQL
+                    l_Transaction = SQL.generalSQL.BeginTransaction
+            End Select
 
             For l_lng_RecordCounter = 0 To a_dts_PDFAlias.Tables(0).Rows.Count - 1
 
                 If FixNullLong(a_dts_PDFAlias.Tables(0).Rows(l_lng_RecordCounter).Item("deleted"), 0) = 1 Then
-                    l_str_SQL = "DELETE tbPDFAlias.* " & _
+                    l_str_SQL = "DELETE " & _
                                 "FROM tbPDFAlias " & _
                                 "WHERE tbPDFAlias.PDFAliasIDP=" & CLng(a_dts_PDFAlias.Tables(0).Rows(l_lng_RecordCounter).Item("PDFAliasIDP"))
-                    OleDb.generalOLEDB.Execute(l_str_SQL)
+                    Select Case DATABASE_NAME
+                        Case enm_AdminConfig_OLEDB
+                            OleDb.generalOLEDB.Execute(l_str_SQL)
+                        Case enm_AdminConfig_SQL
+                            SQL.generalSQL.Execute(l_str_SQL)
+                    End Select
                     DeleteFile(a_dts_PDFAlias.Tables(0).Rows(l_lng_RecordCounter).Item("PDFFileName"), a_str_applicationPath)
                 Else
                     l_obj_dotbPDFAlias = getdotbPDFAlias(a_dts_PDFAlias.Tables(0).Rows(l_lng_RecordCounter).Item("PDFAliasIDP"))
@@ -45,7 +55,7 @@ Public Class dotbPDFAliasmanager
                             .CRC32 = a_dts_PDFAlias.Tables(0).Rows(l_lng_RecordCounter).Item("CRC32") & ""
                             .Deleted = FixNullLong(a_dts_PDFAlias.Tables(0).Rows(l_lng_RecordCounter).Item("Deleted"), 0)
                             .FileDate = a_dts_PDFAlias.Tables(0).Rows(l_lng_RecordCounter).Item("FileDate")
-                            .FileSize = a_dts_PDFAlias.Tables(0).Rows(l_lng_RecordCounter).Item("FileSize")
+                            .FileSize = FixNullLong(a_dts_PDFAlias.Tables(0).Rows(l_lng_RecordCounter).Item("FileSize"), 0)
                             .LastUpdateDate = a_dts_PDFAlias.Tables(0).Rows(l_lng_RecordCounter).Item("LastUpdateDate")
                             .PDFAliasIDP = a_dts_PDFAlias.Tables(0).Rows(l_lng_RecordCounter).Item("PDFAliasIDP")
                             .PDFFileName = a_dts_PDFAlias.Tables(0).Rows(l_lng_RecordCounter).Item("PDFFileName") & ""
@@ -117,10 +127,10 @@ ErrorHandler:
                     l_cmmd_oledb_Command.Parameters.AddWithValue("@PDFAliasIDP", a_obj_dotbPDFAlias.PDFAliasIDP)
                     l_cmmd_oledb_Command.Parameters.AddWithValue("@PDFFileName", a_obj_dotbPDFAlias.PDFFileName & "")
                     l_cmmd_oledb_Command.Parameters.AddWithValue("@AliasName", a_obj_dotbPDFAlias.AliasName & "")
-                    l_cmmd_oledb_Command.Parameters.AddWithValue("@FileDate", System.Data.OleDb.OleDbType.Date).Value = Format(a_obj_dotbPDFAlias.FileDate, "dd.MM.yyyy")
+                    l_cmmd_oledb_Command.Parameters.Add("@FileDate", System.Data.OleDb.OleDbType.Date).Value = a_obj_dotbPDFAlias.FileDate
                     l_cmmd_oledb_Command.Parameters.AddWithValue("@CRC32", a_obj_dotbPDFAlias.CRC32 & "")
                     l_cmmd_oledb_Command.Parameters.AddWithValue("@Deleted", FixNullLong(a_obj_dotbPDFAlias.Deleted, 0))
-                    l_cmmd_oledb_Command.Parameters.AddWithValue("@LastUpdateDate", System.Data.OleDb.OleDbType.Date).Value = Format(a_obj_dotbPDFAlias.LastUpdateDate, "dd.MM.yyyy")
+                    l_cmmd_oledb_Command.Parameters.Add("@LastUpdateDate", System.Data.OleDb.OleDbType.Date).Value = a_obj_dotbPDFAlias.LastUpdateDate
                     l_cmmd_oledb_Command.Parameters.AddWithValue("@FileSize", FixNullLong(a_obj_dotbPDFAlias.FileSize, 0))
                     l_cmmd_oledb_Command.ExecuteNonQuery()
                     OleDb.generalOLEDB.CommitTransaction(l_Transaction)
@@ -136,10 +146,10 @@ ErrorHandler:
                     l_cmmd_SQL_Command.Parameters.AddWithValue("@PDFAliasIDP", a_obj_dotbPDFAlias.PDFAliasIDP)
                     l_cmmd_SQL_Command.Parameters.AddWithValue("@PDFFileName", a_obj_dotbPDFAlias.PDFFileName)
                     l_cmmd_SQL_Command.Parameters.AddWithValue("@AliasName", a_obj_dotbPDFAlias.AliasName)
-                    l_cmmd_SQL_Command.Parameters.AddWithValue("@FileDate", SqlDbType.Date).Value = Format(a_obj_dotbPDFAlias.FileDate, "dd.MM.yyyy")
+                    l_cmmd_SQL_Command.Parameters.Add("@FileDate", SqlDbType.DateTime).Value = a_obj_dotbPDFAlias.FileDate
                     l_cmmd_SQL_Command.Parameters.AddWithValue("@CRC32", a_obj_dotbPDFAlias.CRC32)
                     l_cmmd_SQL_Command.Parameters.AddWithValue("@Deleted", a_obj_dotbPDFAlias.Deleted)
-                    l_cmmd_SQL_Command.Parameters.AddWithValue("@LastUpdateDate", SqlDbType.Date).Value = Format(a_obj_dotbPDFAlias.LastUpdateDate, "dd.MM.yyyy")
+                    l_cmmd_SQL_Command.Parameters.Add("@LastUpdateDate", SqlDbType.DateTime).Value = a_obj_dotbPDFAlias.LastUpdateDate
                     l_cmmd_SQL_Command.Parameters.AddWithValue("@FileSize", a_obj_dotbPDFAlias.FileSize)
                     l_cmmd_SQL_Command.ExecuteNonQuery()
                     SQL.generalSQL.CommitTransaction(l_Transaction)
@@ -191,10 +201,10 @@ ErrorHandler:
                     l_cmmd_oledb_Command.Parameters.AddWithValue("@PDFAliasIDP", a_obj_dotbPDFAlias.PDFAliasIDP)
                     l_cmmd_oledb_Command.Parameters.AddWithValue("@PDFFileName", a_obj_dotbPDFAlias.PDFFileName & "")
                     l_cmmd_oledb_Command.Parameters.AddWithValue("@AliasName", a_obj_dotbPDFAlias.AliasName & "")
-                    l_cmmd_oledb_Command.Parameters.AddWithValue("@FileDate", System.Data.OleDb.OleDbType.Date).Value = Format(a_obj_dotbPDFAlias.FileDate, "dd.MM.yyyy")
+                    l_cmmd_oledb_Command.Parameters.Add("@FileDate", System.Data.OleDb.OleDbType.Date).Value = a_obj_dotbPDFAlias.FileDate
                     l_cmmd_oledb_Command.Parameters.AddWithValue("@CRC32", a_obj_dotbPDFAlias.CRC32 & "")
                     l_cmmd_oledb_Command.Parameters.AddWithValue("@Deleted", a_obj_dotbPDFAlias.Deleted)
-                    l_cmmd_oledb_Command.Parameters.AddWithValue("@LastUpdateDate", System.Data.OleDb.OleDbType.Date).Value = Format(a_obj_dotbPDFAlias.LastUpdateDate, "dd.MM.yyyy")
+                    l_cmmd_oledb_Command.Parameters.Add("@LastUpdateDate", System.Data.OleDb.OleDbType.Date).Value = a_obj_dotbPDFAlias.LastUpdateDate
                     l_cmmd_oledb_Command.Parameters.AddWithValue("@FileSize", a_obj_dotbPDFAlias.FileSize)
                     l_cmmd_oledb_Command.ExecuteNonQuery()
                     OleDb.generalOLEDB.CommitTransaction(l_Transaction)
@@ -219,10 +229,10 @@ ErrorHandler:
                     l_cmmd_SQL_Command.Parameters.AddWithValue("@PDFAliasIDP", a_obj_dotbPDFAlias.PDFAliasIDP)
                     l_cmmd_SQL_Command.Parameters.AddWithValue("@PDFFileName", a_obj_dotbPDFAlias.PDFFileName)
                     l_cmmd_SQL_Command.Parameters.AddWithValue("@AliasName", a_obj_dotbPDFAlias.AliasName)
-                    l_cmmd_SQL_Command.Parameters.AddWithValue("@FileDate", SqlDbType.Date).Value = Format(a_obj_dotbPDFAlias.FileDate, "dd.MM.yyyy")
+                    l_cmmd_SQL_Command.Parameters.Add("@FileDate", SqlDbType.DateTime).Value = a_obj_dotbPDFAlias.FileDate
                     l_cmmd_SQL_Command.Parameters.AddWithValue("@CRC32", a_obj_dotbPDFAlias.CRC32)
                     l_cmmd_SQL_Command.Parameters.AddWithValue("@Deleted", a_obj_dotbPDFAlias.Deleted)
-                    l_cmmd_SQL_Command.Parameters.AddWithValue("@LastUpdateDate", SqlDbType.Date).Value = Format(a_obj_dotbPDFAlias.LastUpdateDate, "dd.MM.yyyy")
+                    l_cmmd_SQL_Command.Parameters.Add("@LastUpdateDate", SqlDbType.DateTime).Value = a_obj_dotbPDFAlias.LastUpdateDate
                     l_cmmd_SQL_Command.Parameters.AddWithValue("@FileSize", a_obj_dotbPDFAlias.FileSize)
                     l_cmmd_SQL_Command.ExecuteNonQuery()
                     SQL.generalSQL.CommitTransaction(l_Transaction)
