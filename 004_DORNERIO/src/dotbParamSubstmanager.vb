@@ -17,9 +17,13 @@ Public Class dotbParamSubstmanager
 
         If a_dts_ParamSubst.Tables(0).Rows.Count > 0 Then
             ' The transaction is opened only when there are rows, so an empty data set touches
-            ' nothing. This outer transaction always goes through the OLE DB helper, whatever
-            ' DATABASE_NAME holds.
-            lng_transactionID = DORNERIO.OleDb.generalOLEDB.BeginTransaction()
+            ' nothing. This outer transaction goes through the helper that matches
+            ' DATABASE_NAME.
+            If DATABASE_NAME = general.DATABASENAME.dbSQL Then
+                lng_transactionID = DORNERIO.SQL.generalSQL.BeginTransaction()
+            Else
+                lng_transactionID = DORNERIO.OleDb.generalOLEDB.BeginTransaction()
+            End If
 
             Dim objParamSubst As dotbParamSubst
             For i = 0 To a_dts_ParamSubst.Tables(0).Rows.Count - 1
@@ -66,14 +70,24 @@ Public Class dotbParamSubstmanager
             Next i
             ' The commit happens once after every row, so a failure on any row reaches the handler
             ' before anything is committed.
-            DORNERIO.OleDb.generalOLEDB.CommitTransaction(lng_transactionID)
+            If DATABASE_NAME = general.DATABASENAME.dbSQL Then
+                DORNERIO.SQL.generalSQL.CommitTransaction(lng_transactionID)
+            Else
+                DORNERIO.OleDb.generalOLEDB.CommitTransaction(lng_transactionID)
+            End If
         End If
 
         Exit Sub
 errHandler:
         ' The ID stays 0 when no transaction was begun, so a rollback is attempted only for one
         ' that exists. The error is then raised again with its number, source and description.
-        If lng_transactionID > 0 Then DORNERIO.OleDb.generalOLEDB.RollBackTransaction(lng_transactionID)
+        If lng_transactionID > 0 Then
+            If DATABASE_NAME = general.DATABASENAME.dbSQL Then
+                DORNERIO.SQL.generalSQL.RollBackTransaction(lng_transactionID)
+            Else
+                DORNERIO.OleDb.generalOLEDB.RollBackTransaction(lng_transactionID)
+            End If
+        End If
         Err.Raise(Err.Number, Err.Source, Err.Description)
     End Sub
 
@@ -134,7 +148,7 @@ errHandler:
                     cmd_OLEDBCommand.Parameters.AddWithValue("@SV_Italian", a_obj_dotbParamSubst.SV_Italian & "")
 
 
-                    cmd_OLEDBCommand.Parameters.AddWithValue("@LastUpdateDate", System.Data.OleDb.OleDbType.Date).Value = Format(a_obj_dotbParamSubst.LastUpdateDate, "dd.MM.yyyy")
+                    cmd_OLEDBCommand.Parameters.Add("@LastUpdateDate", System.Data.OleDb.OleDbType.Date).Value = a_obj_dotbParamSubst.LastUpdateDate
 
                     cmd_OLEDBCommand.ExecuteNonQuery()
 
@@ -170,7 +184,7 @@ errHandler:
                     cmd_SQLCommand.Parameters.AddWithValue("@SV_Italian", a_obj_dotbParamSubst.SV_Italian & "")
 
 
-                    cmd_SQLCommand.Parameters.AddWithValue("@LastUpdateDate", SqlDbType.Date).Value = Format(a_obj_dotbParamSubst.LastUpdateDate, "dd.MM.yyyy")
+                    cmd_SQLCommand.Parameters.Add("@LastUpdateDate", SqlDbType.DateTime).Value = a_obj_dotbParamSubst.LastUpdateDate
 
                     cmd_SQLCommand.ExecuteNonQuery()
 
@@ -253,7 +267,7 @@ errHandler:
                     cmd_OLEDBCommand.Parameters.AddWithValue("@SV_Italian", a_obj_dotbParamSubst.SV_Italian & "")
 
 
-                    cmd_OLEDBCommand.Parameters.AddWithValue("@LastUpdateDate", System.Data.OleDb.OleDbType.Date).Value = Format(a_obj_dotbParamSubst.LastUpdateDate, "dd.MM.yyyy")
+                    cmd_OLEDBCommand.Parameters.Add("@LastUpdateDate", System.Data.OleDb.OleDbType.Date).Value = a_obj_dotbParamSubst.LastUpdateDate
 
                     ' The Where parameters come last because OLE DB binding is positional and
                     ' their placeholders follow the Set list. Moving them breaks the match.
@@ -301,7 +315,7 @@ errHandler:
                     cmd_SQLCommand.Parameters.AddWithValue("@SV_Italian", a_obj_dotbParamSubst.SV_Italian & "")
 
 
-                    cmd_SQLCommand.Parameters.AddWithValue("@LastUpdateDate", SqlDbType.Date).Value = Format(a_obj_dotbParamSubst.LastUpdateDate, "dd.MM.yyyy")
+                    cmd_SQLCommand.Parameters.Add("@LastUpdateDate", SqlDbType.DateTime).Value = a_obj_dotbParamSubst.LastUpdateDate
 
                     cmd_SQLCommand.Parameters.AddWithValue("@WhereParamNr", .ParamNr)
 
