@@ -51,7 +51,7 @@ Public Class dotbParameterDescriptionLangmanager
 				p_OleCommand.Parameters.AddWithValue("@English", a_obj_dotbParameterDescriptionLang.English & "")
 				p_OleCommand.Parameters.AddWithValue("@French", a_obj_dotbParameterDescriptionLang.French & "")
 				p_OleCommand.Parameters.AddWithValue("@Italian", a_obj_dotbParameterDescriptionLang.Italian & "")
-				p_OleCommand.Parameters.AddWithValue("@lastupdatedate", OleDbType.Date).Value = Format(a_obj_dotbParameterDescriptionLang.LastUpdateDate, "dd.MM.yyyy")
+				p_OleCommand.Parameters.Add("@lastupdatedate", OleDbType.Date).Value = a_obj_dotbParameterDescriptionLang.LastUpdateDate
 				p_OleCommand.ExecuteNonQuery()
 				OleDb.CommitTransaction(l_lng_transaction)
 			Case DATABASENAME.SQL
@@ -66,7 +66,7 @@ Public Class dotbParameterDescriptionLangmanager
 				p_SqlCommand.Parameters.AddWithValue("@English", a_obj_dotbParameterDescriptionLang.English & "")
 				p_SqlCommand.Parameters.AddWithValue("@French", a_obj_dotbParameterDescriptionLang.French & "")
 				p_SqlCommand.Parameters.AddWithValue("@Italian", a_obj_dotbParameterDescriptionLang.Italian & "")
-				p_SqlCommand.Parameters.AddWithValue("@lastupdatedate", SqlDbType.Date).Value = Format(a_obj_dotbParameterDescriptionLang.LastUpdateDate, "dd.MM.yyyy")
+				p_SqlCommand.Parameters.Add("@lastupdatedate", SqlDbType.DateTime).Value = a_obj_dotbParameterDescriptionLang.LastUpdateDate
 				p_SqlCommand.ExecuteNonQuery()
 				sql.CommitTransaction(l_lng_transaction)
 		End Select
@@ -101,10 +101,8 @@ ErrorHandler:
 		
 		Dim l_str_Command As String
 		Dim p_OleCommand As OleDbCommand
-		Dim l_str_lastupdatedate As String
 		
 		Dim p_SqlCommand As SqlCommand
-		Dim l_str_sqllastupdatedate As String
 		
 		On Error GoTo ErrorHandler
 		EditValidations(a_obj_dotbParameterDescriptionLang)
@@ -120,7 +118,6 @@ ErrorHandler:
 				  "[French]= @French, " & _
 				  "[Italian]= @Italian,  " & _
 				   "[lastupdatedate]=@lastupdatedate Where descriptionIDP = " & .descriptionIDP
-				l_str_lastupdatedate = Format(a_obj_dotbParameterDescriptionLang.LastUpdateDate, "dd.MM.yyyy")
 				l_lng_transaction = OleDb.BeginTransaction()
 				p_OleCommand = New OleDbCommand(l_str_Command, OleDb.m_cn_OLEDBConnection, OleDb.m_trn_Transaction)
 					p_OleCommand.Parameters.AddWithValue("@descriptionIDP", a_obj_dotbParameterDescriptionLang.descriptionIDP)
@@ -129,7 +126,7 @@ ErrorHandler:
 					p_OleCommand.Parameters.AddWithValue("@English", a_obj_dotbParameterDescriptionLang.English & "")
 					p_OleCommand.Parameters.AddWithValue("@French", a_obj_dotbParameterDescriptionLang.French & "")
 					p_OleCommand.Parameters.AddWithValue("@Italian", a_obj_dotbParameterDescriptionLang.Italian & "")
-					p_OleCommand.Parameters.AddWithValue("@lastupdatedate", l_str_lastupdatedate)
+					p_OleCommand.Parameters.Add("@lastupdatedate", OleDbType.Date).Value = a_obj_dotbParameterDescriptionLang.LastUpdateDate
 				p_OleCommand.ExecuteNonQuery()
 				OleDb.CommitTransaction(l_lng_transaction)
 				editddotbParameterDescriptionLang = True
@@ -142,7 +139,6 @@ ErrorHandler:
 				  "[French]= @French, " & _
 				  "[Italian]= @Italian,  " & _
 				   "[lastupdatedate]=@lastupdatedate Where descriptionIDP = " & .descriptionIDP
-				   l_str_sqllastupdatedate = Format(a_obj_dotbParameterDescriptionLang.LastUpdateDate, "dd.MM.yyyy")
 				l_lng_transaction = sql.BeginTransaction()
 				p_SqlCommand = New SqlCommand(l_str_Command, sql.m_cn_SQLConnection, sql.m_trn_Transaction)
 					p_SqlCommand.Parameters.AddWithValue("@descriptionIDP", a_obj_dotbParameterDescriptionLang.descriptionIDP)
@@ -151,7 +147,7 @@ ErrorHandler:
 					p_SqlCommand.Parameters.AddWithValue("@English", a_obj_dotbParameterDescriptionLang.English & "")
 					p_SqlCommand.Parameters.AddWithValue("@French", a_obj_dotbParameterDescriptionLang.French & "")
 					p_SqlCommand.Parameters.AddWithValue("@Italian", a_obj_dotbParameterDescriptionLang.Italian & "")
-					p_SqlCommand.Parameters.AddWithValue("@lastupdatedate", l_str_sqllastupdatedate)
+					p_SqlCommand.Parameters.Add("@lastupdatedate", SqlDbType.DateTime).Value = a_obj_dotbParameterDescriptionLang.LastUpdateDate
 				p_SqlCommand.ExecuteNonQuery()
 				sql.CommitTransaction(l_lng_transaction)
 				editddotbParameterDescriptionLang = True
