@@ -42,7 +42,7 @@ Public Class dotbSupplierExclusionmanager
 
                     a_cmm_Insert.Parameters.AddWithValue("@FirstThreeNumbers", FixNullLong(a_obj_dotbSupplierExclusion.FirstThreeNumbers, 0))
                     a_cmm_Insert.Parameters.AddWithValue("@SupplierNumbers", a_obj_dotbSupplierExclusion.SupplierNumbers & "")
-                    a_cmm_Insert.Parameters.AddWithValue("@LastUpdateDate", System.Data.OleDb.OleDbType.Date).Value = Format(a_obj_dotbSupplierExclusion.LastUpdateDate, "dd.MM.yyyy")
+                    a_cmm_Insert.Parameters.Add("@LastUpdateDate", System.Data.OleDb.OleDbType.Date).Value = a_obj_dotbSupplierExclusion.LastUpdateDate
                     a_cmm_Insert.ExecuteNonQuery()
 
                     DORNERIO.OleDb.generalOLEDB.CommitTransaction(a_lng_TransactionID)
@@ -60,7 +60,7 @@ Public Class dotbSupplierExclusionmanager
 
                     a_cmm_SQLInsert.Parameters.AddWithValue("@FirstThreeNumbers", .FirstThreeNumbers)
                     a_cmm_SQLInsert.Parameters.AddWithValue("@SupplierNumbers", .SupplierNumbers)
-                    a_cmm_SQLInsert.Parameters.AddWithValue("@LastUpdateDate", SqlDbType.Date).Value = Format(a_obj_dotbSupplierExclusion.LastUpdateDate, "dd.MM.yyyy")
+                    a_cmm_SQLInsert.Parameters.Add("@LastUpdateDate", SqlDbType.DateTime).Value = a_obj_dotbSupplierExclusion.LastUpdateDate
                     a_cmm_SQLInsert.ExecuteNonQuery()
 
                     DORNERIO.SQL.generalSQL.CommitTransaction(a_lng_TransactionID)
@@ -108,7 +108,7 @@ AddErr:
 
                     a_cmm_Update.Parameters.AddWithValue("@FirstThreeNumbers", FixNullLong(a_obj_dotbSupplierExclusion.FirstThreeNumbers, 0))
                     a_cmm_Update.Parameters.AddWithValue("@SupplierNumbers", a_obj_dotbSupplierExclusion.SupplierNumbers & "")
-                    a_cmm_Update.Parameters.AddWithValue("@LastUpdateDate", OleDbType.Date).Value = Format(a_obj_dotbSupplierExclusion.LastUpdateDate, "dd.MM.yyyy")
+                    a_cmm_Update.Parameters.Add("@LastUpdateDate", OleDbType.Date).Value = a_obj_dotbSupplierExclusion.LastUpdateDate
                     a_cmm_Update.ExecuteNonQuery()
                     DORNERIO.OleDb.generalOLEDB.CommitTransaction(a_lng_TransactionID)
                     editddotbSupplierExclusion = True
@@ -125,7 +125,7 @@ AddErr:
 
                     a_cmm_SQLUpdate.Parameters.AddWithValue("@FirstThreeNumbers", a_obj_dotbSupplierExclusion.FirstThreeNumbers)
                     a_cmm_SQLUpdate.Parameters.AddWithValue("@SupplierNumbers", a_obj_dotbSupplierExclusion.SupplierNumbers)
-                    a_cmm_SQLUpdate.Parameters.AddWithValue("@LastUpdateDate", SqlDbType.Date).Value = Format(a_obj_dotbSupplierExclusion.LastUpdateDate, "dd.MM.yyyy")
+                    a_cmm_SQLUpdate.Parameters.Add("@LastUpdateDate", SqlDbType.DateTime).Value = a_obj_dotbSupplierExclusion.LastUpdateDate
                     a_cmm_SQLUpdate.ExecuteNonQuery()
                     DORNERIO.SQL.generalSQL.CommitTransaction(a_lng_TransactionID)
                     editddotbSupplierExclusion = True
