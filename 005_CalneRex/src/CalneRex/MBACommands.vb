@@ -203,11 +203,11 @@ Public Class MBACommands
         Try
             Dim Arg As String
             Dim j As Integer = 0
-            ' Always asks for exactly 19 values, with j running from 0 to 18. The prompt status is
-            ' not checked, so a cancelled or empty answer is stored as whatever StringResult holds
-            ' and still counts.
+            ' Always asks for exactly 19 values, with j running from 0 to 18. A cancelled prompt
+            ' ends the command before the timer is started.
             Do While j <= 19 - 1
                 Dim pr As PromptResult = ed.GetString("Enter parameter: ")
+                If pr.Status <> PromptStatus.OK Then Exit Sub
                 Arg = pr.StringResult
                 Args.Add(Arg)
                 j = j + 1
@@ -287,10 +287,10 @@ Public Class MBACommands
         Dim Arg As String
         Dim ed As Editor = ZwSoft.ZwCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor
         Dim pr As PromptResult = ed.GetString("Enter parameter: ")
+        If pr.Status <> PromptStatus.OK Then Exit Sub
         Arg = pr.StringResult
         ' Same encoding as MBA_SetMatZ, because GetString without AllowSpaces ends the input at a
-        ' space. The prompt status is not checked, so a cancelled prompt passes its StringResult
-        ' on.
+        ' space. A cancelled prompt ends the command.
         Arg = Replace(Arg, "$", " ")
         Arg = Replace(Arg, "~", ";")
         Common.switch_lay(Arg)
@@ -1344,7 +1344,7 @@ Public Class MBACommands
         ' file does not exist, the command says so on the command line.
         Dim AppName As String = AppPath & "CALDATEC Projects.exe"
         If System.IO.File.Exists(AppName) Then
-            Shell(AppName, vbNormalFocus)
+            Shell(Chr(34) & AppName & Chr(34), vbNormalFocus)
         Else
             Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(vbLf & AppName & ": nicht gefunden")
         End If
