@@ -66,7 +66,7 @@ Partial Public Class clsSection
 
         ' Each list is sorted on its own, so its positions no longer line up with ObjDimListLocal.
         ' The loops below find the elements again by matching the coordinate value. Elements that
-        ' share a coordinate are added once per share, so two tied elements each go in twice.
+        ' share a coordinate are each added only once.
         PX1Liste.Sort()
         PX2Liste.Sort()
         sect = False
@@ -91,7 +91,7 @@ Partial Public Class clsSection
             For k As Integer = 0 To cntAllDim - 1
 
                 For g As Integer = 0 To PX1Liste.Count - 1
-                    If ObjDimListLocal.Item(g)(13) = PX1Liste(k) Then
+                    If ObjDimListLocal.Item(g)(13) = PX1Liste(k) And Not ObjDimList.Contains(ObjDimListLocal.Item(g)) Then
                         ObjDimList.Add(ObjDimListLocal.Item(g))
                     End If
                 Next
@@ -100,7 +100,7 @@ Partial Public Class clsSection
             For k As Integer = 0 To cntAllDim - 1
                 For g As Integer = 0 To PX2Liste.Count - 1
 
-                    If ObjDimListLocal.Item(g)(14) = PX2Liste.Item(k) Then
+                    If ObjDimListLocal.Item(g)(14) = PX2Liste.Item(k) And Not ObjDimList.Contains(ObjDimListLocal.Item(g)) Then
                         ObjDimList.Add(ObjDimListLocal.Item(g))
 
 
@@ -261,6 +261,7 @@ Partial Public Class clsSection
                     Else
 
                         tvh1 = bData(10)
+                        wi = 0
                         tvh1 = 90 - tvh1
                         ' tvh1 is the complement of the cut angle, so Cos(tvh1) is zero only at 0,
                         ' 180 and 360 degrees. The straight window above always catches those
@@ -754,7 +755,7 @@ Partial Public Class clsSection
                             If Ri = 3 Then
 
                             ElseIf Ri = 2 Then
-                                If BlkIns = 3 Or BlkIns = 2 _
+                                If BlkIns = 1 Or BlkIns = 2 _
                                 Or BlkIns = 3 Or BlkIns = 4 Then
 
                                     If Not neg Then
