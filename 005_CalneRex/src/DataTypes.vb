@@ -63,6 +63,9 @@ Public Class LayoutStatus
         Catch ex As ZwSoft.ZwCAD.Runtime.Exception
             Timer1.Stop()
             MsgBox("LoadStatusForm: " & Err.Description, vbSystemModal)
+        Finally
+            If Timer1 IsNot Nothing Then Timer1.Dispose()
+            If Frm IsNot Nothing Then Frm.Dispose()
         End Try
 
     End Sub
@@ -93,6 +96,7 @@ Public Class LayoutStatus
             End If
         Else
             ' Closing the form ends ShowDialog above.
+            Timer1.Stop()
             Frm.Close()
         End If
 
