@@ -37,8 +37,9 @@ Public Class MBACAD
             Entity = basCADComDotNET.GetEntity(txProfileLeft)
         Catch ex As Exception
             MsgBox(txNoObject, MsgBoxStyle.SystemModal, txGlazeProg)
+            Return Nothing
         End Try
-        ' A failed pick leaves Entity as Nothing, so it also ends here and returns Nothing.
+        ' A failed pick already returned Nothing above; an empty pick ends here and returns Nothing.
         If Entity Is Nothing Then
             MsgBox(txNoObject, MsgBoxStyle.SystemModal, txGlazeProg)
             Return Nothing
