@@ -434,13 +434,13 @@ Partial Module TelvovanProfil
 
         ElseIf KopfPl = 1 Then
             ' Head plate values are handed on as Lisp variables before TELVOVAN_KP runs.
-            AcDoc.SendCommand("(setq TY " & TY & ")" & vbCr)
-            AcDoc.SendCommand("(setq PB " & PB & ")" & vbCr)
-            AcDoc.SendCommand("(setq PH " & PH & ")" & vbCr)
-            AcDoc.SendCommand("(setq TS " & TS & ")" & vbCr)
-            AcDoc.SendCommand("(setq TF " & TF & ")" & vbCr)
-            AcDoc.SendCommand("(setq FLI " & FLI & ")" & vbCr)
-            AcDoc.SendCommand("(setq FRE " & FRE & ")" & vbCr)
+            AcDoc.SendCommand("(setq TY """ & TY & """)" & vbCr)
+            AcDoc.SendCommand("(setq PB " & PB.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")" & vbCr)
+            AcDoc.SendCommand("(setq PH " & PH.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")" & vbCr)
+            AcDoc.SendCommand("(setq TS " & TS.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")" & vbCr)
+            AcDoc.SendCommand("(setq TF " & TF.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")" & vbCr)
+            AcDoc.SendCommand("(setq FLI " & FLI.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")" & vbCr)
+            AcDoc.SendCommand("(setq FRE " & FRE.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")" & vbCr)
 
             AcDoc.SendCommand("(setq ATT1 " & ATT1 & ")" & vbCr)
             AcDoc.SendCommand("(setq ATT2 " & ATT2 & ")" & vbCr)
