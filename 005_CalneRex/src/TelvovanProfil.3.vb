@@ -93,10 +93,10 @@ Partial Module TelvovanProfil
                 If Math1 < 0 Then Math1 *= -1
                 Math2 = pty2 - ptv0y
                 If Math2 < 0 Then Math2 *= -1
-                ' Only ptx1 is tested for both ends. An end within Matd in y, but not level with
+                ' Each end is tested with its own x. An end within Matd in y, but not level with
                 ' the point, restores it.
                 If Math1 < Matd And ptx1 > ptv0x And Math1 <> 0 Then Px = 1
-                If Math2 < Matd And ptx1 > ptv0x And Math2 <> 0 Then Px = 1
+                If Math2 < Matd And ptx2 > ptv0x And Math2 <> 0 Then Px = 1
             End If
         Next
         Return Px
