@@ -109,6 +109,7 @@ Partial Module TelvovanProfil
                     PtList10(3) = PtList2(3)
                     Anf = True
                 Else
+                    Anf = False
                     PtList10(0) = PtListV1(PtIndex)
                     PtList10(1) = PtListV1(PtIndex + 1)
                     PtList10(2) = PtListV2(PtIndex)
