@@ -277,8 +277,8 @@ Partial Module TelvovanProfil
         Dim TmpI As Integer = ATT1, TmpR As Double
         If TmpI = 4 Then ATT1 = 6
         If TmpI = 5 Then ATT1 = 7
-        If TmpI = 6 Then ATT1 = 5
-        If TmpI = 7 Then ATT1 = 4
+        If TmpI = 6 Then ATT1 = 4
+        If TmpI = 7 Then ATT1 = 5
 
         ' After the swap, Ltdef_u, which reads only FRE, works on the caller's FLI. The caller's
         ' FRE plays no part on this path.
@@ -330,7 +330,7 @@ Partial Module TelvovanProfil
             Else : PtQ(2) = PB : End If
             If ATT1 = 6 Or ATT1 = 7 Then
                 If FRE > 0 Then
-                    PtQ(0) = FRE : PtQ(1) = FRE + TS / 2
+                    PtQ(0) = FRE : PtQ(1) = PB - AL / 2
                 Else : PtQ(0) = PB - AL : PtQ(1) = PB / 2 : End If
             Else
                 If FRE > 0 Then
