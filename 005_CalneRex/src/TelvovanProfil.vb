@@ -341,13 +341,13 @@ Partial Module TelvovanProfil
                 ent3.Delete()
 
                 ' With only one hit, a second point is made at the same x, taking its y from the
-                ' other line's second hit. p4 is completed before p5 because completing p5 reads
-                ' p4(4).
+                ' other line's second hit, or its only one. p4 is completed before p5 because
+                ' completing p5 reads p4(4).
                 If p4.Length = 3 Then
 
                     ReDim Preserve p4(5)
                     p4(3) = p4(0)
-                    p4(4) = p5(4)
+                    p4(4) = p5(Math.Min(4, p5.Length - 2))
                     p4(5) = 0
 
                 End If
