@@ -442,7 +442,7 @@ NoId:
             ' literal. O'Neil becomes 'O''Neil.dwg'.
             RowLimDrawings = dsLimDrawings.Tables(0).Select("NameOfDrawing='" & NameOfTheDrawing.Replace("'", "''") & "'")
             ' When several rows share the name, the first one is used. When none does, indexing
-            ' (0) throws.
+            ' (0) throws and the drawing is taken as one without parameter rows.
             LimDrawingID = RowLimDrawings(0).Item("DrawingIDP")
             LimCategory = RowLimDrawings(0).Item("CategoryIDF")
             LimSubCategory = RowLimDrawings(0).Item("SubCategoryIDF")
@@ -450,6 +450,9 @@ NoId:
             ' Can be an empty array when the drawing has no parameters.
             RowLimParameters = dsLimParameters.Tables(0).Select("DrawingLibraryIDF=" & CStr(LimDrawingID))
         Catch ex As ZwSoft.ZwCAD.Runtime.Exception
+            MsgBox(txLimDbError, 16)
+        Catch ex As IndexOutOfRangeException
+            RowLimParameters = New DataRow() {}
             MsgBox(txLimDbError, 16)
         End Try
     End Sub
