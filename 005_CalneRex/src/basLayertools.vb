@@ -367,7 +367,7 @@ Module basLayertools
 
                                     Dim Tlt As LinetypeTable = t.GetObject(db.LinetypeTableId, OpenMode.ForRead)
                                     If Tlt.Has(Value) Then
-                                        tr.UpgradeOpen()
+                                        If Not tr.IsWriteEnabled Then tr.UpgradeOpen()
                                         tr.LinetypeObjectId = Tlt(Value)
                                     End If
 
