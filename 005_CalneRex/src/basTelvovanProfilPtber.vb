@@ -531,11 +531,11 @@ Module basTelvovanProfilPtber
         p5(1) = P1(1) + H - F
 
         Dim p6(1) As Double
-        p6(0) = P1(0) + S
+        p6(0) = P1(0) + W
         p6(1) = P1(1) + H - F
 
         Dim p7(1) As Double
-        p7(0) = P1(0) + S
+        p7(0) = P1(0) + W
         p7(1) = P1(1) + H
 
         Dim p8(1) As Double
@@ -597,11 +597,11 @@ Module basTelvovanProfilPtber
         p5(1) = P1(1) + H - F - Offs
 
         Dim p6(1) As Double
-        p6(0) = P1(0) + S
+        p6(0) = P1(0) + W
         p6(1) = P1(1) + H - F + Offs
 
         Dim p7(1) As Double
-        p7(0) = P1(0) + S
+        p7(0) = P1(0) + W
         p7(1) = P1(1) + H
 
         Dim p8(1) As Double
