@@ -209,8 +209,8 @@ Public Class clsAutoViewport
                         If pCurLayoutName.ToLower = LayoutName.ToLower Then
                             I = J
                         End If
+                        J += 1
                     End If
-                    J += 1
                 Next
 
             End Using
@@ -954,6 +954,8 @@ Public Class clsAutoViewport
 
     Private Sub Button3_Click(sender As System.Object, e As System.EventArgs) Handles Button3.Click
         AcInit()
+        MyDoc = Zwa.Application.DocumentManager.MdiActiveDocument
+        If MyDoc Is Nothing Then Exit Sub
         Dim MyCombo As Integer = FillComboLayouts(MyDoc)
         SetCombo(MyCombo)
     End Sub
