@@ -23,7 +23,7 @@ Partial Public Class clsFrame
         Try
             basInit.dbini()
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
 
         ' Category and SubCategory default to "47" and "1144" when nothing is stored. They are
@@ -36,7 +36,9 @@ Partial Public Class clsFrame
 
         ' The Frame key is created before the first write if it is missing. The later SubCategory,
         ' size and division reads and writes expect it to exist.
-        If Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Frame") IsNot Nothing Then
+        Dim frameKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Frame")
+        If frameKey IsNot Nothing Then
+            frameKey.Close()
             set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\Category", Category)
         Else
             create_Sub_Key(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame")
