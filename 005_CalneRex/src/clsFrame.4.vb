@@ -7,6 +7,8 @@ Partial Public Class clsFrame
         If txtTrans1.Text <> "" Then
             txtHo1.Text = txtTrans1.Text
             txtHo2.Text = txtTrans2.Text
+            txtHo1.Enabled = True
+            txtHo1.BackColor = System.Drawing.Color.White
             ' An empty vertical group is seeded with the horizontal value and its controls are
             ' enabled.
             If txtVe1.Text = "" Then
@@ -34,6 +36,8 @@ Partial Public Class clsFrame
         If txtTrans1.Text <> "" Then
             txtVe1.Text = txtTrans1.Text
             txtVe2.Text = txtTrans2.Text
+            txtVe1.Enabled = True
+            txtVe1.BackColor = System.Drawing.Color.White
         Else
             txtVe1.Text = ""
             txtVe2.Text = ""
