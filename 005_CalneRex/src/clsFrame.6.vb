@@ -211,10 +211,14 @@ Partial Public Class clsFrame
             SS.Delete()
 
             ' Exit Sub inside Try still runs Finally, so the document handlers are restored. Any
-            ' exception is dropped without a message.
+            ' exception is reported and the selection set is deleted.
             Exit Sub
 
         Catch ae As Exception
+            MsgBox(Err.Description, MsgBoxStyle.SystemModal)
+            If Not SS Is Nothing Then
+                SS.Delete()
+            End If
         Finally
             cev.AddDocumentHandlers()
         End Try
@@ -295,12 +299,13 @@ Partial Public Class clsFrame
     End Sub
     Private Sub txtOffset_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtOffset.LostFocus
 
-        Dim OffSet As Double = Convert.ToDouble(Me.txtOffset.Text)
+        Dim OffSet As Double
         Dim CornerMax As Object = Nothing
         Dim CornerMin As Object = Nothing
         Dim Corners As Object = Nothing
 
         Try
+            OffSet = Convert.ToDouble(Me.txtOffset.Text)
             ' The offset copy is only measured and then deleted. Its bounding box gives the frame
             ' corner and size. For example, a box from (100,50) to (700,450) gives P1 = (100,50),
             ' width 600 and height 400.
