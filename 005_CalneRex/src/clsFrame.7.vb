@@ -266,8 +266,9 @@ Partial Public Class clsFrame
 
     End Sub
     ''' <summary>
-    ''' GetObject with an empty path only attaches to a running instance and never starts one. If
-    ''' both attempts fail, nothing is reported, and Acad and AcDoc keep their previous values.
+    ''' GetObject with an empty path only attaches to a running instance; without one, CreateObject
+    ''' starts one. If both attempts fail, nothing is reported, and Acad and AcDoc keep their
+    ''' previous values.
     ''' </summary>
     Private Sub AcadInit()
         '........................................
@@ -285,7 +286,7 @@ Partial Public Class clsFrame
 
             Try
 
-                Acad = CType(GetObject(, "ZWCAD+.Application"), ZWCAD.ZcadApplication)
+                Acad = CType(CreateObject("ZWCAD+.Application"), ZWCAD.ZcadApplication)
 
 
                 AcDoc = Acad.ActiveDocument
