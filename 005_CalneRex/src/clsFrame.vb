@@ -39,8 +39,8 @@ Partial Public Class clsFrame
 
     ' Functions to bring an icon to the front, when process is active.
 #Disable Warning IDE1006 ' Naming Styles
-    Public Declare Function OpenIcon Lib "user32" (ByVal hwnd As Long) As Long
-    Public Declare Function SetForegroundWindow Lib "user32" (ByVal hwnd As Long) As Long
+    Public Declare Function OpenIcon Lib "user32" (ByVal hwnd As IntPtr) As Integer
+    Public Declare Function SetForegroundWindow Lib "user32" (ByVal hwnd As IntPtr) As Integer
 #Enable Warning IDE1006 ' Naming Styles
 
     Public Event DwgChanged As DwgChangedEventHandler
