@@ -39,6 +39,8 @@ Partial Public Class clsGlazing
             GroupVisibility()
         Catch ex As ZwSoft.ZwCAD.Runtime.Exception
             MsgBox(Err.Description, MsgBoxStyle.SystemModal, txGlazeProg)
+        Catch ex As System.Exception
+            MsgBox(ex.Message, MsgBoxStyle.SystemModal, txGlazeProg)
         End Try
 
         ' This has its own Try so that if the CAD wrapper fails to start, the panel above is still
