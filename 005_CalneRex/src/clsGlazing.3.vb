@@ -120,6 +120,7 @@ Partial Public Class clsGlazing
         ' names, and the variable is raised by one for the next pane.
         iUserVar = ZwSoft.ZwCAD.ApplicationServices.Application.GetSystemVariable("USERi1")
         basCADComDotNET.SetVariable("USERi1", (iUserVar + 1))
+        Dim strGlName As String = "GL" & iUserVar & "_" & Format(Now, "yyMMddHHmmss").ToString
 
         basLayertools.CheckLayer("GL_CONT", Nothing, False)
         basLayertools.CheckLayer("GL_EDGE", Nothing, False)
@@ -148,6 +149,7 @@ Partial Public Class clsGlazing
 
                 Catch ezx As ZwSoft.ZwCAD.Runtime.Exception
                     MsgBox(txAcadSlow, vbCritical Or vbSystemModal, txGlazeProg)
+                    Return Nothing
                 End Try
 
                 ept1 = basCADComDotNET.TranslatePoint3DToWCS(ept1)
@@ -197,7 +199,7 @@ Partial Public Class clsGlazing
 
                 blkatt.Add("MAT", "GL_CONT")
                 ' Name is "GL", the counter, "_" and a yyMMddHHmmss timestamp.
-                blkatt.Add("NAME", "GL" & iUserVar & "_" & Format(Now, "yyMMddHHmmss").ToString)
+                blkatt.Add("NAME", strGlName)
                 blkatt.Add("THICK", abB.ToString)
 
 
@@ -550,6 +552,7 @@ Partial Public Class clsGlazing
             objCol.Add(Offset2)
 
         Next
+        objCol.Remove(Polyline2)
         basCADComDotNET.Delete(Polyline2)
 
         HHHP(0) = ptD(0)
@@ -568,6 +571,7 @@ Partial Public Class clsGlazing
             objCol.Add(Offset2)
 
         Next
+        objCol.Remove(Polyline3)
         basCADComDotNET.Delete(Polyline3)
 
         If Not BreiteB2 = 0 Then
@@ -589,17 +593,18 @@ Partial Public Class clsGlazing
                 objCol.Add(Offset2)
 
             Next
+            objCol.Remove(Polyline3)
             basCADComDotNET.Delete(Polyline3)
         End If
 
-        objCol.Add(newGLasblk)
+        If Not newGLasblk Is Nothing Then objCol.Add(newGLasblk)
 
         ' A point on TELVOVAN_DEF marks the second pick and is grouped with the pane.
         Dim PointEnd As DBPoint = basCADComDotNET.AddPoint(ept2, "TELVOVAN_DEF")
 
         objCol.Add(PointEnd)
 
-        basCADComDotNET.CreateGroup("GL" & iUserVar & "_" & Format(Now, "yyMMddHHmmss").ToString, objCol)
+        basCADComDotNET.CreateGroup(strGlName, objCol)
 
         Return (objCol)
 
@@ -699,6 +704,7 @@ Partial Public Class clsGlazing
                     basCADComDotNET.Delete(ptout01)
                 Else
 
+                    Bound1 = Nothing
                     If CStr(letzterObj.ToString) = "ZwSoft.ZwCAD.DatabaseServices.Polyline" Then
                         Bound1 = letzterObj
                     End If
@@ -731,7 +737,7 @@ Diskard01:
             Loop
 
         Catch ezx As ZwSoft.ZwCAD.Runtime.Exception
-
+            MsgBox(txAcadSlow, vbCritical Or vbSystemModal, txGlazeProg)
         End Try
 
         Try
@@ -740,7 +746,11 @@ Diskard01:
             For Each acEnt As Polyline In objCol
 
 
-                DrawGlazeView(cmbGlasSelection.Text, strStringCt, acEnt, "GL_HIDD")
+                Try
+                    DrawGlazeView(cmbGlasSelection.Text, strStringCt, acEnt, "GL_HIDD")
+                Catch ezx As ZwSoft.ZwCAD.Runtime.Exception
+                    MsgBox(txAcadSlow, vbCritical Or vbSystemModal, txGlazeProg)
+                End Try
             Next
 
         Catch ezx As ZwSoft.ZwCAD.Runtime.Exception
