@@ -163,7 +163,7 @@ Partial Public Class clsGlazing
             ssx.Add(BlkRefGRID)
 
         Catch ex As ZwSoft.ZwCAD.Runtime.Exception
-
+            MsgBox(ex.Message, vbCritical, txGlazeProg)
         End Try
 
         ' Centre of the pane in block coordinates. A 1200 x 800 outline puts the hatch block at
@@ -177,7 +177,7 @@ Partial Public Class clsGlazing
 
             ssx.Add(BlkRefGRID)
         Catch ex As ZwSoft.ZwCAD.Runtime.Exception
-
+            MsgBox(ex.Message, vbCritical, txGlazeProg)
         End Try
 
         ' All collected entities go into the definition before the first reference is inserted.
@@ -220,7 +220,7 @@ Partial Public Class clsGlazing
             DoAttUpdate(GID)
 
         Catch ex As ZwSoft.ZwCAD.Runtime.Exception
-
+            MsgBox(ex.Message, vbCritical, txGlazeProg)
         End Try
     End Sub
 
@@ -326,11 +326,11 @@ LPT:
         BKSWinkel = varVal
 
 
-        If (Not BKSWinkel >= 265 And BKSWinkel <= 275) Or _
-          (Not BKSWinkel >= 355 And BKSWinkel <= 360) Or _
-          (Not BKSWinkel >= 0 And BKSWinkel <= 5) Or _
-          (Not BKSWinkel >= 85 And BKSWinkel <= 95) Or _
-          (Not BKSWinkel >= 175 And BKSWinkel <= 185) Then
+        If Not ((BKSWinkel >= 265 And BKSWinkel <= 275) Or _
+          (BKSWinkel >= 355 And BKSWinkel <= 360) Or _
+          (BKSWinkel >= 0 And BKSWinkel <= 5) Or _
+          (BKSWinkel >= 85 And BKSWinkel <= 95) Or _
+          (BKSWinkel >= 175 And BKSWinkel <= 185)) Then
             bksw = False
         End If
         BKSWinkel = 360 - varVal
@@ -466,11 +466,11 @@ LPT:
         BKSWinkel = varVal
 
 
-        If (Not BKSWinkel >= 265 And BKSWinkel <= 275) Or _
-          (Not BKSWinkel >= 355 And BKSWinkel <= 360) Or _
-          (Not BKSWinkel >= 0 And BKSWinkel <= 5) Or _
-          (Not BKSWinkel >= 85 And BKSWinkel <= 95) Or _
-          (Not BKSWinkel >= 175 And BKSWinkel <= 185) Then
+        If Not ((BKSWinkel >= 265 And BKSWinkel <= 275) Or _
+          (BKSWinkel >= 355 And BKSWinkel <= 360) Or _
+          (BKSWinkel >= 0 And BKSWinkel <= 5) Or _
+          (BKSWinkel >= 85 And BKSWinkel <= 95) Or _
+          (BKSWinkel >= 175 And BKSWinkel <= 185)) Then
             bksw = False
         End If
         BKSWinkel = 360 - varVal
