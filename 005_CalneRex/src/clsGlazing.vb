@@ -110,14 +110,14 @@ Partial Public Class clsGlazing
     Private m_bln_Zuruck As Boolean
 
     ''' <summary>
-    ''' An exception thrown by InitializeComponent is caught and dropped, so construction never
-    ''' fails on it; any designer field that would have been assigned after the throwing point stays
-    ''' Nothing.
+    ''' An exception thrown by InitializeComponent is caught and rethrown, so construction fails on
+    ''' it rather than leaving designer fields Nothing.
     ''' </summary>
     Public Sub New()
         Try
             InitializeComponent()
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
