@@ -19,11 +19,15 @@ Public Class clsHideObjects
         ' MySSet-Variable mit leerer Selektionsmenge füllen
         MySSet = MyDoc.SelectionSets.Add(Now.ToString)
         ' Blocks until the user finishes picking on screen.
-        MySSet.SelectOnScreen()
+        Try
+            MySSet.SelectOnScreen()
 
-        For Each eMe As ZWCAD.ZcadEntity In MySSet
+            For Each eMe As ZWCAD.ZcadEntity In MySSet
 
-        Next
+            Next
+        Finally
+            MySSet.Delete()
+        End Try
     End Sub
 
 
