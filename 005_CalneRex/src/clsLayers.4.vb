@@ -129,6 +129,10 @@ Partial Public Class clsLayers
 
         Me.TextBoxCLayer.Margin = New Padding(0, 0, 0, 0)
 
+        For Each MyCtrl As Control In TextBoxCLayer.Controls
+            If MyCtrl.Tag = "CLAYER" Then Exit Sub
+        Next
+
         Dim i As Int32 = 0
         For k As Int32 = 0 To 3
             Dim PBox As New PictureBox()
@@ -358,6 +362,7 @@ Partial Public Class clsLayers
                     If Filter0.Contains(";") Then
                         If Filter0.IndexOf(";") = 0 Then
                             Filter0 = Filter0.Substring(Filter0.IndexOf(";") + 1)
+                            Continue Do
                         End If
                         Dim item As String = Filter0.Substring(0, Filter0.IndexOf(";"))
                         Filter1.Add(item)
@@ -532,14 +537,16 @@ Partial Public Class clsLayers
                     Me.DataGridViewLayertable.Rows.Add(Row)
                 Next
 
-                Me.DataGridViewLayertable.Rows(0).Cells(0).Selected = False
-                ' If the current layer is not in the grid, currow and curcolumn stay 0 and cell
-                ' (0,0) is highlighted.
-                Dim s As DataGridViewCell = DataGridViewLayertable.Rows(currow).Cells(curcolumn)
+                If Me.DataGridViewLayertable.Rows.Count > 0 Then
+                    Me.DataGridViewLayertable.Rows(0).Cells(0).Selected = False
+                    ' If the current layer is not in the grid, currow and curcolumn stay 0 and cell
+                    ' (0,0) is highlighted.
+                    Dim s As DataGridViewCell = DataGridViewLayertable.Rows(currow).Cells(curcolumn)
 
-                Dim c As DataGridViewCellStyle = s.Style()
-                c.BackColor = Color.LightBlue
-                s.Style() = c
+                    Dim c As DataGridViewCellStyle = s.Style()
+                    c.BackColor = Color.LightBlue
+                    s.Style() = c
+                End If
 
                 trans.Dispose()
             End Using
