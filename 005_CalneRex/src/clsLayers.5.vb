@@ -83,10 +83,11 @@ Partial Public Class clsLayers
                         If ltr.Description = "" Then
                             ' Only the first catalog row that matches is used, and only when the
                             ' drawing layer has no description yet.
-                            Dim row As DataRow() = Common.LayerXml.Tables(0).Select("Layername like '" + lname + "'")
+                            Dim row As DataRow() = Common.LayerXml.Tables(0).Select("Layername = '" + lname.Replace("'", "''") + "'")
                             If row.Count > 0 Then
 
                                 If Not IsDBNull(row(0)("Description")) Then
+                                    ltr.UpgradeOpen()
                                     ltr.Description = row(0)("Description").ToString
                                 End If
                             End If
@@ -95,10 +96,10 @@ Partial Public Class clsLayers
                         CheckStateIconTr(Item, ltr)
                         Item.SubItems.Add(ltr.Description)
                     Next
-                End Using
 
-                ' Committing keeps any descriptions copied from the catalog into the drawing.
-                tr.Commit()
+                    ' Committing keeps any descriptions copied from the catalog into the drawing.
+                    tr.Commit()
+                End Using
                 tr.Dispose()
             End Using
 
@@ -150,7 +151,7 @@ Partial Public Class clsLayers
 
 
             X = CStr(Application.GetSystemVariable("Users4"))
-            If sLMatMode = "OFF" Or sLMatMode = "" Then CurrentLTSwitch = "LTOFF" Else CurrentLTSwitch = X
+            If X = "OFF" Or X = "" Then CurrentLTSwitch = "LTOFF" Else CurrentLTSwitch = X
             ChangeSwitch("Users4", CurrentLTSwitch)
 
             ' If no item matches, Greyone keeps its earlier value, which is 0 at first.
@@ -158,6 +159,7 @@ Partial Public Class clsLayers
             ListViewLayers.Items(Greyone).EnsureVisible()
             ListViewLayers.Items(Greyone).BackColor = Color.LightBlue
         Catch ex As ZwSoft.ZwCAD.Runtime.Exception
+            MsgBox(ex.Message)
         Finally
             Cursor = Cursors.Default
             ListViewLayers.EndUpdate()
