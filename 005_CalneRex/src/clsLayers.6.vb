@@ -232,6 +232,9 @@ Partial Public Class clsLayers
                 Dim n As Integer
                 If SSet.Count > 0 Then
                     Try
+                        ' Changes made from a panel run outside a command, so the document
+                        ' must be locked before any entity is opened for write.
+                        Using _DocumentLock As ZwSoft.ZwCAD.ApplicationServices.DocumentLock = doc.LockDocument()
                         Using tr As ZwSoft.ZwCAD.DatabaseServices.Transaction = db.TransactionManager.StartTransaction()
                             Dim acLyrTbl As ZwSoft.ZwCAD.DatabaseServices.LayerTable
                             ' The layer table is opened only to check that Lay exists. Assigning a
@@ -239,9 +242,6 @@ Partial Public Class clsLayers
                             acLyrTbl = tr.GetObject(db.LayerTableId, _
                                                               ZwSoft.ZwCAD.DatabaseServices.OpenMode.ForRead)
                             If acLyrTbl.Has(Lay) Then
-                                ' Changes made from a panel run outside a command, so the document
-                                ' must be locked before any entity is opened for write.
-                                Using _DocumentLock As ZwSoft.ZwCAD.ApplicationServices.DocumentLock = doc.LockDocument()
                                     For n = 0 To SSet.Count - 1
                                         Dim Id As ZwSoft.ZwCAD.DatabaseServices.ObjectId = SSet.Item(n).ObjectId
                                         ' If any entity cannot be opened for write, the ZwCAD
@@ -251,7 +251,6 @@ Partial Public Class clsLayers
                                         Dim acEnt As ZwSoft.ZwCAD.DatabaseServices.Entity = tr.GetObject(Id, ZwSoft.ZwCAD.DatabaseServices.OpenMode.ForWrite)
                                         acEnt.Layer = Lay
                                     Next
-                                End Using
 
                             End If
                             ' Commit runs whether or not the layer existed. When it did not, the
@@ -259,7 +258,9 @@ Partial Public Class clsLayers
                             tr.Commit()
                             tr.Dispose()
                         End Using
+                        End Using
                     Catch Zex As ZwSoft.ZwCAD.Runtime.Exception
+                        MessageBox.Show(Zex.Message)
                     End Try
                 Else
                 End If
