@@ -37,6 +37,8 @@ Partial Public Class clsLayers
                     End If
                 Catch ex As ZwSoft.ZwCAD.Runtime.Exception
                     Return Nothing
+                Catch ex As System.ArgumentOutOfRangeException
+                    Return Nothing
                 End Try
             End If
         Else
