@@ -208,7 +208,7 @@ Partial Public Class clsLayouts
         Try
             ' Single quotes are doubled so the path can sit inside the quoted Select filter.
             Dim SafePath As String = Replace(FilePath, "'", "''")
-            Dim resultsFiles As DataRow() = clsDbTools.dsFiles.Tables(0).Select("Location like '" & SafePath & "'")
+            Dim resultsFiles As DataRow() = clsDbTools.dsFiles.Tables(0).Select("Location = '" & SafePath & "'")
             If resultsFiles.Count > 0 Then
                 ' Only the first match is used. When nothing matches, or the lookup fails, the
                 ' result is 0.
