@@ -190,7 +190,7 @@ Partial Public Class clsLayouts
                                             lvi.ForeColor = Color.Gray
                                         End If
 
-                                        If sCurrLayout.ToLower = sDocName.ToLower Then
+                                        If sCurrLayout.ToLower = sDocName.ToLower And iCurrFileId = IDF Then
                                             lvi.ImageIndex = 2
                                             lviHit = lvi
                                         End If
@@ -260,12 +260,14 @@ Partial Public Class clsLayouts
                                         lvi.SubItems.Add("")
                                     End If
 
-                                    ' This overwrites the missing-document tooltip set above, also
-                                    ' with an empty string when Remark is null.
-                                    If Not IsDBNull(rowDoc("Remark")) Then
-                                        lvi.ToolTipText = CStr(rowDoc("Remark"))
-                                    Else
-                                        lvi.ToolTipText = ""
+                                    ' The remark becomes the tooltip, or an empty string when Remark
+                                    ' is null; the missing-document tooltip set above is kept.
+                                    If lvi.ToolTipText <> txDocMissed Then
+                                        If Not IsDBNull(rowDoc("Remark")) Then
+                                            lvi.ToolTipText = CStr(rowDoc("Remark"))
+                                        Else
+                                            lvi.ToolTipText = ""
+                                        End If
                                     End If
 
                                     ' The last subitem holds the id of the parent file.
@@ -309,6 +311,7 @@ Partial Public Class clsLayouts
                 Next
 
                 ListView2.ShowItemToolTips = True
+                RemoveHandler ListView2.ColumnClick, AddressOf listView1_ColumnClick
                 AddHandler ListView2.ColumnClick, AddressOf listView1_ColumnClick
 
                 Call listView1_Sort(0, True)
