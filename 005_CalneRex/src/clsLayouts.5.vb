@@ -6,13 +6,13 @@ Partial Public Class clsLayouts
 
 #Region "DB-Drawing load Processing"
     Private Sub DbDrawingReload()
-        ToolStripButtonReload2.Visible = False
         ' Calls from another thread are marshalled to the UI thread by invoking this same method
         ' there, where the Else branch then does the work.
         If Me.InvokeRequired Then
             Dim d As New DelgDbReload(AddressOf DbDrawingReload)
             Me.Invoke(d)
         Else
+            ToolStripButtonReload2.Visible = False
             Try
                 Me.Cursor = Cursors.WaitCursor
                 Dim ContinueLoad As Boolean = True
@@ -90,7 +90,7 @@ Partial Public Class clsLayouts
                     ' There is no wildcard here, so the drawing counts as registered only when its
                     ' full path is stored. Otherwise FirstLoad is set and the combo box stays
                     ' disabled.
-                    drSearch = clsDbTools.dsFiles.Tables(0).Select("Location like '" & Replace(Activedwg, "'", "''") & "'")
+                    drSearch = clsDbTools.dsFiles.Tables(0).Select("Location = '" & Replace(Activedwg, "'", "''") & "'")
                     If drSearch.Count > 0 Then
                         ComboBox1.Enabled = True
                         ToolStrip1.Enabled = True
@@ -125,7 +125,7 @@ Partial Public Class clsLayouts
                 Debug.Print("Start DbDrawingReload-FillList: " & Now.ToString)
                 FillList2()
                 Debug.Print("End DbDrawingReload: " & Now.ToString)
-            Catch ex As ZwSoft.ZwCAD.Runtime.Exception
+            Catch ex As System.Exception
                 ComboBox1.Enabled = False
                 MsgBox("DbDrawingReload: " & Err.Description, vbSystemModal, txTitle)
                 Debug.Print("DbDrawingReload Error: " & Err.Description)
@@ -200,7 +200,7 @@ Partial Public Class clsLayouts
             Dim ThisAssembly = Reflection.Assembly.LoadFrom(PrjToolsPath)
             clsDbTools = ThisAssembly.CreateInstance("ANT_PrjDbTools.clsDbTools")
             Return True
-        Catch ex As ZwSoft.ZwCAD.Runtime.Exception
+        Catch ex As System.Exception
             Return False
         End Try
     End Function
