@@ -143,10 +143,11 @@ Partial Public Class clsLayouts
                             sFileName = sFileNameAttrib & "  [" & valNumber.ToString & "]"
                         End If
                         tbAttributes = clsLayouts.ReadAttribAllocation(sFileName)
-                        ' Strips the last extension, so "A-100.dwg" becomes "A-100". Item must
-                        ' contain a dot, because Mid throws on the negative length that
-                        ' LastIndexOf returns otherwise.
-                        sDrawingNo = Mid(sFileNameAttrib, 1, sFileNameAttrib.LastIndexOf("."))
+                        ' Strips the last extension, so "A-100.dwg" becomes "A-100". A name
+                        ' without a dot is used whole.
+                        Dim iDot As Integer = sFileNameAttrib.LastIndexOf(".")
+                        If iDot < 0 Then iDot = sFileNameAttrib.Length
+                        sDrawingNo = Mid(sFileNameAttrib, 1, iDot)
                         Blockreference = clsLayouts.GetBlockByName(sDrawingNo, newLayout)
                         objAttributes = Blockreference.GetAttributes()
                         For ix = 0 To objAttributes.Length - 1
@@ -204,6 +205,7 @@ Partial Public Class clsLayouts
             End If
 
         Catch ex As ZwSoft.ZwCAD.Runtime.Exception
+            WW.MessageBox.Show(ex.Message)
         Finally
             Timer1.Start()
         End Try
