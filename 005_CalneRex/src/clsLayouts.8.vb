@@ -97,6 +97,7 @@ Partial Public Class clsLayouts
                             layoutToRem.Delete()
                         End If
                     Catch ex As Exception
+                        MsgBox("DeleteDocument: " & xLayout & " - " & ex.Message, MsgBoxStyle.SystemModal, txTitle)
                     End Try
                 End If
             Next
