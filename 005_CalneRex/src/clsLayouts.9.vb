@@ -89,6 +89,7 @@ Partial Public Class clsLayouts
         Catch ex As ZwSoft.ZwCAD.Runtime.Exception
             MsgBox(Err.Description, MsgBoxStyle.SystemModal, txTitle)
         Finally
+            MyNewLayout.Dispose()
 
             Cursor = Cursors.Default
 
@@ -115,6 +116,7 @@ Partial Public Class clsLayouts
             DeleteList2Item()
 
         Catch ex As ZwSoft.ZwCAD.Runtime.Exception
+            MsgBox(Err.Description, MsgBoxStyle.SystemModal, Me.txTitle)
         Finally
 
         End Try
@@ -196,6 +198,7 @@ Partial Public Class clsLayouts
             frm.Folder = FolderName
             frm.clsDbTools = clsDbTools
             Dim erg As DialogResult = frm.ShowDialog()
+            frm.Dispose()
 
             ' The lists are reloaded only when the file dialog returns OK.
             If erg = Windows.Forms.DialogResult.OK Then
@@ -407,7 +410,7 @@ Partial Public Class clsLayouts
                 Exit Sub
             End Try
 
-        Catch ex As ZwSoft.ZwCAD.Runtime.Exception
+        Catch ex As System.Exception
 
             ' This COM error number gets the drawing message. Any other error gets the generic
             ' one.
@@ -512,6 +515,7 @@ Partial Public Class clsLayouts
 
         Catch ex As ZwSoft.ZwCAD.Runtime.Exception
         Finally
+            aFrm.Dispose()
             ' Empty datasets under these names. The following Reload fills them.
             dsDocumentsDataList = New DataSet(dataSetName:="dsDocumentsData")
             dsDocumentsList = New DataSet(dataSetName:="dsDocuments")
