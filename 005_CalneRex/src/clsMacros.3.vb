@@ -300,9 +300,9 @@ Partial Public Class clsMacros
                         prOptions.AllowDuplicates = False
                         Dim prSelection As PromptSelectionResult
                         prSelection = myEd.GetSelection(prOptions)
-                        ' Only Cancel ends the command here; after a cancelled base point nothing
-                        ' at all is saved.
-                        If prSelection.Status = PromptStatus.Cancel Then
+                        ' Any status other than OK ends the command here; after a cancelled base
+                        ' point nothing at all is saved.
+                        If prSelection.Status <> PromptStatus.OK Then
                             Exit Sub
                         End If
                         Dim ent As Entity
@@ -323,7 +323,7 @@ Partial Public Class clsMacros
                                 Cat = GetCategory(bRef)
                                 If Cat > 0 Then
                                     SaveBlockToDb(bRef, pt, Ref, Cat, bRef.Name & ".dwg")
-                                Else
+                                ElseIf RealFiles Is Nothing OrElse Array.IndexOf(RealFiles, bRef.Name & ".dwg") < 0 Then
                                     ReDim Preserve RealFiles(Length)
                                     RealFiles(Length) = bRef.Name & ".dwg"
                                     Length += 1
@@ -454,7 +454,7 @@ Partial Public Class clsMacros
         Dim Lay As String
         Dim row As DataRow, Rotate As Double
 
-        If Not ListView.SelectedItems(0) Is Nothing Then
+        If ListView.SelectedItems.Count > 0 Then
 
             MacroId = Convert.ToInt16(Me.ListView.SelectedItems(0).SubItems.Item(2).Text)
             ' SELECT functions ALWAYS return an array
