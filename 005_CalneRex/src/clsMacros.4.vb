@@ -49,6 +49,7 @@ Partial Public Class clsMacros
                     ' in later. An empty result means nothing was created.
                     File1 = CreateMacro(Nothing, nMacroID)
                     If File1 = "" Then
+                        Cursor = Cursors.Default
                         Exit Sub
                     End If
                 End If
@@ -67,6 +68,7 @@ Partial Public Class clsMacros
                 Try
                     File1 = CreateMacro(AutoCAD, nMacroID)
                 Catch ex As Exception
+                    MsgBox(txMacroError, vbSystemModal, txMacroManager)
                 End Try
                 If File1 = "" Then
                     Exit Sub
@@ -148,10 +150,10 @@ Partial Public Class clsMacros
             strDatei = FileMacPath & dr(0)("Filename")
             Dim Dateityp As String = Mid(strDatei, strDatei.Length - 2, strDatei.Length)
 
-            ' This check comes before the type test, so even a plain script can only be dragged
-            ' after File1 was set by ExecuteMacro. btnDrag_MouseMove clears File1 after every
+            ' Only type 1 entries need File1 to have been set by ExecuteMacro; a plain script
+            ' drags its stored file. btnDrag_MouseMove clears File1 after every
             ' drag.
-            If File1 = "" Then
+            If nType = 1 And File1 = "" Then
                 Exit Sub
             End If
 
@@ -263,8 +265,11 @@ Partial Public Class clsMacros
     Private Sub SaveWinSettings()
 
         ' The key is created before any values are written under it.
-        If IsNothing(Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Macros")) Then
+        Dim macrosKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Macros")
+        If IsNothing(macrosKey) Then
             basRegistry.create_Sub_Key(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\Macros")
+        Else
+            macrosKey.Close()
         End If
 
         If Not TreeView.SelectedNode Is Nothing Then
@@ -403,7 +408,12 @@ Partial Public Class clsMacros
 
             If Dateityp = "scr" Or Dateityp = "SCR" Then
                 If File.Exists(XmlFile) Then
-                    Common.Acad = GetObject(, "ZWCAD+.Application")
+                    Try
+                        Common.Acad = GetObject(, "ZWCAD+.Application")
+                    Catch ex As System.Exception
+                        MsgBox(txScriptExecuteError, vbSystemModal, txMacroManager)
+                        Exit Sub
+                    End Try
 
                     Common.AcDoc = Common.Acad.ActiveDocument
                     ' USERS5 passes the XML path to the telvovan_frame command. The trailing space
@@ -490,7 +500,9 @@ Partial Public Class clsMacros
                     Dim arrImage() As Byte
                     arrImage = dr(0)("Picture")
                     Dim ms As New MemoryStream(arrImage)
-                    Dim mImage As New System.Drawing.Bitmap(ms)
+                    Dim srcImage As New System.Drawing.Bitmap(ms)
+                    Dim mImage As New System.Drawing.Bitmap(srcImage)
+                    srcImage.Dispose()
                     ms.Close()
                     PictureBox1.Image = mImage
                 Else
