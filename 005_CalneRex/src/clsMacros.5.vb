@@ -74,6 +74,7 @@ Partial Public Class clsMacros
         treeView_par = DirectCast(sender, TreeView)
         Dim loc As Point = treeView_par.PointToClient(New Point(e.X, e.Y))
         Dim dest As TreeNode = (DirectCast(sender, TreeView)).GetNodeAt(loc)
+        If dest Is Nothing Then Exit Sub
         ' Only a dropped ListViewItem moves a macro; any other drop just refreshes the tree
         ' and list and reselects the target node.
         If e.Data.GetDataPresent("System.Windows.Forms.ListViewItem", False) Then
@@ -371,9 +372,8 @@ Partial Public Class clsMacros
         If Not IsNothing(mCachedBitmap) Then
             AddPicture(mCachedBitmap)
             RefreshList()
+            mCachedBitmap.Dispose()
         End If
-
-        mCachedBitmap.Dispose()
     End Sub
 
     Private Sub ToolStripButtonOpenImage_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripButtonOpenImage.Click
