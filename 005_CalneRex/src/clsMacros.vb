@@ -75,13 +75,15 @@ Partial Public Class clsMacros
             ' The xmlpath value is written only when the file exists, so a default path whose file
             ' is missing is never remembered. The key is created first because set_Key_Value
             ' writes into it.
-            If Not Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Macros") Is Nothing Then
-                set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Macros\xmlpath", dbMacPath)
-            Else
-                ' We have to create the key
-                create_Sub_Key(RegistryRoot.CurrentUser, "Software\CALDATEC\Macros")
-                set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Macros\xmlpath", dbMacPath)
-            End If
+            Using macKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Macros")
+                If Not macKey Is Nothing Then
+                    set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Macros\xmlpath", dbMacPath)
+                Else
+                    ' We have to create the key
+                    create_Sub_Key(RegistryRoot.CurrentUser, "Software\CALDATEC\Macros")
+                    set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Macros\xmlpath", dbMacPath)
+                End If
+            End Using
 
         Else
         End If
@@ -117,7 +119,10 @@ Partial Public Class clsMacros
                 ' The stored value defaults to "0", and any formatted date is a longer digit
                 ' string starting at "0" or above, so it always compares greater and the update
                 ' offer appears on first run.
-                If UpdatePath > LastMacrosUpdate Then
+                Dim lastDate As Date
+                Dim isNewer As Boolean = UpdatePath > LastMacrosUpdate
+                If Date.TryParseExact(LastMacrosUpdate, "dd.MM.yyyy", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, lastDate) Then isNewer = FileSystem.FileDateTime(MacrosUpdatePath).Date > lastDate
+                If isNewer Then
                     If MsgBox(txNewDbFound, MsgBoxStyle.YesNo, txMacroManager) = MsgBoxResult.Yes Then
                         Using frm As New frmMacroUpdate
                             Using t As New ANT_Trans.transLang
@@ -195,7 +200,9 @@ Partial Public Class clsMacros
         If Category = "" Then Category = "47"
         ' The Frame key must exist before the first write below; the SubCategory write relies on
         ' the same key.
-        If Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Frame") Is Nothing Then create_Sub_Key(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame")
+        Using frameKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Frame")
+            If frameKey Is Nothing Then create_Sub_Key(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame")
+        End Using
         set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\Category", Category)
         SubCategory = read_value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\SubCategory")
         If SubCategory = "" Then SubCategory = "1144"
