@@ -348,6 +348,7 @@ Partial Public Class clsObjectExplorer
             ' Refills the list so that a note added in the dialog shows.
             FillList2()
         Catch ex As Exception
+            MsgBox(Err.Description, MsgBoxStyle.SystemModal)
         Finally
         End Try
     End Sub
