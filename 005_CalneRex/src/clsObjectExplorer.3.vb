@@ -82,7 +82,7 @@ Partial Public Class clsObjectExplorer
                                 If strNewValue <> "" Then
                                     Dim attCol As AttributeCollection = blkRef.AttributeCollection
                                     For Each attId As ObjectId In attCol
-                                        Dim attRef As AttributeReference = TryCast(tr.GetObject(attId, OpenMode.ForWrite, False), AttributeReference)
+                                        Dim attRef As AttributeReference = TryCast(tr.GetObject(attId, OpenMode.ForRead, False), AttributeReference)
                                         ' Tags are compared case-insensitively. Every attribute
                                         ' with a matching tag gets the new value.
                                         If attRef.Tag.ToUpper() = strTag.ToUpper() Then
@@ -149,19 +149,21 @@ Partial Public Class clsObjectExplorer
             selNode.BackColor = System.Drawing.Color.LightBlue
             ' Shift adds only the siblings after the last node in Greyone, up to and including the
             ' clicked node. For example, last index 2 and clicked index 5 adds 3, 4 and 5.
-            ' Clicking above the last node adds nothing, and the indexes are compared within the
-            ' clicked node's parent.
+            ' Clicking above the last node adds only the clicked node, and the indexes are compared
+            ' within the clicked node's parent.
             If My.Computer.Keyboard.ShiftKeyDown Then
                 If Greyone IsNot Nothing Then
                     Dim lastNode As TreeNode = CType(Greyone(Greyone.Count - 1), TreeNode)
                     Dim parentNode As TreeNode = selNode.Parent
-                    For i As Integer = 0 To parentNode.Nodes.Count - 1
-                        Dim nd As TreeNode = parentNode.Nodes(i)
+                    Dim siblings As TreeNodeCollection = If(parentNode IsNot Nothing, parentNode.Nodes, TreeViewObjects.Nodes)
+                    For i As Integer = 0 To siblings.Count - 1
+                        Dim nd As TreeNode = siblings(i)
                         If nd.Index > lastNode.Index And nd.Index <= selNode.Index Then
                             Greyone.Add(nd)
                             nd.BackColor = System.Drawing.Color.LightBlue
                         End If
                     Next
+                    If Not Greyone.Contains(selNode) Then Greyone.Add(selNode)
                 End If
             ElseIf My.Computer.Keyboard.CtrlKeyDown Then
                 ' Ctrl adds to the selection without clearing earlier highlights. The clicked node
