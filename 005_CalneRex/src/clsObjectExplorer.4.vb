@@ -23,6 +23,11 @@ Partial Public Class clsObjectExplorer
             Dim Nr As Integer
             Dim kzCount As Integer
             Dim EntityListe(-1) As Object
+            Dim cleared As Boolean = False
+            Dim oldTotalBlocks = TotalBlocks
+            Dim oldTotalBlkGrp = TotalBlkGrp
+            Dim oldTotalGroups = TotalGroups
+            Dim oldEntCount As Integer = EntList.Count
 
             ' The root node never loads content of its own.
             If currentNode.Tag = "Root" Then
@@ -34,10 +39,11 @@ Partial Public Class clsObjectExplorer
                 If currentNode.Tag <> "Root" Then
                     ' A first child tagged "dummy" marks a node that has not been loaded yet. Any
                     ' other first child means it is already filled. A node with no children fails
-                    ' here, and the empty Catch ends the expansion silently.
+                    ' here, and the Catch ends the expansion silently.
                     If currentNode.Nodes(0).Tag <> "dummy" Then Exit Sub
 
                     currentNode.Nodes.Clear()
+                    cleared = True
 
                     If currentNode.Tag = "Model" Then
 
@@ -116,6 +122,17 @@ Partial Public Class clsObjectExplorer
                     currentNode.EnsureVisible()
                 End If
             Catch ex As Exception
+                If cleared Then
+                    currentNode.Nodes.Clear()
+                    AddDummyNode(currentNode)
+                    TotalBlocks = oldTotalBlocks
+                    TotalBlkGrp = oldTotalBlkGrp
+                    TotalGroups = oldTotalGroups
+                    Do While EntList.Count > oldEntCount
+                        EntList.RemoveAt(EntList.Count - 1)
+                    Loop
+                    MsgBox(ex.Message, MsgBoxStyle.SystemModal)
+                End If
             Finally
                 Cursor = Cursors.Default
             End Try
