@@ -155,7 +155,10 @@ Partial Public Class clsObjectExplorer
                         ' is removed.
                         Do While RemTxt.Length > 0
                             If RemTxt.Contains(";") Then
-                                If RemTxt.IndexOf(";") = 0 Then RemTxt = RemTxt.Substring(RemTxt.IndexOf(";") + 1)
+                                If RemTxt.IndexOf(";") = 0 Then
+                                    RemTxt = RemTxt.Substring(RemTxt.IndexOf(";") + 1)
+                                    Continue Do
+                                End If
                                 Dim sTxt As String = RemTxt.Substring(0, RemTxt.IndexOf(";"))
                                 RemoveArr.Add(sTxt)
                                 RemTxt = RemTxt.Substring(RemTxt.IndexOf(";") + 1)
@@ -296,7 +299,7 @@ Partial Public Class clsObjectExplorer
 
     Private Sub ToolStripComboBoxSearch_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ToolStripComboBoxSearch.KeyUp
         If e.KeyCode = Keys.Enter Then
-            FastSearch()
+            If FastSearchModified Then FastSearch()
         Else
             FastSearchModified = True
         End If
@@ -344,19 +347,19 @@ Partial Public Class clsObjectExplorer
                 ' Only the first table of RsXml is searched. Its Referenz column supplies the
                 ' handles that are then matched against node Tags.
                 Dim FoundRows() As DataRow = Me.clsObjName.RsXml.Tables(0).Select(txSql)
-                Dim EntList As String = ""
+                Dim EntList As String = ";"
                 If FoundRows.Count > 0 Then
                     For i As Integer = 0 To FoundRows.Count - 1
                         Dim Handle As String = FoundRows(i).Item("Referenz")
-                        EntList &= Handle & ";"
+                        EntList &= Handle.Replace(" ", "").Replace(",", ";") & ";"
                     Next
                 End If
                 For Each Node As TreeNode In Me.TreeViewObjects.Nodes(0).Nodes(0).Nodes
-                    If EntList.Contains(Node.Tag) Then
+                    If EntList.Contains(";" & Node.Tag & ";") Then
                         If FastSearchNodes.Contains(Node) = False Then FastSearchNodes.Add(Node)
                     End If
                     For Each ChildNode As TreeNode In Node.Nodes
-                        If EntList.Contains(ChildNode.Tag) Then
+                        If EntList.Contains(";" & ChildNode.Tag & ";") Then
                             If FastSearchNodes.Contains(ChildNode) = False Then FastSearchNodes.Add(ChildNode)
                         End If
                     Next
