@@ -32,16 +32,17 @@ Partial Public Class clsObjectExplorer
                     Dim rAngle As Double = 0
                     Dim XScale As Double = 1
                     Dim YScale As Double = 1
+                    ReDim rMoveVector(2)
                     Dim pNode As TreeNode = xNode.Parent
                     ' A parent tagged "Model" is the model space root and adds no transform, so
-                    ' the default scale 1, angle 0 and the current move vector are used.
+                    ' the default scale 1, angle 0 and the zero move vector are used.
                     If Not pNode.Tag = "Model" Then
                         Dim sEntHandle As String = CType(pNode.Tag, String)
                         Dim Ent As ZWCAD.ZcadEntity = CType(MyDoc.HandleToObject(sEntHandle), ZWCAD.ZcadEntity)
                         If Ent.ObjectName = "AcDbBlockReference" Then
                             Dim BlkRef As ZWCAD.ZcadBlockReference = CType(Ent, ZWCAD.ZcadBlockReference)
                             ' InsertionPoint comes back as a three-element array, and it replaces
-                            ' the zero move vector set above the loop.
+                            ' the zero move vector set for this node.
                             rMoveVector = CType(BlkRef.InsertionPoint(), Double())
                             rAngle = BlkRef.Rotation
                             XScale = BlkRef.XScaleFactor
@@ -111,9 +112,9 @@ Partial Public Class clsObjectExplorer
         'Unsichtbare Objekte in Group
         FastSearchNodes = New ArrayList
         ToolStripComboBoxSearch.Items.Clear()
-        Dim EntString As String = ""
+        Dim EntString As String = ";"
+        Dim SSet As ZWCAD.ZcadSelectionSet = Nothing
         Try
-            Dim SSet As ZWCAD.ZcadSelectionSet = Nothing
             ' The set name is the time of day plus "Ent". The set is deleted after the handles are
             ' read.
             SSet = MyDoc.SelectionSets.Add(CStr(TimeOfDay) & "Ent")
@@ -132,34 +133,35 @@ Partial Public Class clsObjectExplorer
                 Next
             End If
             SSet.Delete()
+            SSet = Nothing
             '-> Focus
             For Each xNode As TreeNode In TreeViewObjects.Nodes(0).Nodes(0).Nodes
-                If EntString.Contains(CStr(xNode.Tag)) Then
+                If EntString.Contains(";" & CStr(xNode.Tag) & ";") Then
                     ' Contains keeps a node from being added twice when its handle matches again.
                     If Not FastSearchNodes.Contains(xNode) Then
                         FastSearchNodes.Add(xNode)
                     End If
                 End If
                 For Each yNode As TreeNode In xNode.Nodes
-                    If EntString.Contains(CStr(yNode.Tag)) Then
+                    If EntString.Contains(";" & CStr(yNode.Tag) & ";") Then
                         If Not FastSearchNodes.Contains(yNode) Then
                             FastSearchNodes.Add(yNode)
                         End If
                     End If
                     For Each zNode As TreeNode In yNode.Nodes
-                        If EntString.Contains(CStr(zNode.Tag)) Then
+                        If EntString.Contains(";" & CStr(zNode.Tag) & ";") Then
                             If Not FastSearchNodes.Contains(zNode) Then
                                 FastSearchNodes.Add(zNode)
                             End If
                         End If
                         For Each xxNode As TreeNode In zNode.Nodes
-                            If EntString.Contains(CStr(xxNode.Tag)) Then
+                            If EntString.Contains(";" & CStr(xxNode.Tag) & ";") Then
                                 If Not FastSearchNodes.Contains(xxNode) Then
                                     FastSearchNodes.Add(xxNode)
                                 End If
                             End If
                             For Each yyNode As TreeNode In xxNode.Nodes
-                                If EntString.Contains(CStr(yyNode.Tag)) Then
+                                If EntString.Contains(";" & CStr(yyNode.Tag) & ";") Then
                                     If Not FastSearchNodes.Contains(yyNode) Then
                                         FastSearchNodes.Add(yyNode)
                                     End If
@@ -172,6 +174,13 @@ Partial Public Class clsObjectExplorer
             ' The combo was cleared at the start and is refilled here from the nodes found above.
             FillSearchCombo()
         Catch ex As Exception
+            If Not SSet Is Nothing Then
+                Try
+                    SSet.Delete()
+                Catch
+                End Try
+            End If
+            MsgBox(ex.Message)
         End Try
     End Sub
 
@@ -224,9 +233,10 @@ Partial Public Class clsObjectExplorer
                     Next
                 End If
             End If
+            SSet.Delete()
 
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
     End Sub
 
@@ -324,6 +334,9 @@ Partial Public Class clsObjectExplorer
                 frmFilterDialog.TextBoxFilterName.Text = FilterName
                 frmFilterDialog.TextBox1.Text = RemoveText
                 frmFilterDialog.Show()
+            Else
+                frmFilterDialog.Dispose()
+                frmFilterDialog = Nothing
             End If
         End If
     End Sub
