@@ -328,10 +328,10 @@ Public Class clsPowertools
                     End If
                 End Using
 
-                ' The target is checked against the active viewport's CustomScale with a tolerance
-                ' of 0.00001. For example, 0.02 and 0.020004 count as equal, and nothing is
-                ' written.
-                If Abs(OrgScale - fact) < 0.00001 Then Exit Sub
+                ' Without an implied selection, the target is checked against the active viewport's
+                ' CustomScale with a tolerance of 0.00001. For example, 0.02 and 0.020004 count as
+                ' equal, and nothing is written.
+                If sset Is Nothing AndAlso Abs(OrgScale - fact) < 0.00001 Then Exit Sub
 
                 If Not sset Is Nothing Then
 
@@ -358,8 +358,8 @@ Public Class clsPowertools
 
                                     Next
 
+                                    tr.Commit()
                                 End Using
-                                tr.Commit()
                             End Using
                         Catch ex As ZwSoft.ZwCAD.Runtime.Exception
                         End Try
@@ -373,8 +373,8 @@ Public Class clsPowertools
                                 Vp.CustomScale = fact
                                 Vp.UpdateDisplay()
                                 b_lay(False, 0.0)
+                                tr.Commit()
                             End Using
-                            tr.Commit()
                         End Using
                     End If
                 End If
@@ -445,10 +445,12 @@ Public Class clsPowertools
 
                                 Next
 
+                                tr.Commit()
                             End Using
-                            tr.Commit()
                         End Using
                     Catch ex As ZwSoft.ZwCAD.Runtime.Exception
+                        SelectionChanged(Nothing, Nothing)
+                        Throw
                     End Try
                 End If
             Else
