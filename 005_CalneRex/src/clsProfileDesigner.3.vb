@@ -165,7 +165,9 @@ Partial Public Class clsProfileDesigner
             ' The path is written to the registry only when the file exists. A newly created file
             ' is stored on a later load.
             If System.IO.File.Exists(xmlDb) Then
-                If Not Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\CALDATEC\" & ProgName) Is Nothing Then
+                Dim rk As RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\CALDATEC\" & ProgName)
+                If Not rk Is Nothing Then
+                    rk.Close()
                     basRegistry.set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\" & ProgName & "\xmlpath", xmlDb)
                 Else
                     basRegistry.create_Sub_Key(RegistryRoot.CurrentUser, "Software\CALDATEC\" & ProgName)
@@ -223,7 +225,7 @@ Partial Public Class clsProfileDesigner
             End With
             dts.WriteXml(xmlDb, XmlWriteMode.WriteSchema)
         Catch ex As System.Exception
-
+            Throw
         End Try
 
     End Sub
