@@ -156,26 +156,33 @@ Partial Public Class clsProfileDesigner
                             Debug.Print("ImgC" & lngCounter.ToString & " " & Format(Now, "mm:ss:fff"))
                             drawingImage = CType(drawingPreviewImage, Image)
                             g = Graphics.FromImage(newBitmap)
-                            Debug.Print("ImgD" & lngCounter.ToString & " " & Format(Now, "mm:ss:fff"))
-                            g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
-                            g.PixelOffsetMode = Drawing2D.PixelOffsetMode.HighQuality
-                            g.CompositingQuality = Drawing2D.CompositingQuality.HighQuality
-                            Debug.Print("ImgE" & lngCounter.ToString & " " & Format(Now, "mm:ss:fff"))
-                            g.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
-                            newWidth = 32
-                            Dim scaleFactor As Double = bmpPreview.Width / bmpPreview.Height
-                            ' The preview is scaled to 32 pixels wide and keeps its aspect ratio.
-                            ' For example, a 64x32 preview gives a ratio of 2 and a height of 16.
-                            newHeight = CInt(newWidth / scaleFactor)
-                            ' Centers the image vertically: (32 - 16) / 2 = 8, so that 64x32
-                            ' preview is drawn from y = 8.
-                            Dim adjust As Integer = CInt((32 - newHeight) / 2)
-                            destRect = New Rectangle(0, adjust, newWidth, newHeight)
-                            Dim srcRect As New Rectangle(0, 0, bmpPreview.Width, bmpPreview.Height)
-                            Debug.Print("ImgF" & lngCounter.ToString & " " & Format(Now, "mm:ss:fff"))
-                            g.DrawImage(drawingImage, destRect, srcRect, GraphicsUnit.Pixel)
-                            ImageListTreeview.Images.Add(newBitmap)
-                            g.Dispose()
+                            Try
+                                Debug.Print("ImgD" & lngCounter.ToString & " " & Format(Now, "mm:ss:fff"))
+                                g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
+                                g.PixelOffsetMode = Drawing2D.PixelOffsetMode.HighQuality
+                                g.CompositingQuality = Drawing2D.CompositingQuality.HighQuality
+                                Debug.Print("ImgE" & lngCounter.ToString & " " & Format(Now, "mm:ss:fff"))
+                                g.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
+                                newWidth = 32
+                                Dim scaleFactor As Double = bmpPreview.Width / bmpPreview.Height
+                                ' The preview is scaled to fit 32 pixels and keeps its aspect ratio.
+                                ' For example, a 64x32 preview gives a ratio of 2 and a height of 16.
+                                newHeight = CInt(newWidth / scaleFactor)
+                                If newHeight > 32 Then
+                                    newHeight = 32
+                                    newWidth = CInt(32 * scaleFactor)
+                                End If
+                                ' Centers the image vertically: (32 - 16) / 2 = 8, so that 64x32
+                                ' preview is drawn from y = 8.
+                                Dim adjust As Integer = CInt((32 - newHeight) / 2)
+                                destRect = New Rectangle(CInt((32 - newWidth) / 2), adjust, newWidth, newHeight)
+                                Dim srcRect As New Rectangle(0, 0, bmpPreview.Width, bmpPreview.Height)
+                                Debug.Print("ImgF" & lngCounter.ToString & " " & Format(Now, "mm:ss:fff"))
+                                g.DrawImage(drawingImage, destRect, srcRect, GraphicsUnit.Pixel)
+                                ImageListTreeview.Images.Add(newBitmap)
+                            Finally
+                                g.Dispose()
+                            End Try
                             Debug.Print("ImgG" & lngCounter.ToString & " " & Format(Now, "mm:ss:fff"))
 
                             'Set The Picture ImageIndex
@@ -195,6 +202,7 @@ Partial Public Class clsProfileDesigner
             End If
 
         Catch ex As ZwSoft.ZwCAD.Runtime.Exception
+            MessageBox.Show(ex.Message)
 
         Finally
             ' This runs on every exit, so BeginUpdate is always paired with EndUpdate and the
