@@ -6,6 +6,8 @@ Imports ZwSoft.ZwCAD.EditorInput
 Partial Public Class clsProfileDesigner
     Inherits System.Windows.Forms.UserControl
 
+    Private m_DragCursor As Cursor
+
 
     Private Sub tvTreeView_AfterSelect(ByVal sender As Object, ByVal e As TreeViewEventArgs) Handles TreeViewProfile.AfterSelect
 
@@ -153,7 +155,10 @@ Partial Public Class clsProfileDesigner
                             Dim Handle1 As System.IntPtr = bm.GetHicon
                             Dim sss As New Cursor(Handle1)
                             Me.Cursor = sss
+                            If Not m_DragCursor Is Nothing Then m_DragCursor.Dispose()
+                            m_DragCursor = sss
                             grap.Dispose()
+                            bm.Dispose()
                         Else
                             Me.Cursor = Cursors.Hand
                         End If
@@ -449,28 +454,20 @@ Partial Public Class clsProfileDesigner
         If BlRef.YScaleFactor = -1 Then startY = -1
 
         If RadToDeg(BlRef.Rotation) = 90 Then Rot = 90
-        If (RadToDeg(BlRef.Rotation) = 270 And startY = 1) Then
+        ' A half turn is a mirror in both X and Y, so 270 degrees is 90 degrees and 180 degrees
+        ' no turn, both with X and Y mirrored once more.
+        If RadToDeg(BlRef.Rotation) = 270 Then
             Rot = 90
-            startY = -1
-
-        End If
-        If (RadToDeg(BlRef.Rotation) = 270 And startY = -1) Then
-            Rot = 90
-            startY = 1
+            startX = -startX
+            startY = -startY
 
         End If
 
-        If (RadToDeg(BlRef.Rotation) = 180 And startX = 1) Then
+        If RadToDeg(BlRef.Rotation) = 180 Then
 
             Rot = 0
-            startX = -1
-
-        End If
-        If (RadToDeg(BlRef.Rotation) = 180 And startX = -1) Then
-
-
-            Rot = 0
-            startX = 1
+            startX = -startX
+            startY = -startY
         End If
 
 
@@ -539,14 +536,15 @@ Partial Public Class clsProfileDesigner
             Dim args() As String
             If selectionSet.Count > 0 Then
 
-                BlRef1 = selectionSet.Item(0)
+                BlRef1 = TryCast(selectionSet.Item(0), ZWCAD.ZcadBlockReference)
             Else
+                selectionSet.Delete()
                 Return
             End If
             selectionSet.Delete()
             ' Only block references carry the block name and orientation used below; other
             ' entities end the call.
-            If BlRef1.ObjectName <> "AcDbBlockReference" Then Return
+            If BlRef1 Is Nothing OrElse BlRef1.ObjectName <> "AcDbBlockReference" Then Return
             OrientationIndex = GetOrientationIndex(BlRef1)
             ' The block name is taken as the library drawing name without extension.
             If JumpToDWG(BlRef1.Name & ".dwg") Then
