@@ -123,7 +123,7 @@ Partial Public Class clsProfileDesigner
         End If
 
         ' Only drawing nodes, whose tags contain "DWG", insert anything.
-        If InStr(TreeViewProfile.SelectedNode.Tag, "DWG") > 0 Then
+        If TreeViewProfile.SelectedNode IsNot Nothing AndAlso InStr(TreeViewProfile.SelectedNode.Tag, "DWG") > 0 Then
             Dim path As String
 
             ' read from the dataset
@@ -132,7 +132,7 @@ Partial Public Class clsProfileDesigner
             ' save to disk
             path = Environ$("TEMP") & "\" & m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("NameOfDrawing")
             Dim writtenFile As IO.FileStream
-            writtenFile = New IO.FileStream(path, IO.FileMode.OpenOrCreate, IO.FileAccess.Write)
+            writtenFile = New IO.FileStream(path, IO.FileMode.Create, IO.FileAccess.Write)
             writtenFile.Write(DDWG, 0, DDWG.GetUpperBound(0) + 1)
             writtenFile.Close()
 
@@ -252,6 +252,7 @@ Partial Public Class clsProfileDesigner
         ' The picture is written to a memory stream as BMP and read back as a new Image before
         ' resizing to 240.
         bmpOriginal.Save(ms, ImageFormat.Bmp)
+        ms.Position = 0
 
         Dim imgOrg As Image = Bitmap.FromStream(ms)
         Dim img As Image = resizeImage(imgOrg, 240)
@@ -305,7 +306,7 @@ Partial Public Class clsProfileDesigner
 
     ''' <summary>
     ''' GetObject without a path attaches to a running ZWCAD+ instance and sets the shared Acad and
-    ''' AcDoc objects. Only ZwCAD runtime exceptions are shown to the user.
+    ''' AcDoc objects. Failures are shown to the user.
     ''' </summary>
     Private Sub AutoCADini()
         '*************************************************************************************
@@ -316,6 +317,8 @@ Partial Public Class clsProfileDesigner
             Acad = GetObject(, "ZWCAD+.Application")
             AcDoc = Acad.ActiveDocument
         Catch ex As ZwSoft.ZwCAD.Runtime.Exception
+            MsgBox(Err.Description, vbSystemModal)
+        Catch ex As Exception
             MsgBox(Err.Description, vbSystemModal)
 
         End Try
