@@ -279,10 +279,9 @@ Partial Public Class clsScrewdesigner
             Dim Titel As String
             Titel = txScrewdesigner
 
-            ' Exactly one active catalogue row must match. Several matches abort with a message.
-            ' No match leaves Dr empty, and Dr(0) then throws an index error that the ZwCAD-only
-            ' Catch below does not take, so it leaves the method.
-            If Dr.Count > 1 Then
+            ' Exactly one active catalogue row must match. Several matches or no match abort with
+            ' a message.
+            If Dr.Count <> 1 Then
                 MsgBox(txErrorDatabase & vbNewLine & txFunctionSurface, vbCritical + vbSystemModal, Titel)
                 Exit Sub
             End If
@@ -602,7 +601,11 @@ Partial Public Class clsScrewdesigner
                     AllLoaded2 = True
 
                     For i As Int16 = 0 To nenncombo_S_o2.Items.Count - 1
-                        If nenncombo_S_o2.Items(i).ToString() = wert Then nenncombo_S_o2.Text = wert
+                        If nenncombo_S_o2.Items(i).ToString() = wert Then
+                            AllLoaded2 = False
+                            nenncombo_S_o2.Text = wert
+                            AllLoaded2 = True
+                        End If
                     Next
                     DWish = ""
 
@@ -623,7 +626,11 @@ Partial Public Class clsScrewdesigner
                     AllLoaded2 = True
 
                     For i As Int16 = 0 To nenncombo_S_u1.Items.Count - 1
-                        If nenncombo_S_u1.Items(i).ToString() = wert Then nenncombo_S_u1.Text = wert
+                        If nenncombo_S_u1.Items(i).ToString() = wert Then
+                            AllLoaded2 = False
+                            nenncombo_S_u1.Text = wert
+                            AllLoaded2 = True
+                        End If
                     Next
                     DWish = ""
 
@@ -644,7 +651,11 @@ Partial Public Class clsScrewdesigner
                     AllLoaded2 = True
 
                     For i As Int16 = 0 To nenncombo_S_u2.Items.Count - 1
-                        If nenncombo_S_u2.Items(i).ToString() = wert Then nenncombo_S_u2.Text = wert
+                        If nenncombo_S_u2.Items(i).ToString() = wert Then
+                            AllLoaded2 = False
+                            nenncombo_S_u2.Text = wert
+                            AllLoaded2 = True
+                        End If
                     Next
                     DWish = ""
 
