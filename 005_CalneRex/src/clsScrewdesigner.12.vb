@@ -199,7 +199,7 @@ Fehler:
             Case "E"
                 pEntColorIndex += 2
                 pLayername = material & "_Sc_EDGE"
-                pLinetype = "continous"
+                pLinetype = "continuous"
             Case "HI"
                 pEntColorIndex += 4
                 pLayername = material & "_Sc_HIDD"
@@ -313,7 +313,7 @@ Fehler:
 
         If Ueberstand_text >= 0 Then
             For IK As Integer = 0 To Dr.Count - 1
-                If kont Then
+                If kont Or Not Flexo Then
                     SclengeMin = Dr(IK).Item("#014#48")
                 End If
                 If Flexo Then
@@ -343,7 +343,7 @@ Fehler:
         End If
         On Error GoTo Fehler
         If Ueberstand_text < 0 Then
-            For IK As Integer = 0 To Dr.Count - 1
+            For IK As Integer = Dr.Count - 1 To 0 Step -1
                 If Sclenge >= Dr(IK).Item("#014#48") Then
                     SC_Nichtmetrisch = Dr(IK).Item("#014#48")
                     Exit Function
@@ -457,10 +457,10 @@ Schaftende:
 
         End If
         On Error GoTo Fehler
-        ' With a negative overhang, the first row in ascending order whose length does not exceed
-        ' Sclenge is returned.
+        ' With a negative overhang, the longest row whose length does not exceed Sclenge is
+        ' returned.
         If Ueberstand_text < 0 Then
-            For IK As Integer = 0 To Dr.Count - 1
+            For IK As Integer = Dr.Count - 1 To 0 Step -1
                 If Sclenge >= Dr(IK).Item("#014#48") Then
                     SClengh = Dr(IK).Item("#014#48")
                     Exit Function
