@@ -90,6 +90,7 @@ Partial Public Class clsScrewdesigner
                 wa = Dr(i).Item("#014#48") - adj
                 If sclmin <= wa Then
                     lab_which = Dr(i).Item("#014#48")
+                    Schaft = False
                     For j As Integer = 0 To CurrentDB.Tables(Ll).Columns.Count - 1
                         Select Case CurrentDB.Tables(Ll).Columns(j).ColumnName
                             Case "#015#48"
@@ -187,6 +188,7 @@ GS_FEHLER:
         Dim nthwc As Windows.Forms.Control.ControlCollection
         Dim neueZeile As DataRow
         Dim VBName As String = InputBox("Verbindungsname (Eindeutig)")
+        If VBName = "" Then Exit Sub
         ' The name is only checked against the names currently in the list.
         For id = 0 To ToolStripComboBox1.Items.Count - 1
             If VBName = ToolStripComboBox1.Items.Item(id) Then
