@@ -79,15 +79,14 @@ Partial Public Class clsScrewdesigner
                     dummy = Mid(dummy, d + 2, l)
                     'test ob Zahlen 1. Zeichen ist (4.6, 5.6, 8.8...)
                     If Val(dummy) > 0 Then dummy = "Stahl " + dummy
-                    ' A duplicate is found by searching the joined text of all earlier values. A
-                    ' value that occurs inside an earlier, longer value is therefore not added
-                    ' either.
-                    If InStr(1, materialList, dummy) < 1 Then
+                    ' A duplicate is found by searching the joined text of all earlier values,
+                    ' each enclosed in separators, so only a whole earlier value matches.
+                    If InStr(1, materialList, vbNullChar & dummy & vbNullChar) < 1 Then
                         MaterialKopf.Items.Add(dummy)
                     End If
                     ' The value is appended even when it was skipped. This does not change the
                     ' result, because only containment is tested.
-                    materialList += dummy
+                    materialList += vbNullChar & dummy & vbNullChar
                 Next
             Else
                 ' If no active catalog entry matches, the method leaves here without a message.
