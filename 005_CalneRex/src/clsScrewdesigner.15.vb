@@ -300,6 +300,7 @@ Partial Public Class clsScrewdesigner
             Next i
 
             If Werte(19) = "brueniert" Then Werte(19) = "brüniert"
+            If D3.Text = "D3" Then D3.Text = "0"
             ' The second nut follows at D3 + D4 + D5 from P2.
             Objekt = Common.AcDoc.Utility.PolarPoint(P2, Win, CDbl(D3.Text) + CDbl(D4.Text) + CDbl(D5.Text))
             Mutter_zeich(Werte, Objekt, Win, 6)
