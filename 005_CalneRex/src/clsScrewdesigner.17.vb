@@ -383,7 +383,7 @@ Partial Public Class clsScrewdesigner
                     myKernLine = AcDoc.Blocks(myBlock.Name).AddLine(nPtM3, Pt3kant)
                     myKernLine.Layer = SL1Layer.Name
                     myMirrorLine = CType(myKernLine.Mirror(Pt1, Pt2), ZcadLine)
-                    HeadLines = AcDoc.Blocks(myBlock.Name).AddLine(HeadLines.StartPoint, HeadLines.EndPoint)
+                    HeadLines = AcDoc.Blocks(myBlock.Name).AddLine(myMirrorLine.StartPoint, myMirrorLine.EndPoint)
                     HeadLines.Layer = SL1Layer.Name
                     myLine10 = AcDoc.Blocks(myBlock.Name).AddLine(Pt3kant, myMirrorLine.EndPoint)
                     myLine10.Layer = SL1Layer.Name
@@ -403,8 +403,8 @@ Partial Public Class clsScrewdesigner
                     myKernLine = AcDoc.Blocks(myBlock.Name).AddLine(nPtM3, Pt3kant)
                     myKernLine.Layer = NutLayer.Name
                     myMirrorLine = CType(myKernLine.Mirror(Pt1, Pt2), ZcadLine)
-                    HeadLines = AcDoc.Blocks(myBlock.Name).AddLine(HeadLines.StartPoint, HeadLines.EndPoint)
-                    HeadLines.Layer = SL2Layer.Name
+                    HeadLines = AcDoc.Blocks(myBlock.Name).AddLine(myMirrorLine.StartPoint, myMirrorLine.EndPoint)
+                    HeadLines.Layer = NutLayer.Name
                     myLine10 = AcDoc.Blocks(myBlock.Name).AddLine(Pt3kant, myMirrorLine.EndPoint)
                     myLine10.Layer = NutLayer.Name
                     myNutLine = AcDoc.Blocks(myBlock.Name).AddLine(nPtM3, myLine4.EndPoint)
@@ -434,21 +434,21 @@ Partial Public Class clsScrewdesigner
                 End If
         End Select
         ' The centre line reaches 3 units past both ends: from Matrix(18)+3 before FixPoint to
-        ' Matrix(14)+3 beyond Pt1. For DIN 316mS, Matrix(109) is used unless it is empty, in which
+        ' Matrix(14)+3 beyond FixPoint. For DIN 316mS, Matrix(109) is used unless it is empty, in which
         ' case Matrix(41) is used.
         If DI = "DIN 316mS" Then
             If Matrix(109).ToString = "" Then
                 myLine = AcDoc.Blocks(myBlock.Name).AddLine(AcDoc.Utility. _
-                PolarPoint(FixPoint, W + Pi, Matrix(41) + 3), AcDoc.Utility.PolarPoint(Pt1, W, Matrix(14) + 3))
+                PolarPoint(FixPoint, W + Pi, Matrix(41) + 3), AcDoc.Utility.PolarPoint(FixPoint, W, Matrix(14) + 3))
 
             Else
                 myLine = AcDoc.Blocks(myBlock.Name).AddLine(AcDoc.Utility. _
-                PolarPoint(FixPoint, W + Pi, Matrix(109) + 3), AcDoc.Utility.PolarPoint(Pt1, W, Matrix(14) + 3))
+                PolarPoint(FixPoint, W + Pi, Matrix(109) + 3), AcDoc.Utility.PolarPoint(FixPoint, W, Matrix(14) + 3))
 
             End If
         Else
             myLine = AcDoc.Blocks(myBlock.Name).AddLine(AcDoc.Utility. _
-            PolarPoint(FixPoint, W + Pi, Matrix(18) + 3), AcDoc.Utility.PolarPoint(Pt1, W, Matrix(14) + 3))
+            PolarPoint(FixPoint, W + Pi, Matrix(18) + 3), AcDoc.Utility.PolarPoint(FixPoint, W, Matrix(14) + 3))
         End If
         '11.7.08
         If SDef.sTxt = "DIN 7380" Then
@@ -536,7 +536,7 @@ Partial Public Class clsScrewdesigner
                 If Check1.CheckState = CheckState.Checked Then
                     AcDoc.ActiveLayer = SL1Layer
                 Else
-                    AcDoc.ActiveLayer = CType(Kopflinien, ZcadLayer)
+                    AcDoc.ActiveLayer = HeadLayer
                 End If
                 DINKurz = Blocksource & "DIN 603 4kant.dwg"
                 BlockRef = AcDoc.Blocks(myBlock.Name).InsertBlock(FixPoint, DINKurz, Matrix(139), Matrix(140), 1, W)
