@@ -36,6 +36,7 @@ Partial Public Class clsScrewdesigner
             End If
         Else
             MsgBox(txDbNotFound, MsgBoxStyle.Critical, txScrewdesigner)
+            Exit Sub
         End If
 
         Blocksource = AppPath + "\symbol\"
@@ -181,8 +182,11 @@ Partial Public Class clsScrewdesigner
     End Sub
     Private Sub Klemmlänge_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Klemmlänge.TextChanged
         ' Rounds to 3 decimals, e.g. 12.34567 becomes 12.346. Assigning the same text again raises
-        ' no further TextChanged. CDbl parses with the current culture's decimal separator.
-        If AllLoaded = True And AllLoaded2 = True Then Klemmlänge.Text = Math.Round((CDbl(Klemmlänge.Text)), 3) '3 Stellen hinter dem Komma
+        ' no further TextChanged. The text is parsed with the current culture's decimal separator.
+        If AllLoaded = True And AllLoaded2 = True Then
+            Dim Wert As Double
+            If Double.TryParse(Klemmlänge.Text, Wert) AndAlso Math.Round(Wert, 3) <> Wert Then Klemmlänge.Text = Math.Round(Wert, 3) '3 Stellen hinter dem Komma
+        End If
     End Sub
     Private Sub Label1_DoubleClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Label1.DoubleClick
         eseg()
