@@ -134,8 +134,8 @@ Partial Public Class clsScrewdesigner
 
         ' A positive Matrix(6) runs this branch, and no case of the Select Case below matches it,
         ' so only one block definition is built.
-        If Matrix(6) > 0 Then
-            If Matrix(6).ToString() <> "" Then
+        If Convert.ToString(Matrix(6)) <> "" Then
+            If Matrix(6) > 0 Then
                 ObjPunkt = AcDoc.Utility.PolarPoint(Pt1, W, Matrix(18))
                 PtHS = AcDoc.Utility.PolarPoint(Pt1, W, Matrix(14))
                 PtIns1 = Pt2
