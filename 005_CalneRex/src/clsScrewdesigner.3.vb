@@ -238,6 +238,7 @@ errexit:
                     MaterialKopf.Text = "Material"
                     oberflkopf.Items.Clear()
                     oberflkopf.Text = "Oberfläche"
+                    If nenncombo.Visible Then DWish = nenncombo.Text
                     nenncombo.Items.Clear()
                     nenncombo.Text = "Nennmass"
                     AllLoaded2 = True
@@ -265,8 +266,6 @@ errexit:
                         If InStr(1, str4, str2, CompareMethod.Binary) < 1 Then MaterialKopf.Items.Add(str2)
                         str4 = str4 & str2
                     Next
-
-                    If nenncombo.Visible Then DWish = nenncombo.Text
 
 
                     '  nun Anteils-weise Vorbelegen
@@ -398,14 +397,23 @@ errexit:
                     Case 2
                         ' The source part counts as configured only once its size box is visible.
                         If Not nenncombo_S_o1.Visible Then Exit Sub
-                        ' For Nr 2, the boxes of the second upper part are only reset and shown.
-                        ' Unlike Nr 3 and 4, no texts are copied.
+                        ' For Nr 2, material, surface and size are copied to the second upper part
+                        ' and its boxes are reset and shown.
                         If Text_S_o1.Text = Text_S_o2.Text Then
+                            AllLoaded2 = False
+                            Material_S_o2.Text = Material_S_o1.Text
+                            AllLoaded2 = True
                             Material_S_o2.BackColor = Color.White
                             Material_S_o2N()
+                            AllLoaded2 = False
+                            oberfl_S_o2.Text = oberfl_S_o1.Text
+                            AllLoaded2 = True
                             oberfl_S_o2.BackColor = Color.White
                             oberfl_S_o2.Visible = True
                             oberfl_S_o2N()
+                            AllLoaded2 = False
+                            nenncombo_S_o2.Text = nenncombo_S_o1.Text
+                            AllLoaded2 = True
                             nenncombo_S_o2.BackColor = Color.White
                             nenncombo_S_o2.Visible = True
                             Check_S_o2.Checked = True
@@ -460,9 +468,15 @@ errexit:
                             AllLoaded2 = True
                             Material_S_u2.BackColor = Color.White
                             Material_S_u2N()
+                            AllLoaded2 = False
+                            oberfl_S_u2.Text = oberfl_S_u1.Text
+                            AllLoaded2 = True
                             oberfl_S_u2.BackColor = Color.White
                             oberfl_S_u2.Visible = True
                             oberfl_S_u2N()
+                            AllLoaded2 = False
+                            nenncombo_S_u2.Text = nenncombo_S_u1.Text
+                            AllLoaded2 = True
                             nenncombo_S_u2.BackColor = Color.White
                             nenncombo_S_u2.Visible = True
                             Check_S_u2.Checked = True
