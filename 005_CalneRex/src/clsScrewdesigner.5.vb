@@ -60,9 +60,8 @@ Partial Public Class clsScrewdesigner
                         If Val(TextL) > 0 Then
                             TextL = "Stahl " & TextL
                         End If
-                        ' Duplicates are found by substring search in the joined earlier entries,
-                        ' so an entry contained in an earlier one is also skipped.
-                        If InStr(1, Dummy, TextL) < 1 Then
+                        ' Duplicates are found by exact comparison with the entries already added.
+                        If Not Material_S_o1.Items.Contains(TextL) Then
                             Material_S_o1.Items.Add(TextL)
                         End If
                         Dummy = Dummy & TextL
@@ -141,7 +140,7 @@ Partial Public Class clsScrewdesigner
                         If Val(TextL) > 0 Then
                             TextL = "Stahl " & TextL
                         End If
-                        If InStr(1, Dummy, TextL) < 1 Then
+                        If Not Material_S_o2.Items.Contains(TextL) Then
                             Material_S_o2.Items.Add(TextL)
                         End If
                         Dummy = Dummy & TextL
@@ -165,10 +164,10 @@ Partial Public Class clsScrewdesigner
                         ' If neither lower nor head material is visible, the fallback depends on
                         ' the first slot's material prefix and stays empty for any other prefix.
                         If Mid(Material_S_o1.Text, 1, 1) = "A" Then
-                            Erg = "ohne Behandlung"
+                            Erg = Material_S_o1.Text
                         End If
                         If Mid(Material_S_o1.Text, 1, 5) = "Stahl" Then
-                            Erg = "verzinkt-blau"
+                            Erg = Material_S_o1.Text
                         End If
                     End If
 
