@@ -39,7 +39,7 @@ L0:
         Else
             D5.Text = TempDr(0)("#041#48")
         End If
-        If InStr(1, Text_M_1.Text, "utmutter") > 0 Then
+        If InStr(1, Text_M_1.Text, "utmutter") > 0 AndAlso TempDr(0).Table.Columns.Contains("#015#48") Then
             ' AllLoaded2 is False only while Ueberstand.Text is written here and is set back
             ' to True right after, so code that checks it during this change sees False.
             AllLoaded2 = False
@@ -77,7 +77,7 @@ L0:
         Else
             D6.Text = TempDr(0)("#041#48")
         End If
-        If InStr(1, Text_M_2.Text, "utmutter") > 0 Then
+        If InStr(1, Text_M_2.Text, "utmutter") > 0 AndAlso TempDr(0).Table.Columns.Contains("#015#48") Then
             AllLoaded2 = False
             Ueberstand.Text = TempDr(0)("#015#48")
             AllLoaded2 = True
