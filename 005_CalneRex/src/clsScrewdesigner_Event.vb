@@ -728,9 +728,9 @@ Partial Public Class clsScrewdesigner
             P2(1) = Scheibe3Block.InsertionPoint(1)
         End If
 
-        ' An X of exactly 0 is treated as no end point, so the length from SClengh is shown
-        ' instead. An end point lying on X=0 is handled the same way.
-        If P2(0) = 0 Then
+        ' Without a direction and without an end block there is no end point, so the length from
+        ' SClengh is shown instead.
+        If dreh1 = 0 AndAlso Mutter2Block Is Nothing AndAlso Mutter1Block Is Nothing AndAlso Scheibe4Block Is Nothing AndAlso Scheibe3Block Is Nothing Then
             Klemmlänge.Text = SClengh()
         Else
             Klemmlänge.Text = Abstand(P1, P2)
