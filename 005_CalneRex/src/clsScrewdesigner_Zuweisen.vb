@@ -92,11 +92,11 @@ Partial Public Class clsScrewdesigner
         Dim Pk6 = AcDoc.Utility.PolarPoint(Pt1, W + PI / 2, Matrix(3) / 2)
         Dim Pk7 = AcDoc.Utility.PolarPoint(PtEnde, W + PI / 2, Matrix(3) / 2)
         Dim Pk8 = AcDoc.Utility.PolarPoint(Pk4, W + PI / 2, Matrix(3) / 2)
-        ' Only the X ordinates are compared, so Pk7 becomes Pk8 whenever Pk8 has the smaller X.
-        If Pk8(0) < Pk7(0) Then
+        ' The points are compared along the screw direction W, so Pk7 becomes Pk8 whenever Pk8 lies nearer the head.
+        If (Pk8(0) - Pk7(0)) * Cos(W) + (Pk8(1) - Pk7(1)) * Sin(W) < 0 Then
             Pk7 = Pk8
         End If
-        If Sumfix(0) < PtEnde(0) Then
+        If (Sumfix(0) - PtEnde(0)) * Cos(W) + (Sumfix(1) - PtEnde(1)) * Sin(W) < 0 Then
             Pk2 = Pk5
         End If
 
