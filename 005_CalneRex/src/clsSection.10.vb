@@ -367,6 +367,10 @@ Partial Public Class clsSection
                 ' 2. With fewer than four rows the body never runs; the bLw >= 1 test does not
                 ' change that.
                 For i As Integer = 1 To dimList.Count - 3
+                    Dim bSRV_K As String = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
+                    s1 = Math.Round(Convert.ToDouble(Replace(CStr(dimList(i + 1)(14)), ".", bSRV_K)), 4)
+                    s2 = Math.Round(Convert.ToDouble(Replace(CStr(dimList(i + 1)(2)), ".", bSRV_K)), 4)
+                    s3 = Math.Round(Convert.ToDouble(Replace(CStr(dimList(i)(14)), ".", bSRV_K)), 4)
                     ' Each step dimensions from an edge of row i + 1 to an edge of row i. Whether
                     ' the half of column 2 is added or subtracted follows from whether that row's
                     ' angle lies in 140..220.
@@ -537,6 +541,14 @@ Partial Public Class clsSection
                                 ori_u2(0) = orU(0)
                                 ori_u2(1) = s3 - s2 / 2
                                 ori_u2(2) = orU(2)
+                                If bksw = False Then
+                                    ori_o = myDoc.Utility.TranslateCoordinates(ori_o, ZcCoordinateSystem.zcUCS, ZcCoordinateSystem.zcWorld, 0)
+                                    ori_u2 = myDoc.Utility.TranslateCoordinates(ori_u2, ZcCoordinateSystem.zcUCS, ZcCoordinateSystem.zcWorld, 0)
+                                    ori_o(0) = Math.Round(ori_o(0), 4)
+                                    ori_o(1) = Math.Round(ori_o(1), 4)
+                                    ori_u2(0) = Math.Round(ori_u2(0), 4)
+                                    ori_u2(1) = Math.Round(ori_u2(1), 4)
+                                End If
                                 dimObj4 = myDoc.ModelSpace.AddDimRotated(ori_o, ori_u2, orTxt, CDbl(Trigo.DegToRad(90 + BKSWinkel)))
                                 dimObj4.Layer = BemLayer
                                 ptCol1.Add(dimObj4)
@@ -647,6 +659,14 @@ Partial Public Class clsSection
                                 ori_u2(0) = orU(0)
                                 ori_u2(1) = s3 + s2 / 2
                                 ori_u2(2) = orU(2)
+                                If bksw = False Then
+                                    ori_o = myDoc.Utility.TranslateCoordinates(ori_o, ZcCoordinateSystem.zcUCS, ZcCoordinateSystem.zcWorld, 0)
+                                    ori_u2 = myDoc.Utility.TranslateCoordinates(ori_u2, ZcCoordinateSystem.zcUCS, ZcCoordinateSystem.zcWorld, 0)
+                                    ori_o(0) = Math.Round(ori_o(0), 4)
+                                    ori_o(1) = Math.Round(ori_o(1), 4)
+                                    ori_u2(0) = Math.Round(ori_u2(0), 4)
+                                    ori_u2(1) = Math.Round(ori_u2(1), 4)
+                                End If
                                 dimObj4 = myDoc.ModelSpace.AddDimRotated(ori_o, ori_u2, orTxt, CDbl(Trigo.DegToRad(90 + BKSWinkel)))
                                 dimObj4.Layer = BemLayer
                                 ptCol1.Add(dimObj4)
@@ -801,7 +821,7 @@ Partial Public Class clsSection
                     End If
 
 
-                    If dimList(1)(10) >= 320 And dimList(1)(10) <= 360 Or dimList(1)(10) >= 0 And dimList(1)(10) <= 40 Then
+                    If dimList(bLen - 1)(10) >= 320 And dimList(bLen - 1)(10) <= 360 Or dimList(bLen - 1)(10) >= 0 And dimList(bLen - 1)(10) <= 40 Then
                         Dim bSRV_O As String
                         Dim slu As String
                         Dim sku As String
@@ -892,6 +912,14 @@ Partial Public Class clsSection
                 ori_u(1) = Math.Round(ori_u(1), 4)
                 Basis(0) = Math.Round(Basis(0), 4)
                 Basis(1) = Math.Round(Basis(1), 4)
+                If Not arNotPosSymbols.Contains(SymbolNr) Then
+                    oru1 = myDoc.Utility.TranslateCoordinates(oru1, ZcCoordinateSystem.zcUCS, ZcCoordinateSystem.zcWorld, 0)
+                    oru2 = myDoc.Utility.TranslateCoordinates(oru2, ZcCoordinateSystem.zcUCS, ZcCoordinateSystem.zcWorld, 0)
+                    oru1(0) = Math.Round(oru1(0), 4)
+                    oru1(1) = Math.Round(oru1(1), 4)
+                    oru2(0) = Math.Round(oru2(0), 4)
+                    oru2(1) = Math.Round(oru2(1), 4)
+                End If
             End If
 
             ' The overall height runs from bottom to top, with its line at Basis, the farthest out
