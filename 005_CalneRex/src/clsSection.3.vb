@@ -439,7 +439,7 @@ Partial Public Class clsSection
 
             Text3.Text = Replace(Text3.Text, ".", Decs, 1, -1, CompareMethod.Binary)
 
-            TXTHL = CDbl(Text3.Text)
+            If Text3.Text <> "" Then TXTHL = CDbl(Text3.Text)
         End If
         ' With SL, the result equals RadioButton_H_down.Checked. Without SL, it equals
         ' RadioButton_V_links.Checked.
@@ -605,7 +605,7 @@ Partial Public Class clsSection
         End Select
         If Text3.Text <> "" Then
             Try
-                Eingabe = Convert.ToDouble(Text3.Text)
+                Eingabe = Convert.ToDouble(Text3.Text.Replace(".", CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator))
                 THoehe = Eingabe * Faktor
             Catch ex As Exception
                 Text3.Text = "7"
