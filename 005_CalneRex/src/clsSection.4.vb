@@ -32,6 +32,7 @@ Partial Public Class clsSection
         Try
             For i As Integer = 0 To ABlk.count - 1
                 aObj = ABlk(i)
+                ReDim arr(1)
                 aBlockName = aObj.Name
                 aBlock = myDoc.Blocks.Item(aBlockName)
                 If aObj.HasAttributes Then
@@ -144,11 +145,11 @@ Partial Public Class clsSection
                     End If
                 Next
                 ' One array is added for each selected block. If no marker block was found, it is
-                ' the array from before.
+                ' an empty array.
                 AllValues.Add(arr)
             Next
         Catch ex As Exception
-
+            Throw
         End Try
         ' Only the last array is returned. AllValues holds the ones from every block.
         Return arr
@@ -170,7 +171,7 @@ Partial Public Class clsSection
             temp = Environ("TEMP") & "\" & m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("NameOfDrawing")
 
             Dim fs As FileStream
-            fs = New FileStream(temp, FileMode.OpenOrCreate, FileAccess.Write)
+            fs = New FileStream(temp, FileMode.Create, FileAccess.Write)
 
             fs.Write(arrData, 0, arrData.GetUpperBound(0) + 1)
             fs.Close()
