@@ -36,6 +36,7 @@ Partial Public Class clsSection
         Dim myPnt51Real(2) As Double
         Dim myPnt2(2) As Double
         Dim myPntBKS2Real(2) As Double
+        Dim bks2Welt As Boolean = False
         Dim myPnt52p1Real(2) As Double
         Dim myPnt52(2) As Double
         Dim myPnt1Real(2) As Double
@@ -295,8 +296,8 @@ Partial Public Class clsSection
                         tiefeST5 = Replace(tiefeST5, ".", depthD7)
                         tiefe5 = Convert.ToDouble(tiefeST5)
 
-                        depth = System.Math.Round(depth, 4)
-                        tiefe = System.Math.Round(tiefe, 4)
+                        depth7 = System.Math.Round(depth7, 4)
+                        tiefe5 = System.Math.Round(tiefe5, 4)
 
                         myPnt52Real(0) = depth7 + tiefe5
                         myPnt52Real(1) = Px(1) - (Abst2 / 2)
@@ -1028,6 +1029,7 @@ Partial Public Class clsSection
                             ' myPntBKS2Real is overwritten in place with its world value; bks4
                             ' near the end reuses this same array.
                             myPntBKS2Real = myDoc.Utility.TranslateCoordinates(myPntBKS2Real, ZWCAD.ZcCoordinateSystem.zcUCS, ZWCAD.ZcCoordinateSystem.zcWorld, 0)
+                            bks2Welt = True
                             myPnt1Real(0) = System.Math.Round(myPnt1Real(0), 4)
                             myPnt1Real(1) = System.Math.Round(myPnt1Real(1), 4)
                             myPntBKS2Real(0) = System.Math.Round(myPntBKS2Real(0), 4)
@@ -1063,6 +1065,7 @@ Partial Public Class clsSection
                             If bksw = False Then
                                 myPnt1Real = myDoc.Utility.TranslateCoordinates(myPnt1Real, ZWCAD.ZcCoordinateSystem.zcUCS, ZWCAD.ZcCoordinateSystem.zcWorld, 0)
                                 myPntBKS2Real = myDoc.Utility.TranslateCoordinates(myPntBKS2Real, ZWCAD.ZcCoordinateSystem.zcUCS, ZWCAD.ZcCoordinateSystem.zcWorld, 0)
+                                bks2Welt = True
                                 myPnt1Real(0) = System.Math.Round(myPnt1Real(0), 4)
                                 myPnt1Real(1) = System.Math.Round(myPnt1Real(1), 4)
                                 myPntBKS2Real(0) = System.Math.Round(myPntBKS2Real(0), 4)
@@ -1180,7 +1183,7 @@ Partial Public Class clsSection
                 myPnt2(0) = System.Math.Round(myPnt2(0), 4)
                 myPnt2(1) = System.Math.Round(myPnt2(1), 4)
 
-                If ObjDimList.Count = 2 Then
+                If ObjDimList.Count = 2 And Not bks2Welt Then
 
                     myPntBKS2Real = myDoc.Utility.TranslateCoordinates(myPntBKS2Real, ZWCAD.ZcCoordinateSystem.zcUCS, ZWCAD.ZcCoordinateSystem.zcWorld, 0)
                     myPntBKS2Real(0) = System.Math.Round(myPntBKS2Real(0), 4)
