@@ -41,13 +41,15 @@ Public Class clsVariables
                 xmlFile = basInit.AppPathTools & "\ANTLOG-Variables.xml"
                 Me.xmlds2 = xmlFile
             End If
-            ' If the file is missing, ds2 keeps its previous table, and read errors are swallowed.
+            ' If the file is missing or unreadable, ds2 keeps its previous table, and read errors are shown.
             If System.IO.File.Exists(xmlFile) Then
-                ds2 = New System.Data.DataSet()
-                ds2.ReadXml(xmlFile)
+                Dim dsNew As New System.Data.DataSet()
+                dsNew.ReadXml(xmlFile)
+                If dsNew.Tables.Count = 0 Then Throw New System.Data.DataException(xmlFile)
+                ds2 = dsNew
             End If
         Catch ex As System.Exception
-
+            MsgBox(txError & ": " & ex.Message, MsgBoxStyle.SystemModal, txTitle)
         End Try
     End Sub
 
@@ -107,6 +109,7 @@ Public Class clsVariables
             Me.LabelCount.Text = Me.txTotal & " " & count.ToString & " " & Me.txVariables & " - " & c1.ToString & " " & Me.txDiff
         Catch ex As System.Exception
             Debug.Print("LoadData " & varname & "-" & varvalue & ": " & Err.Description)
+            MsgBox(Me.txError & ": " & ex.Message, MsgBoxStyle.SystemModal, Me.txTitle)
         Finally
             Me.Cursor = Cursors.Default
         End Try
@@ -263,8 +266,8 @@ Public Class clsVariables
                     lvi.SubItems(1).Text = neuval
                     Exit Sub
                 End If
+                MsgBox(Me.txError, MsgBoxStyle.SystemModal)
             End If
-            MsgBox(Me.txError, MsgBoxStyle.SystemModal)
         Catch ex As System.Exception
             MsgBox(Me.txError, MsgBoxStyle.SystemModal)
         End Try
