@@ -70,8 +70,8 @@ Public Class clsWelding
     Private txFirstPoint As String = "Einfügepunkt wählen: "
     Private txfirstDrillPoint As String = "Startpunkt der Bohrung"
     Private txlastDrillPoint As String = "Endpunkt der Bohrung"
-    Public MsgTitel As String = txTitle
     Private txTitle As String = "TELVOVAN Einteilung"
+    Public MsgTitel As String = txTitle
     Private txAutoCADErr As String = "AutoCAD reagiert nicht"
     Private txBore As String = "ANTLOG-Bohrung"
     Private txFailObject As String = "Kein gültiges Objekt ausgewählt"
@@ -193,8 +193,11 @@ Public Class clsWelding
     ''' </summary>
     Public Sub GetAttrifromBlock(bodim As Object)
         Einteilung = 1
-        BlLoop(bodim)
-        Einteilung = 0
+        Try
+            BlLoop(bodim)
+        Finally
+            Einteilung = 0
+        End Try
     End Sub
     ''' <summary>
     ''' Button1_Click catches its own exceptions, so SendBlockname is raised even when drawing
@@ -282,6 +285,7 @@ Public Class clsWelding
             ' Nimm_Obj must run before the drawing routines: it sets Common.AcDoc, used by Winkel,
             ' and in edit mode loads P1.
             Nimm_Obj()
+            InBearbeitung = False
             Call ACADINIT()
             If CBAnsicht.Checked = True Then 'Ansicht
                 Call Loch()
@@ -736,6 +740,7 @@ errorhandler:
 
             ' An empty selection ends the edit without touching the drawing.
             If SelSet2.Count < 1 Then
+                InBearbeitung = False
                 Exit Sub
             End If
             If SelSet2.Count < 1 Then
@@ -777,7 +782,6 @@ errorhandler:
                 Bohr = entityObjectId
                 current_insertion_point = Bohr.insertionpoint
 
-                ObjTemp = entityObjectId
 
                 Dim br As ZWCAD.ZcadBlockReference = Nothing
                 If Bohr.ObjectName = "AcDbBlockReference" Then
@@ -800,8 +804,16 @@ errorhandler:
                                     If br2.HasAttributes Then
                                         Attributes = br2.GetAttributes
                                         bodim2 = Attributes(6).textstring
-                                        BlLoop(bodim2)
+                                        Try
+                                            BlLoop(bodim2)
+                                        Catch exLoop As Exception
+                                            MsgBox(exLoop.Message, MsgBoxStyle.SystemModal, Nothing)
+                                            InBearbeitung = False
+                                            ObjTemp = Nothing
+                                            Exit Sub
+                                        End Try
                                         found = True
+                                        ObjTemp = entityObjectId
                                         ' Ptemp keeps the outer block's insertion point; Nimm_Obj
                                         ' copies it into P1 so the redrawn hole lands in the same
                                         ' place.
@@ -996,7 +1008,7 @@ errorhandler:
             CBVerdeckt.Checked = False
         End If
         If Gewinde = 1 Then
-            GwA = -1
+            GwA = 1
             CBGewinde.Checked = True
         Else
             GwA = 0
