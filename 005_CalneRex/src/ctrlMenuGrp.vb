@@ -129,11 +129,12 @@ Public Class ctrlMenuGrp
     Private Delegate Sub DelgSendcommand(ByVal Command As String)
     Private Sub SendCommand(ByVal Command As String)
             Try
-                ' If no running instance is found, the error is swallowed and nothing is sent.
+                ' If no running instance is found, the error is shown to the user and nothing is sent.
                 Acad = GetObject(, "ZwCAD+.Application")
                 MyDoc = Acad.ActiveDocument
                 MyDoc.SendCommand(Command)
             Catch ex As Exception
+                MessageBox.Show(ex.Message, Command, MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Finally
             End Try
     End Sub
