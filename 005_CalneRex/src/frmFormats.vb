@@ -19,7 +19,11 @@ Public Class frmFormats
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
         ' On a duplicate name the dialog stays open, and no DialogResult is set.
         If CheckNameUsed() = False Then
-            SaveSettings()
+            Try
+                SaveSettings()
+            Catch ex As Exception
+                Exit Sub
+            End Try
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
             Me.Close()
         End If
@@ -165,7 +169,7 @@ Public Class frmFormats
         ' format is not compared with the others.
         If ModeNew Then
             Dim rows() As DataRow
-            rows = dsOptions.Tables(0).Select("Plugin like 'Layoutmanager' and Allocation like 'FORM' and Item like '" & Replace(TextBoxName.Text, "'", "''") & "'")
+            rows = dsOptions.Tables(0).Select("Plugin like 'Layoutmanager' and Allocation like 'FORM' and Item = '" & Replace(TextBoxName.Text, "'", "''") & "'")
             If rows.Count > 0 Then
                 MsgBox(txFormName)
                 Return True
@@ -209,7 +213,7 @@ Public Class frmFormats
                 Dim rowSh As DataRow = Nothing
 
                 ' A new format always gets exactly four child rows: Template, Page, Border and
-                ' Short. An edit looks up the existing ones by IDF instead.
+                ' Short. An edit looks up the existing ones by IDF instead and adds any that are missing.
                 If ModeNew = True Then
                     rowT = dsOptions.Tables(0).NewRow
                     dsOptions.Tables(0).Rows.Add(rowT)
@@ -228,18 +232,30 @@ Public Class frmFormats
                     rowsT = dsOptions.Tables(0).Select("Plugin like 'Layoutmanager' and Item like 'Template' and IDF=" & ActiveItem.Tag)
                     If rowsT.Count > 0 Then
                         rowT = rowsT(0)
+                    Else
+                        rowT = dsOptions.Tables(0).NewRow
+                        dsOptions.Tables(0).Rows.Add(rowT)
                     End If
                     rowsP = dsOptions.Tables(0).Select("Plugin like 'Layoutmanager' and Item like 'Page' and IDF=" & ActiveItem.Tag)
                     If rowsP.Count > 0 Then
                         rowP = rowsP(0)
+                    Else
+                        rowP = dsOptions.Tables(0).NewRow
+                        dsOptions.Tables(0).Rows.Add(rowP)
                     End If
                     rowsB = dsOptions.Tables(0).Select("Plugin like 'Layoutmanager' and Item like 'Border' and IDF=" & ActiveItem.Tag)
                     If rowsB.Count > 0 Then
                         rowB = rowsB(0)
+                    Else
+                        rowB = dsOptions.Tables(0).NewRow
+                        dsOptions.Tables(0).Rows.Add(rowB)
                     End If
                     rowsS = dsOptions.Tables(0).Select("Plugin like 'Layoutmanager' and Item like 'Short' and IDF=" & ActiveItem.Tag)
                     If rowsS.Count > 0 Then
                         rowSh = rowsS(0)
+                    Else
+                        rowSh = dsOptions.Tables(0).NewRow
+                        dsOptions.Tables(0).Rows.Add(rowSh)
                     End If
 
                 End If
@@ -275,6 +291,7 @@ Public Class frmFormats
 
         Catch ex As Exception
             MsgBox(Err.Description, MsgBoxStyle.SystemModal)
+            Throw
         End Try
 
     End Sub
