@@ -142,7 +142,7 @@ ErrHandler:
                     cmd.Parameters.AddWithValue("@Deleted", a_obj_doCategory.Deleted)
                     cmd.Parameters.AddWithValue("@Published", a_obj_doCategory.Published)
 
-                    cmd.Parameters.AddWithValue("@LastUpdateDate", OleDbType.Date).Value = Format(a_obj_doCategory.LastUpdateDate, "dd.MM.yyyy")
+                    cmd.Parameters.Add("@LastUpdateDate", OleDbType.Date).Value = a_obj_doCategory.LastUpdateDate
                     cmd.ExecuteNonQuery()
                     OleDb.generalOLEDB.CommitTransaction(l_lng_TransactionID)
                 Case DATABASENAME.SQLServerDB
@@ -176,7 +176,7 @@ ErrHandler:
                     cmd.Parameters.AddWithValue("@Deleted", a_obj_doCategory.Deleted)
                     cmd.Parameters.AddWithValue("@Published", a_obj_doCategory.Published)
 
-                    cmd.Parameters.AddWithValue("@LastUpdateDate", SqlDbType.Date).Value = Format(a_obj_doCategory.LastUpdateDate, "dd.MM.yyyy")
+                    cmd.Parameters.Add("@LastUpdateDate", SqlDbType.DateTime).Value = a_obj_doCategory.LastUpdateDate
                     cmd.ExecuteNonQuery()
                     SQL.generalSQL.CommitTransaction(l_lng_TransactionID)
             End Select
@@ -232,7 +232,7 @@ ErrHandler:
                     cmd.Parameters.AddWithValue("@Deleted", a_obj_doCategory.Deleted)
                     cmd.Parameters.AddWithValue("@Published", a_obj_doCategory.Published)
 
-                    cmd.Parameters.AddWithValue("@LastUpdateDate", OleDbType.Date).Value = Format(a_obj_doCategory.LastUpdateDate, "dd.MM.yyyy")
+                    cmd.Parameters.Add("@LastUpdateDate", OleDbType.Date).Value = a_obj_doCategory.LastUpdateDate
                     cmd.ExecuteNonQuery()
                     OleDb.generalOLEDB.CommitTransaction(l_lng_TransactionID)
                     Return True
@@ -267,7 +267,7 @@ ErrHandler:
                     cmd.Parameters.AddWithValue("@Deleted", a_obj_doCategory.Deleted)
                     cmd.Parameters.AddWithValue("@Published", a_obj_doCategory.Published)
 
-                    cmd.Parameters.AddWithValue("@LastUpdateDate", SqlDbType.Date).Value = Format(a_obj_doCategory.LastUpdateDate, "dd.MM.yyyy")
+                    cmd.Parameters.Add("@LastUpdateDate", SqlDbType.DateTime).Value = a_obj_doCategory.LastUpdateDate
                     cmd.ExecuteNonQuery()
                     SQL.generalSQL.CommitTransaction(l_lng_TransactionID)
                     Return True
