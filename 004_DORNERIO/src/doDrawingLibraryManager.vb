@@ -220,8 +220,8 @@ errhandler:
                     cmd_doDrawingLibrary1.Parameters.AddWithValue("@SubCategoryIDF", .SubCategoryIDF)
                     cmd_doDrawingLibrary1.Parameters.AddWithValue("@CategoryIDF", .CategoryIDF)
 
-                    cmd_doDrawingLibrary1.Parameters.AddWithValue("@NameOfDrawing", RepSingleQt(.NameOfDrawing) & "")
-                    cmd_doDrawingLibrary1.Parameters.AddWithValue("@Remarks", RepSingleQt(.Remarks) & "")
+                    cmd_doDrawingLibrary1.Parameters.AddWithValue("@NameOfDrawing", .NameOfDrawing & "")
+                    cmd_doDrawingLibrary1.Parameters.AddWithValue("@Remarks", .Remarks & "")
                     cmd_doDrawingLibrary1.Parameters.AddWithValue("@Published", .Published)
                     cmd_doDrawingLibrary1.Parameters.AddWithValue("@DrawingSize", .DrawingSize)
                     cmd_doDrawingLibrary1.Parameters.AddWithValue("@extra2", .Extra2)
@@ -314,8 +314,8 @@ errhandler:
                     cmd_doDrawingLibrary1.Parameters.AddWithValue("@SubCategoryIDF", .SubCategoryIDF)
 
                     cmd_doDrawingLibrary1.Parameters.AddWithValue("@DrawingSize", .DrawingSize)
-                    cmd_doDrawingLibrary1.Parameters.AddWithValue("@NameOfDrawing", RepSingleQt(.NameOfDrawing) & "")
-                    cmd_doDrawingLibrary1.Parameters.AddWithValue("@Remarks", RepSingleQt(.Remarks) & "")
+                    cmd_doDrawingLibrary1.Parameters.AddWithValue("@NameOfDrawing", .NameOfDrawing & "")
+                    cmd_doDrawingLibrary1.Parameters.AddWithValue("@Remarks", .Remarks & "")
                     cmd_doDrawingLibrary1.Parameters.AddWithValue("@Published", .Published)
                     cmd_doDrawingLibrary1.Parameters.AddWithValue("@extra2", .Extra2)
                     cmd_doDrawingLibrary1.Parameters.AddWithValue("@sortorder", .DrawingIDP * 100)
@@ -403,7 +403,7 @@ errhandler:
 
                     Dim cmd_doDrawingLibrary1 As New SqlCommand(l_str_Update, generalSQL.m_cn_SQLConnection, generalSQL.m_trn_Transaction)
                     With a_obj_drawingLibrary
-                        cmd_doDrawingLibrary1.Parameters.AddWithValue("@Remarks", RepSingleQt(.Remarks) & "")
+                        cmd_doDrawingLibrary1.Parameters.AddWithValue("@Remarks", .Remarks & "")
                         cmd_doDrawingLibrary1.Parameters.AddWithValue("@Published", .Published)
                         cmd_doDrawingLibrary1.Parameters.AddWithValue("@DrawingSize", .DrawingSize)
                     End With
