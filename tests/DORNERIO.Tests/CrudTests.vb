@@ -204,6 +204,24 @@ Public Class CrudTests
     <Theory>
     <InlineData(doMD.DataBase.MSACCESS)>
     <InlineData(doMD.DataBase.SQLSERVER)>
+    Public Sub DrawingParameterEditKeepsTheRest(ByVal type As doMD.DataBase)
+        Using db As New DbLIM(type)
+            Dim m As doDrawingParametersManager = db.MD.DrawingParameterManager
+            Dim got As doDrawingParameters = m.getdoDrawingParameters(1103)
+            got.Param3 = "IPE 100 'alt'"
+            got.LastUpdateDate = Day.AddHours(14.5)
+            Assert.True(m.editdoDrawingParameters(got))
+            ' What the edit sets comes back as it was given; the fields it leaves alone stay.
+            got = m.getdoDrawingParameters(1103)
+            Assert.Equal({"IPE 100 'alt'", "5,7", "I"}, {got.Param3, got.Param10, got.Param21})
+            Assert.Equal({4.1, 7.0}, {got.Param11, got.Param12})
+            Assert.Equal(Day.AddHours(14.5), got.LastUpdateDate)
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData(doMD.DataBase.MSACCESS)>
+    <InlineData(doMD.DataBase.SQLSERVER)>
     Public Sub ParameterDescriptions(ByVal type As doMD.DataBase)
         Using db As New DbLIM(type)
             Dim m As dotbParameterDescriptionLangmanager = db.MD.ParameterDesciptionLang

@@ -91,4 +91,51 @@ Public Class LiveUpdateTests
         End Using
     End Sub
 
+    <Theory>
+    <InlineData(doMD.DataBase.MSACCESS)>
+    <InlineData(doMD.DataBase.SQLSERVER)>
+    Public Sub SubCategoryPackageDeletesTheSubCategory(ByVal type As doMD.DataBase)
+        Using db As New DbLIM(type)
+            Dim ds As New DataSet("Package")
+            Dim t As DataTable = ds.Tables.Add("tbSubCategory")
+            For Each c As String In {"SubCategoryIDP", "Name", "Remarks", "CategoryIDF", "SubCategoryIDF", "Deleted", "Published", "LastUpdateDate"}
+                t.Columns.Add(c)
+            Next
+            t.Rows.Add(22, "IPE", "", 2, 20, 1, 1, Day)
+            db.MD.SubCategoryManager.addLiveUpdateSubCategory(ds)
+
+            ' Subcategory 22 is marked deleted and its drawing 103 goes with its parameter, description and PDF page.
+            Assert.Equal(1L, db.Scalar("SELECT Deleted FROM tbSubCategory WHERE SubCategoryIDP=22"))
+            Assert.Equal(0L, db.Scalar("SELECT COUNT(*) FROM tbDrawingLibrary WHERE DrawingIDP=103"))
+            Assert.Equal(0L, db.Scalar("SELECT COUNT(*) FROM tbDrawingParameters WHERE DrawingParametersIDP=1103"))
+            Assert.Equal(0L, db.Scalar("SELECT COUNT(*) FROM tbParameterDescriptionLang WHERE descriptionIDP=5103"))
+            Assert.Equal(0L, db.Scalar("SELECT COUNT(*) FROM tbDrawingLibrary_PDF WHERE DrawingLibraryIDF=103"))
+            ' Its sibling 21 under the same parent keeps its drawings.
+            Assert.Equal(0L, db.Scalar("SELECT Deleted FROM tbSubCategory WHERE SubCategoryIDP=21"))
+            Assert.Equal(3L, db.Scalar("SELECT COUNT(*) FROM tbDrawingLibrary WHERE SubCategoryIDF=21"))
+            Assert.Empty(db.Dialogs)
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData(doMD.DataBase.MSACCESS)>
+    <InlineData(doMD.DataBase.SQLSERVER)>
+    Public Sub PdfAliasPackageEditsAnAlias(ByVal type As doMD.DataBase)
+        Using db As New DbLIM(type)
+            Dim ds As New DataSet("Package")
+            Dim t As DataTable = ds.Tables.Add("tbPDFAlias")
+            For Each c As String In {"PDFAliasIDP", "PDFFileName", "AliasName", "FileDate", "CRC32", "Deleted", "LastUpdateDate", "FileSize"}
+                t.Columns.Add(c)
+            Next
+            ' The package gives no file size.
+            t.Rows.Add(1, "Stahlbau.pdf", "Stahlbau-Katalog 2025", New Date(2025, 2, 27), "4B6A0D32", 0, Day, DBNull.Value)
+            db.MD.PDFAliasManager.addLiveUpdatePDFAlias(ds, db.Dir)
+
+            Dim got As dotbPDFAlias = db.MD.PDFAliasManager.getdotbPDFAlias(1)
+            Assert.Equal({"Stahlbau-Katalog 2025", "4B6A0D32"}, {got.AliasName, got.CRC32})
+            Assert.Equal(New Date(2025, 2, 27), got.FileDate)
+            Assert.Empty(db.Dialogs)
+        End Using
+    End Sub
+
 End Class
