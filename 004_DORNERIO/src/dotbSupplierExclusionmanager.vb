@@ -369,7 +369,12 @@ GetErr:
 
         If a_dts_SupplierExclusion.Tables(0).Rows.Count > 0 Then
 
-            a_lng_TransactionID = DORNERIO.OleDb.generalOLEDB.BeginTransaction
+            Select Case DATABASE_NAME
+                Case DATABASENAME.OLEDB
+                    a_lng_TransactionID = DORNERIO.OleDb.generalOLEDB.BeginTransaction
+                Case DATABASENAME.SQL
+                    a_lng_TransactionID = DORNERIO.SQL.generalSQL.BeginTransaction
+            End Select
 
             For a_lng_Counter = 0 To a_dts_SupplierExclusion.Tables(0).Rows.Count - 1
 
@@ -406,15 +411,23 @@ GetErr:
 
             Next
 
-            DORNERIO.OleDb.generalOLEDB.CommitTransaction(a_lng_TransactionID)
+            Select Case DATABASE_NAME
+                Case DATABASENAME.OLEDB
+                    DORNERIO.OleDb.generalOLEDB.CommitTransaction(a_lng_TransactionID)
+                Case DATABASENAME.SQL
+                    DORNERIO.SQL.generalSQL.CommitTransaction(a_lng_TransactionID)
+            End Select
 
         End If
 
         Exit Sub
 GetErr:
-        If a_lng_TransactionID > 0 Then
-            Call DORNERIO.OleDb.generalOLEDB.RollBackTransaction(a_lng_TransactionID)
-        End If
+        Select Case DATABASE_NAME
+            Case DATABASENAME.OLEDB
+                If a_lng_TransactionID > 0 Then Call DORNERIO.OleDb.generalOLEDB.RollBackTransaction(a_lng_TransactionID)
+            Case DATABASENAME.SQL
+                If a_lng_TransactionID > 0 Then Call DORNERIO.SQL.generalSQL.RollBackTransaction(a_lng_TransactionID)
+        End Select
 
         Err.Raise(Err.Number, Err.Source, Err.Description)
 
