@@ -18,7 +18,7 @@ Public Class doCategoryManager
         Dim l_obj_doCategory As doCategory
         Dim l_lng_TransactionID As Long
         Dim l_str_SQL As String
-        Dim l_bol_Flag As Boolean = False
+        Dim l_bol_Flag As Boolean = (DATABASE_NAME = DATABASENAME.SQLServerDB)
 
         On Error GoTo ErrHandler
         'Check Parameter
@@ -93,7 +93,11 @@ Public Class doCategoryManager
 
 ErrHandler:
         If l_lng_TransactionID > 0 Then
-            OleDb.generalOLEDB.RollBackTransaction(l_lng_TransactionID)
+            If l_bol_Flag Then
+                SQL.generalSQL.RollBackTransaction(l_lng_TransactionID)
+            Else
+                OleDb.generalOLEDB.RollBackTransaction(l_lng_TransactionID)
+            End If
         End If
         Err.Raise(Err.Number, Err.Source, Err.Description)
     End Sub
