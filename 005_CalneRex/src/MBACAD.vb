@@ -76,6 +76,7 @@ Public Class MBACAD
             Entity = basCADComDotNET.GetEntity(txProfileRight)
         Catch ex As Exception
             MsgBox(txNoObject, MsgBoxStyle.SystemModal, txGlazeProg)
+            Return Nothing
         End Try
 
         If Entity Is Nothing Then
