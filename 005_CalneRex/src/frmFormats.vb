@@ -196,7 +196,7 @@ Public Class frmFormats
 
                 ' Finding the new row again by name depends on names being unique, which
                 ' CheckNameUsed checks before SaveSettings runs.
-                rows = dsOptions.Tables(0).Select("Plugin like 'Layoutmanager' and Allocation like 'FORM' and Item like '" & Replace(TextBoxName.Text, "'", "''") & "'")
+                rows = dsOptions.Tables(0).Select("Plugin like 'Layoutmanager' and Allocation like 'FORM' and Item = '" & Replace(TextBoxName.Text, "'", "''") & "'")
             Else
                 rows = dsOptions.Tables(0).Select("ID=" & ActiveItem.Tag)
 
