@@ -489,7 +489,7 @@ Public Class frmNewLayout
     ''' </summary>
     Private Function GetPageShortname() As String
         Dim pageformText As String = ComboBoxForm.Text
-        Dim Pagerows() As DataRow = dsOptions.Tables(0).Select("Plugin like 'Layoutmanager' and Allocation like 'FORM' and Item like '" & pageformText & "'")
+        Dim Pagerows() As DataRow = dsOptions.Tables(0).Select("Plugin like 'Layoutmanager' and Allocation like 'FORM' and Item = '" & pageformText & "'")
         If Pagerows.Count > 0 Then
             Dim idpage As Integer = Pagerows(0)("ID")
             Dim Pagerowsshort() As DataRow = dsOptions.Tables(0).Select("Plugin like 'Layoutmanager' and Item like 'Short' and IDF=" & idpage)
@@ -874,7 +874,7 @@ Public Class frmNewLayout
             Template = ""
             PageSetup = ""
             Border = ""
-            Dim PaperSizeRow() As DataRow = dsOptions.Tables(0).Select("Plugin like 'Layoutmanager' and Allocation like 'FORM' and Item like '" & ComboBoxForm.Text & "'")
+            Dim PaperSizeRow() As DataRow = dsOptions.Tables(0).Select("Plugin like 'Layoutmanager' and Allocation like 'FORM' and Item = '" & ComboBoxForm.Text & "'")
             If PaperSizeRow.Count > 0 Then
                 Dim TemplateRow() As DataRow = dsOptions.Tables(0).Select("Plugin like 'Layoutmanager' and Item like 'Template' and IDF=" & PaperSizeRow(0)("ID"))
                 If TemplateRow.Count > 0 Then
