@@ -835,6 +835,7 @@ errorhandler:
             Catch ex As Exception
             End Try
         Next
+        If Not found Then InBearbeitung = False
 
         Me.Cursor = Cursors.Default
 
