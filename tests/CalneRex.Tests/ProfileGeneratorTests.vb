@@ -160,17 +160,13 @@ Public Class ProfileGeneratorTests
                                                    PumpUntil(Function() False, 1)
                                                End Sub, Sub(f) Press(f, "OK"))
         Assert.Empty(seen)
-        ' PROFIL3C: input that ends early leaves the remaining values empty; the generator's conversion says so.
+        ' PROFIL3C: input that ends early cancels the prompt, which ends the command: nothing is built, nothing said.
         Host.Input = New StringReader("Träger" & vbLf & "IPE100" & vbLf & "I" & vbLf)
-        Dim said As Boolean = False
         seen = Answered(Sub()
                             Host.Execute("MBA_PROFIL3C")
-                            PumpUntil(Function() said)
-                        End Sub, Sub(f)
-                                     said = True
-                                     Press(f, "OK")
-                                 End Sub)
-        Assert.StartsWith("TELVOVANProfile-3: ", seen.Single().Split({" / "}, StringSplitOptions.None).Last())
+                            PumpUntil(Function() False, 1)
+                        End Sub, Sub(f) Press(f, "OK"))
+        Assert.Empty(seen)
         ' PROFIL4: a string with fewer fields than 19 ends in its message.
         seen = Answered(Sub() Host.Execute("(MBA_PROFIL4 ""Träger~IPE100~I~100~"")"), Sub(f) Press(f, "OK"))
         Assert.Contains("Call MBP_Profil2:", seen.Single())
