@@ -112,6 +112,28 @@ Public Class GlazingTests
     End Sub
 
     <Fact>
+    Public Sub ProfileNotInTheLibrary_IsReported_AndTheBuildUpTakesItsDefaults()
+        If RanInChild(GetType(GlazingTests), AddressOf Installed) Then Return
+        ' A profile drawing (P60x40, 40 high) that the library does not hold.
+        Dim pf As String = IO.Path.Combine(Home, "P60x40.dwg")
+        File.WriteAllText(pf, "ZWCAD-STANDIN-DRAWING 1" & vbLf & "Polyline" & vbTab & "closed=1" & vbTab & "vertices=0,0;60,0;60,40;0,40" & vbLf)
+        Dim ms As ZWCAD.ZcadModelSpace = CType(Host.ActiveDocument.ZcadDocument, ZWCAD.ZcadDocument).ModelSpace
+        Dim left As String = ms.InsertBlock(New Double() {0, 0, 0}, pf, 1, 1, 1, 0).Handle
+        Dim g As Object = P.Glazing()
+        Try
+            CType(Member(g, "rdbProfile"), RadioButton).Checked = True
+            Host.Input = New StringReader(left & vbLf)
+            Dim said As List(Of String) = P.Answering(Sub() Member(g, "btnProfLinks").PerformClick(), Sub(f) P.Press(f, "OK"))
+            Assert.Equal({"Fehler bei Zugriff auf LIM-Datenbank"}, said.ToArray())
+            ' Height 40 from the picked profile, top 3 and seals 3 and 5 by default: rebate 40 - 3 - 3 - 24 - 5 = 5.
+            Assert.Equal({"40", "3", "5", "3", "5"}, {"TextBox3", "txtprofhoheC", "txtGlasfalzleiste", "txtAussendichtung", "txtInnendichtung"}.Select(Function(n) Member(g, n).Text).ToArray())
+            Assert.Empty(Host.Errors)
+        Finally
+            P.CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub PointInsert_DrawsTheGlassBetweenTwoPoints_OwnGlassTypes_NewSaveDeleteAndUndo()
         If RanInChild(GetType(GlazingTests), AddressOf Installed) Then Return
         Dim g As Object = P.Glazing()
