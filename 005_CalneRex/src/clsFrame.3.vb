@@ -510,6 +510,7 @@ Partial Public Class clsFrame
         If Not txtTrans1.Text = "" Then
             txtOb1.Text = txtTrans1.Text
             txtOb2.Text = txtTrans2.Text
+            txtOb1.BackColor = Color.White
             ' A disabled field is taken as not chosen yet. The first top pick copies the same part
             ' into the left, right and bottom fields, while later picks leave the user's own
             ' choices alone. The division field is only unlocked, not filled.
@@ -556,6 +557,8 @@ Partial Public Class clsFrame
         If Not txtTrans1.Text = "" Then
             txtLi1.Text = txtTrans1.Text
             txtLi2.Text = txtTrans2.Text
+            txtLi1.Enabled = True
+            txtLi1.BackColor = Color.White
         Else
             txtLi1.Text = ""
             txtLi2.Text = ""
@@ -570,6 +573,8 @@ Partial Public Class clsFrame
         If Not txtTrans1.Text = "" Then
             txtRe1.Text = txtTrans1.Text
             txtRe2.Text = txtTrans2.Text
+            txtRe1.Enabled = True
+            txtRe1.BackColor = Color.White
         Else
             txtRe1.Text = ""
             txtRe2.Text = ""
@@ -583,6 +588,8 @@ Partial Public Class clsFrame
         If Not txtTrans1.Text = "" Then
             txtUn1.Text = txtTrans1.Text
             txtUn2.Text = txtTrans2.Text
+            txtUn1.Enabled = True
+            txtUn1.BackColor = Color.White
         Else
             txtUn1.Text = ""
             txtUn2.Text = ""
