@@ -183,4 +183,23 @@ Public Class GlazingTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub Back_DrawsTheLastPaneAgainAtItsPoints_InAGroupOfItsOwn()
+        If RanInChild(GetType(GlazingTests), AddressOf Installed) Then Return
+        Dim g As Object = P.Glazing()
+        Try
+            Host.Input = New StringReader("100,100" & vbLf & "900,100" & vbLf)
+            Assert.Empty(P.Answering(Sub() Member(g, "btnPunkt").PerformClick(), Sub(f) P.Press(f, "OK")))
+            ' Back: the next insert takes the points of the last one without asking; its marker block is not made again.
+            Member(g, "btnZuruck").PerformClick()
+            Host.Input = New StringReader("")
+            Assert.Empty(P.Answering(Sub() Member(g, "btnPunkt").PerformClick(), Sub(f) P.Press(f, "OK")))
+            Assert.Equal({"86,105-914,109", "86,105-914,109", "86,125-914,129", "86,125-914,129"}, Outlines("GL_CONT"))
+            Assert.Equal(2, Groups().Count)
+            Assert.Empty(Host.Errors)
+        Finally
+            P.CloseAll()
+        End Try
+    End Sub
+
 End Class
