@@ -243,4 +243,25 @@ Public Class FrameTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub PointInField_AnEmptiedOffset_IsReported_TheFrameSizeStays()
+        If RanInChild(GetType(FrameTests), AddressOf P.Library) Then Return
+        Dim room As ZWCAD.ZcadLWPolyline = CType(Host.ActiveDocument.ZcadDocument, ZWCAD.ZcadDocument).ModelSpace.AddLightWeightPolyline(New Double() {5000, 0, 6000, 0, 6000, 800, 5000, 800})
+        room.Closed = True
+        Run("p_lay")
+        Run("-LAYER", "S", "0", "")
+        Dim fr As Object = P.Frame()
+        Try
+            Host.Input = New StringReader("5500,400" & vbLf)
+            Assert.Empty(P.Answering(Sub() Member(fr, "btnGetPoint2").PerformClick(), Sub(f) P.Press(f, "OK")))
+            Dim offset As TextBox = Member(fr, "txtOffset")
+            offset.Text = ""
+            Assert.Single(P.Answering(Sub() CallMember(offset, "OnLostFocus", EventArgs.Empty), Sub(f) P.Press(f, "OK")))
+            Assert.Equal({"1060", "860"}, {Member(fr, "txtBreite").Text, Member(fr, "txtHoehe").Text})
+            Assert.Empty(Host.Errors)
+        Finally
+            P.CloseAll()
+        End Try
+    End Sub
+
 End Class
