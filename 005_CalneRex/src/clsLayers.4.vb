@@ -521,7 +521,7 @@ Partial Public Class clsLayers
                                 If Layer1 Is Nothing Then
                                     ' Single quotes are doubled so a name containing one does not
                                     ' end the string literal in the Select expression.
-                                    Dim Query() As System.Data.DataRow = Common.LayerXml.Tables(0).Select("Layername like '" & x.Replace("'", "''") & "'")
+                                    Dim Query() As System.Data.DataRow = Common.LayerXml.Tables(0).Select("Layername = '" & x.Replace("'", "''") & "'")
                                     If Query.Count > 0 Then
                                         Cell.ToolTipText = x & " (" & Query(0)("Description").ToString & ")"
                                     End If
