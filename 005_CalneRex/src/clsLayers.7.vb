@@ -374,9 +374,9 @@ Partial Public Class clsLayers
                             pLayer.IsPlottable = False
                         End If
                     End If
-                End Using
 
-                tx.Commit()
+                    tx.Commit()
+                End Using
                 tx.Dispose()
             End Using
 
