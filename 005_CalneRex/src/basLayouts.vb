@@ -313,7 +313,7 @@ Public Class basLayouts
         Dim GetStatus As String = ""
         Dim DrawingId As Integer = 0
         Try
-            Dim idr As DataRow() = dsFiles.Tables(0).Select("Location like '" & Replace(ActiveDwg, "'", "''") & "'")
+            Dim idr As DataRow() = dsFiles.Tables(0).Select("Location = '" & Replace(ActiveDwg, "'", "''") & "'")
             If idr.Count > 0 Then
                 If Not IsDBNull(idr(0).Item("Id")) Then
                     DrawingId = idr(0).Item("Id")
@@ -331,7 +331,7 @@ Public Class basLayouts
         Dim GetStatus As String = ""
         Dim FileName As String = ""
         Try
-            Dim idr As DataRow() = dsFiles.Tables(0).Select("Location like '" & Replace(ActiveDwg, "'", "''") & "'")
+            Dim idr As DataRow() = dsFiles.Tables(0).Select("Location = '" & Replace(ActiveDwg, "'", "''") & "'")
             If idr.Count > 0 Then
                 If Not IsDBNull(idr(0).Item("Item")) Then
                     FileName = idr(0).Item("Item")

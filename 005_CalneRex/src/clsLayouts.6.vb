@@ -32,7 +32,7 @@ Partial Public Class clsLayouts
                 Dim dwg As String = clsDbTools.Searchparent(MyDwg)
                 ' Single quotes are doubled so a path containing ' cannot end the DataTable filter
                 ' string early.
-                Dim strFiltFolder As String = "Location like '" & Replace(dwg, "'", "''") & "'"
+                Dim strFiltFolder As String = "Location = '" & Replace(dwg, "'", "''") & "'"
                 Dim rowsFolder() As DataRow = clsDbTools.dsFolders.Tables(0).Select(strFiltFolder)
                 ' Only the first matching folder row is used.
                 If rowsFolder.Count > 0 Then
@@ -83,7 +83,7 @@ Partial Public Class clsLayouts
                 ' dsFoldersAddrAllocation.
                 clsDbTools.GetDataset("tbFoldersAddrAllocation", clsDbTools.dsFoldersAddrAllocation, "FolderIDF=" & parentNo)
 
-                Dim strFiltFolder As String = "Location like '" & Replace(dwg, "'", "''") & "'"
+                Dim strFiltFolder As String = "Location = '" & Replace(dwg, "'", "''") & "'"
                 Dim rowsFolder() As DataRow = clsDbTools.dsFolders.Tables(0).Select(strFiltFolder)
                 If rowsFolder.Count > 0 Then
                     rowsFolder(0).Item("Item") = ProjectName

@@ -45,7 +45,7 @@ Partial Public Class clsLayouts
                 xNameFolder = Mid(Path, Path.IndexOf("@/") + 3)
                 ' Quotes are doubled so a name containing ' cannot end the filter's string
                 ' literal.
-                drXfolder = clsDbTools.dsFiles.Tables(0).Select("Location like '" & xNameFolder.Replace("'", "''") & "'")
+                drXfolder = clsDbTools.dsFiles.Tables(0).Select("Location = '" & xNameFolder.Replace("'", "''") & "'")
                 ' If no file row matches the drawing, the lookup below runs with MemberOf=0.
                 tmpMemberOf = 0
                 If drXfolder.Count > 0 Then tmpMemberOf = drXfolder(0)("Id") 'find folder Id
@@ -266,7 +266,7 @@ Partial Public Class clsLayouts
                     aPath = tmpList.Item(i)
                     xLayoutName = Mid(aPath, 1, aPath.IndexOf("@/"))
                     xNameFolder = Mid(aPath, aPath.IndexOf("@/") + 3)
-                    drXfolder = clsDbTools.dsFiles.Tables(0).Select("Location like '" & xNameFolder.Replace("'", "''") & "'")
+                    drXfolder = clsDbTools.dsFiles.Tables(0).Select("Location = '" & xNameFolder.Replace("'", "''") & "'")
                     tmpMemberOf = 0
                     If drXfolder.Count > 0 Then tmpMemberOf = drXfolder(0)("Id") 'find folder Id
                     drXFtemp = dsDocumentsList.Tables(0).Select("MemberOf=" & tmpMemberOf & " and Item like '" & xLayoutName.Replace("'", "''") & "'")
