@@ -204,6 +204,39 @@ Public Class LayersPaletteTests
     End Sub
 
     <Fact>
+    Public Sub Reload_KeepsTheLineKindSwitch_AndBuildsTheCurrentLayerStripOnce()
+        If RanInChild(GetType(LayersPaletteTests)) Then Return
+        Dim ctl As Object = OpenLayers()
+        Click(CType(Member(ctl, "ToolStripButtonMatOff"), ToolStripItem))
+        Click(CType(Member(ctl, "ToolStripButtonEdge"), ToolStripItem))
+        ' The palette opened again (MBA_LAYERS) reads the switches back: the line kind stays with no material.
+        ctl.Loading()
+        Assert.Equal("EDGE", Users(4))
+        Assert.True(CType(Member(ctl, "ToolStripButtonEdge"), ToolStripButton).Checked)
+        Assert.Equal(6, CType(Member(ctl, "TextBoxCLayer"), Control).Controls.Count)
+        Assert.Empty(Host.Errors)
+    End Sub
+
+    <Fact>
+    Public Sub Table_FilterSwitchedOffWithASemicolon_ShowsAll_AndAFilterHidingAllShowsAnEmptyTable()
+        If RanInChild(GetType(LayersPaletteTests)) Then Return
+        AddLine("DIM_PS")
+        Dim ctl As Object = OpenLayers()
+        CType(Member(ctl, "TabControl1"), TabControl).SelectedIndex = 1
+        Dim grid As DataGridView = CType(Member(ctl, "DataGridViewLayertable"), DataGridView)
+        Dim rows As Func(Of List(Of String)) = Function() grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Tag)).ToList()
+        Assert.DoesNotContain("DIM", rows())
+        ' As the filter dialog says: ";" switches the filter off.
+        ctl.Filterlist = ";"
+        Press(grid, Keys.F5)
+        Assert.Contains("DIM", rows())
+        ctl.Filterlist = "_"
+        Press(grid, Keys.F5)
+        Assert.Empty(rows())
+        Assert.Empty(Host.Errors)
+    End Sub
+
+    <Fact>
     Public Sub SwitchStrip_IsHiddenBelowLicenceLevel2()
         If RanInChild(GetType(LayersPaletteTests)) Then Return
         Dim ctl As Object = OpenLayers(licenceCheck:=True)

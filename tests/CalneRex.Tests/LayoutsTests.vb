@@ -389,6 +389,26 @@ Public Class LayoutsTests
     End Sub
 
     <Fact>
+    Public Sub LayoutList_ALayoutGoneFromTheDrawingIsMarkedMissing_AndAColumnClickAfterReloadsReversesTheOrder()
+        If RanInChild(GetType(LayoutsTests)) Then Return
+        Dim dir As String = Project("A-100.dwg")
+        Dim dwg As String = IO.Path.Combine(dir, "A-100.dwg")
+        Host.OpenDocument(dwg)
+        Dim ctl As Object = OpenLayouts()
+        NewLayout(ctl, "001", "A3 PDF", New Dictionary(Of String, String))
+        LayoutManager.Current.DeleteLayout("001")
+        ctl.Reload()
+        Dim gone As ListViewItem = Row(ctl, "001", dwg)
+        Assert.Equal(7, gone.ImageIndex)
+        Assert.Equal(CStr(Member(ctl, "txDocMissed")), gone.ToolTipText)
+        Dim lv As ListView = List(ctl, "ListView2")
+        Dim before As String() = lv.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray()
+        Raise(lv, "OnColumnClick", New ColumnClickEventArgs(0))
+        Assert.Equal(before.Reverse().ToArray(), lv.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray())
+        Assert.Empty(Host.Errors)
+    End Sub
+
+    <Fact>
     Public Sub NewDrawing_DoubleClick_ModelTab_Settings_AndTheSingleUserLockOfTheDatabase()
         If RanInChild(GetType(LayoutsTests)) Then Return
         Dim dir As String = Project("A-100.dwg")
