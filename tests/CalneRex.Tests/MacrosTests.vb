@@ -539,4 +539,83 @@ Public Class MacrosTests
         Assert.Empty(Host.Errors)
     End Sub
 
+    <Fact>
+    Public Sub ReadFromDrawing_TwoInsertsOfOneUnknownBlock_AskedOnce_OneRowEach()
+        If RanInChild(GetType(MacrosTests), AddressOf Installed) Then Return
+        Dim tuer As String = IO.Path.Combine(Home, "TUER.dwg")
+        File.WriteAllText(tuer, "ZWCAD-STANDIN-DRAWING 1" & vbLf & "Line" & vbTab & "start=0,0,0" & vbTab & "end=900,0,0" & vbLf)
+        Dim ms As ZWCAD.ZcadModelSpace = CType(Host.ActiveDocument.ZcadDocument, ZWCAD.ZcadDocument).ModelSpace
+        ms.InsertBlock(New Double() {300, 20, 0}, tuer, 1, 1, 1, 0)
+        ms.InsertBlock(New Double() {500, 20, 0}, tuer, 1, 1, 1, 0)
+        Dim m As Object = WithMacro()
+        Try
+            Host.Input = New StringReader("100,20" & vbLf & "ALL" & vbLf)
+            P.Answering(Sub() Member(m, "ToolStripButtonReadFromDwg").PerformClick(),
+                Sub(f)
+                    For Each i As ListViewItem In CType(Find(f, "ListViewBlocks"), ListView).Items
+                        i.SubItems(1).Text = tuer
+                    Next
+                    P.Press(f, "OK")
+                End Sub)
+            Assert.Equal({"200", "400"}, Saved().Tables("tbProfile").Select("", "PrfID").Select(Function(r) CStr(r("DiffX"))).ToArray())
+            Assert.Empty(Host.Errors)
+        Finally
+            P.CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Copy_AfterTheSelectionWasCleared_AsksForAMacro()
+        If RanInChild(GetType(MacrosTests), AddressOf Installed) Then Return
+        Dim m As Object = WithMacro()
+        Try
+            CType(Member(m, "ListView"), ListView).SelectedItems.Clear()
+            Dim said As List(Of String) = P.Answering(Sub() Member(m, "btnCopyMacro").PerformClick(), Sub(f) P.Press(f, "OK"))
+            Assert.Equal({"Bitte zuerst ein Makro wählen"}, said.ToArray())
+            Assert.Single(Saved().Tables("tbMacro").Rows.Cast(Of DataRow)())
+            Assert.Empty(Host.Errors)
+        Finally
+            P.CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DropBelowTheLastFolder_ChangesNothing()
+        If RanInChild(GetType(MacrosTests), AddressOf Installed) Then Return
+        Dim m As Object = WithMacro()
+        Try
+            Dim tv As TreeView = Member(m, "TreeView")
+            Dim below As New Point(2, tv.ClientSize.Height - 2)
+            Assert.Null(tv.GetNodeAt(below))
+            Dim selected As TreeNode = tv.SelectedNode
+            Dim at As Point = tv.PointToScreen(below)
+            Raise(tv, "OnDragDrop", New DragEventArgs(New DataObject("Riegel"), 0, at.X, at.Y, DragDropEffects.Move, DragDropEffects.Move))
+            Assert.Same(selected, tv.SelectedNode)
+            Assert.Empty(Host.Errors)
+        Finally
+            P.CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MacroUpdate_AFileNewerThanTheLastUpdate_IsOfferedAlsoEarlyInAMonth()
+        If RanInChild(GetType(MacrosTests), AddressOf Installed) Then Return
+        Shipped().WriteXml(XmlFile, XmlWriteMode.WriteSchema)
+        Registry.SetValue("HKEY_CURRENT_USER\Software\CALDATEC\Macros", "LastDbUpdate", "20.11.2025")
+        Dim updFile As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "CALDATEC", "MacrosUpdate.xml")
+        Dim aside As String = updFile & "." & Guid.NewGuid().ToString("N")
+        If File.Exists(updFile) Then File.Move(updFile, aside)
+        Try
+            Shipped().WriteXml(updFile, XmlWriteMode.WriteSchema)
+            File.SetLastWriteTime(updFile, New Date(2025, 12, 3))
+            Dim offered As List(Of String) = P.Answering(Sub() P.Macros(), Sub(f) P.Press(f, "No"))
+            Assert.Equal({"Eine neue Makro-Datenbank wurde gefunden. Jetzt aktualisieren?"}, offered.ToArray())
+            Assert.Empty(Host.Errors)
+        Finally
+            File.Delete(updFile)
+            If File.Exists(aside) Then File.Move(aside, updFile)
+            P.CloseAll()
+        End Try
+    End Sub
+
 End Class

@@ -310,4 +310,24 @@ Public Class ObjectExplorerTests
         Assert.Empty(Host.Errors)
     End Sub
 
+    <Fact>
+    Public Sub Filter_RefusedBeforeTheTreeIsLoaded_OpensOnceItIs()
+        If RanInChild(GetType(ObjectExplorerTests)) Then Return
+        Dim ctl As Object = OpenExplorer()
+        Dim said As String = ""
+        Answering(Sub() Click(CType(Member(ctl, "ToolStripButtonFilter"), ToolStripItem)),
+                  Sub(f)
+                      said = MessageText(f)
+                      f.Close()
+                  End Sub)
+        Assert.Equal("Keine Objekte geladen oder vorhanden!", said)
+        MakeDrawing("Plan")
+        Reload(ctl)
+        Click(CType(Member(ctl, "ToolStripButtonFilter"), ToolStripItem))
+        Dim filter As Form = CType(Member(ctl, "frmFilterDialog"), Form)
+        Assert.True(filter.Visible)
+        filter.Close()
+        Assert.Empty(Host.Errors)
+    End Sub
+
 End Class
