@@ -1078,7 +1078,7 @@ Public Class frmLib
         temp = CType(m_dts_DrawingListDWGBMP.Tables(1).Rows(0).Item(3), Byte())
         ' The drawing is written to the temp folder under NameOfDrawing; the script's insert line
         ' expects it there.
-        Dim fs As FileStream = New FileStream(Environ("TEMP") + "\" & m_dts_DrawingListDWGBMP.Tables(0).Rows(0)("NameOfDrawing"), FileMode.OpenOrCreate, FileAccess.Write)
+        Dim fs As FileStream = New FileStream(Environ("TEMP") + "\" & m_dts_DrawingListDWGBMP.Tables(0).Rows(0)("NameOfDrawing"), FileMode.Create, FileAccess.Write)
         fs.Write(temp, 0, temp.GetUpperBound(0) + 1)
         fs.Close()
 
