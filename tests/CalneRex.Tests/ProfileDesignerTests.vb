@@ -274,6 +274,27 @@ Public Class ProfileDesignerTests
         Assert.Empty(Host.Errors)
     End Sub
 
+    <Fact>
+    Public Sub FastDraw_ABlockTurnedBy180_IsRedrawnMirroredInXAndY()
+        If RanInChild(GetType(ProfileDesignerTests), AddressOf Installed) Then Return
+        ' The tube inserted turned by 180° (as the designer inserts a mirror in X and Y for the "$2" subcategories).
+        Dim d As ZWCAD.ZcadDocument = PdDoc()
+        d.Blocks.Add(New Double() {0, 0, 0}, "RR60x40").AddLightWeightPolyline(New Double() {0, 0, 60, 0, 60, 40, 0, 40})
+        d.ModelSpace.InsertBlock(New Double() {0, 0, 0}, "RR60x40", 1, 1, 1, Math.PI)
+        Dim sel As ZWCAD.ZcadSelectionSet = d.SelectionSets.Add("Auswahl")
+        sel.Select(ZWCAD.ZcSelect.zcSelectionSetLast)
+        sel.Delete()
+        Dim fast As Object = NewOf("clsProfileDesigner")
+        Translate(CType(fast, Control))
+        Host.Input = Baseline("0,-200", "300,-200")
+        fast.FastDraw()
+        Assert.True(PumpUntil(Function() PdRefs("PR_").Count = 1))
+        ' Orientation 4 (mirrored in X and Y), drawn as ATT1 7.
+        Dim att As Dictionary(Of String, String) = PdAttributes(PdEntities(PdDoc().Blocks.Item(CStr(PdRefs("PR_").Single().Name)), "AcDbBlockReference").Single())
+        Assert.Equal({"7", "0"}, {att("ATT1"), att("ATT2")})
+        Assert.Empty(Host.Errors)
+    End Sub
+
     ''' <summary>A function chosen in the designer's function tree, which the palette shows (the page of the tool and, for
     ''' bore and slot, its options).</summary>
     Private Shared Sub Choose(ctl As Object, tag As String)
