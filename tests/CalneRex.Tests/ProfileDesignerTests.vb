@@ -185,6 +185,20 @@ Public Class ProfileDesignerTests
     End Sub
 
     <Fact>
+    Public Sub Insert_ReplacesAnOlderLongerCopyOfTheDrawingInTemp()
+        If RanInChild(GetType(ProfileDesignerTests), AddressOf Installed) Then Return
+        ' An older copy of the tube's drawing in TEMP, longer than the library's, with a line at its end.
+        File.WriteAllText(IO.Path.Combine(Home, "RR60x40.dwg"), "ZWCAD-STANDIN-DRAWING 1" & vbLf & "#" & New String("#"c, 100000) & vbLf & "Line" & vbTab & "start=0,0,0" & vbTab & "end=999,0,0" & vbLf)
+        Dim ctl As Object = OpenProfile()
+        SelectTube(ctl)
+        Click(ctl, "Button2")
+        ' The block holds the library drawing alone.
+        Assert.Empty(PdEntities(PdDoc().Blocks.Item("RR60x40"), "AcDbLine"))
+        Assert.Equal(2, PdEntities(PdDoc().Blocks.Item("RR60x40"), "AcDbPolyline").Count)
+        Assert.Empty(Host.Errors)
+    End Sub
+
+    <Fact>
     Public Sub Presets_USERS2JumpsToTheDrawing_USERI5Two_DrawsAtOnceAsHeadPlate()
         If RanInChild(GetType(ProfileDesignerTests), AddressOf Installed) Then Return
         Application.SetSystemVariable("USERS2", "RR60x40")
