@@ -260,6 +260,18 @@ Public Class SectionTests
     End Sub
 
     <Fact>
+    Public Sub SectionLabels_TakeATextHeightTypedWithADecimalPoint()
+        If RanInChild(GetType(SectionTests), AddressOf Installed) Then Return
+        OfficeLayers()
+        Dim ctl As Object = OpenSection()
+        CType(Member(ctl, "CheckBox2_S_Y_N"), CheckBox).Checked = False
+        Member(ctl, "Text3").Text = "3.5"
+        Draw(ctl, "-100,500", "200,500", "")
+        Assert.Equal({3.5, 3.5}, Marks().Select(Function(b) CDbl(b.XScaleFactor)).ToArray())
+        Closed()
+    End Sub
+
+    <Fact>
     Public Sub TooFewPoints_DrawsNothing_AndSelectionsWithoutAProfileOrLibraryDrawing_GetTheGeneratorsMessage()
         If RanInChild(GetType(SectionTests), AddressOf Installed) Then Return
         OfficeLayers()
