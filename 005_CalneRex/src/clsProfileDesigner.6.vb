@@ -61,6 +61,7 @@ Partial Public Class clsProfileDesigner
                     bltempd = CType(DWGBMP.GetPicture, Bitmap)
                     bltempd = converttoblack(bltempd)
                     bltempd.Save(streamd, Imaging.ImageFormat.Bmp)
+                    streamd.Position = 0
                     Dim imageFicd As System.Drawing.Image = System.Drawing.Image.FromStream(streamd)
                     ' The preview is limited to 240 pixels on its longer side.
                     Dim im As Drawing.Image = resizeImage(imageFicd, 240)
