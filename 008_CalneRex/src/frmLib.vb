@@ -555,6 +555,7 @@ Public Class frmLib
                     m_obj_Image = converttoblack(m_obj_Image)
 
                     m_obj_Image.Save(memoryStream1, System.Drawing.Imaging.ImageFormat.Bmp)
+                    memoryStream1.Position = 0
 
                     imgThumbnail = Image.FromStream(memoryStream1)
                     ' The thumbnail can be up to 240 pixels while PictureBox1 is 200x200 with
