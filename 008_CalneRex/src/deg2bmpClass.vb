@@ -522,6 +522,7 @@ Public Class deg2bmpClass
                     ' Save the info header to the stream.
 
                     bw.Write(mvarBuffer)
+                    ms.Position = 0
 
                     ' GDI+ needs the source stream for the life of the image, so ms is not closed
                     ' here.
