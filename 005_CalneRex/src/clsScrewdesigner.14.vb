@@ -134,10 +134,10 @@ Partial Public Class clsScrewdesigner
                     ' The washer sections do not add the "Stahl " prefix, so a numeric grade is
                     ' listed as it stands.
                     dummy = Mid(dummy, d + 2, l)
-                    If InStr(1, materialList, dummy) < 1 Then
+                    If InStr(1, materialList, vbNullChar & dummy & vbNullChar) < 1 Then
                         Material_S_o1.Items.Add(dummy)
                     End If
-                    materialList += dummy
+                    materialList += vbNullChar & dummy & vbNullChar
                 Next
             Else
                 Exit Sub
@@ -175,10 +175,10 @@ Partial Public Class clsScrewdesigner
                         l = 10
                     End If
                     dummy = Mid(dummy, d + 2, l)
-                    If InStr(1, materialList, dummy) < 1 Then
+                    If InStr(1, materialList, vbNullChar & dummy & vbNullChar) < 1 Then
                         Material_S_o2.Items.Add(dummy)
                     End If
-                    materialList += dummy
+                    materialList += vbNullChar & dummy & vbNullChar
                 Next
             Else
                 Exit Sub
@@ -215,10 +215,10 @@ Partial Public Class clsScrewdesigner
                         l = 10
                     End If
                     dummy = Mid(dummy, d + 2, l)
-                    If InStr(1, materialList, dummy) < 1 Then
+                    If InStr(1, materialList, vbNullChar & dummy & vbNullChar) < 1 Then
                         Material_S_u1.Items.Add(dummy)
                     End If
-                    materialList += dummy
+                    materialList += vbNullChar & dummy & vbNullChar
                 Next
             Else
                 Exit Sub
@@ -255,10 +255,10 @@ Partial Public Class clsScrewdesigner
                         l = 10
                     End If
                     dummy = Mid(dummy, d + 2, l)
-                    If InStr(1, materialList, dummy) < 1 Then
+                    If InStr(1, materialList, vbNullChar & dummy & vbNullChar) < 1 Then
                         Material_S_u2.Items.Add(dummy)
                     End If
-                    materialList += dummy
+                    materialList += vbNullChar & dummy & vbNullChar
                 Next
             Else
                 Exit Sub
@@ -301,10 +301,10 @@ Partial Public Class clsScrewdesigner
                     dummy = Mid(dummy, d + 2, l)
                     'if text starts with number insert Stahl 
                     If Val(dummy) > 0 Then dummy = "Stahl " + dummy
-                    If InStr(1, materialList, dummy) < 1 Then
+                    If InStr(1, materialList, vbNullChar & dummy & vbNullChar) < 1 Then
                         Material_M_1.Items.Add(dummy)
                     End If
-                    materialList += dummy
+                    materialList += vbNullChar & dummy & vbNullChar
                 Next
             Else
                 Exit Sub
@@ -343,10 +343,10 @@ Partial Public Class clsScrewdesigner
                     dummy = Mid(dummy, d + 2, l)
                     'if text starts with number insert Stahl 
                     If Val(dummy) > 0 Then dummy = "Stahl " + dummy
-                    If InStr(1, materialList, dummy) < 1 Then
+                    If InStr(1, materialList, vbNullChar & dummy & vbNullChar) < 1 Then
                         Material_M_2.Items.Add(dummy)
                     End If
-                    materialList += dummy
+                    materialList += vbNullChar & dummy & vbNullChar
                 Next
             Else
                 Exit Sub
