@@ -185,10 +185,10 @@ Partial Public Class clsScrewdesigner
                 End If
                 oj1 = Mid(oj1, (n1 + 2), zt)
                 If Val(oj1) > 0 Then oj1 = "Stahl " & oj1
-                ' nt collects every material already seen. A new entry is skipped when it is a
-                ' substring of that text, so "Stahl 8" is not added after "Stahl 8.8".
-                If InStr(1, nt, oj1) < 1 Then MaterialKopf.Items.Add(oj1)
-                nt = nt & oj1
+                ' nt collects every material already seen, each enclosed in separators, so a new
+                ' entry is skipped only when it equals an earlier one.
+                If InStr(1, nt, vbNullChar & oj1 & vbNullChar) < 1 Then MaterialKopf.Items.Add(oj1)
+                nt = nt & vbNullChar & oj1 & vbNullChar
             Next i1
 
             MaterialKopfN(True)
@@ -233,8 +233,8 @@ Partial Public Class clsScrewdesigner
                 End If
                 oj1 = Mid(oj1, (n1 + 2), zt)
                 ' Washer materials get no "Stahl " prefix, unlike those of the bolt and the nuts.
-                If InStr(1, nt, oj1) < 1 Then Material_S_o1.Items.Add(oj1)
-                nt = nt & oj1
+                If InStr(1, nt, vbNullChar & oj1 & vbNullChar) < 1 Then Material_S_o1.Items.Add(oj1)
+                nt = nt & vbNullChar & oj1 & vbNullChar
             Next i1
             Material_S_o1N()
             AllLoaded2 = False
@@ -288,8 +288,8 @@ Partial Public Class clsScrewdesigner
                     zt = 10
                 End If
                 oj1 = Mid(oj1, (n1 + 2), zt)
-                If InStr(1, nt, oj1) < 1 Then Material_S_o2.Items.Add(oj1)
-                nt = nt & oj1
+                If InStr(1, nt, vbNullChar & oj1 & vbNullChar) < 1 Then Material_S_o2.Items.Add(oj1)
+                nt = nt & vbNullChar & oj1 & vbNullChar
             Next i1
             Material_S_o2N()
             AllLoaded2 = False
@@ -343,8 +343,8 @@ Partial Public Class clsScrewdesigner
                     zt = 10
                 End If
                 oj1 = Mid(oj1, (n1 + 2), zt)
-                If InStr(1, nt, oj1) < 1 Then Material_S_u1.Items.Add(oj1)
-                nt = nt & oj1
+                If InStr(1, nt, vbNullChar & oj1 & vbNullChar) < 1 Then Material_S_u1.Items.Add(oj1)
+                nt = nt & vbNullChar & oj1 & vbNullChar
             Next i1
             Material_S_u1N()
             AllLoaded2 = False
@@ -398,8 +398,8 @@ Partial Public Class clsScrewdesigner
                     zt = 10
                 End If
                 oj1 = Mid(oj1, (n1 + 2), zt)
-                If InStr(1, nt, oj1) < 1 Then Material_S_u2.Items.Add(oj1)
-                nt = nt & oj1
+                If InStr(1, nt, vbNullChar & oj1 & vbNullChar) < 1 Then Material_S_u2.Items.Add(oj1)
+                nt = nt & vbNullChar & oj1 & vbNullChar
             Next i1
             Material_S_u2N()
             AllLoaded2 = False
@@ -455,8 +455,8 @@ Partial Public Class clsScrewdesigner
                 End If
                 oj1 = Mid(oj1, (n1 + 2), zt)
                 If Val(oj1) > 0 Then oj1 = "Stahl " & oj1
-                If InStr(1, nt, oj1) < 1 Then Material_M_1.Items.Add(oj1)
-                nt = nt & oj1
+                If InStr(1, nt, vbNullChar & oj1 & vbNullChar) < 1 Then Material_M_1.Items.Add(oj1)
+                nt = nt & vbNullChar & oj1 & vbNullChar
             Next i1
             Material_M_1N()
             AllLoaded2 = False
@@ -505,8 +505,8 @@ Partial Public Class clsScrewdesigner
                 End If
                 oj1 = Mid(oj1, (n1 + 2), zt)
                 If Val(oj1) > 0 Then oj1 = "Stahl " & oj1
-                If InStr(1, nt, oj1) < 1 Then Material_M_2.Items.Add(oj1)
-                nt = nt & oj1
+                If InStr(1, nt, vbNullChar & oj1 & vbNullChar) < 1 Then Material_M_2.Items.Add(oj1)
+                nt = nt & vbNullChar & oj1 & vbNullChar
             Next i1
             Material_M_2N()
             AllLoaded2 = False
