@@ -72,11 +72,9 @@ MF:
                             If Val(Mid2) > 0 Then
                                 Mid2 = "Stahl " & Mid2
                             End If
-                            ' Duplicates are found by a substring search in the joined text of all
-                            ' earlier entries. An entry that sits inside an earlier one, such as
-                            ' "Stahl 8" after "Stahl 8.8", is also not added. Material starts as
-                            ' Nothing, so the first entry is always added.
-                            If InStr(1, Material, Mid2) < 1 Then
+                            ' Duplicates are found by exact comparison with the entries already
+                            ' added.
+                            If Not .Items.Contains(Mid2) Then
                                 .Items.Add(Mid2)
                             End If
                             Material = Material & Mid2
@@ -162,7 +160,7 @@ MF:
                             If Val(Mid2) > 0 Then
                                 Mid2 = "Stahl " & Mid2
                             End If
-                            If InStr(1, Material, Mid2) < 1 Then
+                            If Not .Items.Contains(Mid2) Then
                                 .Items.Add(Mid2)
                             End If
                             Material = Material & Mid2
@@ -234,7 +232,7 @@ MF:
                                 If Val(Mid2) > 0 Then
                                     Mid2 = "Stahl " & Mid2
                                 End If
-                                If InStr(1, Material, Mid2) < 1 Then
+                                If Not .Items.Contains(Mid2) Then
                                     .Items.Add(Mid2)
                                 End If
                                 Material = Material & Mid2
@@ -271,7 +269,7 @@ MF:
                                 If Val(Mid2) > 0 Then
                                     Mid2 = "Stahl " & Mid2
                                 End If
-                                If InStr(1, Material, Mid2) < 1 Then
+                                If Not .Items.Contains(Mid2) Then
                                     .Items.Add(Mid2)
                                 End If
                                 Material = Material & Mid2
@@ -336,7 +334,7 @@ MF:
                                 If Val(Mid2) > 0 Then
                                     Mid2 = "Stahl " & Mid2
                                 End If
-                                If InStr(1, Material, Mid2) < 1 Then
+                                If Not .Items.Contains(Mid2) Then
                                     .Items.Add(Mid2)
                                 End If
                                 Material = Material & Mid2
@@ -372,7 +370,7 @@ MF:
                                 If Val(Mid2) > 0 Then
                                     Mid2 = "Stahl " & Mid2
                                 End If
-                                If InStr(1, Material, Mid2) < 1 Then
+                                If Not .Items.Contains(Mid2) Then
                                     .Items.Add(Mid2)
                                 End If
                                 Material = Material & Mid2
