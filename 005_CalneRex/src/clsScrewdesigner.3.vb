@@ -260,10 +260,8 @@ errexit:
                         str2 = Mid(str2, index2 + 2, ab)
                         ' A numeric strength class such as "8.8" is shown as "Stahl 8.8".
                         If Val(str2) > 0 Then str2 = "Stahl " & str2
-                        ' Duplicates are detected by substring search in the concatenated list, so
-                        ' a material contained in an earlier one is also not added. InStr on the
-                        ' initial Nothing returns 0, so the first material is always added.
-                        If InStr(1, str4, str2, CompareMethod.Binary) < 1 Then MaterialKopf.Items.Add(str2)
+                        ' Duplicates are found by exact comparison with the materials already added.
+                        If Not MaterialKopf.Items.Contains(str2) Then MaterialKopf.Items.Add(str2)
                         str4 = str4 & str2
                     Next
 
