@@ -369,4 +369,30 @@ Public Class ScrewdesignerTests
         Closed()
     End Sub
 
+    <Fact>
+    Public Sub NegativeOverhang_TakesTheLongestLengthThatFits()
+        If RanInChild(GetType(ScrewdesignerTests), AddressOf Installed) Then Return
+        Dim ctl As Object = OpenScrew()
+        NewJoint(ctl, "0,0", "30,0")
+        PickPart(ctl, "SKTschrauben.bmp", "SKTschraubenohneSchaft.bmp", "DIN 933")
+        ' Clamp 30 less 5: of the M8 lengths 16 ... 50 the longest up to 25.
+        C(ctl, "Ueberstand").Text = "-5"
+        Raise(C(ctl, "Ueberstand"), "OnLeave", EventArgs.Empty)
+        Assert.Equal("L=25", C(ctl, "Laenge").Text)
+        Closed()
+    End Sub
+
+    <Fact>
+    Public Sub Edit_OfAJointOnTheYAxis_TakesTheClampingRangeFromItsEnds()
+        If RanInChild(GetType(ScrewdesignerTests), AddressOf Installed) Then Return
+        Dim ctl As Object = OpenScrew()
+        Assembly(ctl, "0,0", "0,30")
+        Silently(Sub() Click(C(ctl, "ButtonDraw")))
+        Click(C(ctl, "ButtonFinish"))
+        Host.Input = New StringReader(String.Join(" ", Refs("SC_").Select(Function(r) r.Handle)) & vbLf)
+        Silently(Sub() Click(C(ctl, "ToolStripButtonEdit")))
+        Assert.Equal("30", C(ctl, "Klemmlänge").Text)
+        Closed()
+    End Sub
+
 End Class
