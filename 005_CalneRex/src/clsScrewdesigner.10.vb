@@ -349,7 +349,7 @@ Partial Public Class clsScrewdesigner
                             ListView.Enabled = True
                             ' For nut texts containing "utmutter", Ueberstand is filled from the
                             ' chosen size row. Texts with "niedrig" read column #080#48, all
-                            ' others read #015#48.
+                            ' others read #015#48 where the table has it.
                             If InStr(1, Text_M_1.Text, "utmutter") > 0 Then
                                 If InStr(1, Text_M_1.Text, "niedrig") > 0 Then
                                     Strung = "[#003#48] like '" & nenncombo_M_1.Text & "'"
@@ -361,7 +361,7 @@ Partial Public Class clsScrewdesigner
                                 AllLoaded2 = False
                                 If InStr(1, Text_M_1.Text, "niedrig") > 0 Then
                                     Ueberstand.Text = FA(0).Item("#080#48")
-                                Else
+                                ElseIf FA(0).Table.Columns.Contains("#015#48") Then
                                     Ueberstand.Text = FA(0).Item("#015#48")
                                 End If
                                 AllLoaded2 = True
@@ -396,7 +396,7 @@ Partial Public Class clsScrewdesigner
                                 AllLoaded2 = False
                                 If InStr(1, Text_M_2.Text, "niedrig") > 0 Then
                                     Ueberstand.Text = FA(0).Item("#080#48")
-                                Else
+                                ElseIf FA(0).Table.Columns.Contains("#015#48") Then
                                     Ueberstand.Text = FA(0).Item("#015#48")
                                 End If
                                 AllLoaded2 = True
