@@ -395,4 +395,19 @@ Public Class ScrewdesignerTests
         Closed()
     End Sub
 
+    <Fact>
+    Public Sub FacadeScrew_DrawnToTheLeft_EndsItsShankAtTheClampingEnd()
+        If RanInChild(GetType(ScrewdesignerTests), AddressOf Installed) Then Return
+        Doc().Linetypes.Load("CENTER", IO.Path.Combine(InstallDir, "zwcad", "Support", "acadiso.lin"))
+        Dim ctl As Object = OpenScrew()
+        NewJoint(ctl, "100,50", "88,50")
+        PickPart(ctl, "Fassadenschrauben.bmp", "Fass Spitz.bmp", "Fassadenschrauben mit Spitze mit mont. Dichtscheibe")
+        CType(C(ctl, "nenncombo"), ComboBox).SelectedItem = "8"
+        Silently(Sub() Click(C(ctl, "ButtonDraw")))
+        ' As drawn to the right: the shank's outline ends at the clamping range's end, x = 88.
+        Dim xs As List(Of Double) = Inside(Refs("SC_SC_DIN FaSpDi_")(0).Name, "AcDbLine").SelectMany(Function(l) {CType(l.StartPoint, Double())(0), CType(l.EndPoint, Double())(0)}).ToList()
+        Assert.Contains(88.0, xs.Select(Function(x) Math.Round(x, 3)))
+        Closed()
+    End Sub
+
 End Class
