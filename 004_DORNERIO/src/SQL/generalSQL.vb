@@ -90,6 +90,7 @@ error_:
 error_:
         If m_bln_Transaction Then
             m_trn_Transaction.Rollback()
+            m_bln_Transaction = False
         End If
         If m_cn_SQLConnection.State = ConnectionState.Open Then
             m_cn_SQLConnection.Close()
@@ -306,7 +307,9 @@ error_:
 error_:
         If m_bln_Transaction Then
             m_trn_Transaction.Rollback()
+            m_bln_Transaction = False
         End If
+        If Not IsNothing(m_cn_SQLConnection) Then m_cn_SQLConnection.Close()
         Err.Raise(Err.Number, "IsTableExist", Err.Description)
 
     End Function
