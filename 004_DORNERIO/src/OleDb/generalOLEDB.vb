@@ -288,6 +288,7 @@ errhandler:
             l_cmd_Command.ExecuteNonQuery()
             m_cn_OLEDBConnection.Close()
         End If
+        MakeTable = True
         Exit Function
 errhandler:
         If m_bln_Transaction Then m_trn_Transaction.Rollback() : m_bln_Transaction = False
