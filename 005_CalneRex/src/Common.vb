@@ -1018,8 +1018,11 @@ Module Common
     Public Sub SaveKey(ByVal Cn As String, ByVal Name As String, ByVal Value As String)
         Dim path As String = "Software\CALDATEC\" & ProgName & "\" & Cn & "\" & Name
         Dim Pth As String = "Software\CALDATEC\" & ProgName & "\" & Cn
-        If Microsoft.Win32.Registry.CurrentUser.OpenSubKey(Pth) Is Nothing Then
+        Dim ExistingKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(Pth)
+        If ExistingKey Is Nothing Then
             create_Sub_Key(RegistryRoot.CurrentUser, Pth)
+        Else
+            ExistingKey.Close()
         End If
         set_Key_Value(RegistryRoot.CurrentUser, path, Value)
     End Sub
