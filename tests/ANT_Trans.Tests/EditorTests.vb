@@ -336,4 +336,22 @@ Public Class EditorTests
         Next
     End Sub
 
+    <Fact>
+    Sub Start_on_a_damaged_own_file_shows_the_errors_and_the_callers_table_and_keeps_the_file()
+        If RanInChild(GetType(EditorTests)) Then Return
+        Dim own As String = OwnFile()
+        File.WriteAllText(own, File.ReadAllText(own).Substring(0, 200))
+        Dim damaged As String = File.ReadAllText(own)
+        Register(CopySample(), own, 4)
+        Dim d As New Driver
+        d.Await("errors answered, editor shown", Function()
+                                                     AnswerMsgBox("Cannot find table 0", "OK")()
+                                                     Return Editor() IsNot Nothing
+                                                 End Function)
+        d.Do("check the table", Sub() Assert.Equal(6, Grid(Editor()).Rows.Count))
+        CloseEditor(d, "No")
+        d.Run(Sub() Call New transLang().Start(New Caller()))
+        Assert.Equal(damaged, File.ReadAllText(own))
+    End Sub
+
 End Class
