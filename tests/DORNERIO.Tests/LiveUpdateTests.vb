@@ -120,6 +120,19 @@ Public Class LiveUpdateTests
     <Theory>
     <InlineData(doMD.DataBase.MSACCESS)>
     <InlineData(doMD.DataBase.SQLSERVER)>
+    Public Sub NewDrawingKeepsItsNameRemarksAndSortOrder(ByVal type As doMD.DataBase)
+        Using db As New DbLIM(type)
+            Dim ds As DataSet = NewPackage()
+            AddDrawing(ds, 108, 2, 22, "O'Neil.dwg", "Kunde's Profil")
+            db.MD.LiveUpdateManager.addDrawingData(ds)
+            Dim added As DataRow = db.Query("SELECT * FROM tbDrawingLibrary WHERE DrawingIDP=108").Rows(0)
+            Assert.Equal({"O'Neil.dwg", "Kunde's Profil", "10800"}, {CStr(added("NameOfDrawing")), CStr(added("Remarks")), CStr(added("sortorder"))})
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData(doMD.DataBase.MSACCESS)>
+    <InlineData(doMD.DataBase.SQLSERVER)>
     Public Sub PdfAliasPackageEditsAnAlias(ByVal type As doMD.DataBase)
         Using db As New DbLIM(type)
             Dim ds As New DataSet("Package")
@@ -135,6 +148,22 @@ Public Class LiveUpdateTests
             Assert.Equal({"Stahlbau-Katalog 2025", "4B6A0D32"}, {got.AliasName, got.CRC32})
             Assert.Equal(New Date(2025, 2, 27), got.FileDate)
             Assert.Empty(db.Dialogs)
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData(doMD.DataBase.MSACCESS)>
+    <InlineData(doMD.DataBase.SQLSERVER)>
+    Public Sub DeletedDrawingTakesAllItsDescriptions(ByVal type As doMD.DataBase)
+        Using db As New DbLIM(type)
+            Dim ds As DataSet = NewPackage()
+            AddParameter(ds, 1107, 103, "IPE", 100, "S355")
+            AddDescription(ds, 5107, 1107, "I-Träger IPE 100 S355", "I-beam IPE 100 S355")
+            db.MD.LiveUpdateManager.addDrawingData(ds)
+            ds = NewPackage()
+            AddDrawing(ds, 103, 2, 22, "IPE100.dwg", "", deleted:=1)
+            db.MD.LiveUpdateManager.addDrawingData(ds)
+            Assert.Equal(0L, db.Scalar("SELECT COUNT(*) FROM tbParameterDescriptionLang WHERE descriptionIDP IN (5103, 5107)"))
         End Using
     End Sub
 
