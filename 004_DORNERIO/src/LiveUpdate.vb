@@ -63,8 +63,8 @@ Public Class LiveUpdate
                 SQLcom.Parameters.AddWithValue("@SortOrder", .SortOrder)
                 SQLcom.Parameters.AddWithValue("@Deleted", .Deleted)
                 SQLcom.Parameters.AddWithValue("@Extra1", .Extra1 & "")
-                ' The value sent is the date part of LastUpdateDate as a Date value, not text.
-                SQLcom.Parameters.AddWithValue("@LastUpdateDate", Data.SqlDbType.Date).Value = CDate(.LastUpdateDate).Date
+                ' The value sent is LastUpdateDate as a Date value with its time, not text.
+                SQLcom.Parameters.Add("@LastUpdateDate", Data.SqlDbType.DateTime).Value = .LastUpdateDate
             End With
 
             SQLcom.ExecuteNonQuery()
@@ -87,7 +87,7 @@ Public Class LiveUpdate
                 oledbcom.Parameters.AddWithValue("@SortOrder", .SortOrder)
                 oledbcom.Parameters.AddWithValue("@Deleted", .Deleted)
                 oledbcom.Parameters.AddWithValue("@Extra1", .Extra1 & "")
-                oledbcom.Parameters.AddWithValue("@LastUpdateDate", Data.OleDb.OleDbType.Date).Value = CDate(.LastUpdateDate).Date
+                oledbcom.Parameters.Add("@LastUpdateDate", Data.OleDb.OleDbType.Date).Value = .LastUpdateDate
             End With
 
             oledbcom.ExecuteNonQuery()
@@ -150,7 +150,7 @@ ErrHandler:
                     oledbcom.Parameters.AddWithValue("@SortOrder", .SortOrder)
                     oledbcom.Parameters.AddWithValue("@Deleted", .Deleted)
                     oledbcom.Parameters.AddWithValue("@Extra1", .Extra1 & "")
-                    oledbcom.Parameters.AddWithValue("@LastUpdateDate", Data.OleDb.OleDbType.Date).Value = CDate(.LastUpdateDate).Date
+                    oledbcom.Parameters.Add("@LastUpdateDate", Data.OleDb.OleDbType.Date).Value = .LastUpdateDate
                 End With
                 oledbcom.ExecuteNonQuery()
                 OleDb.generalOLEDB.CommitTransaction(lng_Transaction)
@@ -172,7 +172,7 @@ ErrHandler:
                     SQLcom.Parameters.AddWithValue("@SortOrder", .SortOrder)
                     SQLcom.Parameters.AddWithValue("@Deleted", .Deleted)
                     SQLcom.Parameters.AddWithValue("@Extra1", .Extra1 & "")
-                    SQLcom.Parameters.AddWithValue("@LastUpdateDate", Data.SqlDbType.Date).Value = CDate(.LastUpdateDate).Date
+                    SQLcom.Parameters.Add("@LastUpdateDate", Data.SqlDbType.DateTime).Value = .LastUpdateDate
                 End With
                 SQLcom.ExecuteNonQuery()
                 SQL.generalSQL.CommitTransaction(lng_Transaction)
