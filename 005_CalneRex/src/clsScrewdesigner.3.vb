@@ -184,7 +184,6 @@ errexit:
         Dim str1, str2, str3 As String
         Dim ab As Int16
         Dim p As Int16
-        Dim str4 As String = Nothing
         str3 = ""
         Dim index, index2 As Int32
         Dim str7 As String
@@ -262,7 +261,6 @@ errexit:
                         If Val(str2) > 0 Then str2 = "Stahl " & str2
                         ' Duplicates are found by exact comparison with the materials already added.
                         If Not MaterialKopf.Items.Contains(str2) Then MaterialKopf.Items.Add(str2)
-                        str4 = str4 & str2
                     Next
 
 

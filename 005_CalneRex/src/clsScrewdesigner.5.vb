@@ -23,7 +23,7 @@ Partial Public Class clsScrewdesigner
         ' column, jumps to ErrExit.
         On Error GoTo ErrExit
         ' Übernimmt die Grundwerte an die Bereiche bzw Schrauben obenN
-        Dim o1, GefText, AlSearch, holt, Dummy As Object
+        Dim o1, GefText, AlSearch, holt As Object
         Dim i As Short
         Dim iZ As Integer
         Dim TextL As Object
@@ -64,7 +64,6 @@ Partial Public Class clsScrewdesigner
                         If Not Material_S_o1.Items.Contains(TextL) Then
                             Material_S_o1.Items.Add(TextL)
                         End If
-                        Dummy = Dummy & TextL
                     Next
                     ' Simulibereich
                     Check_S_o1.Visible = True
@@ -143,7 +142,6 @@ Partial Public Class clsScrewdesigner
                         If Not Material_S_o2.Items.Contains(TextL) Then
                             Material_S_o2.Items.Add(TextL)
                         End If
-                        Dummy = Dummy & TextL
                     Next
                     ' The second slot runs NachVerwantemSuchen before its default is chosen.
                     NachVerwantemSuchen("S", 2)

@@ -28,7 +28,6 @@ Partial Public Class clsScrewdesigner
 
     Public Sub Einf_untenN()
         On Error GoTo Fehler
-        Dim Material As Object = Nothing
         Dim i As Integer
         Dim Nummer As Object
         Dim Mid2 As Object
@@ -77,7 +76,6 @@ MF:
                             If Not .Items.Contains(Mid2) Then
                                 .Items.Add(Mid2)
                             End If
-                            Material = Material & Mid2
                         Next
 
                         ' Check_M_1 becomes visible here, which sends the next call for this item
@@ -163,7 +161,6 @@ MF:
                             If Not .Items.Contains(Mid2) Then
                                 .Items.Add(Mid2)
                             End If
-                            Material = Material & Mid2
                         Next
 
                         Check_M_2.Visible = 1
@@ -235,7 +232,6 @@ MF:
                                 If Not .Items.Contains(Mid2) Then
                                     .Items.Add(Mid2)
                                 End If
-                                Material = Material & Mid2
                             Next
 
 
@@ -272,7 +268,6 @@ MF:
                                 If Not .Items.Contains(Mid2) Then
                                     .Items.Add(Mid2)
                                 End If
-                                Material = Material & Mid2
                             Next
                             Check_S_u1.Visible = 1
                             Text_S_u1.Visible = 1
@@ -337,7 +332,6 @@ MF:
                                 If Not .Items.Contains(Mid2) Then
                                     .Items.Add(Mid2)
                                 End If
-                                Material = Material & Mid2
                             Next
 
                             Check_S_u2.Visible = 1
@@ -373,7 +367,6 @@ MF:
                                 If Not .Items.Contains(Mid2) Then
                                     .Items.Add(Mid2)
                                 End If
-                                Material = Material & Mid2
                             Next
 
                             Check_S_u2.Visible = 1
