@@ -115,6 +115,7 @@ FEHLER_AcadMissing:
         Dim currLayer_alt, newLayer As ZWCAD.ZcadLayer
         Dim i As Integer, newPoint As ZWCAD.ZcadPoint, BohrName As String
         Dim Punkt_w() As Double, pLinesB() As Double, pLineeB() As Double
+        Dim Versuch As Integer, Aufgebaut As Boolean
 
         'Wechsel Layer
         Dim myLayer As LayerTyp
@@ -165,6 +166,7 @@ Nochmal_Knopf:
         ReDim objEnts(0)
         'Group Name und Erstellen
         objGrp = myDoc.Groups.Add("LR" & IIX & "_" & Strings.Format(Now, "yyMMddHHmmss"))
+        Aufgebaut = True
 
         ' PTw2 and PTw1 from winkel1 are used as X and Y offsets from the first point; Z is kept.
         Punkt1(0) = ErsterPunkt(0) + PTw2
@@ -325,14 +327,28 @@ Nochmal_Knopf:
 
 FEHLER:
 
-        ' This error code is answered by setting both layer names to the current layer and
-        ' rerunning everything from Nochmal_Knopf; any other error is only shown, and the dialog
-        ' stays open.
+        ' This error code removes what this run created and is answered once by setting both layer
+        ' names to the current layer and rerunning everything from Nochmal_Knopf; any other error
+        ' is only shown, and the dialog stays open.
         If Err.Number = -2145386476 Then
-            myLayer.contLayer = currLayer_alt.Name
-            myLayer.centLayer = currLayer_alt.Name
-            Err.Clear()
-            GoTo Nochmal_Knopf
+            If Aufgebaut Then
+                For i = 0 To UBound(objEnts)
+                    If Not IsNothing(objEnts(i)) Then objEnts(i).Delete()
+                Next i
+                objGrp.Delete()
+                Aufgebaut = False
+            End If
+            If Not IsNothing(nBlock) Then
+                nBlock.Delete()
+                nBlock = Nothing
+            End If
+            If Versuch = 0 Then
+                Versuch = 1
+                myLayer.contLayer = currLayer_alt.Name
+                myLayer.centLayer = currLayer_alt.Name
+                Err.Clear()
+                Resume Nochmal_Knopf
+            End If
         End If
 
         MsgBox(Err.Number & " " & Err.Description, vbCritical, MsgTitel)
