@@ -29,6 +29,8 @@ Partial Public Class frmLO1
 
         lay = myDoc.ActiveLayer
 
+        Dim radWin0 As Object = radWin, neuGrp As Object = Nothing, Versuch As Boolean
+
         ' With USERS3 "OFF" or empty, the layers come from the first two letters of the active
         ' layer, so "ST1" gives "ST_EDGE" and "ST_CENT". Layers starting with "DI" are used
         ' unchanged.
@@ -102,6 +104,7 @@ Anfang:
 
         ' Counter plus timestamp to the second keeps group names apart.
         objGrp = myDoc.Groups.Add("LR" & cnt & "_" & Format(Now, "yyMMddHHmmss"))
+        neuGrp = objGrp
 
 
         Punkt1(0) = ErsterPunkt(0) + PTw2 ' Punkt 1 berechnen
@@ -164,6 +167,8 @@ Anfang:
 
         '#############################################################################################################
 
+        ReDim Preserve objEnts(UBound(objEnts) + 1)
+
         objEnts(UBound(objEnts)) = Block
 
         '#########################################################################################################
@@ -199,14 +204,28 @@ Ende:
         Select Case Err().Number
             Case 0
                 Me.Close()
-            ' On this error number the edge and centre layers fall back to the active layer and
-            ' the routine restarts at Anfang. USERi1 is not counted up again, because the
-            ' increment sits above the label.
+            ' On this error number what this run drew is removed, the edge and centre layers fall
+            ' back to the active layer and the routine restarts once at Anfang; a second failure
+            ' is shown. USERi1 is not counted up again, because the increment sits above the label.
             Case -2145386476
-                LT.contLayer = lay.Name
-                LT.centLayer = lay.Name
+                If Not neuGrp Is Nothing Then
+                    For Each ent As Object In objEnts
+                        If Not ent Is Nothing Then ent.Delete()
+                    Next
+                    neuGrp.Delete()
+                End If
+                neuGrp = Nothing
+                If Not Versuch Then
+                    Versuch = True
+                    LT.contLayer = lay.Name
+                    LT.centLayer = lay.Name
+                    radWin = radWin0
+                    Err().Clear()
+                    Resume Anfang
+                End If
+                MsgBox(Err().Number & " " & Err().Description, MsgBoxStyle.Critical, MsgTitel)
                 Err().Clear()
-                GoTo Anfang
+                Me.Close()
             Case Else
                 MsgBox(Err().Number & " " & Err().Description, MsgBoxStyle.Critical, MsgTitel)
                 Err().Clear()
