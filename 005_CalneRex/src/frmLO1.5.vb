@@ -52,6 +52,7 @@ Partial Public Class frmLO1
                     Layer.hiddLayer = Mid(objLay.Name, 1, 2) & "_HIDD"
                 End If
             Case Else 'like text
+                objLay = myDoc.ActiveLayer
                 Layer.contLayer = SatzMap & "_EDGE"
                 Layer.centLayer = SatzMap & "_CENT"
                 Layer.hiddLayer = SatzMap & "_HIDD"
@@ -165,7 +166,7 @@ Start:
             punkt1Y(2) = 0
 
             Dim A As ZcadArc
-            A = ZBlock.AddArc(Punkte, DurchM, 180, 90)
+            A = ZBlock.AddArc(Punkte, DurchM, System.Math.PI, System.Math.PI / 2)
             A.Layer = "0"
             A.Linetype = "HIDDEN"
 
@@ -277,7 +278,9 @@ Err_Sub:
                 Combo1.Items.Add(BlkRef.Name)
             End If
         Next
-        Combo1.Text = Combo1.Items.Item(0).ToString
+        If Combo1.Items.Count > 0 Then
+            Combo1.Text = Combo1.Items.Item(0).ToString
+        End If
     End Sub
 
     Private Sub Text6_TextChanged(sender As System.Object, e As System.EventArgs) Handles Text6.TextChanged
