@@ -9,6 +9,7 @@ Partial Public Class frmLO1
     ''' </summary>
     <System.Diagnostics.DebuggerNonUserCode()> Public Sub New()
         MyBase.New()
+        MsgTitel = txTitle
         'This call is required by the Windows Form Designer.
         InitializeComponent()
     End Sub
