@@ -414,6 +414,8 @@ Public Class frmNewLayout
             Dim ParentId As Integer = SearchParentNoByNo(FoId)
             If ParentId > 0 Then
                 FillHeaderCombo(ParentId)
+                clsLayouts.clsDbTools.GetDataset("tbFoldersData", clsLayouts.clsDbTools.dsFoldersData, "IDF=" & FoId)
+                dsFolderData = clsLayouts.clsDbTools.dsFoldersData
             Else ' more search is nothing found
                 Dim Headers() As DataRow = dsOptions.Tables(0).Select("Plugin like 'Layoutmanager' and Allocation like 'PK' and ValBoolean=" & True)
                 If Headers.Count > 0 Then
@@ -787,7 +789,7 @@ Public Class frmNewLayout
         Dim lvit As ListViewItem = lvitem
         Dim index As Integer
         index = lvit.Index
-        If e.KeyCode = Keys.Down Or e.KeyCode = Keys.Tab Then
+        If e.KeyCode = Keys.Down Or (e.KeyCode = Keys.Tab And Not e.Shift) Then
             ' *** next row
             If Not IsNothing(lvit) And index < ListViewAttributes.Items.Count - 1 Then
                 ComboBoxAttLot.Visible = False
@@ -902,6 +904,7 @@ Public Class frmNewLayout
                 If Not ModeMulti And Not LayoutName = TextBoxLayout.Text Then
                     Dim RenLayout As ZWCAD.ZcadLayout = mydoc.Layouts.Item(LayoutName)
                     RenLayout.Name = TextBoxLayout.Text
+                    LayoutName = TextBoxLayout.Text
                 End If
 
             End If
@@ -1165,11 +1168,13 @@ Public Class frmNewLayout
                             DbTools.UpdateDbTable(dsDocumentsData, Nothing)
                         Else
                             LastStep = "U"
-                            ' Multi mode looks up each layout's row by its own name in the current
+                            ' Multi mode looks up each layout's row by its own name in its own
                             ' drawing.
-                            Dim curDocRow() As DataRow = dsDocuments.Tables(0).Select("Location like 'Layoutmanager' and MemberOf=" & DrawingId & " and Item like '" & AutoCADLayoutName & "'")
+                            Dim curDocRow() As DataRow = dsDocuments.Tables(0).Select("Location like 'Layoutmanager' and MemberOf=" & basLayouts.GetDrawingId(mydoc.FullName.ToString) & " and Item like '" & AutoCADLayoutName & "'")
                             If curDocRow.Count > 0 Then
                                 tbDocId = curDocRow(0)("Id")
+                            Else
+                                tbDocId = 0
                             End If
                         End If
                         ' Attributes are saved only when a document row Id is known. Zero means no
