@@ -178,7 +178,7 @@ Public Class frmObjExBlockList
                                 End If
 
                                 Dim rVal As String = row(txRef)
-                                If rVal.Contains(h) = False Then
+                                If (";" & rVal & ";").Contains(";" & h & ";") = False Then
                                     row(txRef) = rVal & ";" & h
                                 End If
 
@@ -323,6 +323,10 @@ Public Class frmObjExBlockList
         col3.ReadOnly = True
         col4.ReadOnly = True
 
+        For k As Integer = PanelTop2.Controls.Count - 1 To 0 Step -1
+            If TypeOf PanelTop2.Controls(k) Is ComboBox Then PanelTop2.Controls(k).Dispose()
+        Next
+        Filter2.Clear()
         DataGridView2.DataSource = Dv2
         AddCombo(DataGridView2, PanelTop2)
         LabelTab2()
@@ -337,7 +341,7 @@ Public Class frmObjExBlockList
 
     ''' <summary>
     ''' Puts one combo above each shown column, starting at the row header width. Example: header 30
-    ''' and widths 100 and 80 give combos at 30 and 130. Index 1 is hidden and gets none.
+    ''' and widths 100 and 80 give combos at 30 and 130. Hidden columns get none.
     ''' </summary>
     Private Sub AddCombo(ByVal Dg As DataGridView, _
                          ByVal C As Control)
@@ -347,7 +351,7 @@ Public Class frmObjExBlockList
             Dim Col As DataGridViewColumn
             Col = Dg.Columns(i)
             Dim cb As New ComboBox
-            If i <> 1 Then
+            If Col.Visible Then
                 C.Controls.Add(cb)
                 ' The tag is the header text, which equals the DataColumn name.
                 ' ComboBox_ChangeFilter finds the column through it.
@@ -374,6 +378,9 @@ Public Class frmObjExBlockList
         For Each ct As Control In C.Controls
             If TypeOf ct Is ComboBox Then
                 Dim cb As ComboBox = ct
+                Do While Not Dg.Columns(i).Visible
+                    i = i + 1
+                Loop
                 cb.Left = ColOffset
                 cb.Width = Dg.Columns(i).Width
                 ColOffset += cb.Width
@@ -682,7 +689,12 @@ j1:
         ' The form is hidden so the user can pick in the drawing, and shown again afterwards.
         Me.Hide()
         AcadActivate()
-        aVal = myDoc.Utility.GetPoint(, vbCrLf & txInsertpoint & ": ")
+        Try
+            aVal = myDoc.Utility.GetPoint(, vbCrLf & txInsertpoint & ": ")
+        Catch ex As Exception
+            Me.Show()
+            Exit Sub
+        End Try
         Me.Show()
         ' One title row and one header row, plus the ticked rows, in 3 columns. Example: 5 ticked
         ' rows give 7 rows.
