@@ -68,8 +68,8 @@ Public Class frmPosUpdate
         Dim oEntity As ZcadEntity
 
         ' These keep the attribute values as they were before overwriting. They are declared once
-        ' for the whole run and only change when a matching tag is read, so the MText pass uses
-        ' the last values read, possibly from an earlier block.
+        ' for the whole run and only change when a matching tag is read. The MText pass runs only
+        ' for a block whose attributes were rewritten in this run.
         Dim _PosNummer As String = ""
         Dim _Bezeichnung As String = ""
         Dim _BezLang As String = ""
@@ -138,6 +138,7 @@ Public Class frmPosUpdate
                         ObjectID = Mid(oBlockEntityName, 6, iStrichPos - 5)
 
                         Dim currBlock As ZcadBlock = myDoc.Blocks.Item(oBlock.Name)
+                        Dim bAttUpdated As Boolean = False
 
                         For Each oEntity In currBlock
 
@@ -238,6 +239,7 @@ Public Class frmPosUpdate
                                             ' Refreshes the display of the rewritten attributes of
                                             ' this reference.
                                             oBlockRef.Update()
+                                            bAttUpdated = True
 
                                         End If
 
@@ -273,7 +275,7 @@ Public Class frmPosUpdate
                         ' "-K" blocks get no MText replacement, only their attributes are updated.
                         If InStr(oBlockEntityName, "-K") > 0 Then
 
-                        Else
+                        ElseIf bAttUpdated Then
 
                             For Each oEntity In currBlock
 
@@ -283,21 +285,21 @@ Public Class frmPosUpdate
                                     Dim InputText As String = oMText.TextString
 
                                     ' "C4;" and "C3;" are the ends of MText colour codes, so each
-                                    ' old value is only matched right after its colour switch. If
-                                    ' an old value is empty, the search string is just the prefix
-                                    ' and the new value is inserted after every occurrence of it.
-                                    InputText = Replace(InputText, "C4;" & _PosNummer & " ", "C4;" & xmlPositionsNummer & " ")
-                                    InputText = Replace(InputText, "C4;" & _Zusatz & " ", "C4;" & xmlZusatzText & " ")
+                                    ' old value is only matched right after its colour switch. An
+                                    ' empty old value is skipped where the search string would be
+                                    ' just the prefix.
+                                    If _PosNummer <> "" Then InputText = Replace(InputText, "C4;" & _PosNummer & " ", "C4;" & xmlPositionsNummer & " ")
+                                    If _Zusatz <> "" Then InputText = Replace(InputText, "C4;" & _Zusatz & " ", "C4;" & xmlZusatzText & " ")
 
-                                    InputText = Replace(InputText, "C3;" & _Bezeichnung, "C3;" & xmlBezeichnung)
-                                    InputText = Replace(InputText, "C3;-" & _Material, "C3;-" & xmlMaterial)
-                                    InputText = Replace(InputText, "C4; " & _Stück, "C4; " & xmlStück)
-                                    InputText = Replace(InputText, "C3;-" & _Länge, "C3;-" & xmlLänge)
+                                    If _Bezeichnung <> "" Then InputText = Replace(InputText, "C3;" & _Bezeichnung, "C3;" & xmlBezeichnung)
+                                    If _Material <> "" Then InputText = Replace(InputText, "C3;-" & _Material, "C3;-" & xmlMaterial)
+                                    If _Stück <> "" Then InputText = Replace(InputText, "C4; " & _Stück, "C4; " & xmlStück)
+                                    If _Länge <> "" Then InputText = Replace(InputText, "C3;-" & _Länge, "C3;-" & xmlLänge)
                                     InputText = Replace(InputText, "C3;-" & _WinkelLinks & "°/", "C3;-" & xmlWinkelLinks & "°/")
                                     InputText = Replace(InputText, "°/" & _WinkelRechts & "°", "°/" & xmlWinkelRechts & "°")
                                     InputText = Replace(InputText, "C3;-" & _Gewicht & "kg/m", "C3;-" & xmlGewicht & "kg/m")
                                     InputText = Replace(InputText, "C3;-" & _Oberfläche & "mm2/m'", "C3;-" & xmlOberfläche & "mm2/m'")
-                                    InputText = Replace(InputText, "C3;-" & _Bemerkung, "C3;-" & xmlBemerkung)
+                                    If _Bemerkung <> "" Then InputText = Replace(InputText, "C3;-" & _Bemerkung, "C3;-" & xmlBemerkung)
 
                                     oMText.TextString = InputText
                                     oMText.Update()
@@ -365,9 +367,9 @@ Public Class frmPosUpdate
 
                         reRsPosition = RsXml.Tables("TableOfTELVOVAN_PosAttribute").Rows(iRowsCount)
 
-                        ' Containment, not equality: the first row whose Referenz contains
-                        ' ObjectID wins, so an ID of "12" also matches a reference of "123".
-                        If InStr(reRsPosition("Referenz"), ObjectID) > 0 Then
+                        ' The first row whose Referenz (one handle, or a list split by ";" or ",")
+                        ' holds ObjectID wins.
+                        If Array.IndexOf(reRsPosition("Referenz").ToString().Split(";"c, ","c), ObjectID) >= 0 Then
                             'Die Objekt-ID istidentisch
                             satzgefunden = True
                             ' A DBNull or missing column throws here, and the Catch turns that
