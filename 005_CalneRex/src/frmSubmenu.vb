@@ -98,7 +98,7 @@ Public Class frmSubmenu
                     MnuGrp.Update()
                     MnuGrp.BringToFront()
                     AddHandler MnuGrp.LeaveMe, AddressOf CloseMe
-                    AddHandler MnuGrp.ChangeHeight, AddressOf CloseMe
+                    AddHandler MnuGrp.ChangeHeight, AddressOf ChangeHeight
                 End If
             End If
         Catch ex As System.Exception
@@ -205,7 +205,7 @@ Public Class frmSubmenu
     Public Function AddToolstripSplitButton(ByVal MnuGrp As ctrlMenuGrp, ByVal B As ToolStrip, ByVal Id As Integer, ByVal AId As Integer) As Boolean
         Dim DataRw As DataRow() = rsxml.Tables("Buttons").Select("Id=" & Id)
         If DataRw.Count > 0 Then
-            If DataRw(0)("Visible") = True Then
+            If Not IsDBNull(DataRw(0)("Visible")) AndAlso DataRw(0)("Visible") = True Then
                 Dim NewB As New ToolStripSplitButton
                 NewB.Image = GetImage(DataRw(0)("Image"))
                 NewB.Name = "Bt_" & DataRw(0)("Item")
@@ -228,7 +228,7 @@ Public Class frmSubmenu
                     For i As Integer = 0 To AllocRw.Count - 1
                         DataRw = rsxml.Tables("Buttons").Select("Id=" & AllocRw(i)("CmdId"))
                         If DataRw.Count > 0 Then
-                            If DataRw(0)("Visible") = True Then
+                            If Not IsDBNull(DataRw(0)("Visible")) AndAlso DataRw(0)("Visible") = True Then
                                 Dim itm As New ToolStripMenuItem
                                 itm.Image = GetImage(DataRw(0)("Image"))
                                 itm.Name = "Bt_" & DataRw(0)("Item")
