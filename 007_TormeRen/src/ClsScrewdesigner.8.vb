@@ -231,6 +231,9 @@ ErrorHandler:
 
         On Error GoTo ErrorHandler
         PunkteHolen()
+        If P1 Is Nothing Or P2 Is Nothing Then
+            Exit Sub
+        End If
         ' Klemmlänge gets only the distance in the XY plane, taken from the rounded points.
         Klemmlänge.Text = Abstand(P1, P2)
         ' The length label is only rewritten when not in edit mode. This sub writes the prefix
@@ -276,8 +279,10 @@ ErrorHandler:
                     Exit Sub
                 End If
             Catch ex
-                ' A failed pick only shows this box. Execution then falls through to the rounding.
+                ' A failed pick shows this box and leaves the sub with both points zeroed.
                 MsgBox("PunkteHolen", vbCritical + vbSystemModal)
+                ReDim P1(2), P2(2)
+                Exit Sub
             End Try
             ' Coordinates are rounded to 4 decimals, for example 12.345678 becomes 12.3457, so the
             ' clamping length is built from these values.
