@@ -57,7 +57,7 @@ Module Common
         Dim res As Point3d = pucs
         Dim DxfBoundary As BricscadDb.AcadEntity = Nothing
         Dim DxfSel As BricscadApp.AcadSelectionSet = Nothing
-        Dim PointId As DBPoint
+        Dim PointId As DBPoint = Nothing
         DrawBoundaryCom = Nothing
         AcInit()
         Acad.Visible = True
@@ -95,6 +95,7 @@ Module Common
                     DrawBoundaryCom = DxfBoundary
                     Delete(PointId)
                 Else
+                    Delete(PointId)
                     Return Nothing
                 End If
             Else
@@ -102,6 +103,10 @@ Module Common
 
             Return DrawBoundaryCom
         Catch ex As Exception
+            Try
+                If Not PointId Is Nothing Then Delete(PointId)
+            Catch ex2 As Exception
+            End Try
             Return DrawBoundaryCom
         Finally
             If Not DxfSel Is Nothing Then DxfSel.Delete()
@@ -196,6 +201,7 @@ Module Common
         Dim XmlRS As New DataSet
         XmlRS.ReadXml(XmlCmd)
         Dim args As ArrayList
+        Dim Ok As Boolean = True
         Try
             For i As Integer = 0 To XmlRS.Tables(0).Rows.Count - 1
                 Dim Idf As String = XmlRS.Tables(0).Rows(i).Item("Id")
@@ -230,7 +236,8 @@ Module Common
                         If Not Doc2.IsReadOnly Then
                             Doc2.Database.SaveAs(Doc2.Name, True, DwgVersion.AC1015, Doc2.Database.SecurityParameters)
                         Else
-                            Return False
+                            Ok = False
+                            Exit For
                         End If
                     End If
                 Else
@@ -238,12 +245,12 @@ Module Common
                 End If
             Next
         Catch ex As Exception
-            Return False
+            Ok = False
         End Try
         Try
             If System.IO.File.Exists(XmlCmd) = True Then
                 System.IO.File.Delete(XmlCmd)
-                Return True
+                Return Ok
             End If
         Catch ex As Exception
         End Try
@@ -982,6 +989,7 @@ Module Common
         Acad = GetObject(, "BricscadApp.AcadApplication")
         AcDoc = Acad.ActiveDocument
         Dim SSet As BricscadApp.AcadSelectionSet = AcDoc.SelectionSets.Add("LayObj" & Now.ToString)
+        SSet.Delete()
         Dim SetObj As BricscadDb.AcadEntity
         SSet = CType(AcDoc.PickfirstSelectionSet, BricscadApp.AcadSelectionSet)
         If (SSet.Count > 0) Then
@@ -1015,6 +1023,7 @@ Module Common
             ArrObj.GetBoundingBox(Geom, avpL)
 
             Geom = doc.Utility.TranslateCoordinates(Geom, BricscadDb.AcCoordinateSystem.acWorld, BricscadDb.AcCoordinateSystem.acUCS, 0)
+            avpL = doc.Utility.TranslateCoordinates(avpL, BricscadDb.AcCoordinateSystem.acWorld, BricscadDb.AcCoordinateSystem.acUCS, 0)
 
             Dim rad1 As Double = (avpL(0) - Geom(0)) / 2
             Dim rad2 As Double = (avpL(1) - Geom(1)) / 2
@@ -1042,8 +1051,9 @@ Module Common
         Dim Bric As BricscadDb.AcadBlockReference = Nothing
         Dim RefnB As String = ""
         Dim AcadE As BricscadDb.AcadEntity = Nothing
+        Dim SketSet As BricscadApp.AcadSelectionSet = Nothing
         Try
-            Dim SketSet As BricscadApp.AcadSelectionSet = doc.SelectionSets.Add("Pos" & Hex(Format(Now, "yyMMddHHmmss")).ToString)
+            SketSet = doc.SelectionSets.Add("Pos" & Hex(Format(Now, "yyMMddHHmmss")).ToString)
             SketSet.Clear()
 
             'Filter on block references
@@ -1063,6 +1073,8 @@ Module Common
             Next
 
         Catch ex As Exception
+        Finally
+            If Not SketSet Is Nothing Then SketSet.Delete()
         End Try
     End Sub
 
@@ -1143,23 +1155,23 @@ Module Common
                         xmlrow = xmlRS.Tables.Item("TableOfMBA_PosAttribute").Rows(myCount)
                         If InStr(xmlrow("Referenz"), ObjectID) > 0 Then
                             CheckFound = True
-                            myArr(1) = xmlrow("ZusatzText")
-                            myArr(0) = xmlrow("PositionsNummer")
-                            myArr(2) = xmlrow("Bezeichnung")
-                            myArr(3) = xmlrow("BezLang")
-                            myArr(4) = xmlrow("Material")
-                            myArr(5) = xmlrow("Stück")
-                            myArr(6) = xmlrow("Länge")
-                            myArr(7) = xmlrow("WinkelLinks")
-                            myArr(8) = xmlrow("WinkelRechts")
-                            myArr(9) = xmlrow("Gewicht")
-                            myArr(10) = xmlrow("Oberfläche")
-                            myArr(11) = xmlrow("Bemerkung")
-                            myArr(12) = xmlrow("Hauptposition")
-                            myArr(13) = xmlrow("Breite")
-                            myArr(14) = xmlrow("Höhe")
-                            myArr(15) = xmlrow("Tiefe")
-                            myArr(16) = xmlrow("ImportInStückliste")
+                            myArr(1) = DbStr(xmlrow("ZusatzText"))
+                            myArr(0) = DbStr(xmlrow("PositionsNummer"))
+                            myArr(2) = DbStr(xmlrow("Bezeichnung"))
+                            myArr(3) = DbStr(xmlrow("BezLang"))
+                            myArr(4) = DbStr(xmlrow("Material"))
+                            myArr(5) = DbStr(xmlrow("Stück"))
+                            myArr(6) = DbStr(xmlrow("Länge"))
+                            myArr(7) = DbStr(xmlrow("WinkelLinks"))
+                            myArr(8) = DbStr(xmlrow("WinkelRechts"))
+                            myArr(9) = DbStr(xmlrow("Gewicht"))
+                            myArr(10) = DbStr(xmlrow("Oberfläche"))
+                            myArr(11) = DbStr(xmlrow("Bemerkung"))
+                            myArr(12) = DbStr(xmlrow("Hauptposition"))
+                            myArr(13) = DbStr(xmlrow("Breite"))
+                            myArr(14) = DbStr(xmlrow("Höhe"))
+                            myArr(15) = DbStr(xmlrow("Tiefe"))
+                            myArr(16) = DbStr(xmlrow("ImportInStückliste"))
                             Return myArr
                         Else
                             myCount = myCount + 1
@@ -1174,6 +1186,11 @@ Module Common
             Return myArr2
         End If
         Return myArr2
+    End Function
+
+    Private Function DbStr(ByVal Value As Object) As String
+        If IsDBNull(Value) Then Return ""
+        Return CStr(Value)
     End Function
 
     Private Function GetXmlRecordset(Optional ByRef XmlFile As String = "") As DataSet
@@ -1255,7 +1272,7 @@ Start1:
             Dim myTs As ToolStrip = CType(C, ToolStrip)
             SaveKey(myTs.Name, "Top", myTs.Top.ToString)
             SaveKey(myTs.Name, "Left", myTs.Left.ToString)
-            If myTs.Parent.Parent.GetType Is GetType(System.Windows.Forms.ToolStripContainer) Then
+            If TypeOf myTs.Parent.Parent Is System.Windows.Forms.ToolStripContainer Then
                 Dim myTsC As ToolStripContainer = CType(myTs.Parent.Parent, ToolStripContainer)
                 If myTs.Parent Is myTsC.LeftToolStripPanel Then
                     SaveKey(myTs.Name, "Panel", "Left")
@@ -1270,7 +1287,7 @@ Start1:
 
         ElseIf TypeOf C Is TreeView And Not ExclArr.Contains(32) Then
             Dim myTv As TreeView = CType(C, TreeView)
-            If Not myTv.SelectedNode Is Nothing Then SaveKey(myTv.Name, "Tag", myTv.SelectedNode.Tag.ToString)
+            If Not myTv.SelectedNode Is Nothing AndAlso Not myTv.SelectedNode.Tag Is Nothing Then SaveKey(myTv.Name, "Tag", myTv.SelectedNode.Tag.ToString)
         ElseIf TypeOf C Is ComboBox And Not ExclArr.Contains(16) Then
             Dim myCombo As ComboBox = CType(C, ComboBox)
             SaveKey(myCombo.Name, "Index", myCombo.SelectedIndex.ToString)
@@ -1399,7 +1416,7 @@ Start1:
                 If DistV <> "" Then
                     Dim Dist As Integer = Convert.ToInt16(DistV)
                     If mySc.Orientation = Orientation.Vertical And mySc.FixedPanel = FixedPanel.Panel2 Then
-                        mySc.SplitterDistance = mySc.Width - Dist
+                        mySc.SplitterDistance = Dist
                     Else
                         mySc.SplitterDistance = Dist
                     End If
@@ -1449,7 +1466,9 @@ Start1:
                 If myTv.Nodes.Count > 0 Then
                     Dim Tg As String = ReadKey(myTv.Name, "Tag")
                     Try
-                        If Tg <> "" Then myTv.SelectedNode.Tag = Tg
+                        Dim TgNode As TreeNode = Nothing
+                        If Tg <> "" Then TgNode = FindNodeByTag(myTv.Nodes, Tg)
+                        If Not TgNode Is Nothing Then myTv.SelectedNode = TgNode
                     Catch ex As Exception
                     End Try
                 End If
@@ -1626,6 +1645,15 @@ Start1:
 
 #End Region
 
+    Private Function FindNodeByTag(ByVal Nodes As TreeNodeCollection, ByVal Tg As String) As TreeNode
+        For Each Nd As TreeNode In Nodes
+            If Not Nd.Tag Is Nothing AndAlso Nd.Tag.ToString = Tg Then Return Nd
+            Dim Found As TreeNode = FindNodeByTag(Nd.Nodes, Tg)
+            If Not Found Is Nothing Then Return Found
+        Next
+        Return Nothing
+    End Function
+
     Public Function CreateUKey(ByVal Adds As String) As String
         Dim Numstr As String
         If Adds.Length < 5 Then Adds = Adds & "XXXXX"
@@ -1647,7 +1675,7 @@ Start1:
     End Function
 
     Public Function AutoNumChar(ByVal num As String) As String
-        If num.Length = 0 Then num = "1" & num
+        If num.Length = 0 Then Return "1"
         Try
             Dim laststr As String = Mid(num, 1, num.Length - 1)
             If Mid(num, num.Length) = "9" Then
