@@ -90,6 +90,7 @@ Public Class LayoutStatus
                 FrmReset()
             End If
         Else
+            Timer1.Stop()
             Frm.Close()
         End If
     End Sub
