@@ -29,7 +29,7 @@ Partial Public Class DragObjectUcs
 
 	Protected Overrides Function Update() As Boolean
 		CType(Me.Entity, Polyline).TransformBy(mScaleMatrix)
-
+		Return True
 	End Function
 
 	''' <summary>
@@ -90,6 +90,7 @@ Partial Public Class StretchBlk
 			' A scale rejected with a Teigha exception is dropped, and the block keeps its
 			' previous scale factors.
 			CType(Me.Entity, BlockReference).ScaleFactors = mScalefactor
+			Return True
 		Catch ex As Teigha.Runtime.Exception
 			System.Threading.Thread.Sleep(200)
 		End Try
