@@ -50,6 +50,7 @@ Public Class MBACAD
       id = basCADComDotNET.GetEntity(txProfileLeft)
     Catch ex As System.Exception
       MsgBox(txNoObject, vbSystemModal, txGlazeProg)
+      Return Nothing
     End Try
     Dim mdi As Bricscad.ApplicationServices.Document = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
     If mdi Is Nothing Then
@@ -103,6 +104,7 @@ Public Class MBACAD
       id = basCADComDotNET.GetEntity(txProfileRight)
     Catch ex As System.Exception
       MsgBox(txNoObject, vbSystemModal, txGlazeProg)
+      Return Nothing
     End Try
     Dim mdi As Bricscad.ApplicationServices.Document = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
     If mdi Is Nothing Then
