@@ -276,8 +276,8 @@ Partial Module TelvovanProfil
             Dim MaxPt(2) As Double
             StartPt(0) = Coords(0)
             StartPt(1) = Coords(1)
-            EndPt(0) = Coords(Coords.Length - 1)
-            EndPt(1) = Coords(Coords.Length - 2)
+            EndPt(0) = Coords(Coords.Length - 2)
+            EndPt(1) = Coords(Coords.Length - 1)
             ' Margin around the baseline ends, for example PH = 100 gives 140.
             Dim Offs As Double = PH + 40
             If StartPt(0) < EndPt(0) Then
@@ -351,7 +351,7 @@ Partial Module TelvovanProfil
                 Dim Inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
                 ' Only letters, digits and underscores of TY reach the command line.
                 Dim SafeTY As String = System.Text.RegularExpressions.Regex.Replace(TY, "[^A-Za-z0-9_]", "")
-                MyDoc.SendCommand("(setq TY " & SafeTY & ")" & vbCr)
+                MyDoc.SendCommand("(setq TY """ & SafeTY & """)" & vbCr)
                 MyDoc.SendCommand("(setq PB " & PB.ToString(Inv) & ")" & vbCr)
                 MyDoc.SendCommand("(setq PH " & PH.ToString(Inv) & ")" & vbCr)
                 MyDoc.SendCommand("(setq TS " & TS.ToString(Inv) & ")" & vbCr)
