@@ -16,13 +16,17 @@ Partial Module TelvovanProfil
 
         AcadInit()
         MyDoc = AcDoc
+        Dim PickStyle As Object = Nothing
+        Dim CmdEcho As Object = Nothing
+        Dim ssetObj2 As BricscadApp.AcadSelectionSet = Nothing
 
 
         Try
 
 
             ' preparo variabili di sistema.
-            Dim PickStyle As Integer = MyDoc.GetVariable("PICKSTYLE")
+            PickStyle = MyDoc.GetVariable("PICKSTYLE")
+            CmdEcho = MyDoc.GetVariable("CMDECHO")
 
             ' Suppresses echo of the FILLET command sent later with SendCommand.
             MyDoc.SetVariable("CMDECHO", 0)
@@ -88,7 +92,6 @@ Partial Module TelvovanProfil
             MyDoc.Utility.GetEntity(MBAsheet, CBpick, txSelectSheet)
 
             ' creo il gruppo di selezione
-            Dim ssetObj2 As BricscadApp.AcadSelectionSet
             ' The minutes-and-seconds suffix gives each run a new selection set name.
             ssetObj2 = MyDoc.SelectionSets.Add("grpsel2" & Format(Now, "mmss"))
 
@@ -245,7 +248,7 @@ Partial Module TelvovanProfil
             ' XData and found again after FILLET by that tag.
             If Common.xCAD = "acad" Then
                 APolX = Offset(MBAsheet, OffSet2P, Nothing)
-                NomeLinePos = "_FILLET _R " & OffsetR2.ToString & " _P (handent """ & APolX.Handle & """)" & vbCr
+                NomeLinePos = "_FILLET _R " & OffsetR2.ToString(System.Globalization.CultureInfo.InvariantCulture) & " _P (handent """ & APolX.Handle & """)" & vbCr
                 MyDoc.SendCommand(NomeLinePos)
             Else
 
@@ -267,7 +270,7 @@ Partial Module TelvovanProfil
 
                 mOffsetPline.SetXData(mArray, mValue)
 
-                NomeLinePos = "_FILLET _R " & OffsetR2.ToString & " _P " & "(handent " & """" & mOffsetPline.Handle & Chr(34) & ")" & vbCr
+                NomeLinePos = "_FILLET _R " & OffsetR2.ToString(System.Globalization.CultureInfo.InvariantCulture) & " _P " & "(handent " & """" & mOffsetPline.Handle & Chr(34) & ")" & vbCr
 
 
 
@@ -325,6 +328,8 @@ Partial Module TelvovanProfil
                     End Try
 
                 Next xx
+
+                ssetObj10.Delete()
 
 
             End If
@@ -577,6 +582,10 @@ Partial Module TelvovanProfil
         Catch ex As Exception
             ' Unparsable attributes, a missing point or line, and CAD errors all end here.
             MsgBox("telvovan_sheet2: " & Err.Description, MsgBoxStyle.SystemModal)
+        Finally
+            If ssetObj2 IsNot Nothing Then ssetObj2.Delete()
+            If PickStyle IsNot Nothing Then MyDoc.SetVariable("PICKSTYLE", PickStyle)
+            If CmdEcho IsNot Nothing Then MyDoc.SetVariable("CMDECHO", CmdEcho)
         End Try
     End Sub
 
