@@ -73,7 +73,7 @@ Partial Module TelvovanProfil
                 If a < Matd And xs > ptv0x And a <> 0 Then Px = 1
                 a = ye - ptv0y
                 If a < 0 Then a = a * -1
-                If a < Matd And xs > ptv0x And a <> 0 Then Px = 1
+                If a < Matd And xe > ptv0x And a <> 0 Then Px = 1
 
             End If
 
