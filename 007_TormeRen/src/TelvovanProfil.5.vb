@@ -99,6 +99,7 @@ Partial Module TelvovanProfil
                     BrPt2(3) = PtList2(3)
                     UpDownOK = True
                 Else
+                    UpDownOK = False
                     BrPt2(0) = BrPt(PtListPos)
                     BrPt2(1) = BrPt(PtListPos + 1)
                     BrPt2(2) = BrPt1(PtListPos)
