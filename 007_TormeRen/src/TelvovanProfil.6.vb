@@ -53,7 +53,7 @@ Partial Module TelvovanProfil
         ' command line parses them under any locale. The command answers the prompts in this
         ' order: name, insertion point, X scale, Y scale, rotation.
         S = Replace(Round(Scale, 4).ToString, ",", ".")
-        YS = Replace(Round(YScale, 4).ToString, ",", ".")
+        YS = Replace(Round(If(YScale = 0, Scale, YScale), 4).ToString, ",", ".")
         A = Replace(Round(Ang, 4).ToString, ",", ".")
 
         '====================================================
@@ -75,7 +75,7 @@ Partial Module TelvovanProfil
         If SelObject.ObjectName = "AcDbBlockReference" Or _
          SelObject.ObjectName = "AcDbBlockInsert" Then
             NewBlock = SelObject
-            If NewBlock.Name = BlkName Then
+            If NewBlock.Name = BlkName OrElse NewBlock.Name = System.IO.Path.GetFileNameWithoutExtension(BlkName) Then
                 Return NewBlock
             End If
         End If
