@@ -360,17 +360,19 @@ ByVal FLI As Double, ByVal FRE As Double, ByVal ATT1 As Integer, ByVal ATT2 As I
         ' connects to .NET automation client   
         Try
 
-            ' On failure the same attach is tried once more and the application is made visible. A
-            ' second failure is swallowed, leaving Acad and AcDoc as they were.
+            ' On failure the application is started and made visible. A second failure leaves no
+            ' application and no document, which the callers check for.
             Acad = CType(GetObject(, "BricscadApp.AcadApplication"), AcadApplication)
             AcDoc = Acad.ActiveDocument
         Catch ex As Exception
             Try
 
-                Acad = CType(GetObject(, "BricscadApp.AcadApplication"), AcadApplication)
+                Acad = CType(CreateObject("BricscadApp.AcadApplication"), AcadApplication)
                 AcDoc = Acad.ActiveDocument
                 Acad.Visible = True
             Catch ex2 As Exception
+                Acad = Nothing
+                AcDoc = Nothing
             End Try
         End Try
 
