@@ -183,8 +183,9 @@ Partial Module TelvovanProfil
                 line2.Delete()
                 ' A single hit (3 values) is padded to two points: same x, with the second y taken
                 ' from the other line's hit.
-                If ZXY4.Length = 3 Then ReDim Preserve ZXY4(5) : ZXY4(3) = ZXY4(0) : ZXY4(4) = ZXY5(4) : ZXY4(5) = 0
-                If ZXY5.Length = 3 Then ReDim Preserve ZXY5(5) : ZXY5(3) = ZXY5(0) : ZXY5(4) = ZXY4(4) : ZXY5(5) = 0
+                Dim Single4 As Boolean = (ZXY4.Length = 3)
+                If ZXY4.Length = 3 Then ReDim Preserve ZXY4(5) : ZXY4(3) = ZXY4(0) : ZXY4(4) = If(ZXY5.Length = 3, ZXY5(1), ZXY5(4)) : ZXY4(5) = 0
+                If ZXY5.Length = 3 Then ReDim Preserve ZXY5(5) : ZXY5(3) = ZXY5(0) : ZXY5(4) = If(Single4, ZXY4(1), ZXY4(4)) : ZXY5(5) = 0
                 ' ZXY holds the upper-left, upper-right, lower-left and lower-right corners as x,y
                 ' pairs.
                 If ZXY4(1) > ZXY4(4) Then
