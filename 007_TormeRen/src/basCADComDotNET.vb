@@ -456,7 +456,7 @@ Module basCADComDotNET
             ' Old text is carried over only for tags found among the erased references; new tags
             ' get the definition's default text.
             If attTexts IsNot Nothing AndAlso attTexts.ContainsKey(attDef.Tag) Then
-                attRef.TextString = attTexts(attDef.Tag.ToUpper())
+                attRef.TextString = attTexts(attDef.Tag)
             End If
 
             br.AttributeCollection.AppendAttribute(attRef)
@@ -645,7 +645,7 @@ Module basCADComDotNET
                     End If
 
                     If PlValues.ContainsKey("LinetypeScale") Then
-                        Plo.LinetypeScale = CLng(PlValues("LinetypeScale"))
+                        Plo.LinetypeScale = CDbl(PlValues("LinetypeScale"))
                     End If
 
                     If PlValues.ContainsKey("Material") Then
@@ -1007,6 +1007,9 @@ Module basCADComDotNET
             Dim newpt As Point3d = StretchBlock(blkid)
             ' Only the reference is erased; the definition stays for the next call.
             DeleteBlockRefFromID(blkid)
+
+            ' StretchBlock gives the origin on cancel; it is passed on unconverted.
+            If newpt = Point3d.Origin Then Return Nothing
 
             Dim pt As Point3d = TranslatePoint3DToUCS(newpt)
 
@@ -1595,7 +1598,7 @@ Module basCADComDotNET
                         ' laenge 10, winkel 0, kx -π/2 and a centre of (0,-10).
                         laenge = Math.Sqrt(tcoord.Coordinate(0) ^ 2 + tcoord.Coordinate(1) ^ 2)
                         hoehe = tcoord.Coordinate(1)
-                        winkel = Math.Asin(tcoord.Coordinate(1) / (laenge))
+                        winkel = If(laenge = 0, 0, Math.Asin(tcoord.Coordinate(1) / (laenge)))
 
                         x = 0
                         y = 0
@@ -3535,9 +3538,9 @@ Module basCADComDotNET
                 pat = New FullSubentityPath(ids, sei)
 
                 If Not UnHighlight Then
-                    ent.Highlight(pat, True)
+                    entnew.Highlight(pat, True)
                 Else
-                    ent.Unhighlight(pat, True)
+                    entnew.Unhighlight(pat, True)
                 End If
 
                 tr.Commit()
