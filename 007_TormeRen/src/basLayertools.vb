@@ -303,7 +303,7 @@ Module basLayertools
                                 Dim ltt As LinetypeTable
                                 ltt = tr.GetObject(db.LinetypeTableId, OpenMode.ForRead)
                                 If ltt.Has(Value) Then
-                                    lyr.UpgradeOpen()
+                                    If Not lyr.IsWriteEnabled Then lyr.UpgradeOpen()
                                     lyr.LinetypeObjectId = ltt(Value)
                                 End If
 
