@@ -67,7 +67,9 @@ Partial Public Class clsFrame
 
         ' The subkey is created when missing before the first write. The category, defaulted or
         ' not, is written back so the next load reads it.
-        If Not (Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Frame") Is Nothing) Then
+        Dim frameKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Frame")
+        If Not (frameKey Is Nothing) Then
+            frameKey.Close()
             set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\Category", Category)
         Else
             create_Sub_Key(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame")
