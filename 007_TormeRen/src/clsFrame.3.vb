@@ -166,8 +166,10 @@ Partial Public Class clsFrame
       If SpiraldrahtLIB.DialogResult = Windows.Forms.DialogResult.OK Then
          txtTrans1.Text = SpiraldrahtLIB.txtTrans1
          txtTrans2.Text = SpiraldrahtLIB.txtTrans2
+         SpiraldrahtLIB.Dispose()
          Return True
       Else
+         SpiraldrahtLIB.Dispose()
          Return False
       End If
    End Function
@@ -325,10 +327,12 @@ Partial Public Class clsFrame
          End If
       End If
 
-      ' ToInt16 takes only whole-number text; the count of middle members is one less than the
-      ' divisions.
-      HL = System.Convert.ToInt16(txtTeilungH.Text) - 1
-      VL = System.Convert.ToInt16(txtTeilungV.Text) - 1
+      ' The division count is rounded to a whole number; the count of middle members is one less
+      ' than the divisions.
+      Dim dTeilH, dTeilV As Double
+      If Not Double.TryParse(txtTeilungH.Text, dTeilH) OrElse Not Double.TryParse(txtTeilungV.Text, dTeilV) Then Return 0
+      HL = System.Convert.ToInt16(dTeilH) - 1
+      VL = System.Convert.ToInt16(dTeilV) - 1
       FSum = 0
 
       ' Minimum width is the inner members plus both outer profiles, e.g. 3 horizontal divisions
@@ -381,8 +385,8 @@ Partial Public Class clsFrame
       ' now with non-empty text. Example: 2000 / 2 gives 1000 per field.
       If txtHoehe.Text = "" Then txtHoehe.Text = "2000"
       If txtTeilungV.Text = "" Then txtTeilungV.Text = "2"
-      lHoehe = System.Convert.ToDouble(txtHoehe.Text)
-      lTeilung = System.Convert.ToDouble(txtTeilungV.Text)
+      If Not Double.TryParse(txtHoehe.Text, lHoehe) Then Exit Sub
+      If Not Double.TryParse(txtTeilungV.Text, lTeilung) Then Exit Sub
       lMass = lHoehe / lTeilung
       txtMassV.Text = lMass.ToString
    End Sub
@@ -408,8 +412,8 @@ Partial Public Class clsFrame
       Dim lTeilung As Double
       If txtHoehe.Text = "" Then txtHoehe.Text = "2000"
       If txtTeilungV.Text = "" Then txtTeilungV.Text = "2"
-      lHoehe = System.Convert.ToDouble(txtHoehe.Text)
-      lTeilung = System.Convert.ToDouble(txtTeilungV.Text)
+      If Not Double.TryParse(txtHoehe.Text, lHoehe) Then Exit Sub
+      If Not Double.TryParse(txtTeilungV.Text, lTeilung) Then Exit Sub
       lMass = lHoehe / lTeilung
       txtMassV.Text = lMass.ToString
    End Sub
@@ -424,8 +428,8 @@ Partial Public Class clsFrame
       ' Same default handling for width, e.g. 1000 / 2 gives 500.
       If txtBreite.Text = "" Then txtBreite.Text = "1000"
       If txtTeilungH.Text = "" Then txtTeilungH.Text = "2"
-      lBreite = System.Convert.ToDouble(txtBreite.Text)
-      lTeilung = System.Convert.ToDouble(txtTeilungH.Text)
+      If Not Double.TryParse(txtBreite.Text, lBreite) Then Exit Sub
+      If Not Double.TryParse(txtTeilungH.Text, lTeilung) Then Exit Sub
       lMass = lBreite / lTeilung
       txtMassH.Text = lMass.ToString
    End Sub
@@ -448,8 +452,8 @@ Partial Public Class clsFrame
       Dim lTeilung As Double
       If txtBreite.Text = "" Then txtBreite.Text = "1000"
       If txtTeilungH.Text = "" Then txtTeilungH.Text = "2"
-      lBreite = System.Convert.ToDouble(txtBreite.Text)
-      lTeilung = System.Convert.ToDouble(txtTeilungH.Text)
+      If Not Double.TryParse(txtBreite.Text, lBreite) Then Exit Sub
+      If Not Double.TryParse(txtTeilungH.Text, lTeilung) Then Exit Sub
       lMass = lBreite / lTeilung
       txtMassH.Text = lMass.ToString
    End Sub
