@@ -600,7 +600,9 @@ Partial Public Class clsFrame
         ng = "AntFrame.scr"
         File1 = TempPfad & ng
         If System.IO.File.Exists(File1) Then System.IO.File.Delete(File1)
+        Dim pickSet As Boolean = False
         ws = New System.IO.StreamWriter(File1)
+        Try
 
         ws.Write(";Script created by CALDATEC-MBA Frame - Copyright 2014 CALDATEC AG CH-1000 Musterstadt")
         ws.WriteLine()
@@ -661,6 +663,7 @@ Partial Public Class clsFrame
 
         If Direct Then
             picksize = AcDoc.GetVariable("PICKBOX")
+            pickSet = True
             AcDoc.SetVariable("PICKBOX", 1)
         End If
 
@@ -1363,13 +1366,15 @@ Partial Public Class clsFrame
         ws.Write("(setvar ""PICKBOX"" pbo)")
         ws.WriteLine()
 
-        ' The saved PICKBOX value is restored only on this path. It was set to 1 for the direct
-        ' commands.
-        If Direct Then AcDoc.SetVariable("PICKBOX", 0 + picksize)
+        Finally
+        ' The saved PICKBOX value is restored here, also when an earlier step fails. It was set
+        ' to 1 for the direct commands.
+        If pickSet Then AcDoc.SetVariable("PICKBOX", 0 + picksize)
 
         Try
             ws.Close()
         Catch ex As System.Exception
+        End Try
         End Try
 
         ' The XML is written after the script is closed, from the record set filled here.
