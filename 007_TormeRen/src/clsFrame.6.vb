@@ -201,8 +201,15 @@ Partial Public Class clsFrame
                 End If
             Next
             s1.Delete()
+            s1 = Nothing
         Catch ex As Exception
-
+            MsgBox(Err.Description, MsgBoxStyle.SystemModal)
+            If Not s1 Is Nothing Then
+                Try
+                    s1.Delete()
+                Catch ex2 As Exception
+                End Try
+            End If
         Finally
             cev.AddDocumentHandlers()
         End Try
@@ -382,6 +389,7 @@ Partial Public Class clsFrame
         If RsXml.Tables.Count = 0 Then
             RsXml.Tables.Add(New System.Data.DataTable("Frame"))
         End If
+        If RsXml.Tables("Frame").Columns.Contains("ID") Then Exit Sub
         RsXml.Tables("Frame").Columns.Add(New System.Data.DataColumn("ID", GetType(System.Int32)))
         RsXml.Tables("Frame").Columns.Add(New System.Data.DataColumn("Supplier", GetType(System.Int32)))
         RsXml.Tables("Frame").Columns.Add(New System.Data.DataColumn("System", GetType(System.Int32)))
