@@ -218,12 +218,16 @@ Partial Public Class clsFrame
         ' Clearing first stops rows from the previous file from mixing with the new one.
         RsXml.Clear()
         If Exists(sFile) Then
-            RsXml.ReadXml(sFile)
-            ' ReloadXml must run before the fill calls, because it sets Category and SubCategory,
-            ' which they take.
-            ReloadXml()
-            Fill_Category(Category)
-            Fill_SubCategory(Category, SubCategory)
+            Try
+                RsXml.ReadXml(sFile)
+                ' ReloadXml must run before the fill calls, because it sets Category and SubCategory,
+                ' which they take.
+                ReloadXml()
+                Fill_Category(Category)
+                Fill_SubCategory(Category, SubCategory)
+            Catch ex As System.Exception
+                RsXml.Clear()
+            End Try
         End If
     End Sub
 
