@@ -56,12 +56,20 @@ Partial Public Class clsFrame
     ''' <summary>
     ''' OpenIcon from user32 restores a minimized window given its window handle.
     ''' </summary>
-    Public Declare Function OpenIcon Lib "user32" (ByVal hwnd As Long) As Long
+    Public Shared Function OpenIcon(ByVal hwnd As Long) As Long
+        Return NativeOpenIcon(New IntPtr(hwnd))
+    End Function
+
+    Private Declare Function NativeOpenIcon Lib "user32" Alias "OpenIcon" (ByVal hwnd As IntPtr) As Integer
 
     ''' <summary>
     ''' SetForegroundWindow from user32 brings the window with the given handle to the front.
     ''' </summary>
-    Public Declare Function SetForegroundWindow Lib "user32" (ByVal hwnd As Long) As Long
+    Public Shared Function SetForegroundWindow(ByVal hwnd As Long) As Long
+        Return NativeSetForegroundWindow(New IntPtr(hwnd))
+    End Function
+
+    Private Declare Function NativeSetForegroundWindow Lib "user32" Alias "SetForegroundWindow" (ByVal hwnd As IntPtr) As Integer
 
     ''' <summary>
     ''' Raising this event when no handler is attached does nothing.
