@@ -32,7 +32,7 @@ Partial Public Class clsGlazing
 
             ' The path is written back to the registry only when the file exists.
             If System.IO.File.Exists(dbGlazePath) Then
-                If Not Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Glaze") Is Nothing Then     'register database path
+                If GlazeKeyExists() Then     'register database path
                     set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Glaze\xmlpath", dbGlazePath)
                 Else
                     create_Sub_Key(RegistryRoot.CurrentUser, "Software\CALDATEC\Glaze")
@@ -102,7 +102,7 @@ Partial Public Class clsGlazing
         Dim a_str_txtRechtsB As String
         Dim a_str_txtHoeheC As String
 
-        If Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Glaze") Is Nothing Then _
+        If Not GlazeKeyExists() Then _
         create_Sub_Key(RegistryRoot.CurrentUser, "Software\CALDATEC\Glaze")
 
         'get category
@@ -514,12 +514,12 @@ Partial Public Class clsGlazing
 
     Private Sub fill_GlasObject()
         ' GPL counts layers from the opposite end to the form: its pane 1 is nmrInnen2 and its
-        ' pane 3 is nmrInnen1, and the gaps are swapped the same way.
+        ' pane 3 is nmrAussen, and the gaps are swapped the same way.
         GPL.GlasDicke1 = CDbl(nmrInnen2.Value)     '= GlasDicke3   right side
         GPL.LuftZwischenRaum1 = CDbl(nmrLZR2.Value)
-        GPL.GlasDicke2 = CDbl(nmrAussen.Value)
+        GPL.GlasDicke2 = CDbl(nmrInnen1.Value)
         GPL.LuftZwischenRaum2 = CDbl(nmrLZR1.Value)
-        GPL.GlasDicke3 = CDbl(nmrInnen1.Value)     '= GlasDicke1   left side
+        GPL.GlasDicke3 = CDbl(nmrAussen.Value)     '= GlasDicke1   left side
 
         GPL.EinstandLinks = Val(txtprofLinksA.Text)
         GPL.EinstandRechts = Val(txtprofrechtsB.Text)
@@ -594,6 +594,12 @@ Partial Public Class clsGlazing
         objID = basCADComDotNET.DrawLWPolyline(SplWD, True, Layer)
 
         DrawRectangPoint3D = objID
+    End Function
+
+    Private Function GlazeKeyExists() As Boolean
+        Using glazeKey As RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Glaze")
+            Return Not glazeKey Is Nothing
+        End Using
     End Function
 
 
