@@ -21,6 +21,7 @@ Partial Public Class clsGlazing
         Dim RectOffset As Object
 
         Dim GLTemp As Integer
+        Dim GLZeit As String = Format(Now, "yyMMddHHmmss")
 
         Dim BMeter As Long = 0
 
@@ -248,8 +249,8 @@ Partial Public Class clsGlazing
 
                 cbdGLDic.Add("MAT", "GL_CONT")
                 ' NAME is "GL", the counter, "_" and a yyMMddHHmmss timestamp. The group created
-                ' at the end uses the same pattern with a second call to Now.
-                cbdGLDic.Add("NAME", "GL" & GLTemp & "_" & Format(Now, "yyMMddHHmmss").ToString())
+                ' at the end uses the same name.
+                cbdGLDic.Add("NAME", "GL" & GLTemp & "_" & GLZeit)
                 ' THICK is the sum of all five thicknesses.
                 cbdGLDic.Add("THICK", summe_GL.ToString())
                 cbdGLDic.Add("PRF", CType(cmbGlasSelection.SelectedItem, String))
@@ -348,8 +349,8 @@ Partial Public Class clsGlazing
 
         End If
 
-        ' Both ends are pushed outward along the line by GL; GR only decides whether this block
-        ' runs. With θ = 0 and GL = 10, the base (0,0)-(100,0) becomes (-10,0)-(110,0).
+        ' The start is pushed outward along the line by GL and the end by GR. With θ = 0 and
+        ' GL = GR = 10, the base (0,0)-(100,0) becomes (-10,0)-(110,0).
         If GL > 0 Or GR > 0 Then
 
             'Bestimmen der Vektoradresse
@@ -377,8 +378,8 @@ Partial Public Class clsGlazing
             DimP1BdDE(1) = DimP1BdDE(1) - sel_Abstand_y
             DimP1BdDE(2) = 0
 
-            DimP2BdDE(0) = DimP2BdDE(0) + sel_Abstand_x
-            DimP2BdDE(1) = DimP2BdDE(1) + sel_Abstand_y
+            DimP2BdDE(0) = DimP2BdDE(0) + GR * Math.Cos(AbstSel_M2)
+            DimP2BdDE(1) = DimP2BdDE(1) + GR * Math.Sin(AbstSel_M2)
             DimP2BdDE(2) = 0
 
         End If
@@ -567,7 +568,7 @@ Partial Public Class clsGlazing
 
         If GL_Lf > 2 Then
 
-            If GL_Lf <> 0 Then
+            If DrHM2 > 0 Then
 
                 DrLinksPl(0) = MPk2(0)
                 DrLinksPl(1) = MPk2(1)
@@ -640,6 +641,7 @@ Partial Public Class clsGlazing
 
         ' nächste schraffur
 
+        If DrHM2 > 0 Then
         objEckpunkte(0) = MFl1Kr(0)
         objEckpunkte(1) = MFl1Kr(1)
         objEckpunkte(2) = 0
@@ -663,6 +665,7 @@ Partial Public Class clsGlazing
         Next
 
         basCADComDotNET.Delete(RotRectHatch2)
+        End If
 
         ' nächste schraffur
 
@@ -702,7 +705,7 @@ Partial Public Class clsGlazing
 
         GLEinfDBObj.Add(MPkt)
 
-        basCADComDotNET.CreateGroup("GL" & GLTemp & "_" & Format(Now, "yyMMddHHmmss").ToString(), GLEinfDBObj)
+        basCADComDotNET.CreateGroup("GL" & GLTemp & "_" & GLZeit, GLEinfDBObj)
 
         Return GLEinfDBObj
 
