@@ -261,7 +261,7 @@ fehler:
         bksw1 = Trigo.RadToDeg(viewTwist)
 
         BKSWinkel = bksw1
-        If Not BKSWinkel >= 265 And BKSWinkel <= 275 Or Not BKSWinkel >= 355 And BKSWinkel <= 360 Or Not BKSWinkel >= 0 And BKSWinkel <= 5 Or Not BKSWinkel >= 85 And BKSWinkel <= 95 Or Not BKSWinkel >= 175 And BKSWinkel <= 185 Then
+        If Not ((BKSWinkel >= 265 And BKSWinkel <= 275) Or (BKSWinkel >= 355 And BKSWinkel <= 360) Or (BKSWinkel >= 0 And BKSWinkel <= 5) Or (BKSWinkel >= 85 And BKSWinkel <= 95) Or (BKSWinkel >= 175 And BKSWinkel <= 185)) Then
             bksw = False
         End If
         ' The stored angle is 360 minus the view twist, rounded to 4 decimals and turned back into
@@ -399,7 +399,7 @@ fehler:
         viewTwist = Bricscad.ApplicationServices.Application.GetSystemVariable("VIEWTWIST")
         bksw1 = Trigo.RadToDeg(viewTwist)
         BKSWinkel = bksw1
-        If Not BKSWinkel >= 265 And BKSWinkel <= 275 Or Not BKSWinkel >= 355 And BKSWinkel <= 360 Or Not BKSWinkel >= 0 And BKSWinkel <= 5 Or Not BKSWinkel >= 85 And BKSWinkel <= 95 Or Not BKSWinkel >= 175 And BKSWinkel <= 185 Then
+        If Not ((BKSWinkel >= 265 And BKSWinkel <= 275) Or (BKSWinkel >= 355 And BKSWinkel <= 360) Or (BKSWinkel >= 0 And BKSWinkel <= 5) Or (BKSWinkel >= 85 And BKSWinkel <= 95) Or (BKSWinkel >= 175 And BKSWinkel <= 185)) Then
             bksw = False
         End If
         BKSWinkel = 360 - bksw1
