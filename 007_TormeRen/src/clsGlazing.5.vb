@@ -64,11 +64,11 @@ Partial Public Class clsGlazing
         ' VIEWTWIST is read in radians and turned into degrees so that the angle ranges below can
         ' be written in degrees. bksw is only ever set to False here and never set back to True in
         ' this method.
-        If Not BKSWinkel >= 265 And BKSWinkel <= 275 Or _
-       Not BKSWinkel >= 355 And BKSWinkel <= 360 Or _
-       Not BKSWinkel >= 0 And BKSWinkel <= 5 Or _
-       Not BKSWinkel >= 85 And BKSWinkel <= 95 Or _
-       Not BKSWinkel >= 175 And BKSWinkel <= 185 Then
+        If Not ((BKSWinkel >= 265 And BKSWinkel <= 275) Or _
+       (BKSWinkel >= 355 And BKSWinkel <= 360) Or _
+       (BKSWinkel >= 0 And BKSWinkel <= 5) Or _
+       (BKSWinkel >= 85 And BKSWinkel <= 95) Or _
+       (BKSWinkel >= 175 And BKSWinkel <= 185)) Then
             bksw = False
         End If
         'BKS 360 abkappen
@@ -322,8 +322,8 @@ L0:
         Dim rowNew As Data.DataRow
         Dim rows() As Data.DataRow
         ' Single quotes are doubled so that a name containing ' keeps the filter valid. Because
-        ' the filter uses LIKE, a '*' or '%' in the name acts as a wildcard.
-        rows = DsGlazing.Tables("GLS_Eigen").Select("Bez like '" & GlazeSelection.Replace("'", "''") & "'")
+        ' the filter compares with '=', characters such as '*' or '%' are matched literally.
+        rows = DsGlazing.Tables("GLS_Eigen").Select("Bez = '" & GlazeSelection.Replace("'", "''") & "'")
         If rows.Count > 0 Then
             MsgBox(txAlreadyExist, MsgBoxStyle.SystemModal, txGlazeProg)
             Return False
