@@ -80,6 +80,7 @@ Partial Public Class clsGlazing
         Try
             InitializeComponent()
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
