@@ -23,6 +23,8 @@ Public Class clsHideObjects
     For Each anyEntity In objObjects
     Next
 
+    objObjects.Delete()
+
   End Sub
 
 End Class
