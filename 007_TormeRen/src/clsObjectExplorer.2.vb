@@ -131,9 +131,11 @@ Partial Public Class clsObjectExplorer
                 ProgressBar1.Value = ProgressBar1.Maximum
                 ThreadWorking = False
                 FirstLoad = False
-                ' This needs Modelspace to have at least one child after the expand. If it has
-                ' none, Item(0) throws and the Catch below clears the whole tree.
-                TreeViewObjects.SelectedNode = NodeModelspace.Nodes.Item(0)
+                ' Modelspace may have no children after the expand, so the first child is only
+                ' selected when one exists.
+                If NodeModelspace.Nodes.Count > 0 Then
+                    TreeViewObjects.SelectedNode = NodeModelspace.Nodes.Item(0)
+                End If
                 ProgressBar1.Value = 0
 
             Catch ex As Exception
@@ -142,6 +144,7 @@ Partial Public Class clsObjectExplorer
                 TreeViewObjects.Nodes.Clear()
                 ThreadWorking = False
                 ProgressBar1.Value = 0
+                MsgBox(Err.Description, MsgBoxStyle.SystemModal)
             Finally
                 ' This runs in Finally so the tree repaints again even when loading failed.
                 ' Without it the control would stay frozen after an error.
@@ -263,7 +266,7 @@ Partial Public Class clsObjectExplorer
         Dim dr() As DataRow 'Datarow array to hold the result
         ' Single quotes are doubled so the path cannot break the quoting of the Select filter.
         ' Only the first matching row is used, and 0 is returned when none matches.
-        dr = clsDbTools.dsFiles.Tables(0).Select("Location like '" & Replace(FilePath, "'", "''") & "'")
+        dr = clsDbTools.dsFiles.Tables(0).Select("Location = '" & Replace(FilePath, "'", "''") & "'")
         If dr.Count > 0 Then
             Return dr(0)("Id")
         End If
@@ -352,16 +355,17 @@ Partial Public Class clsObjectExplorer
             frm.dsDocuments = clsDbTools.dsDocuments
             frm.dsOptions = clsDbTools.dsPluginData
 
-            ' A form shown with ShowDialog is not disposed when it closes, so it is disposed here.
-            ' The list is refilled afterwards to show the new note.
+            ' A form shown with ShowDialog is not disposed when it closes, so it is disposed in
+            ' Finally. The list is refilled afterwards to show the new note.
             frm.ShowDialog()
-            frm.Dispose()
 
 
             FillList2()
 
         Catch ex As Exception
-
+            MsgBox(Err.Description, MsgBoxStyle.SystemModal)
+        Finally
+            frm.Dispose()
         End Try
 
 
@@ -516,7 +520,7 @@ Partial Public Class clsObjectExplorer
                 End If
             Loop
         Catch ex As Exception
-
+            MsgBox(Err.Description, MsgBoxStyle.SystemModal)
         End Try
     End Sub
 
