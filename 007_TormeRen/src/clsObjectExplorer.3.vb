@@ -37,7 +37,7 @@ Partial Public Class clsObjectExplorer
                         ' Node.Tag must hold the entity handle as a hexadecimal string.
                         ' FillListviewProperties passes the same string to HandleToObject, so both
                         ' paths resolve the same object.
-                        Dim handleint64 As Int64 = Convert.ToInt32(tt, 16)
+                        Dim handleint64 As Int64 = Convert.ToInt64(tt, 16)
                         Dim nodehandle As New Teigha.DatabaseServices.Handle(handleint64)
                         Dim OID = MyDbase.GetObjectId(False, nodehandle, 0)
                         Dim MySelObj As Teigha.DatabaseServices.Entity
@@ -96,7 +96,7 @@ Partial Public Class clsObjectExplorer
                                 ' cannot be set to empty here.
                                 If Not arslt = "" Then
                                     For Each objId As ObjectId In bref.AttributeCollection
-                                        Dim attref As Teigha.DatabaseServices.AttributeReference = TryCast((MT.GetObject(objId, OpenMode.ForWrite, False)), Teigha.DatabaseServices.AttributeReference)
+                                        Dim attref As Teigha.DatabaseServices.AttributeReference = TryCast((MT.GetObject(objId, OpenMode.ForRead, False)), Teigha.DatabaseServices.AttributeReference)
                                         ' The tag comparison ignores case, and every attribute
                                         ' with a matching tag receives the new value.
                                         If attref.Tag().ToUpper = FindName.ToUpper Then
@@ -170,7 +170,7 @@ Partial Public Class clsObjectExplorer
         ' in Greyone.
         selNode.BackColor = Color.LightBlue
         If My.Computer.Keyboard.ShiftKeyDown Then
-            If Not Me.Greyone Is Nothing Then   '' shift means select all between
+            If Not Me.Greyone Is Nothing AndAlso Me.Greyone.Count > 0 AndAlso Not selNode.Parent Is Nothing Then   '' shift means select all between
                 Dim lscur As TreeNode = Me.Greyone(Me.Greyone.Count - 1) ''last selected treenode
                 Dim elt As TreeNode = selNode.Parent
                 For i As Integer = 0 To elt.Nodes.Count - 1
@@ -454,6 +454,9 @@ Partial Public Class clsObjectExplorer
                     End If
                 End If
             Catch ex As System.Exception
+                Me.ListViewProperties.Items.Clear()
+                Me.ToolStripMenuItemAttrib.Visible = False
+                Me.ToolStripMenuItemIdent.Visible = False
             End Try
         End If
     End Sub
