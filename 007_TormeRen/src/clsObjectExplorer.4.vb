@@ -51,17 +51,22 @@ Partial Public Class clsObjectExplorer
                         ProgressBar1.Maximum = BlkCount
                         ProgressBar1.Step = 1
                         ProgressBar1.Value = 0
-                        'Get All Groups
-                        GetGroups(Node)
-                        ' On stop, the selection set is deleted before leaving, so it does not
-                        ' stay in the document.
-                        If StopLoad = True Then
-                            ProgressBar1.Value = 0
-                            objSSet.Delete()
-                            Exit Sub
-                        End If
                         Dim x As Integer = 0
-                        x = GetContent(Node, objSSet)
+                        Try
+                            'Get All Groups
+                            GetGroups(Node)
+                            ' On stop, the selection set is deleted before leaving, so it does not
+                            ' stay in the document.
+                            If StopLoad = True Then
+                                ProgressBar1.Value = 0
+                                objSSet.Delete()
+                                Exit Sub
+                            End If
+                            x = GetContent(Node, objSSet)
+                        Catch
+                            objSSet.Delete()
+                            Throw
+                        End Try
                         ' TotalBlocks is never reset here. It adds up with the block counts
                         ' GetGroups already added.
                         TotalBlocks = TotalBlocks + x
