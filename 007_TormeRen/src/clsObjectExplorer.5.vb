@@ -19,6 +19,7 @@ Partial Public Class clsObjectExplorer
     Inherits System.Windows.Forms.UserControl
 
 #Region "Vars"
+    Private RemoveParents As New Hashtable
 #End Region
 
     Private Sub ToolStripButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton1.Click, ToolStripMenuItemShow.Click
@@ -120,7 +121,9 @@ Partial Public Class clsObjectExplorer
                     Dim Ent As TreeNode = RemoveList.Item(i)
                     If Ent.ImageIndex > 0 Then
                         Try
-                            TreeViewObjects.Nodes(0).Nodes(0).Nodes.Add(Ent)
+                            Dim OldParent As TreeNode = CType(RemoveParents(Ent), TreeNode)
+                            If OldParent Is Nothing Then OldParent = TreeViewObjects.Nodes(0).Nodes(0)
+                            OldParent.Nodes.Add(Ent)
                         Catch ex As Exception
 
                         End Try
@@ -130,6 +133,7 @@ Partial Public Class clsObjectExplorer
                 ' back in order.
                 TreeViewObjects.Sort()
                 RemoveList.Clear()
+                RemoveParents.Clear()
             End If
             Try
                 ' Type filter: keeps only nodes whose image index equals ImageId. It runs first on
@@ -253,6 +257,7 @@ Partial Public Class clsObjectExplorer
                 If RemoveList.Count > 0 Then
                     For i As Integer = 0 To RemoveList.Count - 1
                         Dim t As TreeNode = RemoveList.Item(i)
+                        If t.Parent IsNot Nothing Then RemoveParents(t) = t.Parent
                         t.Remove()
                     Next
                 End If
