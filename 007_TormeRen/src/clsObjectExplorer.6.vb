@@ -40,6 +40,8 @@ Partial Public Class clsObjectExplorer
 
                     Dim yHeight As Double = 1
 
+                    RealPos = New Double(2) {}
+
                     'Global Pos Values needed Test if inside a definition
                     Dim x1Node As TreeNode = xNode.Parent
 
@@ -154,7 +156,7 @@ Partial Public Class clsObjectExplorer
 
         ToolStripComboBoxSearch.Items.Clear()
 
-        Dim TextFilter As String = ""
+        Dim TextFilter As String = ";"
 
         Try
 
@@ -201,7 +203,7 @@ Partial Public Class clsObjectExplorer
 
             For Each sn1 As TreeNode In TreeViewObjects.Nodes(0).Nodes(0).Nodes
 
-                If TextFilter.Contains(sn1.Tag) Then
+                If TextFilter.Contains(";" & sn1.Tag & ";") Then
 
                     If Not FastSearchNodes.Contains(sn1) Then
 
@@ -213,7 +215,7 @@ Partial Public Class clsObjectExplorer
 
                 For Each sn2 As TreeNode In sn1.Nodes
 
-                    If TextFilter.Contains(sn2.Tag) Then
+                    If TextFilter.Contains(";" & sn2.Tag & ";") Then
 
                         If Not FastSearchNodes.Contains(sn2) Then
 
@@ -225,7 +227,7 @@ Partial Public Class clsObjectExplorer
 
                     For Each sn3 As TreeNode In sn2.Nodes
 
-                        If TextFilter.Contains(sn3.Tag) Then
+                        If TextFilter.Contains(";" & sn3.Tag & ";") Then
 
                             If Not FastSearchNodes.Contains(sn3) Then
 
@@ -237,7 +239,7 @@ Partial Public Class clsObjectExplorer
 
                         For Each sn4 As TreeNode In sn3.Nodes
 
-                            If TextFilter.Contains(sn4.Tag) Then
+                            If TextFilter.Contains(";" & sn4.Tag & ";") Then
 
                                 If Not FastSearchNodes.Contains(sn4) Then
 
@@ -250,7 +252,7 @@ Partial Public Class clsObjectExplorer
 
                             For Each sn5 As TreeNode In sn4.Nodes
 
-                                If TextFilter.Contains(sn5.Tag) Then
+                                If TextFilter.Contains(";" & sn5.Tag & ";") Then
 
                                     If Not FastSearchNodes.Contains(sn5) Then
 
@@ -363,6 +365,8 @@ Partial Public Class clsObjectExplorer
                 End If
 
             End If
+
+            SelSet.Delete()
 
         Catch ex As Exception
 
@@ -509,6 +513,8 @@ Partial Public Class clsObjectExplorer
 
                 Next
 
+                Greyone.Clear()
+
             End If
 
         Catch ex As Exception
@@ -541,6 +547,12 @@ Partial Public Class clsObjectExplorer
                 frmFilterDialog.TextBox1.Text = RemoveText
 
                 frmFilterDialog.Show()
+
+            Else
+
+                frmFilterDialog.Dispose()
+
+                frmFilterDialog = Nothing
 
             End If
 
