@@ -188,6 +188,7 @@ Partial Public Class clsProfileDesigner
                             myGraphics.DrawImage(myimage, rDestination, rSource, GraphicsUnit.Pixel)
                             ImageListTreeview.Images.Add(myimageC)
                             myGraphics.Dispose()
+                            Bitmap.Dispose()
                             Debug.Print("ImgG" & i.ToString & " " & Format(Now, "mm:ss:fff"))
 
                             ' Index 0 holds the empty image added first, so row i's thumbnail sits
@@ -211,6 +212,8 @@ Partial Public Class clsProfileDesigner
             End If
 
         Catch ex As Exception
+
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
 
         Finally
 
