@@ -124,6 +124,9 @@ Partial Public Class clsProfileDesigner
         Cursor = Cursors.Default
     End Sub
 
+    Private m_hDragIcon As IntPtr = IntPtr.Zero
+    Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
+
     Private Sub TreeViewProfile_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TreeViewProfile.MouseDown
 
         Dim myBitmap As Bitmap
@@ -159,7 +162,10 @@ Partial Public Class clsProfileDesigner
                                 mHicon = myBitmap.GetHicon
                                 myCursor = New Cursor(mHicon)
                                 Cursor = myCursor
+                                If m_hDragIcon <> IntPtr.Zero Then DestroyIcon(m_hDragIcon)
+                                m_hDragIcon = mHicon
                                 gPath.Dispose()
+                                myBitmap.Dispose()
                             Else
                                 Cursor = Cursors.Hand
                             End If
@@ -488,8 +494,7 @@ Partial Public Class clsProfileDesigner
         If Trigo.RadToDeg(BlRef.Rotation) = 270 And l_yScale = 1 Then
             l_rotate = 90
             l_yScale = -1
-        End If
-        If Trigo.RadToDeg(BlRef.Rotation) = 270 And l_yScale = -1 Then
+        ElseIf Trigo.RadToDeg(BlRef.Rotation) = 270 And l_yScale = -1 Then
             l_rotate = 90
             l_yScale = 1
         End If
@@ -497,8 +502,7 @@ Partial Public Class clsProfileDesigner
         If Trigo.RadToDeg(BlRef.Rotation) = 180 And l_xScale = 1 Then
             l_rotate = 0
             l_xScale = -1
-        End If
-        If Trigo.RadToDeg(BlRef.Rotation) = 180 And l_xScale = -1 Then
+        ElseIf Trigo.RadToDeg(BlRef.Rotation) = 180 And l_xScale = -1 Then
             l_rotate = 0
             l_xScale = 1
         End If
@@ -554,16 +558,18 @@ Partial Public Class clsProfileDesigner
 
             Dim collection As BricscadApp.AcadSelectionSet = AcDoc.SelectionSets.Add(TimeOfDay & "Pf")
 
-            ' Takes the most recent selection, and only its first item is used.
-            collection.Select(BricscadDb.AcSelect.acSelectionSetPrevious)
+            Try
+                ' Takes the most recent selection, and only its first item is used.
+                collection.Select(BricscadDb.AcSelect.acSelectionSetPrevious)
 
-            If collection.Count > 0 Then
-                BlRef = collection.Item(0)
-            Else
-                Exit Sub
-            End If
-
-            collection.Delete()
+                If collection.Count > 0 Then
+                    BlRef = collection.Item(0)
+                Else
+                    Exit Sub
+                End If
+            Finally
+                collection.Delete()
+            End Try
             ' Only a block reference carries the scale and rotation read by GetOrientationIndex.
             ' Any other object type ends the call.
             If Not BlRef.ObjectName = "AcDbBlockReference" Then
@@ -581,11 +587,9 @@ Partial Public Class clsProfileDesigner
             ' in ProfileStart: Profile, Param22, Param21, Param5, Param4, Param11, Param10,
             ' Param12, orientation, 1, Param1, three zeros, Param14 to Param18. The closing vbCr
             ' submits the expression.
-            cmmd = "(C:MBP_PROFIL2 """ & LispText(Profile) & """ """ & LispText(Param22) & """ """ & LispText(Param21) & """ " & Param5 & " " & Param4 & " " & Param11 & " " & Param10 & " " & Param12 & " " & OrientationIndex.ToString & " 1 """ & LispText(Param1) & """ 0 0 0 " & Param14 & " " & Param15 & " " & Param16 & " " & Param17 & " " & Param18 & ")" & vbCr
-            ' Doubles are concatenated with the current culture, so 12.5 can come out as 12,5.
-            ' Every comma becomes a point here, and that includes commas inside the string
-            ' arguments.
-            cmmd = cmmd.Replace(",", ".")
+            cmmd = "(C:MBP_PROFIL2 """ & LispText(Profile) & """ """ & LispText(Param22) & """ """ & LispText(Param21) & """ " & LispNum(Param5) & " " & LispNum(Param4) & " " & LispNum(Param11) & " " & LispNum(Param10) & " " & LispNum(Param12) & " " & OrientationIndex.ToString & " 1 """ & LispText(Param1) & """ 0 0 0 " & LispNum(Param14) & " " & LispNum(Param15) & " " & LispNum(Param16) & " " & LispNum(Param17) & " " & LispNum(Param18) & ")" & vbCr
+            ' Doubles are converted with the current culture, so 12.5 can come out as 12,5.
+            ' LispNum turns those commas into points; the string arguments keep their commas.
             AcDoc.SendCommand(cmmd)
 
         Catch ex As Exception
@@ -593,6 +597,10 @@ Partial Public Class clsProfileDesigner
         End Try
 
     End Sub
+
+    Private Function LispNum(ByVal value As Object) As String
+        Return Convert.ToString(value).Replace(",", ".")
+    End Function
 
     Private Function LispText(ByVal value As String) As String
         If value Is Nothing Then Return ""
