@@ -11,6 +11,7 @@ Partial Public Class clsProfileDesigner
       Dim Dwgnam As String = ""
 
       Call AutoCADini()
+      If AcDoc Is Nothing Then Exit Sub
       Call AcadActivate()
 
       Try
@@ -19,7 +20,7 @@ Partial Public Class clsProfileDesigner
       Catch ex As Exception
          ' If the pick fails with nothing picked, the routine ends without a message.
          If PrevObjID Is Nothing Then Exit Sub
-         MsgBox(txNoBlockSelected, 16 & 4096)
+         MsgBox(txNoBlockSelected, MsgBoxStyle.Critical Or MsgBoxStyle.SystemModal)
       End Try
 
 
@@ -145,6 +146,7 @@ Partial Public Class clsProfileDesigner
          BWstream.Close()
 
          Call AutoCADini()
+         If AcDoc Is Nothing Then Exit Sub
          Call AcadActivate()
 
          ' The layer name is "Param1_Param2". A Param1 shorter than two characters becomes "AL",
@@ -314,10 +316,12 @@ Partial Public Class clsProfileDesigner
       'get the running Bricscad application and its active document
       Try
          Acad = CType(GetObject(, "BricscadApp.AcadApplication"), AcadApplication)
-         ' If this fails, Acad and AcDoc keep their previous values. Callers continue after the
+         ' If this fails, Acad and AcDoc are cleared. Callers stop after the
          ' message.
          AcDoc = Acad.ActiveDocument
       Catch ex As Exception
+         Acad = Nothing
+         AcDoc = Nothing
          MsgBox(Err.Description, MsgBoxStyle.SystemModal)
       End Try
 
@@ -496,13 +500,13 @@ Partial Public Class clsProfileDesigner
 
 
       'Remove all Controls out of the Tabpage of the drawing preview
-      For i = 0 To TabPage3.Controls.Count - 1
+      For i = TabPage3.Controls.Count - 1 To 0 Step -1
          ctl0 = TabPage3.Controls.Item(i)
          TabPage3.Controls.Remove(ctl0)
       Next
 
       'Remove all Controls out of the Tabpage of the walz Values
-      For i = 0 To TabPage4.Controls.Count - 1
+      For i = TabPage4.Controls.Count - 1 To 0 Step -1
          ctl1 = TabPage4.Controls.Item(i)
          TabPage4.Controls.Remove(ctl1)
       Next
