@@ -182,6 +182,9 @@ Partial Public Class clsProfileDesigner
 
 
             Catch ex As System.Exception
+                ButtonDraw.Enabled = False
+                TextBoxDim.Text = ""
+                TextBoxDim.BackColor = System.Drawing.Color.Red
             End Try
         End If
 
