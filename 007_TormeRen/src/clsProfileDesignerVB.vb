@@ -17,7 +17,7 @@ Partial Public Class clsProfileDesigner
 
         ' The ParamNr in the filter must match both the ParamN column read and the target column.
         ' If the three drift apart, a code is translated with another parameter's table.
-        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=1 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param1") & "'")
+        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=1 AND ParamValue='" & (m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param1") & "").Replace("'", "''") & "'")
 
         ' Only the first matching row is used, so duplicate (ParamNr, ParamValue) rows resolve to
         ' whichever one Select returns first. For example, raw Param1 "A" with a row ParamNr=1,
@@ -34,7 +34,7 @@ Partial Public Class clsProfileDesigner
 
         dataRows = Nothing
 
-        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=2 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param2") & "'")
+        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=2 AND ParamValue='" & (m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param2") & "").Replace("'", "''") & "'")
 
         If dataRows.Length > 0 Then
             m_str_Parameters(a_int_Index, 2) = dataRows(0).Item("SubValue") & ""
@@ -44,7 +44,7 @@ Partial Public Class clsProfileDesigner
 
         dataRows = Nothing
 
-        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=3 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param3") & "'")
+        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=3 AND ParamValue='" & (m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param3") & "").Replace("'", "''") & "'")
 
         If dataRows.Length > 0 Then
             m_str_Parameters(a_int_Index, 3) = dataRows(0).Item("SubValue") & ""
@@ -54,7 +54,7 @@ Partial Public Class clsProfileDesigner
 
         dataRows = Nothing
 
-        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=4 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param4") & "'")
+        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=4 AND ParamValue='" & (m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param4") & "").Replace("'", "''") & "'")
 
         If dataRows.Length > 0 Then
             m_str_Parameters(a_int_Index, 4) = dataRows(0).Item("SubValue") & ""
@@ -64,7 +64,7 @@ Partial Public Class clsProfileDesigner
 
         dataRows = Nothing
 
-        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=5 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param5") & "'")
+        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=5 AND ParamValue='" & (m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param5") & "").Replace("'", "''") & "'")
 
         If dataRows.Length > 0 Then
             m_str_Parameters(a_int_Index, 5) = dataRows(0).Item("SubValue") & ""
@@ -74,7 +74,7 @@ Partial Public Class clsProfileDesigner
 
         dataRows = Nothing
 
-        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=6 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param6") & "'")
+        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=6 AND ParamValue='" & (m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param6") & "").Replace("'", "''") & "'")
 
         If dataRows.Length > 0 Then
             m_str_Parameters(a_int_Index, 6) = dataRows(0).Item("SubValue") & ""
@@ -84,7 +84,7 @@ Partial Public Class clsProfileDesigner
 
         dataRows = Nothing
 
-        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=7 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param7") & "'")
+        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=7 AND ParamValue='" & (m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param7") & "").Replace("'", "''") & "'")
 
         If dataRows.Length > 0 Then
             m_str_Parameters(a_int_Index, 7) = dataRows(0).Item("SubValue") & ""
@@ -94,7 +94,7 @@ Partial Public Class clsProfileDesigner
 
         dataRows = Nothing
 
-        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=8 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param8") & "'")
+        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=8 AND ParamValue='" & (m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param8") & "").Replace("'", "''") & "'")
 
         If dataRows.Length > 0 Then
             m_str_Parameters(a_int_Index, 8) = dataRows(0).Item("SubValue") & ""
@@ -104,7 +104,7 @@ Partial Public Class clsProfileDesigner
 
         dataRows = Nothing
 
-        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=9 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param9") & "'")
+        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=9 AND ParamValue='" & (m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param9") & "").Replace("'", "''") & "'")
 
         If dataRows.Length > 0 Then
             m_str_Parameters(a_int_Index, 9) = dataRows(0).Item("SubValue") & ""
@@ -114,7 +114,7 @@ Partial Public Class clsProfileDesigner
 
         dataRows = Nothing
 
-        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=10 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param10") & "'")
+        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=10 AND ParamValue='" & (m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param10") & "").Replace("'", "''") & "'")
 
         If dataRows.Length > 0 Then
             m_str_Parameters(a_int_Index, 10) = dataRows(0).Item("SubValue") & ""
@@ -124,7 +124,7 @@ Partial Public Class clsProfileDesigner
 
         dataRows = Nothing
 
-        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=11 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param11") & "'")
+        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=11 AND ParamValue='" & (m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param11") & "").Replace("'", "''") & "'")
 
         If dataRows.Length > 0 Then
             m_str_Parameters(a_int_Index, 11) = dataRows(0).Item("SubValue") & ""
@@ -134,7 +134,7 @@ Partial Public Class clsProfileDesigner
 
         dataRows = Nothing
 
-        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=12 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param12") & "'")
+        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=12 AND ParamValue='" & (m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param12") & "").Replace("'", "''") & "'")
 
         If dataRows.Length > 0 Then
             m_str_Parameters(a_int_Index, 12) = dataRows(0).Item("SubValue") & ""
@@ -144,7 +144,7 @@ Partial Public Class clsProfileDesigner
 
         dataRows = Nothing
 
-        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=13 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param13") & "'")
+        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=13 AND ParamValue='" & (m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param13") & "").Replace("'", "''") & "'")
 
         If dataRows.Length > 0 Then
             m_str_Parameters(a_int_Index, 13) = dataRows(0).Item("SubValue") & ""
@@ -154,7 +154,7 @@ Partial Public Class clsProfileDesigner
 
         dataRows = Nothing
 
-        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=14 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param14") & "'")
+        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=14 AND ParamValue='" & (m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param14") & "").Replace("'", "''") & "'")
 
         If dataRows.Length > 0 Then
             m_str_Parameters(a_int_Index, 14) = dataRows(0).Item("SubValue") & ""
@@ -164,7 +164,7 @@ Partial Public Class clsProfileDesigner
 
         dataRows = Nothing
 
-        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=15 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param15") & "'")
+        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=15 AND ParamValue='" & (m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param15") & "").Replace("'", "''") & "'")
 
         If dataRows.Length > 0 Then
             m_str_Parameters(a_int_Index, 15) = dataRows(0).Item("SubValue") & ""
@@ -174,7 +174,7 @@ Partial Public Class clsProfileDesigner
 
         dataRows = Nothing
 
-        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=16 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param16") & "'")
+        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=16 AND ParamValue='" & (m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param16") & "").Replace("'", "''") & "'")
 
         If dataRows.Length > 0 Then
             m_str_Parameters(a_int_Index, 16) = dataRows(0).Item("SubValue") & ""
@@ -184,7 +184,7 @@ Partial Public Class clsProfileDesigner
 
         dataRows = Nothing
 
-        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=17 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param17") & "'")
+        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=17 AND ParamValue='" & (m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param17") & "").Replace("'", "''") & "'")
 
         If dataRows.Length > 0 Then
             m_str_Parameters(a_int_Index, 17) = dataRows(0).Item("SubValue") & ""
@@ -194,7 +194,7 @@ Partial Public Class clsProfileDesigner
 
         dataRows = Nothing
 
-        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=18 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param18") & "'")
+        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=18 AND ParamValue='" & (m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param18") & "").Replace("'", "''") & "'")
 
         If dataRows.Length > 0 Then
             m_str_Parameters(a_int_Index, 18) = dataRows(0).Item("SubValue") & ""
@@ -204,7 +204,7 @@ Partial Public Class clsProfileDesigner
 
         dataRows = Nothing
 
-        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=19 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param19") & "'")
+        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=19 AND ParamValue='" & (m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param19") & "").Replace("'", "''") & "'")
 
         If dataRows.Length > 0 Then
             m_str_Parameters(a_int_Index, 19) = dataRows(0).Item("SubValue") & ""
@@ -214,7 +214,7 @@ Partial Public Class clsProfileDesigner
 
         dataRows = Nothing
 
-        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=20 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param20") & "'")
+        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=20 AND ParamValue='" & (m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param20") & "").Replace("'", "''") & "'")
 
         If dataRows.Length > 0 Then
             m_str_Parameters(a_int_Index, 20) = dataRows(0).Item("SubValue") & ""
@@ -224,7 +224,7 @@ Partial Public Class clsProfileDesigner
 
         dataRows = Nothing
 
-        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=21 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param21") & "'")
+        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=21 AND ParamValue='" & (m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param21") & "").Replace("'", "''") & "'")
 
         If dataRows.Length > 0 Then
             m_str_Parameters(a_int_Index, 21) = dataRows(0).Item("SubValue") & ""
@@ -234,7 +234,7 @@ Partial Public Class clsProfileDesigner
 
         dataRows = Nothing
 
-        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=22 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param22") & "'")
+        dataRows = m_dts_ParamStringTable.Tables(0).Select("ParamNr=22 AND ParamValue='" & (m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index).Item("Param22") & "").Replace("'", "''") & "'")
 
         If dataRows.Length > 0 Then
             m_str_Parameters(a_int_Index, 22) = dataRows(0).Item("SubValue") & ""
@@ -251,12 +251,12 @@ Partial Public Class clsProfileDesigner
     ''' first, which raises AfterCollapse and drops its children.
     ''' </summary>
     Private Sub TreeViewProfile_AfterExpand(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreeViewProfile.AfterExpand
-        ' This runs before LastNode is reassigned, so the group collapsed is always the previous
-        ' one and not the node now expanding.
-        If Not LastNode Is Nothing Then LastNode.Collapse()
+        ' LastNode is compared with the node now expanding, so only a previous group is
+        ' collapsed and never the node now expanding.
+        If Not LastNode Is Nothing AndAlso Not LastNode Is e.Node Then LastNode.Collapse()
         ' The Count check guards Nodes.Item(0) against an index error on a node with no children.
         If e.Node.Nodes.Count > 0 Then
-            If Not InStr(e.Node.Nodes.Item(0).Tag, "|") Then
+            If InStr(e.Node.Nodes.Item(0).Tag, "|") = 0 Then
                 ' A node counts as a drawing group only when the Tag of its first child contains
                 ' "DWG". Other expanded nodes leave LastNode unchanged, so they are not collapsed
                 ' by the next expand.
@@ -278,7 +278,7 @@ Partial Public Class clsProfileDesigner
         ' The Count check guards Nodes.Item(0) against an index error. Nodes with no children are
         ' left as they are.
         If e.Node.Nodes.Count > 0 Then
-            If Not InStr(e.Node.Nodes.Item(0).Tag, "|") Then
+            If InStr(e.Node.Nodes.Item(0).Tag, "|") = 0 Then
                 If InStr(e.Node.Nodes.Item(0).Tag, "DWG") <> 0 Then
                     e.Node.Nodes.Clear()
                 End If
