@@ -77,20 +77,20 @@ Partial Public Class clsScrewdesigner
                             laenge_max = Dr(i)("#014#48")
 
                             'Gewindelange
+                            hatSchaft = False
                             With CurrentDB.Tables(Tab_SC.Text)
                                 ' Only some tables have a #015#48 column, so it is looked for
                                 ' before being read.
                                 For iffam As Integer = 0 To .Columns.Count - 1
                                     If .Columns(iffam).ColumnName = "#015#48" Then
-                                        ' Schaft is only ever set True here, so it stays True for
-                                        ' later rows and later calls.
-                                        If Dr(i)("#015#48") > 0 Then Schaft = True
+                                        ' hatSchaft is reset for each row and only set True here.
+                                        If Dr(i)("#015#48") > 0 Then hatSchaft = True
                                     End If
                                 Next
                             End With
 
                             'Anpassen an den Schaft
-                            If Schaft = True Then
+                            If hatSchaft = True Then
                                 ' Mid(…, 2) drops the first character of the nominal size, so a
                                 ' name like M8 matches 8 in #013#48.
                                 a = "[#013#48] = " + Mid(nenncombo.Text, 2)
@@ -169,7 +169,7 @@ Err_:
             If MsgBox("Wollen Sie wirklich " & vbname & " unwiderruflich löschen?", MsgBoxStyle.YesNo, txScrewdesigner) = MsgBoxResult.Yes Then
                 ' Quotes are doubled so the name stays one literal in the Select filter. Only the
                 ' first match is deleted.
-                Dr = CurrentDB1.Tables(0).Select("Verbindungsname like '" & vbname.Replace("'", "''") & "'")
+                Dr = CurrentDB1.Tables(0).Select("Verbindungsname = '" & vbname.Replace("'", "''") & "'")
                 If Dr.Count > 0 Then
                     'Den Löschkandidaten entfernen
                     Dr(0).Delete()
@@ -179,7 +179,7 @@ Err_:
                 End If
             End If
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.SystemModal Or MsgBoxStyle.Critical, txScrewdesigner & " - verbindung_loeschen")
         End Try
     End Sub
     Public Sub Verbindung_Speichern()
@@ -197,6 +197,7 @@ Err_:
         ' Uniqueness is checked only against names in the list, which holds only rows with Check1
         ' set to True.
         verbindungsname = InputBox("Verbindungsname (Eindeutig)")
+        If verbindungsname = "" Then Exit Sub
 
         'Nachsehen ob der Verbindungsname schon vorhanden ist
         For intZaehler = 0 To ToolStripComboBox1.Items.Count - 1
