@@ -81,10 +81,8 @@ Partial Public Class clsScrewdesigner
                     ' A grade that reads as a number gets "Stahl " in front: "8.8" becomes "Stahl
                     ' 8.8". Text such as "A2" is kept as it is.
                     If Val(merke) > 0 Then merke = "Stahl " & merke
-                    ' Duplicates are found by a substring test on everything added so far. So a
-                    ' material that is contained in an earlier one, such as "Stahl 8" after "Stahl
-                    ' 8.8", is also never added.
-                    If InStr(1, txt, merke) < 1 Then MaterialKopf.Items.Add(merke)
+                    ' Duplicates are found by comparing with the items already in the list.
+                    If Not MaterialKopf.Items.Contains(merke) Then MaterialKopf.Items.Add(merke)
                     txt = txt & merke
                 Next
             Else
