@@ -152,7 +152,7 @@ Partial Public Class clsScrewdesigner
                     If Dr(0)(CShort(a)).ToString <> "" Then G(CShort(Mid(DaSc_Su1.Columns(a).ColumnName, 2, 3))) = Dr(0)(CShort(a))
                 Next
                 If G(19) = "brueniert" Then G(19) = "brüniert"
-                If .Text_S_o1.Text.IndexOf("HV") > -1 Then
+                If .Text_S_u1.Text.IndexOf("HV") > -1 Then
                     Call ScheibeHV(P1, P2, bc, 3, G)
                 Else
                     Call Scheibe(P1, P2, bc, 3, G)
@@ -218,6 +218,7 @@ Partial Public Class clsScrewdesigner
                 If G(19) = "brueniert" Then G(19) = "brüniert"
                 ' The second nut sits one further step D5 past the first. With D5 = 8 in the
                 ' example above, it is 18 from P2.
+                If .D3.Text = "D3" Then .D3.Text = "0"
                 c = PolarPoint(P2, bc, CDbl(.D3.Text) + CDbl(.D4.Text) + CDbl(.D5.Text))
                 Call Mutter_zeich(G, c, bc, 6)
             End If
