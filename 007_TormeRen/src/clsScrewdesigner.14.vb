@@ -409,10 +409,10 @@ Partial Public Class clsScrewdesigner
                     Lm.Layer = hcha.Name
                 End If
         End Select
-        ' The DIN 316 centre line prefers Matrix(41) and switches to Matrix(109) once that field
-        ' has text. The insert below tests Matrix(41) instead.
+        ' The DIN 316 centre line uses Matrix(41) when that field has text, else Matrix(109),
+        ' as the insert below does.
         If Txt1 = "DIN 316mS" Then
-            If Matrix(109).ToString = "" Then
+            If Matrix(41).ToString <> "" Then
                 L1 = AcDoc.Blocks.Item(SC.Name).AddLine(AcDoc.Utility.PolarPoint(Pt0, W + Math.PI, Matrix(41) + 3), AcDoc.Utility.PolarPoint(Pt1, W, Matrix(14) + 3))
             Else
                 L1 = AcDoc.Blocks.Item(SC.Name).AddLine(AcDoc.Utility.PolarPoint(Pt0, W + Math.PI, Matrix(109) + 3), AcDoc.Utility.PolarPoint(Pt1, W, Matrix(14) + 3))
@@ -497,7 +497,7 @@ Partial Public Class clsScrewdesigner
                 If Check1.CheckState = CheckState.Checked Then
                     AcDoc.ActiveLayer = sch
                 Else
-                    AcDoc.ActiveLayer = Layer_Empty
+                    AcDoc.ActiveLayer = schl
                 End If
                 schraube_block_dwg = Blocksource & "DIN 603 4kant.dwg"
                 SB = AcDoc.Blocks.Item(SC.Name).InsertBlock(Pt0, schraube_block_dwg, Matrix(139), Matrix(140), 1, W)
