@@ -196,7 +196,7 @@ Partial Public Class clsScrewdesigner
             Line09.Layer = AcDoclayerLine.Name
             Line10.Layer = AcDoclayerLine.Name
         End If
-        If varVollkreis < 0 Then
+        If Verd = True OrElse varVollkreis < 0 Then
             If Verd = True Then
                 Line01.Layer = FasadClayer.Name
                 Line02.Layer = FasadClayer.Name
