@@ -233,7 +233,11 @@ Partial Public Class clsScrewdesigner
 
             Case "DIN 7983 C"
 
-                AcDoc.ActiveLayer = LayH
+                If Verd Then
+                    AcDoc.ActiveLayer = LayH
+                Else
+                    AcDoc.ActiveLayer = LayS
+                End If
                 Pfad = Blocksource & "Blech DIN 7983.dwg"
 
                 BlRef = AcDoc.Blocks.Item(Bl2.Name).InsertBlock(
