@@ -152,7 +152,7 @@ Partial Public Class clsScrewdesigner
         ' This branch and the Select below are alternatives: values above 0 draw here with
         ' ptU1_pol at Matrix(6) along the axis, and "0" or empty draw below. A negative value
         ' draws neither, so Schraubenblock stays Nothing and its first later use raises an error.
-        If (Matrix(6) > 0) Then
+        If (CStr(Matrix(6)) <> "" AndAlso Matrix(6) > 0) Then
             If Matrix(6).ToString <> "" Then
                 pt1_pol = Common.AcDoc.Utility.PolarPoint(Pt1, W, Matrix(18))
                 pt2_pol = Common.AcDoc.Utility.PolarPoint(Pt1, W, Matrix(14))
