@@ -213,10 +213,9 @@ Partial Public Class clsScrewdesigner
                             ' A name that reads as a number, e.g. "8.8", becomes "Stahl 8.8". "A2"
                             ' has Val 0 and stays as it is.
                             If Val(werk) > 0 Then werk = "Stahl " & werk
-                            ' The duplicate test searches the joined earlier names, so a name
-                            ' contained in an earlier one, such as "A2" after "A2-70", is also not
-                            ' added.
-                            If InStr(1, ze, werk) < 1 Then _
+                            ' The duplicate test compares whole names already in the list, so "A2"
+                            ' after "A2-70" is still added.
+                            If Not Material_S_o1.Items.Contains(werk) Then _
                             Material_S_o1.Items.Add(werk)
                             ze = ze & werk
                         Next
@@ -302,7 +301,7 @@ Partial Public Class clsScrewdesigner
                             End If
                             werk = Mid(werk, ok1 + 2, posi)
                             If Val(werk) > 0 Then werk = "Stahl " & werk
-                            If InStr(1, ze, werk) < 1 Then _
+                            If Not Material_S_o2.Items.Contains(werk) Then _
                             Material_S_o2.Items.Add(werk)
                             ze = ze & werk
                         Next
@@ -323,15 +322,15 @@ Partial Public Class clsScrewdesigner
                                 aa = MaterialKopf.Text
                             End If
                         End If
-                        ' With no lower or head material, the value follows upper slot 1: "A…"
-                        ' gives "ohne Behandlung" and "Stahl…" gives "verzinkt-blau". Any other
-                        ' prefix leaves aa empty for the list match.
+                        ' With no lower or head material, the value follows the material of upper
+                        ' slot 1 when it starts with "A…" or "Stahl…". Any other prefix leaves aa
+                        ' empty for the list match.
                         If aa = "" Then
                             If Mid(Material_S_o1.Text, 1, 1) = "A" Then
-                                aa = "ohne Behandlung"
+                                aa = Material_S_o1.Text
                             End If
                             If Mid(Material_S_o1.Text, 1, 5) = "Stahl" Then
-                                aa = "verzinkt-blau"
+                                aa = Material_S_o1.Text
                             End If
                         End If
                         For j As Int16 = 0 To Material_S_o2.Items.Count - 1
