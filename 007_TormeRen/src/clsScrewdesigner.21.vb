@@ -217,7 +217,7 @@ On Error GoTo Err_Renamed
                     AcDoc.ActiveLayer = Layer2
                 End If
 
-                BlockSource = Blocksource & "Blech DIN 7982.dwg"
+                BlockSource = Me.Blocksource & "Blech DIN 7982.dwg"
                 ' Matrix(18) scales X and Matrix(17) scales Y of the inserted head.
                 ActSchraube = AcDoc.Blocks.Item(Blocks1.Name).InsertBlock(AcDoc.Utility.PolarPoint(Punkt, W, 0), BlockSource, Matrix(18), Matrix(17), 1, W)
         End Select
@@ -241,7 +241,7 @@ On Error GoTo Err_Renamed
                 BN = 63
         End Select
 
-        BlockSource = Blocksource & "Bohrspitze " & BN & ".dwg"
+        BlockSource = Me.Blocksource & "Bohrspitze " & BN & ".dwg"
         AcDoc.ActiveLayer = Layer0
         ' Matrix(14) − Matrix(235) from Pt1 is the same point as p6A.
         ActSpitze = AcDoc.Blocks.Item(Blocks1.Name).InsertBlock(AcDoc.Utility.PolarPoint(Pt1, W, Matrix(14) - Matrix(235)), BlockSource, 1, 1, 1, W)
