@@ -76,7 +76,7 @@ Partial Public Class clsScrewdesigner
                 ' When the lower washer's name equals an upper one, the upper washer's definition
                 ' is reused. This only works if Nr 1 ran first and stored its name in Blockname1.
                 If Blockname = Blockname1.Text Or Blockname = Blockname2.Text Then GoTo label_M
-                Blockobjekt = AcDoc.Blocks.Add(Pt2, Blockname)
+                Blockobjekt = AcDoc.Blocks.Add(Pt1, Blockname)
         End Select
 
         If SH.sOberf = "" Then
