@@ -59,18 +59,19 @@ Such:
             '-----------------Daten aus der Zeichnung holen ----------------
 
             ThisBlock = Auswahl.Item(CObj(Loop1))
-            ' Nr is not reset per block, so a block without a "Nr" attribute takes the previous
-            ' block's slot, or slot 0 if it comes first. A later block with the same Nr overwrites
+            ' Nr is reset per block, so a block without a "Nr" attribute is skipped. A later block
+            ' with the same Nr overwrites
             ' the earlier one. A value above 6 or a non-numeric value raises an error that is
             ' handled at L0.
             Attr = ThisBlock.GetAttributes
+            Nr = -1
             For I = 0 To UBound(Attr)
                 If Attr(I).TagString = "Nr" Then
                     Nr = Attr(I).TextString
                 End If
             Next I
 
-            SchraubenAr(Nr) = ThisBlock
+            If Nr >= 0 Then SchraubenAr(Nr) = ThisBlock
         Next
 
         Cursor.Current = Cursors.Default
@@ -151,12 +152,12 @@ Such:
                 ' A numeric field such as "8.8" becomes "Stahl 8.8". Only the screw and the nuts
                 ' get this prefix, not the washers.
                 If Val(Materiall) > 0 Then Materiall = "Stahl " & Materiall
-                ' Duplicates are found by substring search in the concatenation of earlier values.
-                ' A value contained in an earlier one is therefore also skipped.
-                If InStr(1, Zuweisung, Materiall) < 1 Then
+                ' Duplicates are found by search in the concatenation of earlier values.
+                ' Each value is enclosed in line feeds, so only whole values match.
+                If InStr(1, Zuweisung, vbLf & Materiall & vbLf) < 1 Then
                     MaterialKopf.Items.Add(Materiall)
                 End If
-                Zuweisung = Zuweisung & Materiall
+                Zuweisung = Zuweisung & vbLf & Materiall & vbLf
             Next
             ' Every part section calls its material, surface and size routines in this order.
             Call MaterialKopfN(True)
