@@ -63,7 +63,7 @@ Partial Public Class clsScrewdesigner
 
         End If
 
-        If q = 1 Then
+        If q Then
             MaterialAngefordert = MaterialKopf.Text
 
             GoTo Bauteil
