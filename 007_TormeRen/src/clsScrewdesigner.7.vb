@@ -61,7 +61,7 @@ Partial Public Class clsScrewdesigner
                     Case "m1"
 
                         If nenncombo_M_1.Text <> "Nennmass" Then DWish = nenncombo_M_1.Text
-                    Case "m3"
+                    Case "m2"
                         If nenncombo_M_2.Text <> "Nennmass" Then DWish = nenncombo_M_2.Text
                 End Select
             End If
