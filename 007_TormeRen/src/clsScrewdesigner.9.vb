@@ -393,7 +393,7 @@ L0:
                 If .Columns(i).ColumnName = "#235#48" Then
                     TFT = True
                     ' With Flexodouble the entered overhang is kept in TDI, because the loop below
-                    ' rewrites Ueberstand.Text for each row.
+                    ' rewrites the overhang for each row.
                     If Flexodouble Then TDI = Convert.ToDouble(Ueberstand.Text)
                 End If
             Next
@@ -408,19 +408,19 @@ L0:
                     ' DI is never assigned here, so it is 0.
                     DiffL = Dr(x)("#014#48") - Dr(x)("#235#48") - DI
                     If Flexodouble Then
-                        ' AllLoaded2 is False only while Ueberstand.Text is rewritten. The
+                        ' AllLoaded2 is False only while the overhang is recomputed. The
                         ' overhang becomes TDI minus #235#48, floored at 0, and Length is
-                        ' recomputed from that text.
+                        ' recomputed from that value.
                         AllLoaded2 = False
                         If (TDI - Dr(x)("#235#48")) > 0 Then
-                            Ueberstand.Text = TDI - Dr(x)("#235#48")
+                            DiffLength = TDI - Dr(x)("#235#48")
                         Else
-                            Ueberstand.Text = 0
+                            DiffLength = 0
                         End If
                         AllLoaded2 = True
                     End If
                 End If
-                Length = VL + Ueberstand.Text + D(1) + D(2) + D(3) + D(4) + D(5) + D(6)
+                Length = VL + DiffLength + D(1) + D(2) + D(3) + D(4) + D(5) + D(6)
                 If Length <= DiffL Then
                     SC_Nichtmetrisch = Dr(x)("#014#48")
                     Exit Function
@@ -429,10 +429,10 @@ L0:
         End If
 
         On Error GoTo Fehler
-        ' With a negative overhang, the first row in ascending order whose length does not exceed
-        ' Length is taken.
+        ' With a negative overhang, the longest row whose length does not exceed Length is
+        ' taken.
         If DiffLength < 0 Then
-            For x = 0 To Dr.Count - 1
+            For x = Dr.Count - 1 To 0 Step -1
                 If Length >= Dr(x)("#014#48") Then
                     SC_Nichtmetrisch = Dr(x)("#014#48")
                     Exit Function
@@ -584,7 +584,7 @@ SB2aNo:
 
         On Error GoTo SBC2
         If DiffLength < 0 Then
-            For x = 0 To Dr.Count - 1
+            For x = Dr.Count - 1 To 0 Step -1
                 If Length >= Dr(x)("#014#48") Then
                     SClengh = Dr(x)("#014#48")
                     Exit Function
