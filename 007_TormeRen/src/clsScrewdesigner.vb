@@ -77,8 +77,8 @@ Partial Public Class clsScrewdesigner
     Public Const Schwarz = 0
 
     ''' <summary>
-    ''' MsgTitle is filled from txScrewdesigner, which is declared further down. Instance field
-    ''' initializers run in the order they appear in the file.
+    ''' MsgTitle: txScrewdesigner is declared further down and still Nothing here, so New sets it
+    ''' again.
     ''' </summary>
     Public MsgTitle As String = txScrewdesigner
 
@@ -166,6 +166,7 @@ Partial Public Class clsScrewdesigner
     ''' constructor that uses a control has to come after that call.
     ''' </summary>
     Public Sub New()
+        MsgTitle = txScrewdesigner
         InitializeComponent()
     End Sub
 
