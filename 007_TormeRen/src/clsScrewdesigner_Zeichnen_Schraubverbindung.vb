@@ -123,9 +123,8 @@ Partial Public Class clsScrewdesigner
 
         T.sBN = Matrix(2)
         T.sD = Matrix(3)
-        ' Keeps the text from "DIN" on. Without "DIN", InStr gives 0 and Mid with start 0 raises
-        ' an error, ending in Fehler.
-        T.sDIN = Mid(T.sTxt, InStr(1, T.sTxt, "DIN"))
+        ' Keeps the text from "DIN" on. Without "DIN", the whole text is kept.
+        T.sDIN = Mid(T.sTxt, Math.Max(1, InStr(1, T.sTxt, "DIN")))
         T.sName = Schtest
 
         T.SNR = Nr
@@ -205,7 +204,7 @@ Partial Public Class clsScrewdesigner
                 Scheibe1Block = Common.AcDoc.ModelSpace.InsertBlock(Pt1, SHblock.Name, 1, 1, 1, W + Math.PI / 2, Missing.Value)
 
                 SNorm = Text_S_o1.Text
-                XData = InStr(1, SNorm, "DIN")
+                XData = Math.Max(1, InStr(1, SNorm, "DIN"))
                 SNorm = Mid(SNorm, XData)
 
                 ' The spring-washer symbol is created while LKopf is active, so it lands on that
@@ -225,7 +224,7 @@ Partial Public Class clsScrewdesigner
                 Scheibe2Block = Common.AcDoc.ModelSpace.InsertBlock(Common.AcDoc.Utility.PolarPoint(Pt1, W + Math.PI, S_offset), SHblock.Name, 1, 1, 1, W + Math.PI / 2, Missing.Value)
 
                 SNorm = Text_S_o2.Text
-                XData = InStr(1, SNorm, "DIN")
+                XData = Math.Max(1, InStr(1, SNorm, "DIN"))
                 SNorm = Mid(SNorm, XData)
 
                 Common.AcDoc.ActiveLayer = LKopf
@@ -239,7 +238,7 @@ Partial Public Class clsScrewdesigner
                 Scheibe3Block = Common.AcDoc.ModelSpace.InsertBlock(Pt2, SHblock.Name, 1, 1, 1, -Math.PI / 2 + W, Missing.Value)
 
                 SNorm = Text_S_u1.Text
-                XData = InStr(1, SNorm, "DIN")
+                XData = Math.Max(1, InStr(1, SNorm, "DIN"))
                 SNorm = Mid(SNorm, XData)
                 Common.AcDoc.ActiveLayer = LKopf
                 Select Case SNorm
@@ -250,7 +249,7 @@ Partial Public Class clsScrewdesigner
                 Scheibe4Block = Common.AcDoc.ModelSpace.InsertBlock(Common.AcDoc.Utility.PolarPoint(Pt2, W, S_offset), SHblock.Name, 1, 1, 1, -Math.PI / 2 + W, Missing.Value)
 
                 SNorm = Text_S_u2.Text
-                XData = InStr(1, SNorm, "DIN")
+                XData = Math.Max(1, InStr(1, SNorm, "DIN"))
                 SNorm = Mid(SNorm, XData)
                 Common.AcDoc.ActiveLayer = LKopf
                 Select Case SNorm
