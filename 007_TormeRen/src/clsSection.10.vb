@@ -35,6 +35,7 @@ Partial Class clsSection
         Dim k As Integer
         Dim pt1(2), pt1P(2), pt1Dez(2), DimPt2(2), DimPt3(2), DimPt31(2), DimPt32(2), DimZeich(2) As Double
         Dim pt1PO(2), pt1PUTO(2) As Double
+        Dim DimPt2W, DimPt3W As Boolean
 
         Dim DL As ArrayList
         ' DL is the same ArrayList object as ObjDimList, not a copy. Every entry is indexed by the
@@ -96,7 +97,7 @@ Partial Class clsSection
         End If
 
         If Convert.ToDouble(Profil1(10)) >= 230 And Convert.ToDouble(Profil1(10)) <= 310 Then
-            BreiteSW = Profil1(13)
+            BreiteSW = Convert.ToDouble(Replace(Profil1(13), ".", CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator))
         End If
 
         If Convert.ToDouble(Profil1(10)) >= 50 And Convert.ToDouble(Profil1(10)) <= 130 Then
@@ -118,7 +119,7 @@ Partial Class clsSection
         ' ChkS is only set True here. If Profil2(10) is in neither range, ChkS stays False and
         ' BreiteGes stays 0.
         If Convert.ToDouble(Profil2(10)) >= 50 And Convert.ToDouble(Profil2(10)) <= 130 Then
-            BreiteGes = Profil2(13)
+            BreiteGes = Convert.ToDouble(Replace(Profil2(13), ".", CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator))
             ChkS = True
         End If
 
@@ -241,8 +242,8 @@ Partial Class clsSection
                         TxtS2 = bData(2)
                         TxtS2 = Replace(TxtS2, ".", Txt1A)
                         Txt2 = Convert.ToDouble(TxtS2)
-                        B2 = Math.Round(B2, 4)
-                        C2 = Math.Round(C2, 4)
+                        Txt1 = Math.Round(Txt1, 4)
+                        Txt2 = Math.Round(Txt2, 4)
                         pt1P(0) = Txt1 + Txt2
                         pt1P(1) = Px(1) - (TxtA2 / 2)
                         pt1P(2) = 0.0
@@ -258,8 +259,9 @@ Partial Class clsSection
 
                 If (bData(10) >= 50 And bData(10) <= 130) Or (bData(10) >= 140 And bData(10) <= 220) Then
                     If BlkIns2 = 1 Or BlkIns2 = 2 Or BlkIns2 = 3 Or BlkIns2 = 4 Then
-                        ' These two values are parsed without the separator swap.
-                        pt1P(0) = Convert.ToDouble(bData(bL - 1)) + Convert.ToDouble(bData(2))
+                        ' These two values are parsed after the separator swap.
+                        Txt1A = CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
+                        pt1P(0) = Convert.ToDouble(Replace(bData(bL - 1), ".", Txt1A)) + Convert.ToDouble(Replace(bData(2), ".", Txt1A))
                         pt1P(1) = Px(1) - (TxtA1 / 2)
                         pt1P(2) = 0.0
 
@@ -267,7 +269,8 @@ Partial Class clsSection
                         pt1(1) = Px(1) - (TxtA1 / 2)
                         pt1(2) = 0.0
                     ElseIf BlkIns2 = 5 Or BlkIns2 = 6 Or BlkIns2 = 7 Or BlkIns2 = 8 Then
-                        pt1P(0) = Convert.ToDouble(bData(bL - 1)) + Convert.ToDouble(bData(2))
+                        Txt1A = CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
+                        pt1P(0) = Convert.ToDouble(Replace(bData(bL - 1), ".", Txt1A)) + Convert.ToDouble(Replace(bData(2), ".", Txt1A))
                         pt1P(1) = Px(1) - (TxtA2 / 2)
                         pt1P(2) = 0.0
 
@@ -828,12 +831,12 @@ Partial Class clsSection
                             Txt4 = Convert.ToDouble(TxtS4)
 
                             ' Here the X values come from field bL - 1 instead of field 13, and
-                            ' they are parsed without the separator swap.
-                            DimPt31(0) = Convert.ToDouble(DL(k + 1)(bL - 1)) - Convert.ToDouble(DL(k + 1)(2) / 2)
+                            ' they are parsed after the separator swap.
+                            DimPt31(0) = Convert.ToDouble(Replace(DL(k + 1)(bL - 1), ".", Txt1A)) - (Txt4 / 2)
                             DimPt31(1) = pt1P(1)
                             DimPt31(2) = pt1P(2)
 
-                            DimPt32(0) = Convert.ToDouble(DL(k)(bL - 1)) + Convert.ToDouble(DL(k + 1)(2) / 2)
+                            DimPt32(0) = Convert.ToDouble(Replace(DL(k)(bL - 1), ".", Txt1A)) + (Txt4 / 2)
                             DimPt32(1) = pt1P(1)
                             DimPt32(2) = pt1P(2)
 
@@ -867,7 +870,7 @@ Partial Class clsSection
             Sas = DL.Count - 1
 
             If Sas >= 1 Then
-                ' Any exception ends this block without a message. Dimensions already added to col
+                ' Any exception ends this block with a system-modal message. Dimensions already added to col
                 ' stay there and are still grouped.
                 Try
                     ' And binds tighter than Or, and VB's And does not short-circuit, so every
@@ -900,6 +903,7 @@ Partial Class clsSection
                             pt1PO(1) = Math.Round(pt1PO(1), 4)
                             DimPt2(0) = Math.Round(DimPt2(0), 4)
                             DimPt2(1) = Math.Round(DimPt2(1), 4)
+                            DimPt2W = True
 
                         End If
                         DimL = myDoc.ModelSpace.AddDimRotated(pt1PO, DimPt2, DimZeich, Trigo.DegToRad(BKSWinkel))
@@ -934,6 +938,7 @@ Partial Class clsSection
                                 pt1PO(1) = Math.Round(pt1PO(1), 4)
                                 DimPt2(0) = Math.Round(DimPt2(0), 4)
                                 DimPt2(1) = Math.Round(DimPt2(1), 4)
+                                DimPt2W = True
 
                             End If
                             DimL = myDoc.ModelSpace.AddDimRotated(pt1PO, DimPt2, DimZeich, Trigo.DegToRad(BKSWinkel))
@@ -972,6 +977,7 @@ Partial Class clsSection
                             DimPt3(1) = Math.Round(DimPt3(1), 4)
                             pt1PUTO(0) = Math.Round(pt1PUTO(0), 4)
                             pt1PUTO(1) = Math.Round(pt1PUTO(1), 4)
+                            DimPt3W = True
 
                         End If
                         DimLV = myDoc.ModelSpace.AddDimRotated(DimPt3, pt1PUTO, DimZeich, Trigo.DegToRad(BKSWinkel))
@@ -1005,6 +1011,7 @@ Partial Class clsSection
                             DimPt3(1) = Math.Round(DimPt3(1), 4)
                             pt1PUTO(0) = Math.Round(pt1PUTO(0), 4)
                             pt1PUTO(1) = Math.Round(pt1PUTO(1), 4)
+                            DimPt3W = True
 
                         End If
                         DimLV = myDoc.ModelSpace.AddDimRotated(DimPt3, pt1PUTO, DimZeich, Trigo.DegToRad(BKSWinkel))
@@ -1014,6 +1021,7 @@ Partial Class clsSection
 
                     End If
                 Catch ex As Exception
+                    MsgBox(Err.Description, vbSystemModal)
                 End Try
             End If
         End If
@@ -1038,11 +1046,17 @@ Partial Class clsSection
                 pt1Dez(1) = Math.Round(pt1Dez(1), 4)
 
 
-                If ObjDimList.Count = 2 Then
+                If Not DimPt2W Then
                     DimPt2 = CType(myDoc.Utility.TranslateCoordinates(DimPt2, AcCoordinateSystem.acUCS, _
                                       AcCoordinateSystem.acWorld, 0), Array)
                     DimPt2(0) = Math.Round(DimPt2(0), 4)
                     DimPt2(1) = Math.Round(DimPt2(1), 4)
+                End If
+                If Not DimPt3W Then
+                    DimPt3 = CType(myDoc.Utility.TranslateCoordinates(DimPt3, AcCoordinateSystem.acUCS, _
+                                      AcCoordinateSystem.acWorld, 0), Array)
+                    DimPt3(0) = Math.Round(DimPt3(0), 4)
+                    DimPt3(1) = Math.Round(DimPt3(1), 4)
                 End If
 
 
