@@ -457,6 +457,9 @@ Partial Public Class clsSection
                             ' ****************************************************
                             ' Punkt links oben  - Prof. Unteren
                             ' ****************************************************
+                            oben_links = MassWert(fmlist(Ly + 1)(14))
+                            unten_links = MassWert(fmlist(Ly + 1)(2))
+                            oben_links1 = MassWert(fmlist(Ly)(14))
 
                             P_links_u(0) = P_unten_rechts(0)
                             P_links_u(1) = oben_links + unten_links / 2
@@ -486,6 +489,9 @@ Partial Public Class clsSection
 
                         End If
                     ElseIf fmlist(Ly + 1)(10) = fmlist(Ly)(10) Then
+                        oben_links = MassWert(fmlist(Ly + 1)(14))
+                        unten_links = MassWert(fmlist(Ly + 1)(2))
+                        oben_links1 = MassWert(fmlist(Ly)(bL))
 
                         ' ****************************************************
                         ' Punkt links oben
@@ -521,6 +527,9 @@ Partial Public Class clsSection
                         ' ****************************************************
                         ' Punkt links oben
                         ' ****************************************************
+                        oben_links = MassWert(fmlist(Ly + 1)(14))
+                        unten_links = MassWert(fmlist(Ly + 1)(2))
+                        oben_links1 = MassWert(fmlist(Ly)(bL))
 
                         P_links_u(0) = P_unten_rechts(0)
                         P_links_u(1) = oben_links - unten_links / 2
@@ -601,6 +610,16 @@ Partial Public Class clsSection
                                 ' ****************************************************
                                 ' Maße am Profil anbringen
                                 ' ****************************************************
+                                If bksw = False Then
+                                    ' BKS 
+                                    P_links_u = myDoc.Utility().TranslateCoordinates(P_links_u, AcCoordinateSystem.acUCS, AcCoordinateSystem.acWorld, 0)
+                                    P_rechts_u = myDoc.Utility().TranslateCoordinates(P_rechts_u, AcCoordinateSystem.acUCS, AcCoordinateSystem.acWorld, 0)
+
+                                    P_links_u(0) = Math.Round(P_links_u(0), 4)
+                                    P_links_u(1) = Math.Round(P_links_u(1), 4)
+                                    P_rechts_u(0) = Math.Round(P_rechts_u(0), 4)
+                                    P_rechts_u(1) = Math.Round(P_rechts_u(1), 4)
+                                End If
                                 epdim2 = myDoc.ModelSpace.AddDimRotated(P_links_u, P_rechts_u, AP_Txt, Trigo.DegToRad(90 + BKSWinkel))
                                 epdim2.Layer = BemLayer
                                 ObjColl_Liste.Add(epdim2)
@@ -716,6 +735,16 @@ Partial Public Class clsSection
                             ' ****************************************************
                             ' Maße am Profil anbringen
                             ' ****************************************************
+                            If bksw = False Then
+                                ' BKS 
+                                P_links_u = myDoc.Utility().TranslateCoordinates(P_links_u, AcCoordinateSystem.acUCS, AcCoordinateSystem.acWorld, 0)
+                                P_rechts_u = myDoc.Utility().TranslateCoordinates(P_rechts_u, AcCoordinateSystem.acUCS, AcCoordinateSystem.acWorld, 0)
+
+                                P_links_u(0) = Math.Round(P_links_u(0), 4)
+                                P_links_u(1) = Math.Round(P_links_u(1), 4)
+                                P_rechts_u(0) = Math.Round(P_rechts_u(0), 4)
+                                P_rechts_u(1) = Math.Round(P_rechts_u(1), 4)
+                            End If
                             epdim2 = myDoc.ModelSpace.AddDimRotated(P_links_u, P_rechts_u, AP_Txt, Trigo.DegToRad(90 + BKSWinkel))
                             epdim2.Layer = BemLayer
                             ObjColl_Liste.Add(epdim2)
@@ -880,7 +909,7 @@ Partial Public Class clsSection
                         ObjColl_Liste.Add(epdim)
 
                     End If
-                    If fmlist(1)(10) >= 320 And fmlist(1)(10) <= 360 Or fmlist(1)(10) >= 0 And fmlist(1)(10) <= 40 Then
+                    If fmlist(Anz - 1)(10) >= 320 And fmlist(Anz - 1)(10) <= 360 Or fmlist(Anz - 1)(10) >= 0 And fmlist(Anz - 1)(10) <= 40 Then
                         ' *******************************************
                         ' Fall Profil vom feld 1 Listentyp 1 (Links)
                         ' *******************************************
@@ -974,6 +1003,14 @@ Partial Public Class clsSection
                 P_oben_rechts(1) = Math.Round(P_oben_rechts(1), 4)
                 BAuPunkt(0) = Math.Round(BAuPunkt(0), 4)
                 BAuPunkt(1) = Math.Round(BAuPunkt(1), 4)
+                If Not arrFct.Contains(Fct) Then
+                    P_links = myDoc.Utility().TranslateCoordinates(P_links, AcCoordinateSystem.acUCS, AcCoordinateSystem.acWorld, 0)
+                    P_rechts = myDoc.Utility().TranslateCoordinates(P_rechts, AcCoordinateSystem.acUCS, AcCoordinateSystem.acWorld, 0)
+                    P_links(0) = Math.Round(P_links(0), 4)
+                    P_links(1) = Math.Round(P_links(1), 4)
+                    P_rechts(0) = Math.Round(P_rechts(0), 4)
+                    P_rechts(1) = Math.Round(P_rechts(1), 4)
+                End If
             End If
 
             obdim2 = myDoc.ModelSpace.AddDimRotated(P_unten_rechts, P_oben_rechts, BAuPunkt, Trigo.DegToRad(90 + BKSWinkel))
@@ -1013,5 +1050,11 @@ Partial Public Class clsSection
         BKSWinkel = Trigo.DegToRad(BKSWinkel)
 
     End Sub
+
+    Private Function MassWert(ByVal sWert As String) As Double
+        Dim ZS1Hex As String = System.Globalization.CultureInfo.CurrentCulture.NumberFormat().NumberDecimalSeparator
+        sWert = Replace(sWert, ".", ZS1Hex, 1, -1, CompareMethod.Binary)
+        Return Math.Round(Convert.ToDouble(sWert), 4)
+    End Function
 
 End Class
