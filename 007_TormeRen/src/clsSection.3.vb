@@ -87,12 +87,12 @@ Partial Public Class clsSection
             Try
                 i = 0
                 ' Each pass appends one X, Y, 0 triple to both lists. A cancelled pick ends the
-                ' loop. The twenty-first pass leaves the sub, but the Finally block still runs.
+                ' loop. The twenty-first pass ends the loop as well.
                 Do While Not PP Is Nothing
                     Dim Punkte As Integer, Punkte2 As Integer
                     i = i + 1
                     If i > 20 Then
-                        Exit Sub
+                        Exit Do
                     End If
                     Try
 
