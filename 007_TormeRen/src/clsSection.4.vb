@@ -72,8 +72,8 @@ Partial Public Class clsSection
     Next
 
     ' The key lists are sorted, but Sect_ListConnect keeps the input order. The loops below
-    ' rebuild ObjDimList in key order by matching values. An entry whose key occurs k times is
-    ' added k times.
+    ' rebuild ObjDimList in key order by matching values. A repeated key is matched only once, so
+    ' each entry is added once.
     Sect_List.Sort()
     Sect_ListLUP.Sort()
 
@@ -100,6 +100,7 @@ Partial Public Class clsSection
     If SL Then
 
       For Trow = 0 To Rowcounter - 1
+        If Trow > 0 AndAlso Sect_List(Trow) = Sect_List(Trow - 1) Then Continue For
 
         For QZ1 = 0 To Sect_List.Count - 1
           If Sect_ListConnect(QZ1)(13) = Sect_List(Trow) Then
@@ -113,6 +114,7 @@ Partial Public Class clsSection
     Else
 
       For Trow = 0 To Rowcounter - 1
+        If Trow > 0 AndAlso Sect_ListLUP(Trow) = Sect_ListLUP(Trow - 1) Then Continue For
         For QZ1 = 0 To Sect_ListLUP.Count - 1
           If Sect_ListConnect(QZ1)(14) = Sect_ListLUP(Trow) Then
             ObjDimList.Add(Sect_ListConnect(QZ1))
@@ -298,6 +300,8 @@ Partial Public Class clsSection
             ' bData(14) = 100 and bData(2) = 50, aa5 = 100 and aa6 = 25 / 0.7071 ≈ 35.36, so X
             ' moves by about 64.64.
             A412 = bData(10)
+            ' The horizontal oblique branch always inserts at 0 degrees.
+            Winkel = 0
             A412 = 90 - A412
             A412 = Trigo.DegToRad(A412)
 
