@@ -473,10 +473,10 @@ Partial Public Class clsSection
         sph = TH
         sp = myDoc.Blocks.Count
 
-        ' In paper space the height comes straight from Text3 and ignores the scale factor GetText
-        ' applied. The "." is replaced with the culture's separator, so "2.5" parses as 2.5 under
+        ' In paper space a non-empty Text3 gives the height directly and ignores the scale factor
+        ' GetText applied. The "." is replaced with the culture's separator, so "2.5" parses as 2.5 under
         ' a comma culture. Text3 in the form is rewritten as well.
-        If myDoc.ActiveSpace = AcActiveSpace.acPaperSpace Then
+        If myDoc.ActiveSpace = AcActiveSpace.acPaperSpace And Not Text3.Text = "" Then
             Dim DecimalSep As String = Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
 
             Text3.Text = Replace(Text3.Text, ".", DecimalSep)
@@ -550,8 +550,10 @@ Partial Public Class clsSection
                     End If
                 End If
                 If SLDirections = True Then
-                    sname1 = "SB_O.dwg"
-                    sname2 = "SB_U.dwg"
+                    If ind = 0 Then
+                        sname1 = "SB_O.dwg"
+                        sname2 = "SB_U.dwg"
+                    End If
                 End If
                 If Not SLDirections = True Then
                     If ind = 0 Then
