@@ -206,6 +206,7 @@ Partial Public Class clsSection
         Dim item(0) As BricscadDb.AcadEntity
         Dim GlProperty As String = ""
         Dim SeProperty As String = ""
+        Dim StrSourceFileName As String = ""
 
         Try
             Dim bytContent() As Byte
@@ -215,7 +216,7 @@ Partial Public Class clsSection
 
             ' The stored drawing is written to TEMP under its stored name, replacing any earlier
             ' file of that name, so InsertBlock can read it by path.
-            Dim StrSourceFileName As String = _
+            StrSourceFileName = _
                 Environ("TEMP") & "\" & m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("NameOfDrawing")
 
             ' Write the contents of the bytContent Array    
@@ -279,6 +280,9 @@ Partial Public Class clsSection
             AcGrpSection.Update()
 
         Catch ex As Exception
+            If StrSourceFileName <> "" AndAlso File.Exists(StrSourceFileName) Then
+                File.Delete(StrSourceFileName)
+            End If
             MsgBox("InsertBlock: " & Err.Description, MsgBoxStyle.SystemModal)
             Exit Sub
 
