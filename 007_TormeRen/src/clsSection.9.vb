@@ -83,7 +83,7 @@ Partial Public Class clsSection
         ' Field 10 is tested against two bands centred on 90 and 270. In the 230–310 band BreiteUS
         ' is field 13 as stored.
         If Convert.ToDouble(Profil1(10)) >= 230 And Convert.ToDouble(Profil1(10)) <= 310 Then
-            BreiteUS = Profil1(13)
+            BreiteUS = Convert.ToDouble(Replace(Profil1(13), ".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator))
             BreiteUS = Math.Round(BreiteUS, 4)
         End If
 
