@@ -634,6 +634,9 @@ Public Class frmLib
 
                     m_bmp_Preview = Nothing
                     m_bmp_Preview = resizeImage(a_bmp_OriginalImage, 240)
+                    a_bmp_OriginalImage.Dispose()
+                    objIMS.Dispose()
+                    m_bmp_NewImage.Dispose()
 
                     ' Slot n holds parameter n for n from 1 to 22; slot 0 is never filled.
                     ' ItemDrag reads placeholders [n] from this row, so n must stay within 0 to
@@ -661,10 +664,12 @@ Public Class frmLib
 
 
                     Param5 = FixNullDouble(m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("param5"), 0)
+                    Param6 = FixNullDouble(m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("Param6"), 0)
                     Param4 = FixNullDouble(m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("Param4"), 0)
                     Param11 = FixNullDouble(m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("Param11"), 0)
                     Param10 = FixNullDouble(m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("Param10"), 0)
                     Param12 = FixNullDouble(m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("Param12"), 0)
+                    Param13 = FixNullDouble(m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("Param13"), 0)
                     Param14 = FixNullDouble(m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("Param14"), 0)
                     Param15 = FixNullDouble(m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("Param15"), 0)
                     Param16 = FixNullDouble(m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("Param16"), 0)
@@ -800,6 +805,7 @@ Public Class frmLib
             ' GetThumbnailImage runs even when no scaling is needed, so the result is always a new
             ' image.
             tnPicture = bmpPicture.GetThumbnailImage(intWidth, intHeight, Nothing, Nothing)
+            bmpPicture.Dispose()
             resizeImage = tnPicture
         Catch
             resizeImage = Nothing
@@ -1133,7 +1139,7 @@ Public Class frmLib
 
         BRXData = m_dts_DrawingListDWGBMP.Tables(1).Rows(0).Item(3)
 
-        Dim myFile As New System.IO.FileStream(Environ("TEMP") & "\" & m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("NameOfDrawing"), System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.Write)
+        Dim myFile As New System.IO.FileStream(Environ("TEMP") & "\" & m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("NameOfDrawing"), System.IO.FileMode.Create, System.IO.FileAccess.Write)
         myFile.Write(BRXData, 0, BRXData.GetUpperBound(0) + 1)
         myFile.Close()
         Dim SCRFILE As String
