@@ -244,6 +244,7 @@ Namespace CalneRex
             If Args.Count > 18 Then
                 ' Assigning a new timer to a WithEvents field moves the Tick handler to it, so a
                 ' still-pending earlier timer no longer fires StartWithTimer.
+                If T1 IsNot Nothing Then T1.Stop() : T1.Dispose()
                 T1 = New System.Windows.Forms.Timer()
                 T1.Interval = 200
                 T1.Start()
@@ -531,6 +532,7 @@ Namespace CalneRex
                 If psSection Is Nothing Then
                     myCtrlSection = New clsSection()
                     myCtrlSection.cev = ce
+                    TranslateForm(myCtrlSection)
                     psSection = New PaletteSet(txTitleSection, "TELVOVAN_SECTION", New Guid("02670f65-90b0-4fe5-a9f7-af1d67bd8b01"))
                     psSection.Icon = myIcon
                     psSection.Text = txTitleSection
@@ -1188,7 +1190,8 @@ Namespace CalneRex
                 myCtrlProfile.FastDraw()
                 FastDraw = False
             Catch ex As Exception
-
+                FastDraw = False
+                MsgBox("TELVOVAN_FastDraw: " & Err.Description)
             End Try
 
         End Sub
