@@ -44,6 +44,7 @@ Public Class MBACAD
             objId = CALDATEC.ANT_TransformationGrx.basCADComDotNET.GetEntity("Linkes Profil wählen: ")
         Catch ex As GrxCAD.Runtime.Exception
             MsgBox(txNoObject, MsgBoxStyle.SystemModal, txGlazeProg)
+            Return Nothing
         End Try
 
         Dim doc As GrxCAD.ApplicationServices.Document = GrxCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument
@@ -89,6 +90,7 @@ Public Class MBACAD
             objId = CALDATEC.ANT_TransformationGrx.basCADComDotNET.GetEntity("Rechtes Profil wählen: ")
         Catch ex As GrxCAD.Runtime.Exception
             MsgBox(txNoObject, MsgBoxStyle.SystemModal, txGlazeProg)
+            Return Nothing
         End Try
 
         Dim doc As GrxCAD.ApplicationServices.Document = GrxCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument
