@@ -316,13 +316,13 @@ Partial Module MbaProfil
         ElseIf KopfPl = 1 Then
             ' The head-plate command reads these LISP variables, so they must all be set before
             ' MBA_KP is sent. On this path ProfilCuts stays an empty list.
-            MyDoc.SendCommand("(setq TY " + TY + ")" + vbCr)
-            MyDoc.SendCommand("(setq PB " & PB & ")" + vbCr)
-            MyDoc.SendCommand("(setq PH " & PH & ")" + vbCr)
-            MyDoc.SendCommand("(setq TS " & TS & ")" + vbCr)
-            MyDoc.SendCommand("(setq TF " & TF & ")" + vbCr)
-            MyDoc.SendCommand("(setq FLI " & FLI & ")" + vbCr)
-            MyDoc.SendCommand("(setq FRE " & FRE & ")" + vbCr)
+            MyDoc.SendCommand("(setq TY """ + TY + """)" + vbCr)
+            MyDoc.SendCommand("(setq PB " & PB.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")" + vbCr)
+            MyDoc.SendCommand("(setq PH " & PH.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")" + vbCr)
+            MyDoc.SendCommand("(setq TS " & TS.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")" + vbCr)
+            MyDoc.SendCommand("(setq TF " & TF.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")" + vbCr)
+            MyDoc.SendCommand("(setq FLI " & FLI.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")" + vbCr)
+            MyDoc.SendCommand("(setq FRE " & FRE.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")" + vbCr)
             MyDoc.SendCommand("(setq ATT1 " + ATT1.ToString + ")" + vbCr)
             MyDoc.SendCommand("(setq ATT2 " + ATT2.ToString + ")" + vbCr)
             MyDoc.SendCommand("(setq W1 " + W1.ToString + ")" + vbCr)
