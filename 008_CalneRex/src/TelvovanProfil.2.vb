@@ -26,8 +26,10 @@ Partial Module TelvovanProfil
 
         AcadInit()
         MyDoc = AcDoc
+        Dim oldPickstyle As Integer = CInt(MyDoc.GetVariable("PICKSTYLE"))
+        Dim oldCmdecho As Object = MyDoc.GetVariable("CMDECHO")
+        Dim pSelSet As GcadVbaLib.GcadSelectionSet = Nothing
         Try
-            Dim oldPickstyle As Integer = CInt(MyDoc.GetVariable("PICKSTYLE"))
             MyDoc.SetVariable("CMDECHO", 0)
             ' PICKSTYLE 1 turns group selection on, so selecting at the pick point also
             ' gathers the objects grouped with the picked one.
@@ -70,7 +72,7 @@ Partial Module TelvovanProfil
             Dim pickpoint As Object = Nothing
 
             MyDoc.Utility.GetEntity(myBlock, pickpoint, txSelectSheet)
-            Dim pSelSet As GcadVbaLib.GcadSelectionSet = _
+            pSelSet = _
             MyDoc.SelectionSets.Add("grpsel2" & Format(Now, "mmss"))
             pSelSet.SelectAtPoint(pickpoint)
 
@@ -208,6 +210,8 @@ Partial Module TelvovanProfil
                 Dim blVal As Object = Nothing
                 ' The name is built from the current time so that this set gets a name of its
                 ' own. SelectionSets.Add fails when a set of that name already exists.
+                pSelSet.Delete()
+                pSelSet = Nothing
                 pSelSet = AcDoc.SelectionSets.Add("X" & Hex(Format(Now, "yyMMddHHmmss")).ToString)
                 pSelSet.Clear()
                 pSelSet.Select(GcadVbaLib.GcSelect.gcSelectionSetAll)
@@ -484,6 +488,10 @@ Partial Module TelvovanProfil
 
         Catch ex As GrxCAD.Runtime.Exception
             MsgBox("telvovan_sheet2: " & Err.Description, MsgBoxStyle.SystemModal)
+        Finally
+            If pSelSet IsNot Nothing Then pSelSet.Delete()
+            MyDoc.SetVariable("PICKSTYLE", oldPickstyle)
+            MyDoc.SetVariable("CMDECHO", oldCmdecho)
         End Try
 
 
