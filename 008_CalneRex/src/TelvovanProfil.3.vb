@@ -60,7 +60,7 @@ Partial Module TelvovanProfil
 				yy = LPT0Y - ptv0y : If yy < 0 Then yy *= -1
 				If yy < Matd And LPT0X > ptv0x And yy <> 0 Then Px = 1
 				yy = LPT1Y - ptv0y : If yy < 0 Then yy *= -1
-				If yy < Matd And LPT0X > ptv0x And yy <> 0 Then Px = 1
+				If yy < Matd And LPT1X > ptv0x And yy <> 0 Then Px = 1
 			End If
 		Next
 		Return Px
