@@ -421,12 +421,12 @@ Partial Module TelvovanProfil
             If Dist < 0 Then
                 If ABS2 - (Dist * -2) > 0.001 Then
                     Obj2(0).Delete()
-                    Obj2 = Obj1.Offset(Dist)
+                    Obj2 = Obj1.Offset(-Dist)
                 End If
             Else
                 If ABS2 > 0.001 And Dist > 0 Then
                     Obj2(0).Delete()
-                    Obj2 = Obj1.Offset(Dist)
+                    Obj2 = Obj1.Offset(-Dist)
                 End If
             End If
         Else
@@ -452,7 +452,7 @@ Partial Module TelvovanProfil
             End If
             If Not (AloneD2 = AloneD) Then
                 Obj2(0).Delete()
-                Obj2 = Obj1.Offset(Dist)
+                Obj2 = Obj1.Offset(-Dist)
             End If
         End If
         Obj2(0).Update()
