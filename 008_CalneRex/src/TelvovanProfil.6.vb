@@ -300,6 +300,7 @@ Partial Module TelvovanProfil
         If ATT2 = 1 Then
             ReDim PX(2)
             If PB = 0 Then PB = PH      'Nur aus Kompatibilitätsgründen
+            If PH = 0 Then PH = PB      'Nur aus Kompatibilitätsgründen
             ' Points at FH, 3·FH and 4·FH. Example PH=34.64: FH=10, giving 10, 30, 40. This
             ' function changes no layers.
             FH = PH / 3.464
