@@ -217,6 +217,7 @@ Module TelvovanProfil
             'Oberer Text dreht die Seiten um
             ' Segmente
             SagS = TS
+            ReDim SegArr(2)
             If FLI > 0 Or FRE > 0 Then
                 If ((PB - FLI - FRE) / 2 > TS) Then
                     ReDim SegArr(4)
@@ -365,19 +366,21 @@ Module TelvovanProfil
             'prüft ob ein Dokument vorhanden ist
             AcDoc = Acad.ActiveDocument
 
-        Catch ex As GrxCAD.Runtime.Exception 'Anfang Ausnahmebehandlung
+        Catch ex As System.Exception 'Anfang Ausnahmebehandlung
             'Wenn beim Versuch eine Verbindung mit einer nicht vorhandenen CAD-Anwendung
             'herzustellen,einen Fehler verursacht
             'kann es leicht passieren, dass bei der anfänglichen Ausführung nur eine Exceptionsmeldung angezeigt wird
             'um diesen Fehler zu vermeiden, wird hier ein zweites Verbindugsversuch unternommen
             Try ' zweites Versuchsblock
-                ' This second attempt repeats the attach. If it fails too, the exception is
-                ' swallowed and Acad and AcDoc keep their previous values.
+                ' This second attempt repeats the attach. If it fails too, no application and no
+                ' document are left, which the callers check for.
                 Acad = CType(GetObject(, "GCAD.Application"), GcadVbaLib.GcadApplication)
                 AcDoc = Acad.ActiveDocument
                 'Macht GRX sichtbar
                 Acad.Visible = True
-            Catch ex2 As GrxCAD.Runtime.Exception
+            Catch ex2 As System.Exception
+                Acad = Nothing
+                AcDoc = Nothing
             End Try ' zweites Versuchsblock
         End Try 'Ende Versuchsblock
     End Sub
