@@ -71,7 +71,7 @@ Module Trigo
     ' OUT: Valeur numérique >= 1
     Public Function Cosh(ByVal dblX As Double)
         ' cstE is used here rather than Math.E. For |x| above about 709, cstE ^ x overflows to
-        ' Infinity, and Tanh then gives NaN.
+        ' Infinity.
         Cosh = (cstE ^ dblX + cstE ^ -dblX) / 2
     End Function
 
@@ -101,7 +101,7 @@ Module Trigo
     ' IN : Valeur numérique quelconque
     ' OUT: Valeur comprise entre -1 et 1
     Public Function Tanh(ByVal dblX As Double)
-        Tanh = Sinh(dblX) / Cosh(dblX)
+        Tanh = Math.Tanh(dblX)
     End Function
 
 
@@ -158,10 +158,10 @@ Module Trigo
 
         ' Rotates the point about the origin. Asin only covers [-pi/2, pi/2], so for X < 0 the
         ' angle is mirrored to pi - Ang1 to recover the polar angle. For example, (1, 0) rotated
-        ' by pi/2 gives X' ≈ 0 and Y' = 1. At (0, 0), Y / R is 0 / 0, and the result is NaN.
+        ' by pi/2 gives X' ≈ 0 and Y' = 1. At (0, 0), the angle is taken as 0, and the result is 0.
         R = Math.Sqrt(X ^ 2 + Y ^ 2)
 
-        Ang1 = Math.Asin(Y / R)
+        Ang1 = If(R = 0, 0, Math.Asin(Y / R))
 
         Ang2 = Math.Atan(Y / X)
 
@@ -183,7 +183,7 @@ Module Trigo
 
         R = Math.Sqrt(X ^ 2 + Y ^ 2)
 
-        Ang1 = Math.Asin(Y / R)
+        Ang1 = If(R = 0, 0, Math.Asin(Y / R))
 
         Ang2 = Math.Atan(Y / X)
 
