@@ -34,11 +34,9 @@ Partial Module basCADComDotNET
     Public Sub SendCommand(ByVal cmd As String)
         Try
 
-            ' The command string goes to Common.SendCommandCom on a new thread, so SendCommand
-            ' returns before the command has run, and its effects cannot be relied on right after
-            ' the call.
-            Dim t As New System.Threading.Thread(AddressOf Common.SendCommandCom)
-            t.Start(cmd)
+            ' The command string goes to Common.SendCommandCom on the caller's thread, so commands
+            ' sent one after another reach it in the order they were sent.
+            Common.SendCommandCom(cmd)
         Catch ex As GrxCAD.Runtime.Exception
         Finally
         End Try
@@ -185,7 +183,7 @@ Partial Module basCADComDotNET
         Catch ex As GrxCAD.Runtime.Exception
 
         Finally
-            SetVariable("QAFLAGS", QaFlag)
+            SendCommand("(setvar ""QAFLAGS"" " & QaFlag.ToString & ")(princ)" & vbCr)
 
         End Try
 
@@ -295,7 +293,7 @@ Partial Module basCADComDotNET
         Dim db As Database = br.Database
         Dim tm As TransactionManager = db.TransactionManager
 
-        Dim attValues As New Dictionary(Of String, String)()
+        Dim attValues As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
 
         ' Here we loop through the attribute references that
         ' already exist in the block reference, storing their values
@@ -350,8 +348,8 @@ Partial Module basCADComDotNET
         Dim db As Database = ACDoc.Database
         ' Start the transaction
         Dim btr As BlockTableRecord = Nothing
-        ' This transaction only reads, and it is disposed without Commit, which ends it with no
-        ' change.
+        ' This transaction stays open while the attributes are synchronised and is committed so
+        ' their changes are kept.
         Using tr As Transaction = db.TransactionManager.StartTransaction()
 
             ' Open the block table
@@ -364,9 +362,11 @@ Partial Module basCADComDotNET
 
             End If
 
+            Using lock As DocumentLock = ACDoc.LockDocument()
+                If Not btr Is Nothing Then SynchronizeAttributes(btr)
+                tr.Commit()
+            End Using
         End Using
-
-        If Not btr Is Nothing Then SynchronizeAttributes(btr)
 
     End Sub
 
@@ -1062,7 +1062,7 @@ Partial Module basCADComDotNET
                 Using Lock As DocumentLock = ACDoc.LockDocument
                     If IsNumeric(Val) Then
                         If InStr(Val, ".") Then
-                            dvb = Convert.ToDouble(Val)
+                            dvb = Convert.ToDouble(Val, System.Globalization.CultureInfo.InvariantCulture)
                             Application.SetSystemVariable(VarName, dvb)
                         Else
                             ivb = Convert.ToInt32(Val)
@@ -1233,6 +1233,7 @@ Partial Module basCADComDotNET
                         vstdrd.Width = vpWidth
                         vstdrd.SetUcs(ucsTblRec.Id)
                         vtab.Add(vstdrd)
+                        acTrans.AddNewlyCreatedDBObject(vstdrd, True)
                         acTrans.Commit()
                         Dim vid As ObjectId = vtab(Name)
                         Return vid
@@ -1454,7 +1455,7 @@ Partial Module basCADComDotNET
 
         Finally
             If osm > 0 Then
-                SetVariable("OSMODE", osm.ToString)
+                SendCommand("(setvar ""OSMODE"" " & osm.ToString & ")(princ)" & vbCr)
             End If
         End Try
     End Sub
@@ -1772,7 +1773,7 @@ Partial Module basCADComDotNET
                                                     OpenMode.ForWrite)
 
                     'Actually draw dimension here
-                    Using Acdim As New RotatedDimension
+                    Dim Acdim As New RotatedDimension
                         ' P1 and P2 are the extension line origins and P3 places the dimension
                         ' line; each needs three values. Rotation is in radians.
                         Acdim.XLine1Point = New Point3d(P1(0), P1(1), P1(2))
@@ -1800,7 +1801,6 @@ Partial Module basCADComDotNET
                         acTrans.Commit()
 
                         Return Acdim
-                    End Using
 
                 End Using
 
