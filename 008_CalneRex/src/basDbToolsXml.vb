@@ -284,6 +284,7 @@ Implements IDisposable
             ds.WriteXml(xmlDb, XmlWriteMode.WriteSchema)
 
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     ''' <summary>
@@ -1183,6 +1184,7 @@ Implements IDisposable
             ' Afterwards Ds holds a fresh copy of the saved table. Row objects the caller held
             ' before belong to the table that was replaced.
             GetDataset(UpdateTable, Ds)
+            Return True
 
         End If
 
@@ -1483,9 +1485,13 @@ Implements IDisposable
                 Dim NeFuncNo As Integer
 
                 cRow(i)("Location") = NeLocation
-                ' SearchParent returns the folder itself for a path ending in a backslash, and the
-                ' containing folder for a file path.
-                NePartOf = SearchParent(NeLocation)
+                ' A folder path has its trailing backslash dropped first, so SearchParent gives the
+                ' containing folder, as it does for a file path.
+                If NeLocation.EndsWith("\") Then
+                    NePartOf = SearchParent(NeLocation.Substring(0, NeLocation.Length - 1))
+                Else
+                    NePartOf = SearchParent(NeLocation)
+                End If
                 ' This is 0 when that folder is not stored.
                 FuncNo = SearchFolderNo(NePartOf)
                 cRow(i)("MemberOf") = FuncNo
@@ -1572,7 +1578,7 @@ Implements IDisposable
 
             ' Files are accepted only below folders of Function 2 or 3. A parent of Function 1, or
             ' one not stored ("0"), makes the call return False.
-            If ParentDbPath(0) = "2" Or ParentDbPath(0) = "3" Then
+            If ParentDbPath IsNot Nothing AndAlso (ParentDbPath(0) = "2" Or ParentDbPath(0) = "3") Then
                 'Find father parent
                 Dim ParentRow() As DataRow = dsFolders.Tables(0).Select("Location like '" & ParentPath & "'")
                 Dim ParentNo As Integer = 0
@@ -2023,7 +2029,7 @@ Implements IDisposable
             FoTitle = fi.Name
         End If
 
-        DRow = dsFavorites.Tables(0).Select("Location like '" & Item & "' AND Usr like '" & Environment.UserName & "'")
+        DRow = dsFavorites.Tables(0).Select("Location like '" & Item.Replace("'", "''") & "' AND Usr like '" & Environment.UserName & "'")
 
         If DRow.Count > 0 Then
             MsgBox(txAlreadyFavorite)
