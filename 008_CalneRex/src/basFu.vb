@@ -102,7 +102,9 @@ Public Class basFu
         End Select
 
         ACADINI()
+        If Acad Is Nothing Then Exit Sub
         Eingabe()
+        If Acad Is Nothing Then Exit Sub
         Fuge1()
         Exit Sub
 
@@ -118,6 +120,7 @@ Public Class basFu
         If Err.Number <> 0 Then
             ' The AutoCAD object is not created
             MsgBox(txAcadNotLoaded, vbSystemModal,)
+            Acad = Nothing
             Exit Sub
         End If
 
@@ -126,7 +129,7 @@ Public Class basFu
         AcDoc = Acad.ActiveDocument
         If Err.Number = -2147418111 Then
 
-            Acad.ActiveDocument.Regen(AcDoc.acActiveViewport)
+            Acad.ActiveDocument.Regen(ZcRegenType.zcActiveViewport)
 
             AcDoc = Acad.ActiveDocument
             Err.Clear()
@@ -168,6 +171,7 @@ Einfügen_Err:
             Exit Sub
         End If
         MsgBox(Err.Number & " " & Err.Description, vbSystemModal,)
+        Acad = Nothing
         Err.Clear()
         Resume Einfügen_Exit
 
@@ -175,8 +179,8 @@ Einfügen_Err:
 
     Private Sub Eingabe2()
 
-        On Error Resume Next
-        ' Errors are ignored, so a failed pick leaves that point variable as it was.
+        On Error GoTo Eingabe2_Err
+        ' A failed pick ends the input and leaves the fourth point unset.
         PT1 = AcDoc.Utility.GetPoint(Text:=txFistPoint)
         Dim P = AcDoc.Utility.TranslateCoordinates(PT1, ZcCoordinateSystem.zcWorld, _
                     ZcCoordinateSystem.zcUCS, 0)
@@ -187,6 +191,11 @@ Einfügen_Err:
         P = AcDoc.Utility.TranslateCoordinates(PT3, ZcCoordinateSystem.zcWorld, _
                      ZcCoordinateSystem.zcUCS, 0)
         PT4 = AcDoc.Utility.GetPoint(P, txFourthPoint)
+        Exit Sub
+
+Eingabe2_Err:
+        PT4 = Nothing
+        Err.Clear()
 
     End Sub
 ''' <summary>
@@ -441,7 +450,9 @@ End Function
         ' Reset so cord objects from an earlier run are not added to this group.
         check = False
         ACADINI()
+        If Acad Is Nothing Then Exit Sub
         Eingabe2()
+        If PT4 Is Nothing Then Exit Sub
         ' Fuge must run before the cord query, because Schnur reads PT3 and PT4 and the group
         ' needs Bo and Schraff1.
         Fuge()
