@@ -286,7 +286,9 @@ Public Module basInit
             ' The path is stored only if the file exists, so a default that does not exist is
             ' never saved.
             If System.IO.File.Exists(dbPath) Then
-                If Not Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\CALDATEC\LIM") Is Nothing Then
+                Dim limKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\CALDATEC\LIM")
+                If Not limKey Is Nothing Then
+                    limKey.Close()
                     basRegistry.set_Key_Value(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\LIM\dbpath", dbPath)
                 Else
                     ' The subkey is created first when it is missing, then the value is set.
