@@ -54,6 +54,7 @@ Module basLayertools
             Else
                 If LayerXml.Tables.Count = 0 Then GetLayerXml()
             End If
+            If LayerXml.Tables.Count = 0 Then Return False
             Try
                 ' Quotes are doubled to keep the filter valid. With LIKE, a * or % in the name
                 ' acts as a wildcard, and only the first matching row is used.
@@ -151,7 +152,8 @@ Module basLayertools
             End If
             If IO.File.Exists(ToolsLayerXmlFile) Then _
             LayerXml.ReadXml(ToolsLayerXmlFile)
-        Catch ex As GrxCAD.Runtime.Exception
+        Catch ex As System.Exception
+            LayerXml = New DataSet
         End Try
     End Sub
 
@@ -230,7 +232,7 @@ Module basLayertools
                             Case 2 ' Change Linetype
                                 acLineTypTbl = acTrans.GetObject(acCurDb.LinetypeTableId, OpenMode.ForRead)
                                 If acLineTypTbl.Has(Value) = True Then
-                                    acLyrTblRec.UpgradeOpen()
+                                    If Not acLyrTblRec.IsWriteEnabled Then acLyrTblRec.UpgradeOpen()
                                     acLyrTblRec.LinetypeObjectId = acLineTypTbl(Value)
                                 End If
                             Case 3 ' Change Description
