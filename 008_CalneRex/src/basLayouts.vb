@@ -45,11 +45,9 @@ Public Class basLayouts
             For j As Integer = 0 To Rows.Count - 1
                 DocList.Add(Rows(j).Item("Id"))
             Next
-        Else
-            ' A folder with no file rows returns False here, before the open drawing's layouts are
-            ' checked.
-            Return False
         End If
+        ' A folder with no file rows adds no documents, so only the open drawing's layouts are
+        ' checked.
 
 
         'Check Name
@@ -104,8 +102,9 @@ Public Class basLayouts
 
         ' Mid is 1-based and LastIndexOf is 0-based, hence the +2. For example, "Title[12]" gives
         ' a start of 7 and a length of 8-5-1=2, so the result is "12".
-        Dim tex_imie As String = Mid(Tex, Tex.LastIndexOf("[") + 2, Tex.LastIndexOf("]") - Tex.LastIndexOf("[") - 1)
+        Dim tex_imie As String = ""
         Try
+            tex_imie = Mid(Tex, Tex.LastIndexOf("[") + 2, Tex.LastIndexOf("]") - Tex.LastIndexOf("[") - 1)
             ' Text in brackets that is not a number yields Nothing.
             s = Convert.ToInt32(tex_imie)
         Catch ex As Exception
@@ -165,14 +164,14 @@ Public Class basLayouts
             For j As Integer = 0 To ArrAttrib.Length - 1
                 If Not IsNothing(ArrAttrib(j)) Then
                     If ArrAttrib(j).ToString = TagString Then
-                        AttribNumber = row(0)("Id")
                         ' Default column name when no project attribute name is found for slot j.
                         ProjectAttrName = "X" & j.ToString
 
                         'Get item from ProjectAttributes
                         If row.Count > 0 Then
+                            AttribNumber = row(0)("Id")
                             ro = dsOptions.Tables(0).Select("IDF=" & AttribNumber & " and ValNumber=" & j)
-                            ProjectAttrName = ro(0)("ValChar")
+                            If ro.Count > 0 Then ProjectAttrName = ro(0)("ValChar")
                         End If
                         'Seak in DbProject tab for existing/new row
                         ro2 = dsDocumentsData.Tables(0).Select("Plugin like 'Layoutmanager' and IDF=" & tbDocId & " and ValNumber=" & j)
