@@ -18,7 +18,7 @@ Public Module basRegistry
         WriteKey = 131078
     End Enum
 
-    Private Declare Auto Function RegOpenKeyEx Lib "advapi32.dll" (ByVal hKey As IntPtr, ByVal lpSubKey As String, ByVal ulOptions As Int32, ByVal samDesired As Int32, ByRef phkResult As Int32) As Int32
+    Private Declare Auto Function RegOpenKeyEx Lib "advapi32.dll" (ByVal hKey As IntPtr, ByVal lpSubKey As String, ByVal ulOptions As Int32, ByVal samDesired As Int32, ByRef phkResult As IntPtr) As Int32
 
 
     ''' <summary>
@@ -62,14 +62,14 @@ Public Module basRegistry
         End If
 
         'Open the subkey
-        Dim SubKeyHandle As Integer
+        Dim SubKeyHandle As IntPtr
         Dim Result As Integer = RegOpenKeyEx(GetRegistryKeyHandle(ParentKey), SubKeyName, 0, Rights Or Options, SubKeyHandle)
         If Result <> 0 Then
             Throw New Win32Exception(Result)
         End If
 
         'Convert the handle to a RegistryKey
-        Return PointerToRegistryKey(CType(SubKeyHandle, IntPtr), Writeable, False)
+        Return PointerToRegistryKey(CType(SubKeyHandle, IntPtr), Writeable, True)
     End Function
 
     ''' <summary>
@@ -137,11 +137,14 @@ Public Module basRegistry
                 Select Case a_enm_RegistryVal
 
                     Case RegistryRoot.ClassesRoot
-                        Registry.ClassesRoot.CreateSubKey(a_str_SubKey)
+                        Using l_CreatedKey As RegistryKey = Registry.ClassesRoot.CreateSubKey(a_str_SubKey)
+                        End Using
                     Case RegistryRoot.LocalMachine
-                        Registry.LocalMachine.CreateSubKey(a_str_SubKey)
+                        Using l_CreatedKey As RegistryKey = Registry.LocalMachine.CreateSubKey(a_str_SubKey)
+                        End Using
                     Case RegistryRoot.CurrentUser
-                        Registry.CurrentUser.CreateSubKey(a_str_SubKey)
+                        Using l_CreatedKey As RegistryKey = Registry.CurrentUser.CreateSubKey(a_str_SubKey)
+                        End Using
                 End Select
 
             Catch ex As Exception
@@ -176,40 +179,56 @@ Public Module basRegistry
         Do
 
             Try
-                Dim Key As Object
+                Dim Key As Object = Nothing
 
                 Select Case a_enm_RegistryVal
                     Case RegistryRoot.ClassesRoot
                         Key = Registry.ClassesRoot.OpenSubKey(GetKeyFromString(a_str_SubKey), False)
-                        ' OpenSubKey returns Nothing for a missing key without throwing, so a
-                        ' missing key never triggers the Wow6432Node retry. Only exceptions do,
-                        ' and the result stays "".
+                        ' OpenSubKey returns Nothing for a missing key without throwing; the
+                        ' check after this Select then starts the Wow6432Node retry.
                         If Not IsNothing(Key) Then
                             ' The path is split at its last backslash into key and value name. A
                             ' missing value yields the default "". A value that cannot convert to
                             ' String throws and is handled like any other failure.
-                            Local_Str_Key = Key.getvalue(GetSubKeyFromString(a_str_SubKey), "")
-                            Key.close()
+                            Try
+                                Local_Str_Key = Key.getvalue(GetSubKeyFromString(a_str_SubKey), "")
+                            Finally
+                                Key.close()
+                            End Try
                         End If
                     Case RegistryRoot.LocalMachine
                         Key = Registry.LocalMachine.OpenSubKey(GetKeyFromString(a_str_SubKey), False)
                         If Not IsNothing(Key) Then
-                            Local_Str_Key = Key.getvalue(GetSubKeyFromString(a_str_SubKey), "")
-                            Key.close()
+                            Try
+                                Local_Str_Key = Key.getvalue(GetSubKeyFromString(a_str_SubKey), "")
+                            Finally
+                                Key.close()
+                            End Try
                         End If
                     Case RegistryRoot.CurrentUser
                         Key = Registry.CurrentUser.OpenSubKey(GetKeyFromString(a_str_SubKey), False)
                         If Not IsNothing(Key) Then
-                            Local_Str_Key = Key.getvalue(GetSubKeyFromString(a_str_SubKey), "")
-                            Key.close()
+                            Try
+                                Local_Str_Key = Key.getvalue(GetSubKeyFromString(a_str_SubKey), "")
+                            Finally
+                                Key.close()
+                            End Try
                         End If
                     Case RegistryRoot.Users
                         Key = Registry.Users.OpenSubKey(GetKeyFromString(a_str_SubKey), False)
                         If Not IsNothing(Key) Then
-                            Local_Str_Key = Key.getvalue(GetSubKeyFromString(a_str_SubKey), "")
-                            Key.close()
+                            Try
+                                Local_Str_Key = Key.getvalue(GetSubKeyFromString(a_str_SubKey), "")
+                            Finally
+                                Key.close()
+                            End Try
                         End If
                 End Select
+                If IsNothing(Key) AndAlso a_str_WOW6432Node_SubKey <> "" AndAlso i = 0 Then
+                    a_str_SubKey = a_str_WOW6432Node_SubKey
+                    i = 1
+                    Continue Do
+                End If
             Catch ex As Exception
                 If a_str_WOW6432Node_SubKey <> "" Then
                     a_str_SubKey = a_str_WOW6432Node_SubKey
