@@ -128,6 +128,7 @@ Public Class clsAutoViewport
 
         ' Defaults when nothing was saved: metric gap 3, depth 50 and start 25/25. Otherwise 0.12,
         ' 2 and 1/1.
+        If Application.GetSystemVariable("MEASUREMENT") = 0 Then Metric = False
         If TextBoxDist.Text = "" Then
             If Not Metric Then
                 Dim myDist As Double = 0.12
@@ -217,8 +218,8 @@ Public Class clsAutoViewport
                         If currentLayout.ToLower = myLyName.ToLower Then
                             FillComboLayouts = I
                         End If
+                        I += 1
                     End If
-                    I += 1
                 Next
             End Using
         End If
@@ -470,6 +471,7 @@ Public Class clsAutoViewport
             SendCommand("_zoom 0.9x" & vbCr)
 
         Catch ex As GrxCAD.Runtime.Exception
+            MsgBox(Err.Description, MsgBoxStyle.SystemModal)
         Finally
             ' Runs on every exit path, including an invalid window, so the handlers stopped before
             ' the loop always come back.
@@ -1154,7 +1156,7 @@ Public Class clsAutoViewport
     End Sub
 
     ''' <summary>
-    ''' Metric only ever changes here, to False when MEASUREMENT is 0.
+    ''' Metric only ever changes to False, when MEASUREMENT is 0.
     ''' </summary>
     Private Sub AcInit()
         'AutoCAD-Applikation zuweisen
