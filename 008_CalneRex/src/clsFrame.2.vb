@@ -41,7 +41,7 @@ Partial Public Class clsFrame
             basInit.dbini()
 
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
 
         'Momentane Kategorie abrufen
@@ -51,7 +51,8 @@ Partial Public Class clsFrame
 
         ' Both branches write Category back, so after loading the key always holds a value,
         ' including the default.
-        If Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Frame") IsNot Nothing Then
+        Using frameKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Frame")
+        If frameKey IsNot Nothing Then
             'Existiert: neue Kategorie setzen
             basRegistry.set_Key_Value(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\Category", Category)
         Else
@@ -59,6 +60,7 @@ Partial Public Class clsFrame
             basRegistry.create_Sub_Key(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\Frame")
             basRegistry.set_Key_Value(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\Category", Category)
         End If
+        End Using
         'Momentane SubKategorie abfragen
         SubCategory = basRegistry.read_value(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\SubCategory")
         If SubCategory = "" Then SubCategory = "1144"
