@@ -223,7 +223,7 @@ Partial Public Class clsFrame
 
   Public Function GetLIB() As Boolean
 
-    Dim f_frmLib = New frmLib()
+    Using f_frmLib As New frmLib()
     f_frmLib.SCategory = Category
     f_frmLib.SSubCategory = SubCategory
     f_frmLib.ShowDialog()
@@ -236,6 +236,7 @@ Partial Public Class clsFrame
     Else
       Return False
     End If
+    End Using
 
   End Function
 
@@ -433,8 +434,9 @@ Partial Public Class clsFrame
 
     Dim EF1, EF2 As Short
     ' Both division fields must hold whole numbers; one division adds no inner profile.
-    EF1 = Convert.ToInt16(txtTeilungH.Text) - 1
-    EF2 = Convert.ToInt16(txtTeilungV.Text) - 1
+    If Not Short.TryParse(txtTeilungH.Text, EF1) OrElse Not Short.TryParse(txtTeilungV.Text, EF2) Then Return 0.0
+    EF1 -= 1
+    EF2 -= 1
     Wert = 0
 
     If H Then
@@ -493,8 +495,7 @@ Partial Public Class clsFrame
     If txtHoehe.Text = "" Then txtHoehe.Text = "2000"
     If txtTeilungV.Text = "" Then txtTeilungV.Text = "2"
 
-    sHoehe = Convert.ToDouble(txtHoehe.Text)
-    sTeiler = Convert.ToDouble(txtTeilungV.Text)
+    If Not Double.TryParse(txtHoehe.Text, sHoehe) OrElse Not Double.TryParse(txtTeilungV.Text, sTeiler) Then Exit Sub
     sMassV = sHoehe / sTeiler
 
     txtMassV.Text = sMassV.ToString
@@ -526,8 +527,7 @@ Partial Public Class clsFrame
     If txtHoehe.Text = "" Then txtHoehe.Text = "2000"
     If txtTeilungV.Text = "" Then txtTeilungV.Text = "2"
 
-    sHoehe = Convert.ToDouble(txtHoehe.Text)
-    sTeiler = Convert.ToDouble(txtTeilungV.Text)
+    If Not Double.TryParse(txtHoehe.Text, sHoehe) OrElse Not Double.TryParse(txtTeilungV.Text, sTeiler) Then Exit Sub
     sMassV = sHoehe / sTeiler
 
     txtMassV.Text = sMassV.ToString
@@ -546,8 +546,7 @@ Partial Public Class clsFrame
     If txtBreite.Text = "" Then txtBreite.Text = "1000"
     If txtTeilungH.Text = "" Then txtTeilungH.Text = "2"
 
-    sBreite = Convert.ToDouble(txtBreite.Text)
-    sTeiler = Convert.ToDouble(txtTeilungH.Text)
+    If Not Double.TryParse(txtBreite.Text, sBreite) OrElse Not Double.TryParse(txtTeilungH.Text, sTeiler) Then Exit Sub
     sMassH = sBreite / sTeiler
 
     txtMassH.Text = sMassH.ToString
@@ -575,8 +574,7 @@ Partial Public Class clsFrame
     If txtBreite.Text = "" Then txtBreite.Text = "1000"
     If txtTeilungH.Text = "" Then txtTeilungH.Text = "2"
 
-    sBreite = Convert.ToDouble(txtBreite.Text)
-    sTeiler = Convert.ToDouble(txtTeilungH.Text)
+    If Not Double.TryParse(txtBreite.Text, sBreite) OrElse Not Double.TryParse(txtTeilungH.Text, sTeiler) Then Exit Sub
     sMassH = sBreite / sTeiler
 
     txtMassH.Text = sMassH.ToString
