@@ -189,7 +189,7 @@ Partial Public Class clsFrame
     Private Sub BtEscape_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         ' Bound1 may be Nothing when nothing has been drawn yet.
-        If Bound1 IsNot Nothing Then Bound1.Delete()
+        If Bound1 IsNot Nothing Then Bound1.Delete() : Bound1 = Nothing
 
     End Sub
 

@@ -33,7 +33,7 @@ Partial Public Class clsFrame
         ' Drawing again at the last corner needs confirmation. Answering No returns without
         ' drawing and leaves P1b unchanged.
         If P1b(0) = P1(0) And P1b(1) = P1(1) And P1b(2) = P1(2) Then
-            If MsgBox(txSamePoint, 32 & 4, txMbaFrame) = MsgBoxResult.No Then
+            If MsgBox(txSamePoint, MsgBoxStyle.Question Or MsgBoxStyle.YesNo, txMbaFrame) = MsgBoxResult.No Then
                 Me.BringToFront()
                 Exit Sub
             End If
@@ -94,6 +94,7 @@ Partial Public Class clsFrame
 
     Private Sub DrawFrame2()
 
+        Dim ssThis As GcadSelectionSet = Nothing
         Try
             cev.StopDocumentHandlers()
 
@@ -104,7 +105,7 @@ Partial Public Class clsFrame
             Dim AcadKlon As GcadEntity = Nothing
 
             AcadObject = Acad.ActiveDocument
-            Dim ssThis As GcadSelectionSet = AcadObject.SelectionSets.Add("Frm" + Now.ToString)
+            ssThis = AcadObject.SelectionSets.Add("Frm" + Now.ToString)
 
             AcFocus()
 
@@ -185,13 +186,16 @@ Partial Public Class clsFrame
             Next
 
             ssThis.Delete()
+            ssThis = Nothing
 
         Catch ex As Exception
-
+            MsgBox(Err.Description, MsgBoxStyle.SystemModal)
         Finally
-            ' This runs even after an error, which the empty Catch above discards without a
-            ' message.
+            ' This runs even after an error, which the Catch above reports in a message.
             cev.AddDocumentHandlers()
+            If Not (ssThis Is Nothing) Then
+                ssThis.Delete()
+            End If
 
         End Try
 
@@ -255,6 +259,10 @@ Partial Public Class clsFrame
         txtOffset.Visible = True
         txtOffset.Enabled = True
         txtOffset.Text = OffSet.ToString
+        If Not (Bound1 Is Nothing) Then
+            Bound1.Delete()
+            Bound1 = Nothing
+        End If
         Bound1 = DrawBoundaryCom()
         ' With no boundary, the method leaves after locking width and height, and the mode flags
         ' stay as they were.
@@ -292,12 +300,12 @@ Partial Public Class clsFrame
     ''' 1200.
     ''' </summary>
     Private Sub txtOffset_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim Offset As Double = Convert.ToDouble(txtOffset.Text)
         Dim NeuerPline1
         Dim AlterPmin = Nothing
         Dim AlterPmax = Nothing
 
         Try
+            Dim Offset As Double = Convert.ToDouble(txtOffset.Text)
             NeuerPline1 = Bound1.Offset(Offset)
             ' Only the first curve returned by Offset is measured.
             NeuerPline1(0).GetBoundingBox(AlterPmin, AlterPmax)
@@ -333,6 +341,7 @@ Partial Public Class clsFrame
         ' Removes the temporary boundary from the drawing when the panel closes.
         If Not (Bound1 Is Nothing) Then
             Bound1.Delete()
+            Bound1 = Nothing
         End If
     End Sub
 
@@ -405,6 +414,7 @@ again:
         If RsXml.Tables.Count = 0 Then
             RsXml.Tables.Add(New DataTable("Frame"))
         End If
+        If RsXml.Tables("Frame").Columns.Count = 0 Then
         With RsXml
 
             .Tables("Frame").Columns.Add(New DataColumn("ID", GetType(Int32)))
@@ -453,6 +463,7 @@ again:
             .Tables("Frame").Columns("ID").AutoIncrementSeed = 1
 
         End With
+        End If
     End Sub
 
     ''' <summary>
@@ -461,7 +472,7 @@ again:
     ''' </summary>
     Private Sub FillXmlRecordset()
         If RsXml.Tables("Frame").Rows.Count > 0 Then
-            RsXml.Tables("Frame").Rows(0).Delete()
+            RsXml.Tables("Frame").Rows.RemoveAt(0)
         End If
 
         RsXml.Tables("Frame").Rows.Add()
