@@ -166,8 +166,8 @@ Partial Public Class clsFrame
 
     Public Event DwgChanged As DwgChangedEventHandler
 
-    Public Declare Function OpenIcon Lib "user32" (ByVal hwnd As Long) As Long
-    Public Declare Function SetForegroundWindow Lib "user32" (ByVal hwnd As Long) As Long
+    Public Declare Function OpenIcon Lib "user32" (ByVal hwnd As IntPtr) As Integer
+    Public Declare Function SetForegroundWindow Lib "user32" (ByVal hwnd As IntPtr) As Integer
 #Region "Load Form"
     ''' <summary>
     ''' Starts as False for every new instance.
