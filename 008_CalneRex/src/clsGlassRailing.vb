@@ -303,30 +303,30 @@ Public Class clsGlassRailing
 
         ' Nothing is calculated until two points have been picked. ComboBox2 then stays empty and
         ' disabled.
-        If Dist > 0 Then
+        If Dist > 0 AndAlso Math.Round(Math.Cos(radWin), 7) <> 0 Then
 
             If IsNumeric(Me.TextBox1.Text) Then
                 ' L, R, Z, X and H are fields, so a non-numeric entry keeps the previous value. b
                 ' is local and falls back to 0.
                 L = System.Convert.ToDouble(Me.TextBox1.Text)
-                ' L, R, Z and b are divided by Cos(radWin), while X and H are not. At radWin = 0
+                ' L, R, Z and b are divided by Abs(Cos(radWin)), while X and H are not. At radWin = 0
                 ' they stay the same; at 60° they double.
-                L = L / Math.Cos(radWin)
+                L = L / Math.Abs(Math.Cos(radWin))
             End If
 
             If IsNumeric(Me.TextBox2.Text) Then
                 R = System.Convert.ToDouble(Me.TextBox2.Text)
-                R = R / Math.Cos(radWin)
+                R = R / Math.Abs(Math.Cos(radWin))
             End If
 
             If IsNumeric(Me.TextBox3.Text) Then
                 Z = System.Convert.ToDouble(Me.TextBox3.Text)
-                Z = Z / Math.Cos(radWin)
+                Z = Z / Math.Abs(Math.Cos(radWin))
             End If
 
             If IsNumeric(Me.TextBox4.Text) Then
                 b = System.Convert.ToDouble(Me.TextBox4.Text)
-                b = b / Math.Cos(radWin)
+                b = b / Math.Abs(Math.Cos(radWin))
             End If
 
             If IsNumeric(Me.TextBox5.Text) Then
