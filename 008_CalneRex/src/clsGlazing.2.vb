@@ -23,7 +23,9 @@ Partial Public Class clsGlazing
             If dbGlazePath = "" Then dbGlazePath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\CALDATEC\Database\Gls_Standard.xml"
 
             If File.Exists(dbGlazePath) Then
-                If Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Glaze") IsNot Nothing Then
+                Dim glazeKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Glaze")
+                If glazeKey IsNot Nothing Then
+                    glazeKey.Close()
                     set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Glaze\xmlpath", dbGlazePath)
                 Else
                     create_Sub_Key(RegistryRoot.CurrentUser, "Software\CALDATEC\Glaze")
@@ -46,6 +48,10 @@ Partial Public Class clsGlazing
             GroupVisibility()
 
         Catch exp As GrxCAD.Runtime.Exception
+            MsgBox(Err.Description,
+            MsgBoxStyle.SystemModal,
+            txGlazeProg)
+        Catch exp As IOException
             MsgBox(Err.Description,
             MsgBoxStyle.SystemModal,
             txGlazeProg)
@@ -92,7 +98,8 @@ Partial Public Class clsGlazing
 
         ' The key is created first so that SaveSettings at the end of this method can write into
         ' it.
-        If Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Glaze") Is Nothing Then create_Sub_Key(RegistryRoot.CurrentUser, "Software\CALDATEC\Glaze")
+        Dim glazeKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Glaze")
+        If glazeKey Is Nothing Then create_Sub_Key(RegistryRoot.CurrentUser, "Software\CALDATEC\Glaze") Else glazeKey.Close()
 
         a_str_Category = read_value(RegistryRoot.CurrentUser, "Software\CALDATEC\Glaze\Category")
         If a_str_Category = "" Then a_str_Category = "Isolierglas"
