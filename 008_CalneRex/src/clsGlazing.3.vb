@@ -126,6 +126,7 @@ Partial Public Class clsGlazing
 
         Dim col As New DBObjectCollection()
         Dim GlazeBlock As BlockReference = Nothing
+        Dim GlazeName As String = ""
 
         ' USERi1 is a drawing-wide counter. It is raised before drawing, so the next glazing gets
         ' a new number even if this run is cancelled.
@@ -151,6 +152,7 @@ Partial Public Class clsGlazing
                     If ept2 = noPoint Then Return Nothing
                 Catch ex As GrxCAD.Runtime.Exception
                     MsgBox(txAcadSlow, MsgBoxStyle.Critical Or MsgBoxStyle.SystemModal, txGlazeProg)
+                    Return Nothing
                 End Try
                 ept1 = TranslatePoint3DToWCS(ept1)
                 ept2 = TranslatePoint3DToWCS(ept2)
@@ -184,8 +186,9 @@ Partial Public Class clsGlazing
                 dicInfos = New System.Collections.Generic.Dictionary(Of String, String)
                 dicInfos.Add("MAT", "GL_CONT")
                 ' The name is "GL", the counter, "_", then a 12-digit yyMMddHHmmss timestamp. The
-                ' group name at the end is built the same way.
-                dicInfos.Add("NAME", "GL" & CStr(cint20) & "_" & Format(Now, "yyMMddHHmmss").ToString)
+                ' group at the end uses this same name.
+                GlazeName = "GL" & CStr(cint20) & "_" & Format(Now, "yyMMddHHmmss").ToString
+                dicInfos.Add("NAME", GlazeName)
                 dicInfos.Add("THICK", wd.ToString)
                 dicInfos.Add("PRF", CStr(cmbGlasSelection.SelectedItem))
                 UpdateAttributes(GlazeBlock, dicInfos)
@@ -252,9 +255,8 @@ Partial Public Class clsGlazing
             pt2dF = ConvertPoint3DToPoint2D(ept2)
             vec = pt2dE.GetVectorTo(pt2dF)
             d3 = vec.Angle
-            ' Both ends are extended along the line by GL: the start moves back and the end moves
-            ' forward. At angle 0 with GL = 10, start X drops by 10 and end X rises by 10. GR only
-            ' decides whether this branch runs.
+            ' Both ends are extended along the line: the start moves back by GL and the end moves
+            ' forward by GR. At angle 0 with GL = GR = 10, start X drops by 10 and end X rises by 10.
             d2 = GL * Math.Cos(d3)
             L2 = GL * Math.Sin(d3)
             Console.WriteLine(d2)
@@ -262,6 +264,8 @@ Partial Public Class clsGlazing
             bp1(0) = bp1(0) - d2
             bp1(1) = bp1(1) - L2
             bp1(2) = 0
+            d2 = GR * Math.Cos(d3)
+            L2 = GR * Math.Sin(d3)
             bp2(0) = bp2(0) + d2
             bp2(1) = bp2(1) + L2
             bp2(2) = 0
@@ -495,10 +499,11 @@ Partial Public Class clsGlazing
             Delete(Poly1Ia1)
         End If
 
-        col.Add(GlazeBlock)
+        If Not GlazeBlock Is Nothing Then col.Add(GlazeBlock)
         BlockPoint = AddPoint(ept2, "TELVOVAN_DEF")
         col.Add(BlockPoint)
-        CreateGroup("GL" & CStr(cint20) & "_" & Format(Now, "yyMMddHHmmss").ToString, col)
+        If GlazeName = "" Then GlazeName = "GL" & CStr(cint20) & "_" & Format(Now, "yyMMddHHmmss").ToString
+        CreateGroup(GlazeName, col)
 
         Return col
 
@@ -585,7 +590,7 @@ Partial Public Class clsGlazing
             Next
 
         Catch ex As GrxCAD.Runtime.Exception
-
+            MsgBox(txAcadSlow, MsgBoxStyle.Critical Or MsgBoxStyle.SystemModal, txGlazeProg)
         End Try
 
     End Sub
