@@ -137,6 +137,7 @@ Partial Public Class clsGlazing
             UpdateAttributes(xBlockId, hs)
             objs.Add(xBlockId)
         Catch ex As GrxCAD.Runtime.Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, txGlazeProg)
         End Try
 
 
@@ -205,6 +206,7 @@ Partial Public Class clsGlazing
             ' inserted. The trailing carriage return ends the command line.
             SendCommand("_attsync _name " & Name & vbCr)
         Catch ex As GrxCAD.Runtime.Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, txGlazeProg)
         End Try
 
 
