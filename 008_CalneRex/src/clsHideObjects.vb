@@ -14,14 +14,18 @@ Public Class clsHideObjects
         Dim MySelectionSet As GcadVbaLib.GcadSelectionSet
         Dim ObjSntity As GcadVbaLib.GcadEntity
 
-        ' Add fails on an existing name, and the timestamp changes once per second, so two calls
-        ' within a second collide.
+        ' Add fails on an existing name; the timestamp changes once per second, so the set is
+        ' deleted after use to free the name for the next call.
         MySelectionSet = MyDoc.SelectionSets.Add(Now.ToString())
 
-        MySelectionSet.SelectOnScreen()
+        Try
+            MySelectionSet.SelectOnScreen()
 
-        For Each ObjSntity In MySelectionSet
-        Next ObjSntity
+            For Each ObjSntity In MySelectionSet
+            Next ObjSntity
+        Finally
+            MySelectionSet.Delete()
+        End Try
 
     End Sub
 End Class
