@@ -426,10 +426,8 @@ Partial Public Class clsLayers
             If promptResult.Status = PromptStatus.OK Then
                 Dim ssOK As GcadVbaLib.GcadSelectionSet
                 ssOK = AcDoc.PickfirstSelectionSet
-                ' The set name comes from the time of day. The set is deleted below so the name
-                ' can be used again.
-                ss = AcDoc.SelectionSets.Add(TimeOfDay & "On")
-                ss.Select(GcadVbaLib.GcSelect.gcSelectionSetPrevious)
+                ' The drawing's own pickfirst set is read; it is not deleted.
+                ss = ssOK
 
             End If
 
@@ -455,7 +453,6 @@ Partial Public Class clsLayers
                 Else
                     PickFirstSelected = False
                 End If
-                ss.Delete()
             Else
                 PickFirstSelected = False
             End If
@@ -539,9 +536,10 @@ Partial Public Class clsLayers
                     PickFirstSelected = False
                 End If
 
-                ' The current layer is compared case-insensitively through ToUpper. In this method
-                ' CLAYER is used even in Mode 1.
+                ' The current layer is compared case-insensitively through ToUpper. In Mode 1 the
+                ' control's own current layer is used.
                 Dim Clayer As String = Application.GetSystemVariable("CLAYER")
+                If xMode = 1 Then Clayer = Me.Clayer
 
                 If Handler Then
                     Dim r As Integer
