@@ -58,6 +58,9 @@ Partial Public Class clsLayers
 
     Private Sub AddStatusLayer()
 
+        For Each c As Control In TextBoxCLayer.Controls
+            If c.Tag = "CLAYER" Then Exit Sub
+        Next
 
         TextBoxCLayer.Margin = New Padding(0, 0, 0, 0)
 
@@ -309,6 +312,7 @@ Partial Public Class clsLayers
                     If filterliste.Contains(";") = True Then
                         If filterliste.IndexOf(";") = 0 Then
                             filterliste = filterliste.Substring(filterliste.IndexOf(";") + 1)
+                            If filterliste.Contains(";") = False Then Continue Do
                         End If
                         Dim teilfilter As String = filterliste.Substring(0, filterliste.IndexOf(";"))
                         listeFilter.Add(teilfilter)
@@ -505,12 +509,14 @@ Partial Public Class clsLayers
                 ' Only this starting cell is deselected. If the current layer was not found in the
                 ' grid, both position counters are still 0, so the top-left cell gets the
                 ' highlight below.
-                DataGridViewLayertable.Rows(0).Cells(0).Selected = False
-                Dim cell As DataGridViewCell =
-                    DataGridViewLayertable.Rows(cLayerRowNummer).Cells(cLayerColNummer)
-                Dim style As DataGridViewCellStyle = cell.Style
-                style.BackColor = Color.LightBlue
-                cell.Style = style
+                If DataGridViewLayertable.Rows.Count > 0 Then
+                    DataGridViewLayertable.Rows(0).Cells(0).Selected = False
+                    Dim cell As DataGridViewCell =
+                        DataGridViewLayertable.Rows(cLayerRowNummer).Cells(cLayerColNummer)
+                    Dim style As DataGridViewCellStyle = cell.Style
+                    style.BackColor = Color.LightBlue
+                    cell.Style = style
+                End If
 
                 AcTrans.Dispose()
 
