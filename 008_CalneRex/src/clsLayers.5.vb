@@ -69,8 +69,8 @@ Partial Public Class clsLayers
                         NewLi.SubItems.Add(acLyrTblRec.Description)
 
                     Next layerId
+                    acTrans.Commit()
                 End Using
-                acTrans.Commit()
                 acTrans.Dispose()
             End Using
 
@@ -139,6 +139,7 @@ Partial Public Class clsLayers
 
 
         Catch ex As GrxCAD.Runtime.Exception
+            MsgBox(ex.Message)
         Finally
             Cursor = Cursors.Default
             ListViewLayers.EndUpdate()
