@@ -140,14 +140,15 @@ Partial Public Class clsLayers
 
     'Layer des selektierten Entities ändern
     Private Sub ChangeObjectLayers(ByVal Lay As String)
-        ' Only GrxCAD.Runtime.Exception is caught here and in the inner block, and nothing is
-        ' reported to the user. Other exception types still reach the caller.
+        ' Only GrxCAD.Runtime.Exception is caught here and in the inner block; the inner block
+        ' reports its error on the command line. Other exception types still reach the caller.
         Try
             Dim aDoc As Document = Application.DocumentManager.MdiActiveDocument
             Dim aDB As Database = aDoc.Database
             Dim aEd As Editor = aDoc.Editor
             Dim sourceId As ObjectId
 
+            Using aDocLock As DocumentLock = aDoc.LockDocument()
             'Start the transaction
             Using tr As Transaction = aDB.TransactionManager.StartTransaction()
                 ' Works only on what the user selected before calling this; it never prompts. If
@@ -168,28 +169,29 @@ Partial Public Class clsLayers
                             If lt.Has(Lay) Then
                                 ' Reached only when Lay names a layer that already exists; an
                                 ' unknown name leaves every entity as it was.
-                                Using aDocLock As DocumentLock = aDoc.LockDocument()
                                     For i% = 0 To selObj.Count - 1
                                         sourceId = CType(selObj(i).ObjectId, ObjectId)
                                         ' If opening or changing an entity throws a CAD exception,
-                                        ' the inner Catch ends the loop. The commit below then
-                                        ' keeps the entities already changed, so a selection can
-                                        ' end up partly moved.
+                                        ' the inner Catch ends the loop, reports the error and
+                                        ' aborts the transaction, so no entity of the selection
+                                        ' is moved.
                                         Dim Ent As Entity = CType(tr.GetObject(sourceId, _
                                                                                OpenMode.ForWrite), Entity)
                                         'Set the Entity's Layer property to the target layer
                                         Ent.Layer = Lay
                                     Next
-                                End Using
                             End If
                         Catch ex As GrxCAD.Runtime.Exception
-
+                            aEd.WriteMessage(vbLf & ex.Message)
+                            tr.Abort()
+                            Return
                         End Try
                     End If
                 End If
 
                 'Commit the transaction
                 tr.Commit()
+            End Using
             End Using
         Catch ex As GrxCAD.Runtime.Exception
 
