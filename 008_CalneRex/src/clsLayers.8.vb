@@ -28,6 +28,8 @@ Partial Public Class clsLayers
                     Else
                         Return Nothing
                     End If
+                Catch ex As System.ArgumentOutOfRangeException
+                    Return Nothing
                 Catch ex As GrxCAD.Runtime.Exception
                     Return Nothing
                 End Try
