@@ -133,8 +133,8 @@ Partial Public Class clsLayouts
                     ' drawing (docId = memberof) take part in the layout matching below.
                     If IDs.Contains(memberof) Then
                         Dim j = 0
-                        ' Tries each record up to three times. If the third attempt also fails,
-                        ' Exit For leaves the whole record loop, so later records are not listed.
+                        ' Tries each record once. If it fails, Exit Do skips only that record,
+                        ' so later records are still listed.
                         ' The unrecorded layouts below are still added.
                         Do
                             Dim path1 As String
@@ -253,11 +253,7 @@ Partial Public Class clsLayouts
                                 ListView2.Items.Add(ItM)
                                 Exit Do
                             Catch ex As Exception
-                                If j < 2 Then
-                                    j = j + 1
-                                Else
-                                    Exit For
-                                End If
+                                Exit Do
                             End Try
                         Loop
                     End If
@@ -288,6 +284,7 @@ Partial Public Class clsLayouts
 
             Next
             ListView2.ShowItemToolTips = True
+            RemoveHandler ListView2.ColumnClick, AddressOf listView1_ColumnClick
             AddHandler ListView2.ColumnClick, AddressOf listView1_ColumnClick
             ' Sorting happens before EnsureVisible, so the scroll targets the item's final
             ' position.
