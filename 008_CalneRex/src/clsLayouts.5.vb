@@ -40,13 +40,13 @@ Partial Public Class clsLayouts
 
 
     Private Sub DbDrawingReload()
-        ToolStripButtonReload2.Visible = False
         ' Reload can be requested from another thread, so the call is marshalled back onto the UI
         ' thread before any control is touched.
         If Me.InvokeRequired Then
             Dim delg As New DelgDbReload(AddressOf DbDrawingReload)
             Me.Invoke(delg)
         Else
+            ToolStripButtonReload2.Visible = False
             Try
                 Me.Cursor = Cursors.WaitCursor
                 Dim UpdDbUsage As Boolean = True
@@ -177,7 +177,7 @@ Partial Public Class clsLayouts
 
                 Debug.Print("End DbDrawingReload: " & Now.ToString)
 
-            Catch ex As Exception
+            Catch ex As System.Exception
                 ComboBox1.Enabled = False
                 MsgBox("DbDrawingReload: " & Err.Description, vbSystemModal, txTitle)
                 Debug.Print("DbDrawingReload Error: " & Err.Description)
@@ -265,7 +265,7 @@ Partial Public Class clsLayouts
 
             Return True
 
-        Catch ex As Exception
+        Catch ex As System.Exception
             Return False
         End Try
 
