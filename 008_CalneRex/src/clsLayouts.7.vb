@@ -140,8 +140,15 @@ Partial Public Class clsLayouts
                         Dim titleAttributes As Array = dsClass.ReadAttribAllocation(TitleFull)
                         ' Dropping the extension gives the block name, e.g. "Frame.dwg" becomes
                         ' "Frame".
-                        TitleDir = Mid(TitleBlock, 1, TitleBlock.LastIndexOf("."))
+                        If TitleBlock.LastIndexOf(".") >= 0 Then
+                            TitleDir = Mid(TitleBlock, 1, TitleBlock.LastIndexOf("."))
+                        Else
+                            TitleDir = TitleBlock
+                        End If
                         TitleBlockRef = dsClass.GetBlockByName(TitleDir, NewLayout)
+                        If TitleBlockRef Is Nothing Then
+                            Exit Sub
+                        End If
                         Dim attrib As Object
                         Dim valueAttrib As String
                         attrib = TitleBlockRef.GetAttributes
