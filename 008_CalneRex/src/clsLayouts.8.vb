@@ -82,6 +82,7 @@ Partial Public Class clsLayouts
                         ' The Model layout is never deleted, whatever the case of its name.
                         If Not IsNothing(lotExist) AndAlso lotExist.Name.ToLower <> "model" Then lotExist.Delete()
                     Catch ex As GrxCAD.Runtime.Exception
+                        MsgBox("DeleteDocument: " & strDocument & " - " & ex.Message, MsgBoxStyle.SystemModal, txTitle)
                     End Try
                 End If
             Next
