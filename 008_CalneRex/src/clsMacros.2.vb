@@ -513,9 +513,8 @@ Partial Public Class clsMacros
 
                                 DwgFiles(aa) = scrPath & FileName
 
-                                ' Delete the stale copy first, because FileMode.OpenOrCreate
-                                ' further down does not truncate, and a shorter fetched drawing
-                                ' would otherwise keep trailing bytes of an older, longer file.
+                                ' Delete the stale copy first, so an older file of this name
+                                ' does not stay behind in the temp folder.
                                 If File.Exists(scrPath & FileName) Then
                                     File.Delete(scrPath & FileName)
                                 End If
@@ -540,13 +539,15 @@ Partial Public Class clsMacros
 
                                             bytes = CType(dsDwg.Tables(1).Rows(n).Item(3), Byte())
 
-                                            fs = New FileStream(scrPath & dsDwg.Tables(0).Rows(n)("NameOfDrawing"), FileMode.OpenOrCreate, FileAccess.Write)
+                                            fs = New FileStream(scrPath & dsDwg.Tables(0).Rows(n)("NameOfDrawing"), FileMode.Create, FileAccess.Write)
 
-                                            ' GetUpperBound(0) + 1 is the array length, so the
-                                            ' whole drawing is written.
-                                            fs.Write(bytes, 0, bytes.GetUpperBound(0) + 1)
-
-                                            fs.Close()
+                                            Try
+                                                ' GetUpperBound(0) + 1 is the array length, so the
+                                                ' whole drawing is written.
+                                                fs.Write(bytes, 0, bytes.GetUpperBound(0) + 1)
+                                            Finally
+                                                fs.Close()
+                                            End Try
                                         End If
                                     Next
 
@@ -583,6 +584,8 @@ Partial Public Class clsMacros
                 Catch ex As ZwSoft.ZwCAD.Runtime.Exception
                     sw.Close()
                     MsgBox(txScriptError & Err.Description, vbCritical + vbSystemModal, txMacroManager)
+                Finally
+                    sw.Close()
                 End Try
 
                 ' The path is returned after a caught error as well, with whatever was written up
