@@ -416,7 +416,7 @@ Partial Public Class clsMacros
             NewFileLsc = Format(Now(), "yyMMddHHmmss").ToString & FileShort
             ' Mid starting at Length-2 returns the last three characters: "tool.lsp" has length 8,
             ' so it starts at 6 and gives "lsp".
-            fext = Mid(FileShort, FileShort.Length - 2, FileShort.Length)
+            fext = LCase(Mid(FileShort, FileShort.Length - 2, FileShort.Length))
             'Copy File
             FileLsc = FileMacPath & NewFileLsc
 
@@ -443,8 +443,8 @@ Partial Public Class clsMacros
             drSub("Description") = NewDescription
             drSub("SubCategoryID") = SubCategoryID
 
-            ' Only "scr" and "SCR" count as scripts; every other ending, including "fas" and mixed
-            ' case such as "Scr", is stored as type 3.
+            ' The ending is held in lower case, so "scr" in any letter case counts as a script;
+            ' every other ending, including "fas", is stored as type 3.
             If fext = "scr" Or fext = "SCR" Then
                 drSub("Type") = 2
             Else
