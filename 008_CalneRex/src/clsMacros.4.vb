@@ -175,6 +175,7 @@ Partial Public Class clsMacros
 
         ' An empty txtTrans1 means the library dialog returned no part, so nothing is added.
         If frm.txtTrans1 = "" Then
+            frm.Dispose()
             Exit Sub
         Else
             txtTrans1.Text = frm.txtTrans1
@@ -326,8 +327,8 @@ Partial Public Class clsMacros
                         ' selection.
                         pKeyOpts.AllowDuplicates = False
                         Dim pSSRes As GrxCAD.EditorInput.PromptSelectionResult = ed.GetSelection(pKeyOpts)
-                        ' Only Cancel ends the command here. Other non-OK results reach the loop.
-                        If pSSRes.Status = GrxCAD.EditorInput.PromptStatus.Cancel Then
+                        ' Any result other than OK ends the command here.
+                        If pSSRes.Status <> GrxCAD.EditorInput.PromptStatus.OK Then
                             Exit Sub
                         End If
                         Dim objId As GrxCAD.EditorInput.SelectedObject
@@ -348,11 +349,13 @@ Partial Public Class clsMacros
                                 If Category > 0 Then
                                     SaveBlockToDb(BlRef, P0, MacNbr, Category, BlRef.Name & ".dwg")
                                 Else
-                                    ' The array grows by one for each missed block. It stays
-                                    ' Nothing when every block was found.
-                                    ReDim Preserve MissedBlocks(MissCounter)
-                                    MissedBlocks(MissCounter) = BlRef.Name & ".dwg"
-                                    MissCounter += 1
+                                    ' The array grows by one for each distinct missed block name.
+                                    ' It stays Nothing when every block was found.
+                                    If MissedBlocks Is Nothing OrElse Array.IndexOf(MissedBlocks, BlRef.Name & ".dwg") < 0 Then
+                                        ReDim Preserve MissedBlocks(MissCounter)
+                                        MissedBlocks(MissCounter) = BlRef.Name & ".dwg"
+                                        MissCounter += 1
+                                    End If
                                 End If
                             End If
                         Next
@@ -487,7 +490,7 @@ Partial Public Class clsMacros
         Dim TbMacro As DataTable = dsMacro.Tables("tbMacro")
         Dim TbProfile As DataTable = dsMacro.Tables("tbProfile")
 
-        If Not ListView.SelectedItems(0) Is Nothing Then
+        If ListView.SelectedItems.Count > 0 Then
             'MacroID,Type überprüfen
             Dim MacNbr As Integer = Convert.ToInt16(ListView.SelectedItems(0).SubItems(2).Text)
             ' Filter für das dsMacro = Selection
