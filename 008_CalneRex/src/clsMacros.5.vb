@@ -43,7 +43,7 @@ Partial Public Class clsMacros
                 Me.Cursor = Cursors.WaitCursor
                 If MacroType = 1 Then
                     File1 = CreateMacro(Nothing, MacroID)
-                    If File1 = "" Then Exit Sub
+                    If File1 = "" Then Me.Cursor = Cursors.Default : Exit Sub
                 End If
 
                 btnExecute.Visible = False
@@ -67,6 +67,7 @@ Partial Public Class clsMacros
                     File1 = CreateMacro(AutoCAD, MacroID)
                 Catch ex As GrxCAD.Runtime.Exception
                     errCreate = ex
+                    MsgBox(txMacroError, MsgBoxStyle.SystemModal, txMacroManager)
                 End Try
 
                 Picture1 = File1 = ""
@@ -157,8 +158,8 @@ Partial Public Class clsMacros
         Dim MacroExtension As String = Mid(MacroName, MacroName.Length - 2, MacroName.Length)
 
         ' File1 is only filled by ExecuteMacro's fallback when no CAD instance is running. Without
-        ' it there is nothing to drag.
-        If File1 = "" Then Exit Sub
+        ' it a type 1 macro has nothing to drag.
+        If MacroType = 1 And File1 = "" Then Exit Sub
 
         If MacroType = 1 Then
             Dim droppedFiles As String() = New String() {File1}
@@ -253,6 +254,7 @@ Partial Public Class clsMacros
             SplitContainer2.SplitterDistance = lvs
         Catch ex As GrxCAD.Runtime.Exception
             err = ex
+        Catch ex As System.Exception
         End Try
 
         ' Column widths are reset on every load, so the grid must have at least 11 columns.
@@ -275,7 +277,8 @@ Partial Public Class clsMacros
     Private Sub SaveWinSettings()
 
         ' The key is created first so the set_Key_Value calls below have a parent to write into.
-        If IsNothing(Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Macros")) Then create_Sub_Key(RegistryRoot.CurrentUser, "Software\CALDATEC\Macros")
+        Dim macrosKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Macros")
+        If IsNothing(macrosKey) Then create_Sub_Key(RegistryRoot.CurrentUser, "Software\CALDATEC\Macros") Else macrosKey.Close()
         If Not TreeView.SelectedNode Is Nothing Then set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Macros\Node", TreeView.SelectedNode.Tag)
         If FoldersToolStripButton.Checked = False Then
             ' "0"/"1" must match the "1" test in ReloadWinSettings.
@@ -451,8 +454,13 @@ Partial Public Class clsMacros
 
             If Extension = "scr" Or Extension = "SCR" Then
                 If System.IO.File.Exists(xmlName) Then
-                    Acad = GetObject(, "GCAD.Application")
-                    AcDoc = Acad.ActiveDocument
+                    Try
+                        Acad = GetObject(, "GCAD.Application")
+                        AcDoc = Acad.ActiveDocument
+                    Catch ex As System.Exception
+                        MsgBox(txMacroError, MsgBoxStyle.SystemModal, txMacroManager)
+                        Exit Sub
+                    End Try
                     ' The XML path and the number are stored in user variables before the command
                     ' is sent, so they are already set when it runs.
                     AcDoc.SetVariable("USERS5", xmlName)
@@ -561,7 +569,10 @@ Partial Public Class clsMacros
 
                     Dim bytes() As Byte = CType(MainRow(0).Item("Picture"), Byte())
                     Dim ms As MemoryStream = New MemoryStream(bytes)
-                    Dim drawImg As Bitmap = New Bitmap(ms)
+                    Dim drawImg As Bitmap
+                    Using streamImg As Bitmap = New Bitmap(ms)
+                        drawImg = New Bitmap(streamImg)
+                    End Using
                     ms.Close()
 
                     PictureBox1.Image = drawImg
