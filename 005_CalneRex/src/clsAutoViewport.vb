@@ -105,14 +105,15 @@ Public Class clsAutoViewport
         End Try
     End Sub
     ''' <summary>
-    ''' Stored control values win; the defaults below fill only empty boxes. Metric is True here
-    ''' unless AcInit has already seen MEASUREMENT 0.
+    ''' Stored control values win; the defaults below fill only empty boxes, imperial ones when
+    ''' MEASUREMENT is 0.
     ''' </summary>
     Private Sub GetSettings()
         Common.ProgName = "TELVOVAN-Tools\" & Me.Name
         For Each bCtrl As Control In Me.Controls
             Common.ReadControls(bCtrl, 0)
         Next
+        If Zwa.Application.GetSystemVariable("MEASUREMENT") = 0 Then Metric = False
         If TextBoxDist.Text = "" Then
             If Not Metric Then
                 Dim H As Double = 0.12
