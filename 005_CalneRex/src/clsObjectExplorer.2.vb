@@ -113,15 +113,15 @@ Partial Public Class clsObjectExplorer
             ProgressBar1.Value = ProgressBar1.Maximum
             ThreadWorking = False
             FirstLoad = False
-            ' If Model has no child node at this point, this throws and the catch clears the whole
-            ' tree.
-            TreeViewObjects.SelectedNode = NodeMs.Nodes(0)
+            ' Model may have no child node (an empty drawing); the first one is selected if any.
+            If NodeMs.Nodes.Count > 0 Then TreeViewObjects.SelectedNode = NodeMs.Nodes(0)
             ProgressBar1.Value = 0
 
         Catch ex As Exception
             TreeViewObjects.Nodes.Clear()
             ThreadWorking = False
             ProgressBar1.Value = 0
+            MsgBox(Err.Description, MsgBoxStyle.SystemModal)
         Finally
             TreeViewObjects.EndUpdate()
         End Try
@@ -257,7 +257,7 @@ Partial Public Class clsObjectExplorer
 
     Private Function SearchFileId(ByVal FilePath As String) As Integer
         ' Single quotes are doubled so the path can sit inside the quoted Select expression.
-        Dim Rows() As DataRow = clsDbTools.dsFiles.Tables(0).Select("Location like '" & Replace(FilePath, "'", "''") & "'")
+        Dim Rows() As DataRow = clsDbTools.dsFiles.Tables(0).Select("Location = '" & Replace(FilePath, "'", "''") & "'")
         If Rows.Count > 0 Then
             Return Rows(0).Item("Id")
         Else
@@ -342,14 +342,14 @@ Partial Public Class clsObjectExplorer
             NewEntry.dsOptions = clsDbTools.dsPluginData
             NewEntry.ShowDialog()
 
-            ' A form shown with ShowDialog is not disposed when it closes, so it is disposed here.
-            NewEntry.Dispose()
-
             ' Refills the list so that a note added in the dialog shows.
             FillList2()
         Catch ex As Exception
             MsgBox(Err.Description, MsgBoxStyle.SystemModal)
         Finally
+            ' A form shown with ShowDialog is not disposed when it closes, so it is disposed here,
+            ' on every way out.
+            NewEntry.Dispose()
         End Try
     End Sub
 
@@ -479,6 +479,7 @@ Partial Public Class clsObjectExplorer
             Loop
             Debug.Print("**** Thread 1 already started ****")
         Catch ex As Exception
+            MsgBox(Err.Description, MsgBoxStyle.SystemModal)
         End Try
     End Sub
 
