@@ -28,7 +28,7 @@ Partial Public Class clsObjectExplorer
                         ' The handle is kept in the node Tag as a hex string and parsed in base
                         ' 16; for example, "1A3" gives 419. This rebuilds the database handle for
                         ' the same object that the list shows.
-                        Dim lngHandle As Long = Convert.ToInt32(strHandle, 16)
+                        Dim lngHandle As Long = Convert.ToInt64(strHandle, 16)
                         Dim hnd As New DatabaseServices.Handle(lngHandle)
                         Dim objId As ObjectId = db.GetObjectId(False, hnd, 0)
                         Dim ent As Entity = CType(tr.GetObject(objId, OpenMode.ForRead), Entity)
@@ -153,7 +153,7 @@ Partial Public Class clsObjectExplorer
             ' within the clicked node's parent.
             If My.Computer.Keyboard.ShiftKeyDown Then
                 If Greyone IsNot Nothing Then
-                    Dim lastNode As TreeNode = CType(Greyone(Greyone.Count - 1), TreeNode)
+                    Dim lastNode As TreeNode = If(Greyone.Count > 0, CType(Greyone(Greyone.Count - 1), TreeNode), selNode)
                     Dim parentNode As TreeNode = selNode.Parent
                     Dim siblings As TreeNodeCollection = If(parentNode IsNot Nothing, parentNode.Nodes, TreeViewObjects.Nodes)
                     For i As Integer = 0 To siblings.Count - 1
@@ -433,6 +433,9 @@ Partial Public Class clsObjectExplorer
                     End If
                 End If
             Catch ex As System.Exception
+                ListViewProperties.Items.Clear()
+                ToolStripMenuItemAttrib.Visible = False
+                ToolStripMenuItemIdent.Visible = False
             End Try
         End If
     End Sub
