@@ -49,8 +49,8 @@ Partial Public Class clsObjectExplorer
 
                         Dim selset As ZcadSelectionSet = Nothing
                         ' Building the set name from the time of day gives later expansions a
-                        ' different name. The set is deleted on both the stop path and the normal
-                        ' path.
+                        ' different name. The set is deleted on the stop path, the normal path and
+                        ' an error.
                         selset = MyDoc.SelectionSets.Add(TimeOfDay & "Ent")
                         ' Paired with shValue as DXF group codes: 0 = "INSERT" and 67 = 0 select
                         ' only block references in model space.
@@ -71,14 +71,19 @@ Partial Public Class clsObjectExplorer
                         ' Groups must be read first. GetGroups records group and member handles in
                         ' EntList, and GetContent then skips those, so grouped blocks are not
                         ' listed a second time at model level.
-                        GetGroups(currentNode)
-                        If StopLoad Then
-                            ProgressBar1.Value = 0
+                        Try
+                            GetGroups(currentNode)
+                            If StopLoad Then
+                                ProgressBar1.Value = 0
+                                selset.Delete()
+                                Exit Sub
+                            End If
+                            kzCount = 0
+                            kzCount = GetContent(currentNode, selset)
+                        Catch
                             selset.Delete()
-                            Exit Sub
-                        End If
-                        kzCount = 0
-                        kzCount = GetContent(currentNode, selset)
+                            Throw
+                        End Try
                         ' TotalBlocks already holds the blocks counted inside groups. TotalBlkGrp
                         ' is that share, shown as "thereof".
                         TotalBlocks += kzCount
