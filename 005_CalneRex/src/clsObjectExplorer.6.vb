@@ -313,6 +313,7 @@ Partial Public Class clsObjectExplorer
                     If LayerOff Then oLayer.LayerOn = False
                     If LayerFreeze Then oLayer.Freeze = True
                 Next
+                Greyone.Clear()
             End If
         Catch ex As System.Exception
         End Try
