@@ -219,6 +219,7 @@ Partial Public Class clsSection
             AcGrpSection.AppendItems(aryEnts)
             AcGrpSection.Update()
         Catch ex As Exception
+            If temp <> "" AndAlso System.IO.File.Exists(temp) Then System.IO.File.Delete(temp)
             MsgBox("InsertBlock: " & Err.Description, MsgBoxStyle.SystemModal)
         End Try
     End Sub
