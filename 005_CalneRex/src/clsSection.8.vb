@@ -316,7 +316,7 @@ Partial Public Class clsSection
                 If (bData(10) >= 50 And bData(10) <= 130) Or (bData(10) >= 140 And bData(10) <= 220) Then
                     If BlkIns2 = 1 Or BlkIns2 = 2 Or BlkIns2 = 3 Or BlkIns2 = 4 Then
 
-                        myPnt52Real(0) = Convert.ToDouble(bData(bL - 1)) + Convert.ToDouble(bData(2))
+                        myPnt52Real(0) = Convert.ToDouble(Replace(bData(bL - 1), ".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)) + Convert.ToDouble(Replace(bData(2), ".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator))
                         myPnt52Real(1) = Px(1) - (Abst1 / 2)
                         myPnt52Real(2) = 0
 
@@ -326,7 +326,7 @@ Partial Public Class clsSection
 
                     ElseIf BlkIns2 = 5 Or BlkIns2 = 6 Or BlkIns2 = 7 Or BlkIns2 = 8 Then
 
-                        myPnt52Real(0) = Convert.ToDouble(bData(bL - 1)) + Convert.ToDouble(bData(2))
+                        myPnt52Real(0) = Convert.ToDouble(Replace(bData(bL - 1), ".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)) + Convert.ToDouble(Replace(bData(2), ".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator))
                         myPnt52Real(1) = Px(1) - (Abst2 / 2)
                         myPnt52Real(2) = 0
 
@@ -990,8 +990,8 @@ Partial Public Class clsSection
             End If
         End If
 
-        ' Extra outer edge dimensions, drawn only for the listed Winkel values. The Catch is
-        ' empty: an unreadable field or a missing element ends this block silently. Dimensions
+        ' Extra outer edge dimensions, drawn only for the listed Winkel values. An unreadable
+        ' field or a missing element ends this block with a system-modal message. Dimensions
         ' made before the failure stay in the drawing and in DimensionCollection, and the main
         ' dimensions below are still drawn.
         If verschobeneWinkel.Contains(Winkel) Then
@@ -1159,7 +1159,7 @@ Partial Public Class clsSection
                     End If
 
                 Catch ex As Exception
-
+                    MsgBox(Err.Description, MsgBoxStyle.SystemModal)
                 End Try
 
             End If
