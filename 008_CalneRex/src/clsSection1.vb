@@ -87,11 +87,10 @@ Partial Public Class clsSection
 
                 Dim zaehler As Integer = 0
                 ' Each pass appends x, y, 0 for one more point. The loop ends when GetPoint throws
-                ' (Enter or Esc), which clears ptUser. After 20 passes it returns without
-                ' selecting or drawing.
+                ' (Enter or Esc), which clears ptUser, or after 20 passes.
                 Do While Not ptUser Is Nothing
                     zaehler = zaehler + 1
-                    If zaehler > 20 Then Return
+                    If zaehler > 20 Then Exit Do
                     Try
 
                         SP2 = myDoc.Utility.GetPoint(ptUserTrans, txSecondPoint)
