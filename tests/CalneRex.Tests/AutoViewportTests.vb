@@ -61,6 +61,14 @@ Public Class AutoViewportTests
     End Sub
 
     <Fact>
+    Public Sub ImperialDrawing_GetsTheImperialDefaults()
+        If RanInChild(GetType(AutoViewportTests)) Then Return
+        Application.SetSystemVariable("MEASUREMENT", 0S)
+        Dim ctl As Object = OpenAutoViewport()
+        Assert.Equal({(0.12).ToString(), "2", "1", "1"}, {"TextBoxDist", "TextBoxDeep", "TextBox1", "TextBox2"}.Select(Function(n) CType(Member(ctl, n), TextBox).Text).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub Mview_ChainsAViewportPerPickedWindowOnTheLayout_WithScaleViewLockLayersAndCutLines()
         If RanInChild(GetType(AutoViewportTests)) Then Return
         Layers("MVIEW", "035_CENT", "DIM_PS250", "DIM_PS20")

@@ -311,6 +311,53 @@ Public Class ObjectExplorerTests
     End Sub
 
     <Fact>
+    Public Sub EmptyDrawing_ShowsItsTreeWithAnEmptyModelSpace()
+        If RanInChild(GetType(ObjectExplorerTests)) Then Return
+        Dim ctl As Object = OpenExplorer()
+        Click(CType(Member(ctl, "ToolStripButtonReload"), ToolStripItem))
+        Assert.True(PumpUntil(Function() Tree(ctl).Nodes.Count > 0 AndAlso Not CBool(Member(ctl, "ThreadWorking")), 15))
+        Assert.Equal("Modell", Tree(ctl).Nodes(0).Nodes(0).Text)
+        Assert.Empty(ModelNodes(ctl))
+        Assert.Empty(Host.Errors)
+    End Sub
+
+    ''' <summary>Each filter combo of a list tab sits above its shown column, as wide as it.</summary>
+    Private Shared Sub CombosOverColumns(grid As DataGridView, panel As Control)
+        Dim combos As List(Of ComboBox) = panel.Controls.OfType(Of ComboBox)().ToList()
+        Dim shown As List(Of DataGridViewColumn) = grid.Columns.Cast(Of DataGridViewColumn)().Where(Function(c) c.Visible).ToList()
+        Assert.Equal(shown.Select(Function(c) c.HeaderText).ToArray(), combos.Select(Function(c) CStr(c.Tag)).ToArray())
+        Dim left As Integer = grid.RowHeadersWidth
+        For Each c As DataGridViewColumn In shown
+            Dim cb As ComboBox = combos.Single(Function(x) CStr(x.Tag) = c.HeaderText)
+            Assert.Equal({left, c.Width}, {cb.Left, cb.Width})
+            left += c.Width
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub BlockList_FilterCombosStayOverTheirColumns_OnBothTabs()
+        If RanInChild(GetType(ObjectExplorerTests)) Then Return
+        MakeDrawing("Plan")
+        Dim ctl As Object = OpenExplorer()
+        Reload(ctl)
+        Click(CType(Member(ctl, "ToolStripButtonShowList"), ToolStripItem))
+        Dim list As Form = System.Windows.Forms.Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType().Name = "frmObjExBlockList")
+        ' Blocks: the hidden block name column has no combo; a column made wider takes its combo along.
+        Dim g1 As DataGridView = CType(Member(list, "DataGridView1"), DataGridView)
+        g1.Columns("Stk").Width = g1.Columns("Stk").Width + 40
+        CombosOverColumns(g1, CType(Member(list, "PanelTop1"), Control))
+        ' Attributes: every column has its combo, also after the tab was entered again.
+        Dim tab2 As Control = CType(Member(list, "TabPage2"), Control)
+        Raise(tab2, "OnEnter", EventArgs.Empty)
+        Raise(tab2, "OnEnter", EventArgs.Empty)
+        Dim g2 As DataGridView = CType(Member(list, "DataGridView2"), DataGridView)
+        g2.Columns("Wert").Width = g2.Columns("Wert").Width + 40
+        CombosOverColumns(g2, CType(Member(list, "PanelTop2"), Control))
+        list.Close()
+        Assert.Empty(Host.Errors)
+    End Sub
+
+    <Fact>
     Public Sub Filter_RefusedBeforeTheTreeIsLoaded_OpensOnceItIs()
         If RanInChild(GetType(ObjectExplorerTests)) Then Return
         Dim ctl As Object = OpenExplorer()

@@ -260,6 +260,20 @@ Public Class SectionTests
     End Sub
 
     <Fact>
+    Public Sub SectionLabels_OnALineOfTwentyOnePoints()
+        If RanInChild(GetType(SectionTests), AddressOf Installed) Then Return
+        OfficeLayers()
+        Dim ctl As Object = OpenSection()
+        CType(Member(ctl, "CheckBox2_S_Y_N"), CheckBox).Checked = False
+        ' The first point and twenty more: the picking ends there, and the line and its marks are drawn.
+        Dim picks As String() = Enumerable.Range(0, 21).Select(Function(i) CStr(i * 10) & "," & CStr(500 - (i Mod 2) * 20)).ToArray()
+        Draw(ctl, picks)
+        Assert.Equal(63, CType(InModel("AcDb2dPolyline").Single().Coordinates, Double()).Length)
+        Assert.Equal({"0,500", "200,500"}, Marks().Select(Function(b) Xy(b.InsertionPoint)).OrderBy(Function(s) s.Length).ToArray())
+        Closed()
+    End Sub
+
+    <Fact>
     Public Sub SectionLabels_TakeATextHeightTypedWithADecimalPoint()
         If RanInChild(GetType(SectionTests), AddressOf Installed) Then Return
         OfficeLayers()
