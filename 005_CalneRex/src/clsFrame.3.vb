@@ -157,6 +157,7 @@ Partial Public Class clsFrame
         Else
             GetLIB = False
         End If
+        frmLib.Dispose()
     End Function
 
     Private Function GetBlock() As Boolean
@@ -169,6 +170,7 @@ Partial Public Class clsFrame
         Else
             GetBlock = False
         End If
+        frmLib.Dispose()
     End Function
 
     Private Sub btOb_Click(sender As Object, e As System.EventArgs) Handles btOb.Click
@@ -290,8 +292,9 @@ Partial Public Class clsFrame
         ' Prf5H or Prf6H at 0 and the divisions add nothing.
         If Fill > 0 Then If Fill < 5 Then Prf5H = Convert.ToDouble(Par(78)) Else Prf5H = Convert.ToDouble(Par(77))
         If Fill2 > 0 Then If Fill2 < 5 Then Prf6H = Convert.ToDouble(Par(96)) Else Prf6H = Convert.ToDouble(Par(95))
-        n1 = Convert.ToInt16(txtTeilungH.Text) - 1 'Anz. v. Spalten
-        n2 = Convert.ToInt16(txtTeilungV.Text) - 1 'Anz. v. Zeilen
+        If Not Short.TryParse(txtTeilungH.Text, n1) OrElse Not Short.TryParse(txtTeilungV.Text, n2) Then Return 0
+        n1 -= 1 'Anz. v. Spalten
+        n2 -= 1 'Anz. v. Zeilen
         PrfSum = 0
         ' Minimum width is (columns - 1) * Prf6H + Prf2H + Prf3H. With 3 columns, Prf6H = 50 and
         ' Prf2H = Prf3H = 60 that is 2 * 50 + 120 = 220. Height uses rows, Prf5H, Prf1H and Prf4H
@@ -309,11 +312,11 @@ Partial Public Class clsFrame
     Private Sub CheckPrfSum(ByVal H As Boolean)
         'Abgleich der Balkengröße mit minimum Höhe/Breite bei Änderung der Abstände/Höhe/Breite
         Dim B1 As Double
-        Dim H1 As Double = Convert.ToDouble(txtHoehe.Text)
+        Dim H1 As Double
         Dim Min1 As Double
         Dim Min2 As Double
 
-        B1 = Convert.ToDouble(txtBreite.Text)
+        If Not Double.TryParse(txtHoehe.Text, H1) OrElse Not Double.TryParse(txtBreite.Text, B1) Then Exit Sub
 
         If H Then
             Min1 = CalcPrfSum(True) 'berechne Mindestbreite
@@ -349,14 +352,14 @@ Partial Public Class clsFrame
         ' an infinite size, because Double division does not throw.
         If txtHoehe.Text = "" Then txtHoehe.Text = "2000"
         If txtTeilungV.Text = "" Then txtTeilungV.Text = "2"
-        H = Convert.ToDouble(txtHoehe.Text)
-        Z = Convert.ToDouble(txtTeilungV.Text)
+        If Not Double.TryParse(txtHoehe.Text, H) OrElse Not Double.TryParse(txtTeilungV.Text, Z) Then Exit Sub
         Y = H / Z
         txtMassV.Text = Y.ToString
     End Sub
 
     Private Sub txtTeilungV_LostFocus(sender As Object, e As System.EventArgs) Handles txtTeilungV.LostFocus
-        Dim T As Double = Convert.ToDouble(txtTeilungV.Text)
+        Dim T As Double
+        If Not Double.TryParse(txtTeilungV.Text, T) Then Exit Sub
 
         ' Counts below 1 are clamped to 1. After that the minimum height is checked again, because
         ' it grows with the number of rows. The button state is checked too, because the label
@@ -375,8 +378,7 @@ Partial Public Class clsFrame
         Dim Z As Double
         If txtHoehe.Text = "" Then txtHoehe.Text = "2000"
         If txtTeilungV.Text = "" Then txtTeilungV.Text = "2"
-        H = Convert.ToDouble(txtHoehe.Text)
-        Z = Convert.ToDouble(txtTeilungV.Text)
+        If Not Double.TryParse(txtHoehe.Text, H) OrElse Not Double.TryParse(txtTeilungV.Text, Z) Then Exit Sub
         Y = H / Z
         txtMassV.Text = Y.ToString
     End Sub
@@ -390,14 +392,14 @@ Partial Public Class clsFrame
         Dim Z As Double
         If txtBreite.Text = "" Then txtBreite.Text = "1000"
         If txtTeilungH.Text = "" Then txtTeilungH.Text = "2"
-        B = Convert.ToDouble(txtBreite.Text)
-        Z = Convert.ToDouble(txtTeilungH.Text)
+        If Not Double.TryParse(txtBreite.Text, B) OrElse Not Double.TryParse(txtTeilungH.Text, Z) Then Exit Sub
         Y = B / Z
         txtMassH.Text = Y.ToString
     End Sub
 
     Private Sub txtTeilungH_LostFocus(sender As Object, e As System.EventArgs) Handles txtTeilungH.LostFocus
-        Dim T As Double = Convert.ToDouble(txtTeilungH.Text)
+        Dim T As Double
+        If Not Double.TryParse(txtTeilungH.Text, T) Then Exit Sub
         If T < 1 Then
             MsgBox(txSmallerThen1, MsgBoxStyle.Critical)
             T = 1
@@ -412,8 +414,7 @@ Partial Public Class clsFrame
         Dim Z As Double
         If txtBreite.Text = "" Then txtBreite.Text = "1000"
         If txtTeilungH.Text = "" Then txtTeilungH.Text = "2"
-        B = Convert.ToDouble(txtBreite.Text)
-        Z = Convert.ToDouble(txtTeilungH.Text)
+        If Not Double.TryParse(txtBreite.Text, B) OrElse Not Double.TryParse(txtTeilungH.Text, Z) Then Exit Sub
         Y = B / Z
         txtMassH.Text = Y.ToString
     End Sub
