@@ -616,6 +616,9 @@ Partial Public Class clsFrame
         End If
 
         Dim writer As New StreamWriter(File1)
+        Dim oldpickbox As Integer = 0
+        Dim pickSet As Boolean = False
+        Try
         writer.Write(";Script created by Northwind-MBA Frame - Copyright 2014 Northwind Ltd, Sampletown")
         writer.WriteLine()
         ' Lines starting with ';' are comment lines in the script. The tx texts only label the
@@ -668,9 +671,9 @@ Partial Public Class clsFrame
         writer.WriteLine()
         writer.Write("(setvar ""PICKBOX"" 0)")
         writer.WriteLine()
-        Dim oldpickbox As Integer = 0
         If Direct = True Then
             oldpickbox = CInt(AcDoc.GetVariable("PICKBOX"))
+            pickSet = True
             AcDoc.SetVariable("PICKBOX", 1)
         End If
 
@@ -1470,8 +1473,9 @@ Partial Public Class clsFrame
         writer.WriteLine()
         writer.Write("(setvar ""PICKBOX"" pbo)")
         writer.WriteLine()
-        If Direct = True Then
-            ' Restore the PICKBOX value read before the drawing started.
+        Finally
+        If pickSet Then
+            ' Restore the PICKBOX value read before the drawing started, also when a step failed.
             AcDoc.SetVariable("PICKBOX", 0 + oldpickbox)
         End If
 
@@ -1479,6 +1483,7 @@ Partial Public Class clsFrame
             ' A failure while closing is ignored, so the XML is still written.
             writer.Close()
         Catch ex3 As System.Exception
+        End Try
         End Try
         ' By this point, corner codes of 0 have already become 1.
         FillXmlRecordset()
