@@ -182,7 +182,7 @@ Partial Public Class clsFrame
 
         ' Cancels the frame being placed by deleting Bound1. Does nothing when no frame is
         ' pending.
-        If Not Bound1 Is Nothing Then Bound1.Delete()
+        If Not Bound1 Is Nothing Then Bound1.Delete() : Bound1 = Nothing
 
     End Sub
 

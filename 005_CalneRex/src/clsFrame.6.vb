@@ -279,6 +279,8 @@ Partial Public Class clsFrame
         ' Default distance between the picked boundary and the frame.
         Me.txtOffset.Text = SmallBoundary.ToString
 
+        ' The boundary of an earlier pick is replaced, so it is removed from the drawing first.
+        If Me.Bound1 IsNot Nothing Then Me.Bound1.Delete()
         Me.Bound1 = DrawBoundaryCom()
 
         If Me.Bound1 Is Nothing Then
