@@ -243,7 +243,7 @@ Partial Public Class clsFrame
         RsXml.Clear()
 
         If File.Exists(strPath) Then
-
+            Try
             RsXml.ReadXml(strPath)
 
             '-------------- Profile im ListView eintragen
@@ -251,7 +251,10 @@ Partial Public Class clsFrame
             ' Must follow ReloadXml, because Category and SubCategory are set there.
             Fill_Category(Category)
             Fill_SubCategory(Category, SubCategory)
-
+            Catch ex As System.Exception
+                MsgBox(Err.Description, MsgBoxStyle.SystemModal)
+                RsXml.Clear()
+            End Try
         End If
 
     End Sub
