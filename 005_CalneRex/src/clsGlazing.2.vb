@@ -19,7 +19,9 @@ Partial Public Class clsGlazing
             If dbGlazePath = "" Then dbGlazePath = System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & _
             "\CALDATEC\Database\Gls_Standard.xml"
             If System.IO.File.Exists(dbGlazePath) Then
-                If Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Glaze") IsNot Nothing Then
+                Dim glazeKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Glaze")
+                If glazeKey IsNot Nothing Then
+                    glazeKey.Close()
                     set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Glaze\xmlpath", dbGlazePath)
                 Else
                     create_Sub_Key(RegistryRoot.CurrentUser, "Software\CALDATEC\Glaze")
@@ -80,8 +82,11 @@ Partial Public Class clsGlazing
         Dim strLeft As String
         Dim strRight As String
         Dim strHeight As String
-        If Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Glaze") Is Nothing Then
+        Dim glazeKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Glaze")
+        If glazeKey Is Nothing Then
             create_Sub_Key(RegistryRoot.CurrentUser, "Software\CALDATEC\Glaze")
+        Else
+            glazeKey.Close()
         End If
 
         Category = read_value(RegistryRoot.CurrentUser, "Software\CALDATEC\Glaze\Category")
@@ -470,16 +475,16 @@ Partial Public Class clsGlazing
 
 
     ''' <summary>
-    ''' Copies the fields into GPL. GlasDicke1 takes Innen2, GlasDicke2 takes Aussen and GlasDicke3
-    ''' takes Innen1. Both rebate widths use txtProfLFalz, and both rebate heights use txtprofhoheC,
+    ''' Copies the fields into GPL. GlasDicke1 takes Innen2, GlasDicke2 takes Innen1 and GlasDicke3
+    ''' takes Aussen. Both rebate widths use txtProfLFalz, and both rebate heights use txtprofhoheC,
     ''' the same value as LappenDicke.
     ''' </summary>
     Private Sub fill_GlasObject()
         GPL.GlasDicke1 = CDbl(nmrInnen2.Value)
         GPL.LuftZwischenRaum1 = CDbl(nmrLZR2.Value)
-        GPL.GlasDicke2 = CDbl(nmrAussen.Value)
+        GPL.GlasDicke2 = CDbl(nmrInnen1.Value)
         GPL.LuftZwischenRaum2 = CDbl(nmrLZR1.Value)
-        GPL.GlasDicke3 = CDbl(nmrInnen1.Value)
+        GPL.GlasDicke3 = CDbl(nmrAussen.Value)
         GPL.EinstandLinks = Val(txtprofLinksA.Text)
         GPL.EinstandRechts = Val(txtprofrechtsB.Text)
         GPL.LappenDicke = Val(txtprofhoheC.Text)
