@@ -21,7 +21,7 @@ Partial Public Class clsGlazing
         Dim AbstandC1 As Double = 0 'Abstand Innen1
         Dim BreiteB2 As Double = 0 'Breite LZR2
         Dim AbstandC2 As Double = 0 'Abstand Innen2
-        ' AL only enters the test at 301; the extension at both ends uses GL.
+        ' AL is the extension at the right end, GL the one at the left end.
         Dim AL As Double = GL
 
         Dim CTInfo As String
@@ -310,8 +310,8 @@ Partial Public Class clsGlazing
                 dblaa = dblaa - Math.PI
             End If
 
-            ' GL lengthens the axis at both ends, moving ptCA back and ptDA forward. For an axis
-            ' along +x and GL = 5, ptCA.x drops by 5 and ptDA.x rises by 5.
+            ' GL lengthens the axis at the start and AL at the end, moving ptCA back and ptDA
+            ' forward. For an axis along +x, GL = 5 and AL = 8, ptCA.x drops by 5 and ptDA.x rises by 8.
             dblcc = GL * Math.Cos(dblaa)
             dbldd = GL * Math.Sin(dblaa)
             Console.WriteLine(dblcc)
@@ -320,8 +320,8 @@ Partial Public Class clsGlazing
             ptCA(0) = ptCA(0) - dblcc
             ptCA(1) = ptCA(1) - dbldd
             ptCA(2) = 0
-            ptDA(0) = ptDA(0) + dblcc
-            ptDA(1) = ptDA(1) + dbldd
+            ptDA(0) = ptDA(0) + AL * Math.Cos(dblaa)
+            ptDA(1) = ptDA(1) + AL * Math.Sin(dblaa)
             ptDA(2) = 0
         Else
 
@@ -504,7 +504,7 @@ Partial Public Class clsGlazing
         End If
         If BreiteB2 > 2 Then
 
-            If Not BreiteB2 = 0 Then
+            If BreiteB1 > 0 Then
 
                 HP(0) = ptH1(0)
                 HP(1) = ptH1(1)
@@ -555,6 +555,7 @@ Partial Public Class clsGlazing
         objCol.Remove(Polyline2)
         basCADComDotNET.Delete(Polyline2)
 
+        If BreiteB1 > 0 Then
         HHHP(0) = ptD(0)
         HHHP(1) = ptD(1)
         HHHP(2) = 0
@@ -573,6 +574,7 @@ Partial Public Class clsGlazing
         Next
         objCol.Remove(Polyline3)
         basCADComDotNET.Delete(Polyline3)
+        End If
 
         If Not BreiteB2 = 0 Then
 
