@@ -390,8 +390,8 @@ FEHLER:
         Dim BEZ As String = cmbGlasSelection.Text
 
         ' Single quotes are doubled so a name with an apostrophe keeps the filter expression
-        ' valid. LIKE treats * and % in the name as wildcards.
-        rows = DsGlazing.Tables("GLS_Eigen").Select("Bez like '" & BEZ.Replace("'", "''") & "'")
+        ' valid. '=' matches * and % in the name literally.
+        rows = DsGlazing.Tables("GLS_Eigen").Select("Bez = '" & BEZ.Replace("'", "''") & "'")
         If rows.Count > 0 Then
             MsgBox(txAlreadyExist, MsgBoxStyle.SystemModal, txGlazeProg)
             Return False
