@@ -77,7 +77,9 @@ Public Class clsGlassRailing
         If System.IO.File.Exists(Me.dbGlazePath) Then
             'Wenn die registry widerrufen wird hier auch nicht ein teil des Pfades eingetragen.
             'Key muss wieder erzeug werden
-            If (Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Glaze") IsNot Nothing) Then
+            Dim glazeKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Glaze")
+            If (glazeKey IsNot Nothing) Then
+                glazeKey.Close()
                 ' The path is stored only when the file exists, so a missing file never overwrites
                 ' the saved path.
                 set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Glaze\xmlpath", Me.dbGlazePath)
