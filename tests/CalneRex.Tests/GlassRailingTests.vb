@@ -78,4 +78,24 @@ Public Class GlassRailingTests
         Assert.Empty(Host.Errors)
     End Sub
 
+    <Fact>
+    Public Sub GlassRailing_RunPickedFromRightToLeft_IsDividedAndDrawnAsTheSameRun()
+        If RanInChild(GetType(GlassRailingTests)) Then Return
+        Dim ctl As Object = OpenRailing()
+        ' The run of the first case, picked from its end to its start: the same 5 panes of 992, from 5000 leftwards.
+        Click(Member(ctl, "ToolStripButtonNew"), "5000,0", "0,0")
+        Assert.Equal({"5 x 992"}, Splits(ctl))
+        Dim draw As Button = CType(Member(ctl, "ButtonDraw"), Button)
+        Assert.True(draw.Enabled)
+        Dim before As List(Of ZWCAD.ZcadEntity) = AcDoc.ModelSpace.Cast(Of ZWCAD.ZcadEntity)().ToList()
+        Click(draw)
+        Dim panes As List(Of ZWCAD.ZcadBlockReference) = AcDoc.ModelSpace.Cast(Of ZWCAD.ZcadEntity)().Except(before).OfType(Of ZWCAD.ZcadBlockReference)().ToList()
+        Assert.Equal(5, panes.Count)
+        For Each pane As ZWCAD.ZcadBlockReference In panes
+            Dim c As Double() = CType(AcDoc.Blocks.Item(pane.Name).Cast(Of Object)().OfType(Of ZWCAD.ZcadLWPolyline)().First().Coordinates, Double())
+            Assert.Equal(992, c.Where(Function(v, k) k Mod 2 = 0).Max() - c.Where(Function(v, k) k Mod 2 = 0).Min(), 6)
+        Next
+        Assert.Empty(Host.Errors)
+    End Sub
+
 End Class
