@@ -184,6 +184,22 @@ Public Class GlazingTests
     End Sub
 
     <Fact>
+    Public Sub PointInsert_TheGlassReachesBeyondTheFirstPointByA_AndBeyondTheSecondByB()
+        If RanInChild(GetType(GlazingTests), AddressOf Installed) Then Return
+        Dim g As Object = P.Glazing()
+        Try
+            ' A stays 14, B becomes 30: the glass runs from 100 - 14 to 900 + 30.
+            Member(g, "txtRechtsB").Text = "30"
+            Host.Input = New StringReader("100,100" & vbLf & "900,100" & vbLf)
+            Assert.Empty(P.Answering(Sub() Member(g, "btnPunkt").PerformClick(), Sub(f) P.Press(f, "OK")))
+            Assert.Equal({"86,105-930,109", "86,125-930,129"}, Outlines("GL_CONT"))
+            Assert.Empty(Host.Errors)
+        Finally
+            P.CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Back_DrawsTheLastPaneAgainAtItsPoints_InAGroupOfItsOwn()
         If RanInChild(GetType(GlazingTests), AddressOf Installed) Then Return
         Dim g As Object = P.Glazing()
