@@ -244,6 +244,31 @@ Public Class FrameTests
     End Sub
 
     <Fact>
+    Public Sub SizeAndDivisions_TextThatIsNoNumber_KeepsTheFieldSizes()
+        If RanInChild(GetType(FrameTests), AddressOf P.Library) Then Return
+        Dim fr As Object = P.Frame()
+        Try
+            Member(fr, "txtBreite").Text = "1200"
+            Member(fr, "txtHoehe").Text = "1500"
+            Member(fr, "txtTeilungH").Text = "3"
+            Member(fr, "txtTeilungV").Text = "2"
+            Assert.Equal({"400", "750"}, {Member(fr, "txtMassH").Text, Member(fr, "txtMassV").Text})
+            ' Typing letters into the size and division boxes, and leaving them.
+            For Each name As String In {"txtBreite", "txtHoehe", "txtTeilungH", "txtTeilungV"}
+                Dim box As TextBox = Member(fr, name)
+                Dim was As String = box.Text
+                box.Text = was & "x"
+                Assert.Empty(P.Answering(Sub() CallMember(box, "OnLostFocus", EventArgs.Empty), Sub(f) P.Press(f, "OK")))
+                box.Text = was
+            Next
+            Assert.Equal({"400", "750"}, {Member(fr, "txtMassH").Text, Member(fr, "txtMassV").Text})
+            Assert.Empty(Host.Errors)
+        Finally
+            P.CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub PointInField_AnEmptiedOffset_IsReported_TheFrameSizeStays()
         If RanInChild(GetType(FrameTests), AddressOf P.Library) Then Return
         Dim room As ZWCAD.ZcadLWPolyline = CType(Host.ActiveDocument.ZcadDocument, ZWCAD.ZcadDocument).ModelSpace.AddLightWeightPolyline(New Double() {5000, 0, 6000, 0, 6000, 800, 5000, 800})
