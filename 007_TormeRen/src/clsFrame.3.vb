@@ -352,8 +352,7 @@ Partial Public Class clsFrame
       Dim MinF As Double
       Dim lMinH As Double
 
-      lHoehe = System.Convert.ToDouble(txtHoehe.Text)
-      lBreite = System.Convert.ToDouble(txtBreite.Text)
+      If Not Double.TryParse(txtHoehe.Text, lHoehe) OrElse Not Double.TryParse(txtBreite.Text, lBreite) Then Exit Sub
 
       If H Then
          MinF = CalcPrfSum(True)
@@ -393,7 +392,7 @@ Partial Public Class clsFrame
 
    Private Sub txtTeilungV_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtTeilungV.LostFocus
       Dim Teilung As Double
-      Teilung = System.Convert.ToDouble(txtTeilungV.Text)
+      If Not Double.TryParse(txtTeilungV.Text, Teilung) Then Exit Sub
       ' Divisions below 1 are forced to 1 here; TextChanged alone accepts 0, whose Double division
       ' shows an infinite field size.
       If Teilung < 1 Then
@@ -436,7 +435,7 @@ Partial Public Class clsFrame
 
    Private Sub txtTeilungH_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtTeilungH.LostFocus
       Dim Teilung As Double
-      Teilung = System.Convert.ToDouble(txtTeilungH.Text)
+      If Not Double.TryParse(txtTeilungH.Text, Teilung) Then Exit Sub
       If Teilung < 1 Then
          MsgBox(txSmallerThen1, vbCritical)
          Teilung = 1
