@@ -453,8 +453,8 @@ Partial Public Class clsFrame
 
   Private Sub CheckPrfSum(H As Boolean)
 
-    Dim sHoehe As Double = Convert.ToDouble(txtHoehe.Text)
-    Dim sBreite As Double = Convert.ToDouble(txtBreite.Text)
+    Dim sHoehe, sBreite As Double
+    If Not Double.TryParse(txtHoehe.Text, sHoehe) OrElse Not Double.TryParse(txtBreite.Text, sBreite) Then Exit Sub
     Dim Wert1, Wert2 As Double
 
     If H Then
@@ -505,7 +505,7 @@ Partial Public Class clsFrame
   Private Sub txtTeilungV_LostFocus(sender As Object, e As EventArgs)
 
     Dim sTeilungV As Double
-    sTeilungV = Convert.ToDouble(txtTeilungV.Text)
+    If Not Double.TryParse(txtTeilungV.Text, sTeilungV) Then Exit Sub
 
     ' Values below 1 are raised to 1 before the minimum size is checked again.
     If sTeilungV < 1 Then
@@ -555,7 +555,7 @@ Partial Public Class clsFrame
 
   Private Sub txtTeilungH_LostFocus(sender As Object, e As EventArgs)
     Dim sTeilungH As Double
-    sTeilungH = Convert.ToDouble(txtTeilungH.Text)
+    If Not Double.TryParse(txtTeilungH.Text, sTeilungH) Then Exit Sub
     If sTeilungH < 1 Then
       MsgBox(txSmallerThen1, vbCritical)
       sTeilungH = 1
