@@ -474,13 +474,13 @@ Partial Public Class clsGlazing
 
     End Sub
     Private Sub fill_GlasObject()
-        ' The layer order in GPL is not the spinner order: GlasDicke1 takes Innen2, GlasDicke2
-        ' takes Aussen, GlasDicke3 takes Innen1, and the two gaps are swapped the same way.
+        ' The layer order in GPL is the spinner order reversed: GlasDicke1 takes Innen2, GlasDicke2
+        ' takes Innen1, GlasDicke3 takes Aussen, and the two gaps are swapped the same way.
         GPL.GlasDicke1 = CDbl(nmrInnen2.Value)    'Glas Innen
         GPL.LuftZwischenRaum1 = CDbl(nmrLZR2.Value)
-        GPL.GlasDicke2 = CDbl(nmrAussen.Value)    'Glas Aussen
+        GPL.GlasDicke2 = CDbl(nmrInnen1.Value)    'Glas Innen
         GPL.LuftZwischenRaum2 = CDbl(nmrLZR1.Value)
-        GPL.GlasDicke3 = CDbl(nmrInnen1.Value)       'Glas Innen
+        GPL.GlasDicke3 = CDbl(nmrAussen.Value)       'Glas Aussen
         ' Val yields 0 for empty or non-numeric text, so a blank field counts as zero thickness.
         GPL.EinstandLinks = Val(txtprofLinksA.Text)
         GPL.EinstandRechts = Val(txtprofrechtsB.Text)
