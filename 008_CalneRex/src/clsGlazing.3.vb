@@ -422,7 +422,7 @@ Partial Public Class clsGlazing
         End If
 
         If d04 > 2 Then
-            If d04 <> 0 Then
+            If d02 > 0 Then
                 per2a(0) = p4(0)
                 per2a(1) = p4(1)
                 per2a(2) = 0
@@ -467,6 +467,7 @@ Partial Public Class clsGlazing
         Next
         Delete(Offset1R)
 
+        If d02 > 0 Then
         hatchPts(0) = p21(0)
         hatchPts(1) = p21(1)
         hatchPts(2) = 0
@@ -481,6 +482,7 @@ Partial Public Class clsGlazing
             col.Add(offsetObj)
         Next
         Delete(Poly1Ia1)
+        End If
 
         If d04 <> 0 Then
             hatchPts(0) = p22(0)
