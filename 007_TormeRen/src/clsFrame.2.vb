@@ -198,6 +198,7 @@ Partial Public Class clsFrame
         ' Bound1 is deleted only when it has been set.
         If Not Bound1 Is Nothing Then
             Bound1.Delete()
+            Bound1 = Nothing
         End If
     End Sub
 

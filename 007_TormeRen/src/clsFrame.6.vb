@@ -267,7 +267,8 @@ Partial Public Class clsFrame
         txtOffset.Text = Offset.ToString
 
         ' Width and height are already locked at this point, so an empty boundary leaves them
-        ' disabled.
+        ' disabled. The boundary of an earlier pick is removed from the drawing first.
+        If Not Bound1 Is Nothing Then Bound1.Delete()
         Bound1 = DrawBoundaryCom()
         If Bound1 Is Nothing Then
             MsgBox(Me.txNoBoundary, MsgBoxStyle.Critical)
