@@ -132,7 +132,7 @@ Partial Public Class clsScrewdesigner
                     merke = Mid(merke, Spalte + 2, Länge)
                     ' Unlike the head and sleeves, nozzle materials get no "Stahl " prefix, so a
                     ' numeric grade appears as it is.
-                    If InStr(1, txt, merke) < 1 Then Material_S_o1.Items.Add(merke)
+                    If Not Material_S_o1.Items.Contains(merke) Then Material_S_o1.Items.Add(merke)
                     txt = txt & merke
                 Next
             Else
@@ -177,7 +177,7 @@ Partial Public Class clsScrewdesigner
                         Länge = 10
                     End If
                     merke = Mid(merke, Spalte + 2, Länge)
-                    If InStr(1, txt, merke) < 1 Then Material_S_o2.Items.Add(merke)
+                    If Not Material_S_o2.Items.Contains(merke) Then Material_S_o2.Items.Add(merke)
                     txt = txt & merke
                 Next
             Else
@@ -220,7 +220,7 @@ Partial Public Class clsScrewdesigner
                         Länge = 10
                     End If
                     merke = Mid(merke, Spalte + 2, Länge)
-                    If InStr(1, txt, merke) < 1 Then Material_S_u1.Items.Add(merke)
+                    If Not Material_S_u1.Items.Contains(merke) Then Material_S_u1.Items.Add(merke)
                     txt = txt & merke
                 Next
             Else
@@ -264,7 +264,7 @@ Partial Public Class clsScrewdesigner
                         Länge = 10
                     End If
                     merke = Mid(merke, Spalte + 2, Länge)
-                    If InStr(1, txt, merke) < 1 Then Material_S_u2.Items.Add(merke)
+                    If Not Material_S_u2.Items.Contains(merke) Then Material_S_u2.Items.Add(merke)
                     txt = txt & merke
                 Next
             Else
@@ -311,7 +311,7 @@ Partial Public Class clsScrewdesigner
                     End If
                     merke = Mid(merke, Spalte + 2, Länge)
                     If Val(merke) > 0 Then merke = "Stahl " & merke
-                    If InStr(1, txt, merke) < 1 Then Material_M_1.Items.Add(merke)
+                    If Not Material_M_1.Items.Contains(merke) Then Material_M_1.Items.Add(merke)
                     txt = txt & merke
                 Next
             Else
@@ -357,7 +357,7 @@ Partial Public Class clsScrewdesigner
                     End If
                     merke = Mid(merke, Spalte + 2, Länge)
                     If Val(merke) > 0 Then merke = "Stahl " & merke
-                    If InStr(1, txt, merke) < 1 Then Material_M_2.Items.Add(merke)
+                    If Not Material_M_2.Items.Contains(merke) Then Material_M_2.Items.Add(merke)
                     txt = txt & merke
                 Next
             Else

@@ -205,10 +205,10 @@ Such:
                     Laenge = 10
                 End If
                 Materiall = Mid(Materiall, positionx + 2, Laenge)
-                If InStr(1, Zweisung, Materiall) < 1 Then
+                If InStr(1, Zweisung, vbLf & Materiall & vbLf) < 1 Then
                     Material_S_o1.Items.Add(Materiall)
                 End If
-                Zweisung = Zweisung & Materiall
+                Zweisung = Zweisung & vbLf & Materiall & vbLf
             Next
             Call Material_S_o1N()
             AllLoaded2 = False
@@ -264,10 +264,10 @@ Such:
                     Laenge = 10
                 End If
                 Materiall = Mid(Materiall, positionx + 2, Laenge)
-                If InStr(1, Zweisung, Materiall) < 1 Then
+                If InStr(1, Zweisung, vbLf & Materiall & vbLf) < 1 Then
                     Material_S_o2.Items.Add(Materiall)
                 End If
-                Zweisung = Zweisung & Materiall
+                Zweisung = Zweisung & vbLf & Materiall & vbLf
 
             Next
             Call Material_S_o2N()
@@ -324,10 +324,10 @@ Such:
                     Laenge = 10
                 End If
                 Materiall = Mid(Materiall, positionx + 2, Laenge)
-                If InStr(1, Zweisung, Materiall) < 1 Then
+                If InStr(1, Zweisung, vbLf & Materiall & vbLf) < 1 Then
                     Material_S_u1.Items.Add(Materiall)
                 End If
-                Zweisung = Zweisung & Materiall
+                Zweisung = Zweisung & vbLf & Materiall & vbLf
             Next
             Call Material_S_u1N()
             AllLoaded2 = False
@@ -383,10 +383,10 @@ Such:
                     Laenge = 10
                 End If
                 Materiall = Mid(Materiall, positionx + 2, Laenge)
-                If InStr(1, Zweisung, Materiall) < 1 Then
+                If InStr(1, Zweisung, vbLf & Materiall & vbLf) < 1 Then
                     Material_S_u2.Items.Add(Materiall)
                 End If
-                Zweisung = Zweisung & Materiall
+                Zweisung = Zweisung & vbLf & Materiall & vbLf
             Next
             Call Material_S_u2N()
             AllLoaded2 = False
@@ -444,10 +444,10 @@ Such:
                 End If
                 Materiall = Mid(Materiall, positionx + 2, Laenge)
                 If Val(Materiall) > 0 Then Materiall = "Stahl " & Materiall
-                If InStr(1, Zweisung, Materiall) < 1 Then
+                If InStr(1, Zweisung, vbLf & Materiall & vbLf) < 1 Then
                     Material_M_1.Items.Add(Materiall)
                 End If
-                Zweisung = Zweisung & Materiall
+                Zweisung = Zweisung & vbLf & Materiall & vbLf
             Next
             Call Material_M_1N()
             AllLoaded2 = False
@@ -502,10 +502,10 @@ Such:
                 End If
                 Materiall = Mid(Materiall, positionx + 2, Laenge)
                 If Val(Materiall) > 0 Then Materiall = "Stahl " & Materiall
-                If InStr(1, Zweisung, Materiall) < 1 Then
+                If InStr(1, Zweisung, vbLf & Materiall & vbLf) < 1 Then
                     Material_M_2.Items.Add(Materiall)
                 End If
-                Zweisung = Zweisung & Materiall
+                Zweisung = Zweisung & vbLf & Materiall & vbLf
             Next
             Call Material_M_2N()
             AllLoaded2 = False

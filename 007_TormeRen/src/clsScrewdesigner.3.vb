@@ -89,10 +89,8 @@ Kege1:
                         ' Val reads leading digits with a period as the decimal point. "8.8"
                         ' becomes "Stahl 8.8", while "A2" gives 0 and stays as it is.
                         If Val(dummy) > 0 Then dummy = "Stahl " & dummy
-                        ' Duplicates are found by a substring search in the joined list. A
-                        ' material contained in an earlier one, such as "Stahl 8" after "Stahl
-                        ' 8.8", is not added either.
-                        If InStr(1, StahlMerk, dummy) < 1 Then
+                        ' Duplicates are found by comparing with the items already in the list.
+                        If Not Me.Material_M_1.Items.Contains(dummy) Then
                             Me.Material_M_1.Items.Add(dummy)
                         End If
                         StahlMerk = StahlMerk & dummy
@@ -168,7 +166,7 @@ Kege1:
                         End If
                         dummy = Mid(dummy, Wert1 + 2, Laenge)
                         If Val(dummy) > 0 Then dummy = "Stahl " & dummy
-                        If InStr(1, StahlMerk, dummy) < 1 Then
+                        If Not Me.Material_M_2.Items.Contains(dummy) Then
                             Me.Material_M_2.Items.Add(dummy)
                         End If
                         StahlMerk = StahlMerk & dummy
@@ -236,7 +234,7 @@ Kege1:
                             End If
                             dummy = Mid(dummy, Wert1 + 2, Laenge)
                             If Val(dummy) > 0 Then dummy = "Stahl " & dummy
-                            If InStr(1, StahlMerk, dummy) < 1 Then
+                            If Not Me.Material_S_u1.Items.Contains(dummy) Then
                                 Me.Material_S_u1.Items.Add(dummy)
                             End If
                             StahlMerk = StahlMerk & dummy
@@ -269,7 +267,7 @@ Kege1:
                             End If
                             dummy = Mid(dummy, Wert1 + 2, Laenge)
                             If Val(dummy) > 0 Then dummy = "Stahl " & dummy
-                            If InStr(1, StahlMerk, dummy) < 1 Then
+                            If Not Me.Material_S_u1.Items.Contains(dummy) Then
                                 Me.Material_S_u1.Items.Add(dummy)
                             End If
                             StahlMerk = StahlMerk & dummy
@@ -326,7 +324,7 @@ Kege1:
                             End If
                             dummy = Mid(dummy, Wert1 + 2, Laenge)
                             If Val(dummy) > 0 Then dummy = "Stahl " & dummy
-                            If InStr(1, StahlMerk, dummy) < 1 Then
+                            If Not Me.Material_S_u2.Items.Contains(dummy) Then
                                 Me.Material_S_u2.Items.Add(dummy)
                             End If
                             StahlMerk = StahlMerk & dummy
@@ -359,7 +357,7 @@ Kege1:
                             End If
                             dummy = Mid(dummy, Wert1 + 2, Laenge)
                             If Val(dummy) > 0 Then dummy = "Stahl " & dummy
-                            If InStr(1, StahlMerk, dummy) < 1 Then
+                            If Not Me.Material_S_u2.Items.Contains(dummy) Then
                                 Me.Material_S_u2.Items.Add(dummy)
                             End If
                             StahlMerk = StahlMerk & dummy
