@@ -35,10 +35,9 @@ Partial Public Class clsScrewdesigner
         Call ZurückN() 'Kleinste Größe !
 
         help = Me.ToolStripComboBox1.Text
-        ' The name is matched with Like and no wildcards, so only an exact name matches unless it
-        ' contains * or %. Single quotes are doubled so a name such as O'Ring still gives a valid
-        ' filter. Only the first matching row, Dr(0), is used.
-        Dr = Me.CurrentDB1.Tables(0).Select("Verbindungsname like '" & Replace(help, "'", "''") & "'")
+        ' Only the exact name matches. Single quotes are doubled so a name such as O'Ring still gives
+        ' a valid filter. Only the first matching row, Dr(0), is used.
+        Dr = Me.CurrentDB1.Tables(0).Select("Verbindungsname = '" & Replace(help, "'", "''") & "'")
         ' If no saved connection has this name, nothing is restored and no message is shown.
         If Dr.Count = 0 Then Exit Sub
 
