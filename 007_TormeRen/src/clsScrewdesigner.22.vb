@@ -86,9 +86,8 @@ Partial Public Class clsScrewdesigner
 
         SH.sBN = Matrix(2) ' Dickenmaß
         SH.sD = Matrix(3) ' Bohrungsgröße
-        ' If the text has no "DIN", InStr returns 0 and Mid fails on start 0, so the error handler
-        ' at L1 takes over.
-        SH.sDIN = Mid(SH.sTxt, InStr(1, SH.sTxt, "DIN", vbBinaryCompare))
+        ' Keeps the text from "DIN" on. Without "DIN", the whole text is kept.
+        SH.sDIN = Mid(SH.sTxt, Math.Max(1, InStr(1, SH.sTxt, "DIN", vbBinaryCompare)))
         SH.sName = Blockname
         SH.SNR = Nr
         SH.sS = Matrix(23)
@@ -169,26 +168,26 @@ Partial Public Class clsScrewdesigner
                 ' face each other.
                 Scheibe1Block = AcDoc.ModelSpace.InsertBlock(Pt1, Blockobjekt.Name, 1, 1, 1, W + (Math.PI / 2))
                 Dim NT As String = Text_S_o1.Text
-                Pos = InStr(1, NT, "DIN", vbBinaryCompare)
+                Pos = Math.Max(1, InStr(1, NT, "DIN", vbBinaryCompare))
                 NT = Mid(NT, Pos)
                 AcDoc.ActiveLayer = SL
             Case 1
                 ' Winkel is 0 for every Nr here, so the polar point coincides with Pt1.
                 Scheibe2Block = AcDoc.ModelSpace.InsertBlock(AcDoc.Utility.PolarPoint(Pt1, W + Math.PI, Winkel), Blockobjekt.Name, 1, 1, 1, W + (Math.PI / 2))
                 Dim NT As String = Text_S_o2.Text
-                Pos = InStr(1, NT, "DIN", vbBinaryCompare)
+                Pos = Math.Max(1, InStr(1, NT, "DIN", vbBinaryCompare))
                 NT = Mid(NT, Pos)
                 AcDoc.ActiveLayer = SL
             Case 2
                 Scheibe3Block = AcDoc.ModelSpace.InsertBlock(Pt2, Blockobjekt.Name, 1, 1, 1, -(Math.PI / 2) + W)
                 Dim NT As String = Text_S_u1.Text
-                Pos = InStr(1, NT, "DIN", vbBinaryCompare)
+                Pos = Math.Max(1, InStr(1, NT, "DIN", vbBinaryCompare))
                 NT = Mid(NT, Pos)
                 AcDoc.ActiveLayer = SL
             Case 3
                 Scheibe4Block = AcDoc.ModelSpace.InsertBlock(AcDoc.Utility.PolarPoint(Pt2, W, Winkel), Blockobjekt.Name, 1, 1, 1, -(Math.PI / 2) + W)
                 Dim NT As String = Text_S_u2.Text
-                Pos = InStr(1, NT, "DIN", vbBinaryCompare)
+                Pos = Math.Max(1, InStr(1, NT, "DIN", vbBinaryCompare))
                 NT = Mid(NT, Pos)
                 AcDoc.ActiveLayer = SL
         End Select
