@@ -190,9 +190,11 @@ Fehler:
                 If P2 Is Nothing Then Exit Sub
             Catch ex As Exception
                 MsgBox("PunkteHolen", MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, Nothing)
+                ' A failed or cancelled pick leaves both points zeroed: no clamping range.
+                ReDim P1(2), P2(2)
+                Exit Sub
             End Try
-            ' Coordinates are rounded to 4 decimals, e.g. 12.345678 becomes 12.3457. This also
-            ' runs after the inner Catch has only shown its message.
+            ' Coordinates are rounded to 4 decimals, e.g. 12.345678 becomes 12.3457.
             P1(0) = Math.Round(P1(0), 4) : P1(1) = Math.Round(P1(1), 4) : P1(2) = Math.Round(P1(2), 4)
             P2(0) = Math.Round(P2(0), 4) : P2(1) = Math.Round(P2(1), 4) : P2(2) = Math.Round(P2(2), 4)
         Catch ex As Exception
