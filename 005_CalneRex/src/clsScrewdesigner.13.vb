@@ -169,7 +169,7 @@ GS_FEHLER:
             Dim gName As String = ToolStripComboBox1.Text
             If MsgBox("Wollen Sie wirklich " & gName & " unwiderruflich löschen?", MsgBoxStyle.YesNo, txScrewdesigner) = MsgBoxResult.Yes Then
                 ' Only the first matching row is deleted.
-                drGefunden = CurrentDB1.Tables(0).Select("Verbindungsname like '" & Replace(gName, "'", "''") & "'")
+                drGefunden = CurrentDB1.Tables(0).Select("Verbindungsname = '" & Replace(gName, "'", "''") & "'")
                 If drGefunden.Count > 0 Then
                     drGefunden(0).Delete()
                     ' The whole set is rewritten with its schema, then the list is reloaded so it
@@ -179,6 +179,7 @@ GS_FEHLER:
                 End If
             End If
         Catch ex As Runtime.Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, txScrewdesigner & " - verbindung_loeschen")
         End Try
     End Sub
 
