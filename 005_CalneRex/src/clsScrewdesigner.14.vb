@@ -37,7 +37,7 @@ Partial Public Class clsScrewdesigner
         Dim Verbindungsname As String = _
         ToolStripComboBox1.Text
         'Auslesen des Bolzendatensatzes 
-        rows = CurrentDB1.Tables(0).Select("Verbindungsname like '" & Replace(Verbindungsname, "'", "''") & "'")
+        rows = CurrentDB1.Tables(0).Select("Verbindungsname = '" & Replace(Verbindungsname, "'", "''") & "'")
         'Test ob die Verbindung vorhanden ist
         If rows.Count = 0 Then Exit Sub
 
