@@ -230,7 +230,7 @@ Partial Public Class clsScrewdesigner
 
             If Werte(19) = "brueniert" Then Werte(19) = "brüniert"
 
-            If Text_S_o1.Text.IndexOf("HV") > -1 Then
+            If Text_S_u1.Text.IndexOf("HV") > -1 Then
                 ScheibeHV(P1, P2, Win, 3, Werte)
             Else
                 Scheibe(P1, P2, Win, 3, Werte)
