@@ -54,7 +54,7 @@ Partial Public Class clsScrewdesigner
                 ' For the bottom washer, a name equal to a top washer's block name means that
                 ' block was already built in this run, so it is only inserted.
                 If Blockname = Blockname1.Text Or Blockname = Blockname2.Text Then GoTo L0
-                Block = AcDoc.Blocks.Add(Pt2, Blockname)
+                Block = AcDoc.Blocks.Add(Pt1, Blockname)
         End Select
 
         'vorläufig--------------------------------------------------
