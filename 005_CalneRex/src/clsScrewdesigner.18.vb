@@ -108,7 +108,7 @@ Partial Public Class clsScrewdesigner
 
         h.sBN = Matrix(2)
         h.sD = Matrix(3)
-        h.sDIN = Mid$(h.sTxt, InStr(1, h.sTxt, "DIN"))
+        h.sDIN = Mid$(h.sTxt, Math.Max(1, InStr(1, h.sTxt, "DIN")))
 
         h.sName = Blockname
         h.SNR = Nr
@@ -185,7 +185,7 @@ Partial Public Class clsScrewdesigner
                     1, 1, 1, W + 0.5 * Math.PI)
 
                 datum = Text_S_o1.Text
-                DinPos = InStr(1, datum, "DIN")
+                DinPos = Math.Max(1, InStr(1, datum, "DIN"))
                 datum = Mid(datum, CInt(DinPos))
                 AcDoc.ActiveLayer = Layer1
 
@@ -208,7 +208,7 @@ Partial Public Class clsScrewdesigner
                 Retname.Name, 1, 1, 1, W + 0.5 * Math.PI)
 
                 datum = Text_S_o2.Text
-                DinPos = InStr(1, datum, "DIN")
+                DinPos = Math.Max(1, InStr(1, datum, "DIN"))
                 datum = Mid(datum, CInt(DinPos))
                 AcDoc.ActiveLayer = Layer1
 
@@ -228,7 +228,7 @@ Partial Public Class clsScrewdesigner
        1, 1, 1, (-(0.5 * Math.PI) + W))
 
                 datum = Text_S_u1.Text
-                DinPos = InStr(1, datum, "DIN")
+                DinPos = Math.Max(1, InStr(1, datum, "DIN"))
                 datum = Mid(datum, CInt(DinPos))
                 AcDoc.ActiveLayer = Layer1
 
@@ -246,7 +246,7 @@ Partial Public Class clsScrewdesigner
                 Abstand), Retname.Name, _
        1, 1, 1, (-(0.5 * Math.PI) + W))
                 datum = Text_S_u2.Text
-                DinPos = InStr(1, datum, "DIN")
+                DinPos = Math.Max(1, InStr(1, datum, "DIN"))
                 datum = Mid(datum, CInt(DinPos))
                 AcDoc.ActiveLayer = Layer1
 
