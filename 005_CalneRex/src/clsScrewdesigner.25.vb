@@ -66,9 +66,8 @@ Partial Public Class clsScrewdesigner
 
         Sh.sBN = Matrix(2)
         Sh.sD = Matrix(3)
-        ' The washer text must contain "DIN"; otherwise InStr gives 0, Mid raises an error and the
-        ' handler at L1 shows it.
-        Sh.sDIN = Mid(Sh.sTxt, InStr(1, Sh.sTxt, "DIN"))
+        ' The text from "DIN" on; without "DIN", the whole text.
+        Sh.sDIN = Mid(Sh.sTxt, Math.Max(1, InStr(1, Sh.sTxt, "DIN")))
         Sh.sName = Blockname
         Sh.SNR = Nr
         Sh.sS = Matrix(23)
@@ -156,25 +155,25 @@ Partial Public Class clsScrewdesigner
                 ' quarter turn, half a turn apart.
                 Scheibe1Block = AcDoc.ModelSpace.InsertBlock(Pt1, Block.Name, 1, 1, 1, W + 1.5707963267948966)
                 txt = Text_S_o1.Text
-                ZB = InStr(1, txt, "DIN")
+                ZB = Math.Max(1, InStr(1, txt, "DIN"))
                 txt = Mid(txt, ZB)
                 AcDoc.ActiveLayer = layer1
             Case 2
                 Scheibe2Block = AcDoc.ModelSpace.InsertBlock(AcDoc.Utility.PolarPoint(Pt1, W + 3.141592653589793, dist), Block.Name, 1, 1, 1, W + 1.5707963267948966)
                 txt = Text_S_o2.Text
-                ZB = InStr(1, txt, "DIN")
+                ZB = Math.Max(1, InStr(1, txt, "DIN"))
                 txt = Mid(txt, ZB)
                 AcDoc.ActiveLayer = layer1
             Case 3
                 Scheibe3Block = AcDoc.ModelSpace.InsertBlock(Pt2, Block.Name, 1, 1, 1, -1.5707963267948966 + W)
                 txt = Text_S_u1.Text
-                ZB = InStr(1, txt, "DIN")
+                ZB = Math.Max(1, InStr(1, txt, "DIN"))
                 txt = Mid(txt, ZB)
                 AcDoc.ActiveLayer = layer1
             Case 4
                 Scheibe4Block = AcDoc.ModelSpace.InsertBlock(AcDoc.Utility.PolarPoint(Pt2, W, dist), Block.Name, 1, 1, 1, -1.5707963267948966 + W)
                 txt = Text_S_u2.Text
-                ZB = InStr(1, txt, "DIN")
+                ZB = Math.Max(1, InStr(1, txt, "DIN"))
                 txt = Mid(txt, ZB)
                 AcDoc.ActiveLayer = layer1
         End Select
