@@ -434,10 +434,10 @@ Partial Public Class clsScrewdesigner
                 End If
         End Select
         ' The centre line reaches 3 units past both ends: from Matrix(18)+3 before FixPoint to
-        ' Matrix(14)+3 beyond FixPoint. For DIN 316mS, Matrix(109) is used unless it is empty, in which
-        ' case Matrix(41) is used.
+        ' Matrix(14)+3 beyond FixPoint. For DIN 316mS, Matrix(41) is used unless it is empty, in which
+        ' case Matrix(109) is used, as for the insert below.
         If DI = "DIN 316mS" Then
-            If Matrix(109).ToString = "" Then
+            If Matrix(41).ToString <> "" Then
                 myLine = AcDoc.Blocks(myBlock.Name).AddLine(AcDoc.Utility. _
                 PolarPoint(FixPoint, W + Pi, Matrix(41) + 3), AcDoc.Utility.PolarPoint(FixPoint, W, Matrix(14) + 3))
 
