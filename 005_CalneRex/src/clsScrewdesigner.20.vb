@@ -184,7 +184,7 @@ Partial Public Class clsScrewdesigner
             anp12.Layer = Layer_E.Name
         End If
 
-        If KL_HT < 0 Then
+        If Verd OrElse KL_HT < 0 Then
             If Verd Then
                 Aq.Layer = Layer_Hi.Name
                 anp1.Layer = Layer_Hi.Name
