@@ -232,7 +232,11 @@ Partial Public Class clsScrewdesigner
 
             Case "DIN 7983 C"
 
-                AcDoc.ActiveLayer = Layer_HI
+                If Verd Then
+                    AcDoc.ActiveLayer = Layer_HI
+                Else
+                    AcDoc.ActiveLayer = Layer_Sc
+                End If
 
                 Blockdatei = Blocksource & "Blech DIN 7983.dwg"
                 Block1 = AcDoc.Blocks.Item(Block.Name).InsertBlock(Pt30, Blockdatei, Matrix(18), Matrix(17), 1, W)
