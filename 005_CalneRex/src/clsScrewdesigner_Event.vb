@@ -105,13 +105,14 @@ Partial Public Class clsScrewdesigner
             ' Every picked block is stored in the slot given by its "Nr" attribute. Slot 0 is the
             ' bolt, 1 and 2 give the start point and 3 to 6 the end point. A Nr outside 0..6, or
             ' one that is not numeric, raises an error and reaches the message at ZA. A block
-            ' without Nr reuses the previous nr. With a duplicate Nr the later block wins.
+            ' without Nr is left out. With a duplicate Nr the later block wins.
             block1 = SSet.Item(i2)
             attr = block1.GetAttributes
+            nr = -1
             For Attn = 0 To UBound(attr)
                 If attr(Attn).TagString = "NR" Then nr = attr(Attn).TextString
             Next
-            SB1block(nr) = block1
+            If nr >= 0 Then SB1block(nr) = block1
         Next
 
         Cursor.Current = Cursors.Default
