@@ -188,7 +188,7 @@ Fehler:
                 P2 = AcDoc.Utility.GetPoint(Trans, txP2)
                 P2 = AcDoc.Utility.TranslateCoordinates(P2, ZWCAD.ZcCoordinateSystem.zcUCS, ZWCAD.ZcCoordinateSystem.zcUCS, 0)
                 If P2 Is Nothing Then Exit Sub
-            Catch ex As Exception
+            Catch ex As System.Exception
                 MsgBox("PunkteHolen", MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, Nothing)
                 ' A failed or cancelled pick leaves both points zeroed: no clamping range.
                 ReDim P1(2), P2(2)
