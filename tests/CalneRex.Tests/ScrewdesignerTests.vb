@@ -410,4 +410,56 @@ Public Class ScrewdesignerTests
         Closed()
     End Sub
 
+    <Fact>
+    Public Sub New_CancelledAtTheSecondPoint_SetsNoClampingRange()
+        If RanInChild(GetType(ScrewdesignerTests), AddressOf Installed) Then Return
+        Dim ctl As Object = OpenScrew()
+        ' The first point is picked, the second prompt is cancelled (input ends).
+        Host.Input = New StringReader("30,40" & vbLf)
+        Answered(Sub() Click(C(ctl, "ToolStripButtonNew")), Sub(f) Press(f, "OK"))
+        Assert.Equal("0", C(ctl, "Klemmlänge").Text)
+        Closed()
+    End Sub
+
+    <Fact>
+    Public Sub SavedCombinations_ANameWithAWildcard_DeletesOnlyThatSet()
+        If RanInChild(GetType(ScrewdesignerTests), AddressOf Installed) Then Return
+        Dim ctl As Object = OpenScrew()
+        Const Shipped As String = "M10 Stahl verzinkt mit 2 Scheiben und Mutter"
+        Assembly(ctl, "0,0", "30,0")
+        CType(C(ctl, "Check1"), CheckBox).Checked = True
+        Answered(Sub() Click(C(ctl, "ToolStripButtonSave")),
+                 Sub(f)
+                     All(f).OfType(Of TextBox)().First().Text = "M10*"
+                     Press(f, "OK")
+                 End Sub)
+        Assert.Equal({Shipped, "M10*"}, Saved(ctl))
+        Silently(Sub() CType(C(ctl, "ToolStripComboBox1"), ToolStripComboBox).SelectedItem = "M10*")
+        Answered(Sub() Click(C(ctl, "ToolStripButtonDelete")), Sub(f) Press(f, "Yes", "Ja"))
+        Assert.Equal({Shipped}, Saved(ctl))
+        Dim ds As New DataSet()
+        ds.ReadXml(IO.Path.Combine(Home, "Database", "SCR_MyScrew.xml"))
+        Assert.Equal({Shipped}, ds.Tables(0).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("Verbindungsname"))).ToArray())
+        Closed()
+    End Sub
+
+    <Fact>
+    Public Sub Edit_WithAnotherBlockPicked_TakesEveryPartBack()
+        If RanInChild(GetType(ScrewdesignerTests), AddressOf Installed) Then Return
+        Dim ctl As Object = OpenScrew()
+        Assembly(ctl, "0,0", "30,0")
+        Silently(Sub() Click(C(ctl, "ButtonDraw")))
+        Click(C(ctl, "ButtonFinish"))
+        ' A block of the drawing's own, without the designer's attributes, is picked last with the parts.
+        Dim other As ZWCAD.ZcadBlock = Doc().Blocks.Add(New Double() {0, 0, 0}, "Anderer")
+        other.AddLine(New Double() {0, 0, 0}, New Double() {5, 5, 0})
+        Dim otherRef As ZWCAD.ZcadBlockReference = Doc().ModelSpace.InsertBlock(New Double() {50, 50, 0}, "Anderer", 1, 1, 1, 0)
+        Host.Input = New StringReader(String.Join(" ", Refs("SC_").Select(Function(r) r.Handle)) & " " & otherRef.Handle & vbLf)
+        Silently(Sub() Click(C(ctl, "ToolStripButtonEdit")))
+        Assert.Equal({"DIN 933", "M8"}, {C(ctl, "Text_Kopf").Text, C(ctl, "nenncombo").Text})
+        Assert.Equal({"DIN 125 A", "DIN 125 A", "DIN 934"}, {C(ctl, "Text_S_o1").Text, C(ctl, "Text_S_u1").Text, C(ctl, "Text_M_1").Text})
+        Assert.Equal("30", C(ctl, "Klemmlänge").Text)
+        Closed()
+    End Sub
+
 End Class
