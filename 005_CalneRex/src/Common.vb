@@ -67,6 +67,7 @@ Module Common
                     returnPoly = zent
                     Delete(ptid)
                 Else
+                    Delete(ptid)
                     Return Nothing
                 End If
             Else
@@ -129,6 +130,7 @@ Module Common
         Dim CmdSet As DataSet
         CmdSet = New DataSet
         CmdSet.ReadXml(XmlCmd)
+        Dim Ok As Boolean = True
         Try
             For i = 0 To CmdSet.Tables(0).Rows.Count - 1
                 Dim Nr As String = CmdSet.Tables(0).Rows(i)("Id")
@@ -161,7 +163,8 @@ Module Common
                         If Not Doc2.IsReadOnly Then
                             Doc2.Database.SaveAs(Doc2.Name, True, ZwSoft.ZwCAD.DatabaseServices.DwgVersion.AC1015, Doc2.Database.SecurityParameters)
                         Else
-                            Return False
+                            Ok = False
+                            Exit For
                         End If
                     End If
                 Else
@@ -169,12 +172,12 @@ Module Common
                 End If
             Next
         Catch ex As Exception
-            Return False
+            Ok = False
         End Try
         Try
             If IO.File.Exists(XmlCmd) Then
                 IO.File.Delete(XmlCmd)
-                Return True
+                Return Ok
             End If
 
         Catch ex As Exception
@@ -795,6 +798,7 @@ Module Common
         Acad = CType(GetObject(, "ZWCAD+.Application"), ZWCAD.ZcadApplication)
         AcDoc = Acad.ActiveDocument
         Dim sset As ZWCAD.ZcadSelectionSet = AcDoc.SelectionSets.Add("LayObj" & Now.ToString)
+        sset.Delete()
 
         sset = AcDoc.PickfirstSelectionSet
         If sset.Count > 0 Then
@@ -830,6 +834,7 @@ Module Common
             Dim maxpnt As Object = Nothing
             bloc.GetBoundingBox(minpnt, maxpnt)
             minpnt = AcDoc.Utility.TranslateCoordinates(minpnt, ZWCAD.ZcCoordinateSystem.zcWorld, ZWCAD.ZcCoordinateSystem.zcUCS, 0)
+            maxpnt = AcDoc.Utility.TranslateCoordinates(maxpnt, ZWCAD.ZcCoordinateSystem.zcWorld, ZWCAD.ZcCoordinateSystem.zcUCS, 0)
             Xx = (maxpnt(0) - minpnt(0)) / 2
             Xy = (maxpnt(1) - minpnt(1)) / 2
             center(0) = minpnt(0) + Xx
@@ -859,8 +864,8 @@ Module Common
         Dim bloc As ZWCAD.ZcadBlockReference = Nothing
         Dim EntId As String = ""
         Dim iBlock As ZWCAD.ZcadEntity = Nothing
+        Dim sset As ZWCAD.ZcadSelectionSet = Nothing
         Try
-            Dim sset As ZWCAD.ZcadSelectionSet
             sset = AcDoc.SelectionSets.Add("Pos" & Hex(Format(Now(), "yyMMddHHmmss")).ToString)
             sset.Clear()
             Dim ht = ((New Short() {0}))
@@ -875,6 +880,8 @@ Module Common
                 End If
             Next
         Catch ex As Exception
+        Finally
+            If sset IsNot Nothing Then sset.Delete()
         End Try
 
     End Sub
@@ -964,7 +971,7 @@ Module Common
                     For Each DataR As DataRow In dsd.Tables(0).Rows
                         Dim Dare As DataRow = dsd.Tables("TableOfMBA_PosAttribute").Rows(i)
 
-                        If InStr(Dare.Item("Referenz"), ObjectID) > 0 Then
+                        If Array.IndexOf(Convert.ToString(Dare.Item("Referenz")).Split(";"c, ","c), ObjectID) >= 0 Then
                             ToolDataFound = True
                             values(1) = Convert.ToString(Dare.Item("ZusatzText"))
                             values(0) = Convert.ToString(Dare.Item("PositionsNummer"))
@@ -1071,7 +1078,7 @@ Module Common
             Dim Ts As ToolStrip = DirectCast(C, ToolStrip)
             SaveKey(Ts.Name, "Top", Ts.Top.ToString)
             SaveKey(Ts.Name, "Left", Ts.Left.ToString)
-            If Ts.Parent.Parent.GetType Is GetType(ToolStripContainer) Then
+            If TypeOf Ts.Parent.Parent Is ToolStripContainer Then
                 Dim ToolSC As ToolStripContainer = DirectCast(Ts.Parent.Parent, ToolStripContainer)
                 If Ts.Parent Is ToolSC.LeftToolStripPanel Then
                     SaveKey(Ts.Name, "Panel", "Left")
@@ -1086,7 +1093,7 @@ Module Common
             End If
         ElseIf TypeOf C Is TreeView And ExcludeList.Contains(32) = False Then
             Dim Tv As TreeView = C
-            If Tv.SelectedNode Is Nothing = False Then
+            If Tv.SelectedNode Is Nothing = False AndAlso Tv.SelectedNode.Tag Is Nothing = False Then
                 SaveKey(Tv.Name, "Tag", Tv.SelectedNode.Tag.ToString)
             End If
         ElseIf TypeOf C Is ComboBox And ExcludeList.Contains(16) = False Then
@@ -1226,7 +1233,7 @@ Module Common
                 If Dist <> "" Then
                     Dim DistVal As Integer = Convert.ToInt16(Dist)
                     If Sc.Orientation = System.Windows.Forms.Orientation.Vertical And Sc.FixedPanel = System.Windows.Forms.FixedPanel.Panel2 Then
-                        Sc.SplitterDistance = Sc.Width - DistVal
+                        Sc.SplitterDistance = DistVal
                     Else
                         Sc.SplitterDistance = DistVal
                     End If
@@ -1247,7 +1254,7 @@ Module Common
                 Try
                     Dim Ts As ToolStrip = C
                     Dim Panel As String = ReadKey(Ts.Name, "Panel")
-                    If Ts.Parent.Parent.GetType Is GetType(ToolStripContainer) Then
+                    If TypeOf Ts.Parent.Parent Is ToolStripContainer Then
                         Dim ToolSC As ToolStripContainer = DirectCast(Ts.Parent.Parent, ToolStripContainer)
                         If ToolSC Is Nothing = False Then
                             If Panel = "Left" Then
@@ -1279,7 +1286,9 @@ Module Common
                 If Tv.Nodes.Count > 0 Then
                     Dim TagVal As String = ReadKey(Tv.Name, "Tag")
                     Try
-                        If TagVal <> "" Then Tv.SelectedNode.Tag = TagVal
+                        Dim TagNode As TreeNode = Nothing
+                        If TagVal <> "" Then TagNode = FindNodeByTag(Tv.Nodes, TagVal)
+                        If TagNode Is Nothing = False Then Tv.SelectedNode = TagNode
                     Catch ex As Exception
                     End Try
                 End If
@@ -1473,10 +1482,19 @@ Module Common
         ' From 2019 on the time stamp and x can exceed 64 bits; the key wraps there (Hex takes 64 bits at most).
         Return Hex(CULng(CDec(Format(Now(), "yyMMddHHmmss") & x.ToString) Mod 18446744073709551616D))
     End Function
+    Private Function FindNodeByTag(ByVal Nodes As TreeNodeCollection, ByVal TagVal As String) As TreeNode
+        For Each Nd As TreeNode In Nodes
+            If Nd.Tag Is Nothing = False AndAlso Nd.Tag.ToString = TagVal Then Return Nd
+            Dim Found As TreeNode = FindNodeByTag(Nd.Nodes, TagVal)
+            If Found Is Nothing = False Then Return Found
+        Next
+        Return Nothing
+    End Function
+
     Public Function AutoNumChar(ByVal num As String) As String
         Dim newAlli As String
 
-        If num.Length = 0 Then num = "1" & num
+        If num.Length = 0 Then Return "1"
         Try
             Dim sPart As String = Mid(num, 1, num.Length - 1)
             If Mid(num, num.Length) = "9" Then
