@@ -182,6 +182,7 @@ Partial Public Class clsProfileDesigner
                                 ImageListTreeview.Images.Add(newBitmap)
                             Finally
                                 g.Dispose()
+                                bmpPreview.Dispose()
                             End Try
                             Debug.Print("ImgG" & lngCounter.ToString & " " & Format(Now, "mm:ss:fff"))
 

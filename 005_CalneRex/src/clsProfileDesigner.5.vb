@@ -253,12 +253,12 @@ Partial Public Class clsProfileDesigner
 
         ' Aktualisieren der Treeview
         '****************************
-        If Not LastNode Is Nothing Then LastNode.Collapse()
+        If Not LastNode Is Nothing AndAlso Not LastNode Is e.Node Then LastNode.Collapse()
 
         ' Nodes(0) is read only when the node has children, so a node without children is never
         ' recorded.
         If e.Node.Nodes.Count > 0 Then
-            If Not InStr(e.Node.Nodes(0).Tag, "|") Then
+            If InStr(e.Node.Nodes(0).Tag, "|") = 0 Then
                 ' A node counts as a drawing branch when the Tag of its first child contains "DWG"
                 ' anywhere. Only that first child is checked.
                 If InStr(e.Node.Nodes(0).Tag, "DWG") Then
@@ -278,7 +278,7 @@ Partial Public Class clsProfileDesigner
     Private Sub TreeViewProfile_AfterCollapse(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreeViewProfile.AfterCollapse
 
         If e.Node.Nodes.Count > 0 Then
-            If Not InStr(e.Node.Nodes(0).Tag, "|") Then
+            If InStr(e.Node.Nodes(0).Tag, "|") = 0 Then
                 If InStr(e.Node.Nodes(0).Tag, "DWG") Then
                     ' Children of a collapsed drawing branch are dropped. With no children left,
                     ' later expand and collapse checks skip the node until children are added

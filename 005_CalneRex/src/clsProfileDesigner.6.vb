@@ -555,23 +555,22 @@ Partial Public Class clsProfileDesigner
              LispText(Profile) & """ """ & _
              LispText(Param22) & """ """ & _
              LispText(Param21) & """ " & _
-             Param5 & " " & _
-             Param4 & " " & _
-             Param11 & " " & _
-             Param10 & " " & _
-             Param12 & " " & _
+             LispNum(Param5) & " " & _
+             LispNum(Param4) & " " & _
+             LispNum(Param11) & " " & _
+             LispNum(Param10) & " " & _
+             LispNum(Param12) & " " & _
              OrientationIndex.ToString & " 1 """ & _
              LispText(Param1) & """ 0 0 0 " & _
-             Param14 & " " & _
-             Param15 & " " & _
-             Param16 & " " & _
-             Param17 & " " & _
-             Param18 & _
+             LispNum(Param14) & " " & _
+             LispNum(Param15) & " " & _
+             LispNum(Param16) & " " & _
+             LispNum(Param17) & " " & _
+             LispNum(Param18) & _
              ")" & Chr(13)
                 ' Doubles are joined with the current culture's formatting, so a comma decimal
-                ' separator would split one number into two LISP atoms. Every comma in the command
-                ' becomes a dot, including any inside the quoted names.
-                argu = argu.Replace(",", ".")
+                ' separator would split one number into two LISP atoms. LispNum turns those commas
+                ' into dots; the quoted names keep theirs.
                 ' Chr(13) at the end acts as the Enter that submits the LISP expression on the
                 ' command line.
                 AcDoc.SendCommand(argu)
@@ -581,6 +580,10 @@ Partial Public Class clsProfileDesigner
             Return
         End Try
     End Sub
+
+    Private Function LispNum(ByVal value As Object) As String
+        Return Convert.ToString(value).Replace(",", ".")
+    End Function
 
     Private Function LispText(ByVal value As String) As String
         If value Is Nothing Then Return value

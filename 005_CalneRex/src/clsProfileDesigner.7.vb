@@ -488,12 +488,12 @@ Partial Public Class clsProfileDesigner
         Next n
         TabControl1.TabPages.Add(TabPage3)
         TabControl1.TabPages.Add(TabPage4)
-        For a As Integer = 0 To TabPage3.Controls.Count - 1
+        For a As Integer = TabPage3.Controls.Count - 1 To 0 Step -1
             ctl = TabPage3.Controls.Item(a)
             TabPage3.Controls.Remove(ctl)
         Next
 
-        For a As Integer = 0 To TabPage4.Controls.Count - 1
+        For a As Integer = TabPage4.Controls.Count - 1 To 0 Step -1
             ctl = TabPage4.Controls.Item(a)
             TabPage4.Controls.Remove(ctl)
         Next

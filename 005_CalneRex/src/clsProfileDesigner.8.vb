@@ -188,6 +188,9 @@ Partial Public Class clsProfileDesigner
                 End If
 
             Catch ex As ZwSoft.ZwCAD.Runtime.Exception
+                ButtonDraw.Enabled = False
+                TextBoxDim.Text = ""
+                TextBoxDim.BackColor = Color.Red
             End Try
         End If
         '' If insgesamt zu klein ---> Fehlermeldung rot
