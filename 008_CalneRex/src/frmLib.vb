@@ -561,6 +561,9 @@ Public Class frmLib
                     ' The thumbnail can be up to 240 pixels while PictureBox1 is 200x200 with
                     ' CenterImage, so only the middle 200 pixels of a larger side are visible.
                     m_bmp_Thumbnail1 = resizeImage(imgThumbnail, 240)
+                    imgThumbnail.Dispose()
+                    memoryStream1.Dispose()
+                    m_obj_Image.Dispose()
 
                     m_bmp_Preview = Nothing
                     m_bmp_Preview = CType(m_bmp_Thumbnail1, Bitmap)
@@ -592,10 +595,12 @@ Public Class frmLib
                     End If
 
                     Param5 = FixNullDouble(m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("param5"), 0)
+                    Param6 = FixNullDouble(m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("Param6"), 0)
                     Param4 = FixNullDouble(m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("Param4"), 0)
                     Param11 = FixNullDouble(m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("Param11"), 0)
                     Param10 = FixNullDouble(m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("Param10"), 0)
                     Param12 = FixNullDouble(m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("Param12"), 0)
+                    Param13 = FixNullDouble(m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("Param13"), 0)
                     Param14 = FixNullDouble(m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("Param14"), 0)
                     Param15 = FixNullDouble(m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("Param15"), 0)
                     Param16 = FixNullDouble(m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("Param16"), 0)
@@ -603,7 +608,7 @@ Public Class frmLib
                     Param18 = FixNullDouble(m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("Param18"), 0)
                     Dim m_dts_SQL_ParamSubstituteTable As DataSet
                     m_dts_SQL_ParamSubstituteTable = g_obj_MD.getAllParameterSubstitute
-                    Dim DR_ParamSubstituteTable() As DataRow = m_dts_SQL_ParamSubstituteTable.Tables(0).Select("ParamNr=1 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("Param1") & "'")
+                    Dim DR_ParamSubstituteTable() As DataRow = m_dts_SQL_ParamSubstituteTable.Tables(0).Select("ParamNr=1 AND ParamValue='" & Replace(m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("Param1") & "", "'", "''") & "'")
                     If DR_ParamSubstituteTable.Length > 0 Then
                         Param1 = DR_ParamSubstituteTable(0)("SubValue") & ""
                     Else
@@ -710,6 +715,7 @@ Public Class frmLib
             Dim nWidth As Integer = System.Convert.ToInt32(dblWidth)
             Dim nHeight As Integer = System.Convert.ToInt32(dblHeight)
             Dim imgReturn As Image = BmpOriginal.GetThumbnailImage(nWidth, nHeight, Nothing, Nothing)
+            BmpOriginal.Dispose()
             Return imgReturn
         Catch
             Return Nothing
@@ -836,7 +842,7 @@ Public Class frmLib
 
         Dim DRParamS() As DataRow
 
-        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=1 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param1") & "'")
+        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=1 AND ParamValue='" & Replace(m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param1") & "", "'", "''") & "'")
         If DRParamS.Length > 0 Then
             m_str_Parameters(a_int_Index, 1) = DRParamS(0)("SubValue") & ""
         Else
@@ -845,7 +851,7 @@ Public Class frmLib
         DRParamS = Nothing
 
         'Terminologie lesen aus Param2 , DB behandlung
-        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=2 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param2") & "'")
+        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=2 AND ParamValue='" & Replace(m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param2") & "", "'", "''") & "'")
         If DRParamS.Length > 0 Then
             m_str_Parameters(a_int_Index, 2) = DRParamS(0)("SubValue") & ""
         Else
@@ -853,7 +859,7 @@ Public Class frmLib
         End If
         DRParamS = Nothing
         'Terminologie lesen aus Param3 , DB behandlung
-        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=3 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param3") & "'")
+        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=3 AND ParamValue='" & Replace(m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param3") & "", "'", "''") & "'")
         If DRParamS.Length > 0 Then
             m_str_Parameters(a_int_Index, 3) = DRParamS(0)("SubValue") & ""
         Else
@@ -861,7 +867,7 @@ Public Class frmLib
         End If
         DRParamS = Nothing
         'Terminologie lesen aus Param4 , DB behandlung
-        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=4 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param4") & "'")
+        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=4 AND ParamValue='" & Replace(m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param4") & "", "'", "''") & "'")
         If DRParamS.Length > 0 Then
             m_str_Parameters(a_int_Index, 4) = DRParamS(0)("SubValue") & ""
         Else
@@ -869,7 +875,7 @@ Public Class frmLib
         End If
         DRParamS = Nothing
         'Terminologie lesen aus Param5 , DB behandlung
-        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=5 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param5") & "'")
+        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=5 AND ParamValue='" & Replace(m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param5") & "", "'", "''") & "'")
         If DRParamS.Length > 0 Then
             m_str_Parameters(a_int_Index, 5) = DRParamS(0)("SubValue") & ""
         Else
@@ -877,7 +883,7 @@ Public Class frmLib
         End If
         DRParamS = Nothing
         'Terminologie lesen aus Param6 , DB behandlung
-        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=6 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param6") & "'")
+        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=6 AND ParamValue='" & Replace(m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param6") & "", "'", "''") & "'")
         If DRParamS.Length > 0 Then
             m_str_Parameters(a_int_Index, 6) = DRParamS(0)("SubValue") & ""
         Else
@@ -885,7 +891,7 @@ Public Class frmLib
         End If
         DRParamS = Nothing
         'Terminologie lesen aus Param7 , DB behandlung
-        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=7 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param7") & "'")
+        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=7 AND ParamValue='" & Replace(m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param7") & "", "'", "''") & "'")
         If DRParamS.Length > 0 Then
             m_str_Parameters(a_int_Index, 7) = DRParamS(0)("SubValue") & ""
         Else
@@ -893,7 +899,7 @@ Public Class frmLib
         End If
         DRParamS = Nothing
         'Terminologie lesen aus Param8 , DB behandlung
-        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=8 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param8") & "'")
+        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=8 AND ParamValue='" & Replace(m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param8") & "", "'", "''") & "'")
         If DRParamS.Length > 0 Then
             m_str_Parameters(a_int_Index, 8) = DRParamS(0)("SubValue") & ""
         Else
@@ -901,7 +907,7 @@ Public Class frmLib
         End If
         DRParamS = Nothing
         'Terminologie lesen aus Param9 , DB behandlung
-        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=9 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param9") & "'")
+        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=9 AND ParamValue='" & Replace(m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param9") & "", "'", "''") & "'")
         If DRParamS.Length > 0 Then
             m_str_Parameters(a_int_Index, 9) = DRParamS(0)("SubValue") & ""
         Else
@@ -909,7 +915,7 @@ Public Class frmLib
         End If
         DRParamS = Nothing
         'Terminologie lesen aus Param10 , DB behandlung
-        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=10 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param10") & "'")
+        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=10 AND ParamValue='" & Replace(m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param10") & "", "'", "''") & "'")
         If DRParamS.Length > 0 Then
             m_str_Parameters(a_int_Index, 10) = DRParamS(0)("SubValue") & ""
         Else
@@ -917,7 +923,7 @@ Public Class frmLib
         End If
         DRParamS = Nothing
         'Terminologie lesen aus Param11 , DB behandlung
-        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=11 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param11") & "'")
+        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=11 AND ParamValue='" & Replace(m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param11") & "", "'", "''") & "'")
         If DRParamS.Length > 0 Then
             m_str_Parameters(a_int_Index, 11) = DRParamS(0)("SubValue") & ""
         Else
@@ -925,7 +931,7 @@ Public Class frmLib
         End If
         DRParamS = Nothing
         'Terminologie lesen aus Param12 , DB behandlung
-        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=12 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param12") & "'")
+        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=12 AND ParamValue='" & Replace(m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param12") & "", "'", "''") & "'")
         If DRParamS.Length > 0 Then
             m_str_Parameters(a_int_Index, 12) = DRParamS(0)("SubValue") & ""
         Else
@@ -933,7 +939,7 @@ Public Class frmLib
         End If
         DRParamS = Nothing
         'Terminologie lesen aus Param13 , DB behandlung
-        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=13 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param13") & "'")
+        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=13 AND ParamValue='" & Replace(m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param13") & "", "'", "''") & "'")
         If DRParamS.Length > 0 Then
             m_str_Parameters(a_int_Index, 13) = DRParamS(0)("SubValue") & ""
         Else
@@ -941,7 +947,7 @@ Public Class frmLib
         End If
         DRParamS = Nothing
         'Terminologie lesen aus Param14 , DB behandlung
-        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=14 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param14") & "'")
+        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=14 AND ParamValue='" & Replace(m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param14") & "", "'", "''") & "'")
         If DRParamS.Length > 0 Then
             m_str_Parameters(a_int_Index, 14) = DRParamS(0)("SubValue") & ""
         Else
@@ -949,7 +955,7 @@ Public Class frmLib
         End If
         DRParamS = Nothing
         'Terminologie lesen aus Param15 , DB behandlung
-        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=15 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param15") & "'")
+        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=15 AND ParamValue='" & Replace(m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param15") & "", "'", "''") & "'")
         If DRParamS.Length > 0 Then
             m_str_Parameters(a_int_Index, 15) = DRParamS(0)("SubValue") & ""
         Else
@@ -957,7 +963,7 @@ Public Class frmLib
         End If
         DRParamS = Nothing
         'Terminologie lesen aus Param16 , DB behandlung
-        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=16 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param16") & "'")
+        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=16 AND ParamValue='" & Replace(m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param16") & "", "'", "''") & "'")
         If DRParamS.Length > 0 Then
             m_str_Parameters(a_int_Index, 16) = DRParamS(0)("SubValue") & ""
         Else
@@ -965,7 +971,7 @@ Public Class frmLib
         End If
         DRParamS = Nothing
         'Terminologie lesen aus Param17 , DB behandlung
-        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=17 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param17") & "'")
+        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=17 AND ParamValue='" & Replace(m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param17") & "", "'", "''") & "'")
         If DRParamS.Length > 0 Then
             m_str_Parameters(a_int_Index, 17) = DRParamS(0)("SubValue") & ""
         Else
@@ -973,7 +979,7 @@ Public Class frmLib
         End If
         DRParamS = Nothing
         'Terminologie lesen aus Param18 , DB behandlung
-        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=18 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param18") & "'")
+        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=18 AND ParamValue='" & Replace(m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param18") & "", "'", "''") & "'")
         If DRParamS.Length > 0 Then
             m_str_Parameters(a_int_Index, 18) = DRParamS(0)("SubValue") & ""
         Else
@@ -981,7 +987,7 @@ Public Class frmLib
         End If
         DRParamS = Nothing
         'Terminologie lesen aus Param19 , DB behandlung
-        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=19 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param19") & "'")
+        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=19 AND ParamValue='" & Replace(m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param19") & "", "'", "''") & "'")
         If DRParamS.Length > 0 Then
             m_str_Parameters(a_int_Index, 19) = DRParamS(0)("SubValue") & ""
         Else
@@ -989,7 +995,7 @@ Public Class frmLib
         End If
         DRParamS = Nothing
         'Terminologie lesen aus Param20 , DB behandlung
-        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=20 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param20") & "'")
+        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=20 AND ParamValue='" & Replace(m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param20") & "", "'", "''") & "'")
         If DRParamS.Length > 0 Then
             m_str_Parameters(a_int_Index, 20) = DRParamS(0)("SubValue") & ""
         Else
@@ -997,7 +1003,7 @@ Public Class frmLib
         End If
         DRParamS = Nothing
         'Terminologie lesen aus Param21 , DB behandlung
-        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=21 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param21") & "'")
+        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=21 AND ParamValue='" & Replace(m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param21") & "", "'", "''") & "'")
         If DRParamS.Length > 0 Then
             m_str_Parameters(a_int_Index, 21) = DRParamS(0)("SubValue") & ""
         Else
@@ -1005,7 +1011,7 @@ Public Class frmLib
         End If
         DRParamS = Nothing
         'Terminologie lesen aus Param22 , DB behandlung
-        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=22 AND ParamValue='" & m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param22") & "'")
+        DRParamS = m_dts_ParamStringTable.Tables(0).Select("ParamNr=22 AND ParamValue='" & Replace(m_dts_DrawingListDWGBMP.Tables("DrawingList").Rows(a_int_Index)("Param22") & "", "'", "''") & "'")
         If DRParamS.Length > 0 Then
             m_str_Parameters(a_int_Index, 22) = DRParamS(0)("SubValue") & ""
         Else
