@@ -236,7 +236,9 @@ Module basInit
             ' The Access path is written to the registry only when the file exists, so a path that
             ' points nowhere is not stored. The key is created first when it does not exist yet.
             If File.Exists(dbPath) Then
-                If (Registry.CurrentUser.OpenSubKey("Software\CALDATEC\LIM")) IsNot Nothing Then
+                Dim LimKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\CALDATEC\LIM")
+                If LimKey IsNot Nothing Then
+                    LimKey.Close()
                     set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\LIM\dbpath", dbPath)
                 Else
                     Call create_Sub_Key(RegistryRoot.CurrentUser, "Software\CALDATEC\LIM")
