@@ -325,7 +325,7 @@ Partial Public Class clsMacros
             txNewFileName = Format(Now(), "yyMMddHHmmss").ToString & txfile
             ' These are the last three characters, e.g. "draw.scr" (length 8) from position 6
             ' gives "scr".
-            sExtension = Mid(txfile, txfile.Length - 2, txfile.Length)
+            sExtension = LCase(Mid(txfile, txfile.Length - 2, txfile.Length))
             txFileMacro = FileMacPath & txNewFileName
             File.Copy(txPath, txFileMacro)
 
@@ -340,8 +340,8 @@ Partial Public Class clsMacros
             drNewScript.Item("Name") = txfile
             drNewScript.Item("Description") = txDescription
             drNewScript.Item("SubCategoryID") = subCatID
-            ' Only "scr" or "SCR" counts as a script (Type 2). Every other extension, including
-            ' .lsp and .fas, becomes Type 3.
+            ' "scr" in any letter case counts as a script (Type 2). Every other extension,
+            ' including .lsp and .fas, becomes Type 3.
             If sExtension = "scr" Or sExtension = "SCR" Then
                 drNewScript.Item("Type") = 2
             Else

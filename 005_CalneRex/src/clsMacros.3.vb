@@ -155,6 +155,7 @@ Partial Public Class clsMacros
             ' An empty txtTrans1 means nothing was chosen in frmLib, so the macro is left
             ' unchanged.
             If .txtTrans1 = "" Then
+                .Dispose()
                 Exit Sub
             Else
                 txtTrans1.Text = .txtTrans1

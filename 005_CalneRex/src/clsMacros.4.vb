@@ -61,9 +61,9 @@ Partial Public Class clsMacros
 
             strDatei = FileMacPath & dr(0)("Filename")
             ' Mid is 1-based, so starting at Length - 2 returns the last three characters. For
-            ' example, "C:\m\a.scr" has length 10, and Mid from 8 gives "scr". Only "scr" and
-            ' "SCR" match below; other casings fall to the load branch.
-            Dim Dateityp As String = Mid(strDatei, strDatei.Length - 2, strDatei.Length)
+            ' example, "C:\m\a.scr" has length 10, and Mid from 8 gives "scr". The ending is held in
+            ' lower case, so "scr" in any letter case matches below.
+            Dim Dateityp As String = LCase(Mid(strDatei, strDatei.Length - 2, strDatei.Length))
             If nType = 1 Then
                 Try
                     File1 = CreateMacro(AutoCAD, nMacroID)
@@ -148,7 +148,7 @@ Partial Public Class clsMacros
             nType = dr(0)("Type")
 
             strDatei = FileMacPath & dr(0)("Filename")
-            Dim Dateityp As String = Mid(strDatei, strDatei.Length - 2, strDatei.Length)
+            Dim Dateityp As String = LCase(Mid(strDatei, strDatei.Length - 2, strDatei.Length))
 
             ' Only type 1 entries need File1 to have been set by ExecuteMacro; a plain script
             ' drags its stored file. btnDrag_MouseMove clears File1 after every
@@ -401,7 +401,7 @@ Partial Public Class clsMacros
             Dim dr() As DataRow = dsMacro.Tables("tbMacro").Select("MacroID=" & nMacroID)
 
             Dim strDatei As String = FileMacPath & dr(0)("Filename")
-            Dim Dateityp As String = Mid(strDatei, strDatei.Length - 2, strDatei.Length)
+            Dim Dateityp As String = LCase(Mid(strDatei, strDatei.Length - 2, strDatei.Length))
             ' The last four characters (".scr") are replaced, so "a.scr" looks for "a.xml" beside
             ' it.
             XmlFile = Mid(strDatei, 1, strDatei.Length - 4) & ".xml"
@@ -580,7 +580,7 @@ Partial Public Class clsMacros
             Exit Sub
         Else
             strDatei = FileMacPath & dr(0)("Filename")
-            Dim Dateityp As String = Mid(strDatei, strDatei.Length - 2, strDatei.Length)
+            Dim Dateityp As String = LCase(Mid(strDatei, strDatei.Length - 2, strDatei.Length))
 
             ' Compiled .fas files cannot be opened as text. Types above 1 open in Notepad, and
             ' type 1 does nothing here.
