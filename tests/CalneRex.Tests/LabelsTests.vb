@@ -181,4 +181,35 @@ Public Class LabelsTests
         Assert.Empty(Host.Errors)
     End Sub
 
+    <Fact>
+    Public Sub PosUpdate_LeavesALabelWithoutRecordAlone_AndANewExtraTextKeepsTheQuantity()
+        If RanInChild(GetType(LabelsTests)) Then Return
+        Dim h As String() = ObjectExplorerTests.MakeDrawing("Plan")
+        Dim dwg As String = CStr(PdDoc().FullName)
+        WritePosDb(dwg, Row(h(0), "12", "Stütze"), Row(h(1), "13", "Riegel"))
+        Dim labels As Object = NewOf("clsObjName")
+        labels.myApp = PdDoc().Application
+        labels.myDoc = PdDoc()
+        labels.ReadPosXml("", False)
+        For Each i As Integer In {0, 1}
+            labels.objname(New Object() {PdDoc().HandleToObject(h(i))})
+            labels.Pos_Create(Pt(10, 10), Pt(60, 70), True)
+        Next
+        Dim p2 As ZWCAD.ZcadBlock = BlocksNamed("$'Pos" & h(1) & "-1").Single()
+        Dim before As String = CStr(PdEntities(p2, "AcDbMText").Single().TextString)
+        ' The part list now holds the first object only, with another material and an extra text.
+        Dim r As String() = Row(h(0), "12", "Stütze", "", "S355")
+        r(2) = "oben"
+        WritePosDb(dwg, r)
+        Dim frm As Form = CType(NewOf("frmPosUpdate"), Form)
+        Translate(frm)
+        CallMember(frm, "PosUpdate")
+        Dim p1 As ZWCAD.ZcadBlock = BlocksNamed("$'Pos" & h(0) & "-1").Single()
+        Dim t1 As String = CStr(PdEntities(p1, "AcDbMText").Single().TextString)
+        Assert.Contains("\C3;-S355\C4; 1\C3;-1000", t1)
+        ' The second label has no record: its text keeps its own data (S235), none of the first's.
+        Assert.Equal(before, CStr(PdEntities(p2, "AcDbMText").Single().TextString))
+        Assert.Empty(Host.Errors)
+    End Sub
+
 End Class
