@@ -91,9 +91,9 @@ Module Common
                         ' the first table only sets how many rows are checked, so i must grow by
                         ' exactly one per pass.
                         DataRow = PosDB.Tables("TableOfMBA_PosAttribute").Rows(i)
-                        ' This is a substring match, not equality: an ObjectID of "12" also
-                        ' matches a reference of "A123". The first matching row wins.
-                        If InStr(DataRow.Item("Referenz"), ObjectID) > 0 Then
+                        ' Referenz lists handles split by ';' or ','; the ObjectID must be one
+                        ' of them. The first matching row wins.
+                        If Array.IndexOf(Convert.ToString(DataRow.Item("Referenz")).Split(";"c, ","c), ObjectID) >= 0 Then
                             found = True
                             retval(1) = Convert.ToString(DataRow.Item("ZusatzText"))
                             retval(0) = Convert.ToString(DataRow.Item("PositionsNummer"))
