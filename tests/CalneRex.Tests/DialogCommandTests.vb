@@ -115,6 +115,27 @@ Public Class DialogCommandTests
         Assert.Empty(Host.Errors)
     End Sub
 
+    <Fact>
+    Public Sub Fu_CancelledPick_DrawsNoJointFromThePointsOfAnEarlierRun()
+        If RanInChild(GetType(DialogCommandTests)) Then Return
+        Host.Input = New StringReader("0,0" & vbLf & "10,0" & vbLf & "10,30" & vbLf)
+        CallFu(0)
+        Host.Input = New StringReader("200,0" & vbLf & "210,0" & vbLf & "210,30" & vbLf & "200,30" & vbLf & "N" & vbLf)
+        CallFu(2)
+        Dim count As Integer = Groups().Count
+        ' MBA_FU2 cancelled at its third point: the error is shown, no joint is drawn.
+        Host.Input = New StringReader("100,0" & vbLf & "110,0" & vbLf)
+        Dim msgs As List(Of String) = Answered(Sub() CallFu(0), Sub(f) Press(f, "OK"), 20)
+        Assert.True(msgs.Count = 1, String.Join(vbLf, msgs))
+        Assert.Equal(count, Groups().Count)
+        ' MBA_FU3 cancelled at its fourth point: nothing drawn.
+        Host.Input = New StringReader("300,0" & vbLf & "310,0" & vbLf & "310,30" & vbLf)
+        msgs = Answered(Sub() CallFu(2), Sub(f) Press(f, "OK"), 20)
+        Assert.Empty(msgs)
+        Assert.Equal(count, Groups().Count)
+        Assert.Empty(Host.Errors)
+    End Sub
+
     ''' <summary>
     ''' MBP_LO behind its licence check (New frmLO1, TranslateForm, Main): the two points picked, then in the dialog the
     ''' entries set by fill and Zeichnen clicked. Returns the texts of the forms seen (the dialog first).
