@@ -192,10 +192,13 @@ Partial Module MbaProfil
         Dim LaybaseDim As String
 
         AcadInit()
+        Dim pstyle As Object = Nothing
+        Dim cmdecho As Object = Nothing
 
         Try
             ' Group selection is switched on for the pick below.
-            Dim pstyle As Integer = AcDoc.GetVariable("PICKSTYLE")
+            pstyle = AcDoc.GetVariable("PICKSTYLE")
+            cmdecho = AcDoc.GetVariable("CMDECHO")
             AcDoc.SetVariable("CMDECHO", 0)
             AcDoc.SetVariable("PICKSTYLE", 1)
 
@@ -366,7 +369,7 @@ Partial Module MbaProfil
             If xCAD = "acad" Then
 
                 offAss = TelvovanProfil.Offset(MbaSheet, meztick, Nothing)
-                strCommand3 = "_FILLET _R " & r_outfill.ToString & " _P " & "(handent " & ChrW(34) & offAss.Handle & ChrW(34) & ")" & vbCr
+                strCommand3 = "_FILLET _R " & r_outfill.ToString(System.Globalization.CultureInfo.InvariantCulture) & " _P " & "(handent " & ChrW(34) & offAss.Handle & ChrW(34) & ")" & vbCr
                 AcDoc.SendCommand(strCommand3)
 
             Else
@@ -397,6 +400,8 @@ Partial Module MbaProfil
 
                 ' The name is derived from the current time so repeated runs do not reuse an
                 ' existing selection set name.
+                selectionSet.Delete()
+                selectionSet = Nothing
                 selectionSet = AcDoc.SelectionSets.Add("X" & Hex(Format(Now, "yyMMddHHmmss")).ToString)
                 selectionSet.Clear()
 
@@ -654,6 +659,10 @@ Partial Module MbaProfil
             ' Every failure above, including conversions and a missing define point, ends here
             ' with the error text.
             MsgBox("mba_sheet2: " & Err.Description, MsgBoxStyle.SystemModal)
+        Finally
+            If selectionSet IsNot Nothing Then selectionSet.Delete()
+            If pstyle IsNot Nothing Then AcDoc.SetVariable("PICKSTYLE", pstyle)
+            If cmdecho IsNot Nothing Then AcDoc.SetVariable("CMDECHO", cmdecho)
         End Try
 
     End Sub
