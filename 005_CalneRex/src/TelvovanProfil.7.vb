@@ -212,6 +212,7 @@ Partial Module TelvovanProfil
             End If
         Else ' Attitude double
             ' This mirrors the double branch of Ltdef_z, without the NH1/ZO/ZHO handling.
+            ReDim TblV(2)
             Tampon2 = TS
             If FLI > 0 Or FRE > 0 Then
                 If (PB - FLI - FRE) / 2 > TS Then
@@ -362,13 +363,14 @@ Partial Module TelvovanProfil
             AcDoc = acad.ActiveDocument
         Catch Ex As Exception
             ' The retry repeats the attach and also makes the application visible. A second
-            ' failure is swallowed, so acad and AcDoc may still be unset afterwards.
+            ' failure leaves acad and AcDoc Nothing, which the callers check for.
             Try
                 acad = GetObject(, "ZWCAD+.Application")
                 AcDoc = acad.ActiveDocument
                 acad.Visible = True
             Catch Exx As Exception
-
+                acad = Nothing
+                AcDoc = Nothing
             End Try
         End Try
     End Sub
