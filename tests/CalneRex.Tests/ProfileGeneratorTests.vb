@@ -152,6 +152,36 @@ Public Class ProfileGeneratorTests
     End Sub
 
     <Fact>
+    Public Sub Sheet3_GivesBackPickstyleAndCmdecho_AndLeavesNoSelectionSets()
+        If RanInChild(GetType(ProfileGeneratorTests)) Then Return
+        Sheet()
+        PdDoc().SetVariable("PICKSTYLE", 0)
+        Host.Input = New StringReader("50,0" & vbLf & vbLf & "0,-300" & vbLf & "500,-300" & vbLf & vbLf)
+        Host.Execute("MBA_Sheet3")
+        Assert.True(PumpUntil(Function() PdRefs("BL_").Count = 1))
+        Assert.Equal(0, CInt(PdDoc().GetVariable("PICKSTYLE")))
+        Assert.Equal(1, CInt(PdDoc().GetVariable("CMDECHO")))
+        Assert.Equal(0, PdDoc().SelectionSets.Count)
+        Assert.Empty(Host.Errors)
+    End Sub
+
+    <Fact>
+    Public Sub Profil3a_HollowSectionSeenFromTheSide_DrawsItsOutlineOverItsWidth()
+        If RanInChild(GetType(ProfileGeneratorTests)) Then Return
+        ' HS 100 x 50, wall 4, placed 5 (seen from the side, across its width).
+        Host.Input = New StringReader(Baseline)
+        Host.Execute("(MBA_PROFIL3a ""Rohr"" ""RR100x50"" ""HS"" 100 50 4 4 0 5 1 ""ST"" ""0"" ""0"" ""0"" 0 0 0 0 0)")
+        Assert.True(PumpUntil(Function() PdRefs("PR_").Count = 2))
+        Dim blk As Object = PdDoc().Blocks.Item(CStr(PdRefs("PR_")(0).Name))
+        Dim lines As List(Of Object) = PdEntities(blk, "AcDbPolyline")
+        ' The outline over the 50 width, baseline and its definition copy, the two wall faces and the far edge; no
+        ' further line on the baseline.
+        Assert.Equal({"0,0|300,0", "0,0|300,0", "0,23|277,23", "0,27|273,27", "0,50|250,50", "250,50|300,0|0,0|0,50|250,50"},
+                     lines.Select(Function(p) String.Join("|", PdVertices(p))).OrderBy(Function(v) v, StringComparer.Ordinal))
+        Assert.Empty(Host.Errors)
+    End Sub
+
+    <Fact>
     Public Sub ValueListsTooShort_AndNoSheetSide_GetTheCodesOwnAnswers()
         If RanInChild(GetType(ProfileGeneratorTests)) Then Return
         ' PROFIL3a: fewer than 19 values start nothing and say nothing.
