@@ -381,7 +381,7 @@ Module basCADComDotNET
 
             ar.SetAttributeFromBlock(attDef, br.BlockTransform)
             If dict IsNot Nothing AndAlso dict.ContainsKey(attDef.Tag) Then
-                ar.TextString = dict.Item(attDef.Tag.ToUpper)
+                ar.TextString = dict.Item(attDef.Tag)
             End If
 
             br.AttributeCollection.AppendAttribute(ar)
@@ -403,10 +403,10 @@ Module basCADComDotNET
             Dim bt As BlockTable
             bt = CType(tr.GetObject(cadDatabase.BlockTableId, OpenMode.ForRead), BlockTable)
             If bt.Has(BlkName) Then btr = CType(tr.GetObject(bt.Item(BlkName), OpenMode.ForRead), BlockTableRecord)
+            If Not btr Is Nothing Then SynchronizeAttributes(btr)
+            tr.Commit()
         End Using
 
-
-        If Not btr Is Nothing Then SynchronizeAttributes(btr)
 
 
     End Sub
@@ -522,10 +522,8 @@ Module basCADComDotNET
                     If PlValues.ContainsKey("ColorIndex") Then _
                                    NewPL.ColorIndex = CInt(PlValues("ColorIndex"))
 
-                    ' CLng rounds to a whole number using banker's rounding, so "0.5" becomes 0
-                    ' and "1.5" becomes 2.
                     If PlValues.ContainsKey("LinetypeScale") Then _
-                       NewPL.LinetypeScale = CLng(PlValues("LinetypeScale"))
+                       NewPL.LinetypeScale = CDbl(PlValues("LinetypeScale"))
 
 
                     If PlValues.ContainsKey("Material") Then
@@ -830,6 +828,8 @@ Module basCADComDotNET
             ' by StretchBlock survives.
             Dim Pm As Point3d = StretchBlock(br)
             Delete(br)
+            ' A cancelled stretch gives the origin, which is passed on unconverted.
+            If Pm = Nothing Then Return Nothing
 
             Dim Pret As Point3d = TranslatePoint3DToUCS(Pm)
 
@@ -1369,9 +1369,9 @@ Module basCADComDotNET
                         ' The new view centre is the WCS centre rotated about the origin by the
                         ' twist. _hyp is its distance from the origin and nid its angle, and Asin
                         ' only yields -90°..90°. With _cp at the WCS origin, _hyp is 0 and the
-                        ' division gives NaN rather than an exception.
+                        ' angle is taken as 0, so the centre stays at the origin.
                         Dim _hyp As Double = Math.Sqrt(_cp.Coordinate(0) ^ 2 + _cp.Coordinate(1) ^ 2)
-                        Dim nid As Double = System.Math.Asin(_cp.Coordinate(1) / _hyp)
+                        Dim nid As Double = If(_hyp = 0, 0, System.Math.Asin(_cp.Coordinate(1) / _hyp))
 
                         Dim Xne, Yne As Double
 
@@ -1409,6 +1409,7 @@ Module basCADComDotNET
                         _vCur.SetUcs(utR.Id)
 
                         _vt.Add(_vCur)
+                        _tr.AddNewlyCreatedDBObject(_vCur, True)
                         _tr.Commit()
                         ' The id is looked up again after Commit. The caller gets ObjectId.Null
                         ' (_OId is never assigned) when the view name was still present or any
@@ -2810,9 +2811,9 @@ Module basCADComDotNET
                 Dim fullSubEntPath As New FullSubentityPath(idArray, subEntId)
 
                 If Not UnHighlight Then
-                    ent.Highlight(fullSubEntPath, True)
+                    _ent.Highlight(fullSubEntPath, True)
                 Else
-                    ent.Unhighlight(fullSubEntPath, True)
+                    _ent.Unhighlight(fullSubEntPath, True)
 
                 End If
 
