@@ -219,6 +219,7 @@ Public Class MBACommands
                 ' MbaProfil3 is not called directly but from the timer tick 200 ms later, after
                 ' this command has returned. T1 is declared WithEvents, so the Tick handler
                 ' follows each new instance assigned here.
+                If T1 IsNot Nothing Then T1.Stop() : T1.Dispose()
                 T1 = New System.Windows.Forms.Timer
                 T1.Interval = 200
                 T1.Start()
@@ -242,6 +243,7 @@ Public Class MBACommands
         ' Fewer than 19 values from LISP do nothing and report nothing. Values beyond 19 are kept
         ' and passed on too.
         If Args.Count > 18 Then
+            If T1 IsNot Nothing Then T1.Stop() : T1.Dispose()
             T1 = New System.Windows.Forms.Timer
             T1.Interval = 200
             T1.Start()
@@ -538,10 +540,10 @@ Public Class MBACommands
             Dim ico As System.Drawing.Icon
             ico = My.Resources.ico_sbh16
 
-            ' Unlike the other palettes, this control is not passed through TranslateForm.
             If psSection Is Nothing Then
                 myCtrlSection = New clsSection
                 myCtrlSection.cev = ce
+                TranslateForm(myCtrlSection)
                 psSection = New PaletteSet(txTitleSection, "MBA_SECTION", New Guid("02670f65-90b0-4fe5-a9f7-af1d67bd8b01"))
                 psSection.Icon = ico
                 psSection.Text = txTitleSection
@@ -849,6 +851,7 @@ Public Class MBACommands
 
         ' Same deferral as the profile timer: MBA_Sheet2 runs on the first tick 200 ms later,
         ' after this command has returned, and it runs once.
+        If T2 IsNot Nothing Then T2.Stop() : T2.Dispose()
         T2 = New System.Windows.Forms.Timer
         T2.Interval = 200
         T2.Start()
@@ -1184,6 +1187,8 @@ Public Class MBACommands
             SC.FastDraw()
             FastDraw = False
         Catch ex As Exception
+            FastDraw = False
+            MsgBox("MBA_FastDraw: " & Err.Description)
         End Try
     End Sub
 
