@@ -35,6 +35,7 @@ Partial Public Class frmLO1
         ' the same second.
         myDoc.SetVariable("USERi1", counter + 1)
         Dim objLay As ZWCAD.ZcadLayer
+        Dim Versuch As Boolean, Aufgebaut As Boolean
         Select Case SatzMap
             Case "OFF", ""
                 objLay = myDoc.ActiveLayer
@@ -78,6 +79,7 @@ Start:
         ReDim objEnts(0)
 
         objGrp = myDoc.Groups.Add("LR" & counter & "_" & Format(Now, "yyMMddHHmmss"))
+        Aufgebaut = True
 
         Dim TPBlock As ZcadBlockReference
         Dim i As Integer
@@ -232,14 +234,31 @@ Err_Sub:
             Case 0
                 Close()
 
-            ' For this error code the three layer names fall back to the active layer's name and
-            ' the whole drawing step is run again from Start.
+            ' For this error code what this run drew is removed, the three layer names fall back
+            ' to the active layer's name and the whole drawing step is run again once from Start;
+            ' a second failure is shown.
             Case -2145386476
-                Layer.contLayer = objLay.Name
-                Layer.centLayer = objLay.Name
-                Layer.hiddLayer = objLay.Name
+                If Aufgebaut Then
+                    For Each ent As Object In objEnts
+                        If Not ent Is Nothing Then ent.Delete()
+                    Next
+                    objGrp.Delete()
+                    Aufgebaut = False
+                End If
+                If Not ZBlock Is Nothing Then
+                    ZBlock.Delete()
+                    ZBlock = Nothing
+                End If
+                If Not Versuch Then
+                    Versuch = True
+                    Layer.contLayer = objLay.Name
+                    Layer.centLayer = objLay.Name
+                    Layer.hiddLayer = objLay.Name
+                    Err.Clear()
+                    Resume Start
+                End If
+                MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, MsgTitel)
                 Err.Clear()
-                GoTo Start
 
             Case Else
                 ' Non-numeric entries in the text boxes fail their implicit conversion and end up
