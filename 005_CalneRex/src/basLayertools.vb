@@ -246,8 +246,9 @@ Module basLayertools
                 ' xml datei layers fehlt
             End If
 
-        Catch ex As ZwSoft.ZwCAD.Runtime.Exception
+        Catch ex As System.Exception
             ' ignore errors
+            Common.LayerXml = New DataSet
         End Try
 
     End Sub
