@@ -70,8 +70,7 @@ Public Class basLayouts
     End Function
 
     ''' <summary>
-    ''' True means the name is taken. If no file rows belong to FolderId, it returns False without
-    ''' looking at the drawing's own layouts.
+    ''' True means the name is taken, by a layout of a drawing of FolderId or of the open drawing.
     ''' </summary>
     Public Function CheckLayoutName(ByVal LayoutName As String, ByVal FolderId As Integer) As Boolean
         dsFiles = clsLayouts.clsDbTools.dsfiles
@@ -98,8 +97,6 @@ Public Class basLayouts
             For l1 = 0 To idr.Count - 1
                 lLocations.Add(idr(l1).Item("Id"))
             Next
-        Else
-            Return False
         End If
 
 
@@ -166,13 +163,14 @@ Public Class basLayouts
         ValToReturn = New String(99) {}
         ' Mid is 1-based and LastIndexOf is 0-based, so +2 starts just after the last "[". For
         ' "Header [12]", "[" is at 7 and "]" at 10, giving Mid(Tex, 9, 2) = "12".
-        Dim sLay As String = Mid(Tex, Tex.LastIndexOf("[") + 2, Tex.LastIndexOf("]") - Tex.LastIndexOf("[") - 1)
+        Dim sLay As String
         Dim idr2, idr As DataRow()
         Dim l1 As Integer
         Dim sTex As String
         Dim lPos As Integer
 
         Try
+            sLay = Mid(Tex, Tex.LastIndexOf("[") + 2, Tex.LastIndexOf("]") - Tex.LastIndexOf("[") - 1)
             ' Only an integer passes Convert.ToInt32, so sHeaderID holds just digits when it is
             ' built into the Select filters below.
             sHeaderID = Convert.ToInt32(sLay)
@@ -246,9 +244,8 @@ Public Class basLayouts
 
                             AttribKey = myRows(0).Item("Id")
                             idr3 = dsOptions.Tables(0).Select("IDF=" & AttribKey & " and ValNumber=" & l2)
-                            ' Once an ATTRIB allocation exists, every matched position needs an
-                            ' options row with that IDF and ValNumber, or idr3(0) throws.
-                            AttribString = idr3(0).Item("ValChar")
+                            ' A position without an options row keeps the default name.
+                            If idr3.Count > 0 Then AttribString = idr3(0).Item("ValChar")
 
                         End If
 
