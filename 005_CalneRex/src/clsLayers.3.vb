@@ -623,8 +623,10 @@ Partial Public Class clsLayers
                 Else
                     PickFirstSelected = False
                 End If
-                ' Read once before the loop and compared for every non-matching cell.
+                ' Read once before the loop and compared for every non-matching cell; in mode 1 the
+                ' control's own current layer is used, as in the other highlight methods.
                 Dim LayerSystemVariable As String = ZwSoft.ZwCAD.ApplicationServices.Application.GetSystemVariable("CLAYER")
+                If xMode = 1 Then LayerSystemVariable = Clayer
                 If pickFS Then
                     For Y As Integer = 0 To DataGridViewLayertable.Rows.Count - 1
                         For x As Integer = 0 To DataGridViewLayertable.Columns.Count - 1
