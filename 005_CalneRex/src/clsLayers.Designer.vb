@@ -1038,7 +1038,7 @@ Partial Class clsLayers
         Me.ToolStripButton13.ImageTransparentColor = System.Drawing.Color.Silver
         Me.ToolStripButton13.Name = "ToolStripButton13"
         Me.ToolStripButton13.Size = New System.Drawing.Size(23, 22)
-        Me.ToolStripButton13.Tag = "_-layer _off dim* $"
+        Me.ToolStripButton13.Tag = "_-layer _off *dim* $"
         Me.ToolStripButton13.Text = "Alle Bemassungs-Layer ausschalten - ausser dem Aktuellen"
         '
         'ToolStripSeparator7
