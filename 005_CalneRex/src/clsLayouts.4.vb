@@ -155,10 +155,8 @@ Partial Public Class clsLayouts
 
                         If iParentIds.Contains(IDF) Then
 
-                            Dim iAtt As Integer = 0
-                            ' A ZWCAD exception while building a row retries that row up to two
-                            ' more times. On the third failure Exit For ends the whole loop, so
-                            ' the remaining documents are not listed.
+                            ' A ZWCAD exception while building a row skips that row only; the
+                            ' remaining documents are still listed.
                             While True
                                 Try
                                     Dim sLocation As String = ""
@@ -275,11 +273,7 @@ Partial Public Class clsLayouts
                                     ListView2.Items.Add(lvi)
                                     Exit While
                                 Catch ex As ZwSoft.ZwCAD.Runtime.Exception
-                                    If iAtt < 2 Then
-                                        iAtt += 1
-                                    Else
-                                        Exit For
-                                    End If
+                                    Exit While
                                 End Try
                             End While
                         End If
