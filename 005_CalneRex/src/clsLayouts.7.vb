@@ -149,6 +149,7 @@ Partial Public Class clsLayouts
                         If iDot < 0 Then iDot = sFileNameAttrib.Length
                         sDrawingNo = Mid(sFileNameAttrib, 1, iDot)
                         Blockreference = clsLayouts.GetBlockByName(sDrawingNo, newLayout)
+                        If Blockreference Is Nothing Then Exit Sub
                         objAttributes = Blockreference.GetAttributes()
                         For ix = 0 To objAttributes.Length - 1
                             attrValue = objAttributes(ix).TagString
