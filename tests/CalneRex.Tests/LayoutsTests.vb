@@ -385,6 +385,12 @@ Public Class LayoutsTests
         Assert.Empty(ProjectDb(dir).Tables("tbDocuments").Select("Item = 'Layout2'"))
         Assert.False(LayoutManager.Current.LayoutExists("Layout2"))
         Assert.Null(Row(ctl, "Layout2", dwg))
+        ' A layout whose title block was erased is copied as well: the new layout and its record, no title block to fill.
+        pk.Delete()
+        Pick(ctl, "Layout1")
+        Tool(ctl, "ToolStripButtonCopy")
+        Assert.True(LayoutManager.Current.LayoutExists("Layout1(3)"))
+        Assert.NotNull(Row(ctl, "Layout1(3)", dwg))
         Assert.Empty(Host.Errors)
     End Sub
 
