@@ -395,6 +395,50 @@ Public Class LayoutsTests
     End Sub
 
     <Fact>
+    Public Sub MultiProperties_WithALayoutNotInTheDatabase_LeaveTheRecordOfTheOtherLayoutAsItsTitleBlockSays()
+        If RanInChild(GetType(LayoutsTests)) Then Return
+        Dim dir As String = Project("A-100.dwg")
+        Dim dwg As String = IO.Path.Combine(dir, "A-100.dwg")
+        Host.OpenDocument(dwg)
+        ' Layout1 read into the database; Layout2, with its own title block, not.
+        Dim zd As ZWCAD.ZcadDocument = CType(Host.ActiveDocument.ZcadDocument, ZWCAD.ZcadDocument)
+        zd.Layouts.Add("Layout2")
+        For Each l As String In {"Layout1", "Layout2"}
+            Dim pk As ZWCAD.ZcadBlockReference = zd.Layouts.Item(l).Block.InsertBlock(New Double() {410, 10, 0}, IO.Path.Combine(InstallDir, "PK_CaldatecStandard.dwg"), 0.5, 0.5, 0.5, 0)
+            For Each a As Object In CType(pk.GetAttributes(), Object())
+                If a.TagString = "BEZ1" Then a.TextString = If(l = "Layout1", "Ansicht West", "Ansicht Ost")
+            Next
+        Next
+        Dim ctl As Object = OpenLayouts()
+        Pick(ctl, "Layout1")
+        Answering(Sub() Tool(ctl, "ToolStripButtonReadAll"), Sub(f) CType(Member(f, "OK_Button"), Button).PerformClick())
+        Assert.False(Row(ctl, "Layout1", dwg).Checked)
+        Assert.True(Row(ctl, "Layout2", dwg).Checked)
+        Pick(ctl, "Layout1", "Layout2")
+        Answering(Sub() Tool(ctl, "ToolStripButtonProperties"),
+                  Sub(f)
+                      If f.Name = "frmNewLayout" Then
+                          For Each i As ListViewItem In CType(Member(f, "ListViewAttributes"), ListView).Items
+                              If i.SubItems(2).Text = "BEZ2" Then
+                                  i.SubItems(1).Text = "Fassade"
+                                  i.Checked = True
+                              End If
+                          Next
+                          f.BeginInvoke(New Action(Sub() CType(Member(f, "OK_Button"), Button).PerformClick()))
+                      Else
+                          CType(Member(f, "OK_Button"), Button).PerformClick()
+                      End If
+                  End Sub)
+        Assert.Equal("Fassade", TitleBlock("Layout2")("BEZ2"))
+        Dim ds As DataSet = ProjectDb(dir)
+        Dim doc1 As DataRow = ds.Tables("tbDocuments").Select("Item = 'Layout1'").Single()
+        Assert.Equal("Ansicht West", ds.Tables("tbDocumentsData").Select("IDF = " & doc1("Id").ToString() & " and ValNumber = 5").Single()("ValChar"))
+        Assert.Equal("Fassade", ds.Tables("tbDocumentsData").Select("IDF = " & doc1("Id").ToString() & " and ValNumber = 6").Single()("ValChar"))
+        Assert.Empty(ds.Tables("tbDocuments").Select("Item = 'Layout2'"))
+        Assert.Empty(Host.Errors)
+    End Sub
+
+    <Fact>
     Public Sub LayoutList_ALayoutGoneFromTheDrawingIsMarkedMissing_AndAColumnClickAfterReloadsReversesTheOrder()
         If RanInChild(GetType(LayoutsTests)) Then Return
         Dim dir As String = Project("A-100.dwg")
