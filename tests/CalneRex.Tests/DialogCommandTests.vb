@@ -186,6 +186,10 @@ Public Class DialogCommandTests
         Dim preview As New List(Of String)
         Dim seen As List(Of String) = Divide("0,0", "1000,0",
             Sub(f)
+                ' The block option in a drawing without blocks: an empty block list.
+                CType(Member(f, "_Option1_3"), RadioButton).Checked = True
+                Assert.Empty(CType(Member(f, "Combo1"), ComboBox).Items)
+                CType(Member(f, "_Option1_0"), RadioButton).Checked = True
                 preview.Add(Member(f, "Text5").Text)
                 Member(f, "Text4").Text = "4"
                 Member(f, "Text2").Text = "100"
@@ -221,6 +225,8 @@ Public Class DialogCommandTests
         Assert.Equal({"100;500", "300;500", "500;500"}, slots.Select(AddressOf Xy))
         Assert.All(slots, Sub(b) Assert.Equal(Math.PI / 2, b.Rotation, 9))
         Assert.Equal(5, Entities("AcDbAlignedDimension").Count)
+        ' The slots' group holds the helper point at the end point too.
+        Assert.Single(Groups().Last().Cast(Of Object)().OfType(Of ZWCAD.ZcadPoint)())
         ' Threaded holes M8 at the divisions of a vertical distance.
         Assert.Empty(Divide("2000,0", "2000,400",
             Sub(f)
@@ -232,6 +238,10 @@ Public Class DialogCommandTests
                 Assert.True(CType(Member(f, "_Option1_1"), RadioButton).Checked)
             End Sub).Skip(1))
         Assert.Equal({"2000;100", "2000;200", "2000;300"}, Inserts("Gewinde M8").Select(AddressOf Xy))
+        ' The thread: a hidden three-quarter arc from 180 to 90 degrees.
+        Dim thread As ZWCAD.ZcadArc = AcDoc.Blocks.Item("Gewinde M8").Cast(Of Object)().OfType(Of ZWCAD.ZcadArc)().Single()
+        Assert.Equal(Math.PI, thread.StartAngle, 9)
+        Assert.Equal(Math.PI / 2, thread.EndAngle, 9)
         ' A block of the drawing (the centre mark zp), turned by the angle entered.
         AcDoc.ModelSpace.InsertBlock(Pt(-100, -100), IO.Path.Combine(InstallDir, "zp.dwg"), 1, 1, 1, 0)
         Assert.Empty(Divide("0,-500", "300,-500",
