@@ -578,13 +578,11 @@ Partial Public Class clsMacros
 
                     Next
 
-                    ' Closing flushes the writer so the returned script file is complete.
-                    sw.Close()
-
                 Catch ex As ZwSoft.ZwCAD.Runtime.Exception
                     sw.Close()
                     MsgBox(txScriptError & Err.Description, vbCritical + vbSystemModal, txMacroManager)
                 Finally
+                    ' Closing flushes the writer so the returned script file is complete.
                     sw.Close()
                 End Try
 
