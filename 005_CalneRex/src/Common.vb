@@ -1232,11 +1232,7 @@ Module Common
                 Dim Dist As String = ReadKey(cId, "Distance")
                 If Dist <> "" Then
                     Dim DistVal As Integer = Convert.ToInt16(Dist)
-                    If Sc.Orientation = System.Windows.Forms.Orientation.Vertical And Sc.FixedPanel = System.Windows.Forms.FixedPanel.Panel2 Then
-                        Sc.SplitterDistance = DistVal
-                    Else
-                        Sc.SplitterDistance = DistVal
-                    End If
+                    Sc.SplitterDistance = DistVal
 
                 End If
 
