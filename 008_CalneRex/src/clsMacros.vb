@@ -66,12 +66,14 @@ Partial Public Class clsMacros
         ' never written to the registry.
         If System.IO.File.Exists(dbMacPath) Then
             ' The Macros key is created before the value is written when it does not exist yet.
-            If Not Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Macros") Is Nothing Then
-                set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Macros\xmlpath", dbMacPath)
-            Else
-                create_Sub_Key(RegistryRoot.CurrentUser, "Software\CALDATEC\Macros")
-                set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Macros\xmlpath", dbMacPath)
-            End If
+            Using macKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Macros")
+                If Not macKey Is Nothing Then
+                    set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Macros\xmlpath", dbMacPath)
+                Else
+                    create_Sub_Key(RegistryRoot.CurrentUser, "Software\CALDATEC\Macros")
+                    set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Macros\xmlpath", dbMacPath)
+                End If
+            End Using
         Else
         End If
         ' A failed DbUpdate is reported, but loading continues.
@@ -91,6 +93,7 @@ Partial Public Class clsMacros
             Dim dbFileName As String
             Dim dbFileDate As String = ""
             Dim lastupddate As String
+            Dim lastDate As Date
 
             dbFileName = GetFolderPath(SpecialFolder.CommonApplicationData) & "\CALDATEC\MacrosUpdate.xml"
             If System.IO.File.Exists(dbFileName) Then
@@ -101,10 +104,11 @@ Partial Public Class clsMacros
 
                 'check for file date - only load database if newer than the last load
                 dbFileDate = Format(FileSystem.FileDateTime(dbFileName), "dd.MM.yyyy")
-                ' With no stored value, "0" sorts before any "dd.MM.yyyy" string, so the update
-                ' offer always appears when no date has been stored yet. This is a plain string
-                ' comparison, not a date comparison.
-                If dbFileDate > lastupddate Then
+                ' With no stored value, "0" does not parse as a "dd.MM.yyyy" date, so the update
+                ' offer always appears when no date has been stored yet. The dates are compared
+                ' as dates, not as strings.
+                If Not Date.TryParseExact(lastupddate, "dd.MM.yyyy", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, lastDate) _
+                    OrElse FileSystem.FileDateTime(dbFileName).Date > lastDate Then
                     If MsgBox(txNewDbFound, MsgBoxStyle.YesNo, txMacroManager) = MsgBoxResult.Yes Then
                         Using uf As New frmMacroUpdate
                             Using tl As New ANT_Trans.transLang
