@@ -393,6 +393,7 @@ Partial Public Class clsObjectExplorer
             Call FillList2()
 
         Catch ex As Exception
+            MsgBox(Err.Description, MsgBoxStyle.SystemModal)
         Finally
 
         End Try
