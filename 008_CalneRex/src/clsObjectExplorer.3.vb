@@ -94,7 +94,7 @@ Partial Public Class clsObjectExplorer
                                     ' new value, so duplicate tags are all overwritten.
                                     For Each objId As ObjectId In atc
                                         Dim atrf As GrxCAD.DatabaseServices.AttributeReference = _
-                                                          TryCast(trX.GetObject(objId, OpenMode.ForWrite, False), GrxCAD.DatabaseServices.AttributeReference)
+                                                          TryCast(trX.GetObject(objId, OpenMode.ForRead, False), GrxCAD.DatabaseServices.AttributeReference)
                                         If atrf.Tag.ToUpper = Tagname.ToUpper Then
                                             atrf.UpgradeOpen()
                                             atrf.TextString = TagWertNew
@@ -167,10 +167,10 @@ Partial Public Class clsObjectExplorer
                 'Bereich auswählen
                 Dim no1 As TreeNode = Greyone(Greyone.Count - 1)
                 'letzter ausgewählter Node
-                Dim no2 As TreeNode = Node.Parent
-                'Parent Node
-                For i = 0 To no2.Nodes.Count - 1
-                    Dim nox As TreeNode = no2.Nodes(i)
+                Dim no2 As TreeNodeCollection = If(Node.Parent Is Nothing, TreeViewObjects.Nodes, Node.Parent.Nodes)
+                'Nodes des Parent Node
+                For i = 0 To no2.Count - 1
+                    Dim nox As TreeNode = no2(i)
                     If nox.Index > no1.Index And nox.Index <= Node.Index Then
                         Greyone.Add(nox)
                         nox.BackColor = Color.LightBlue
