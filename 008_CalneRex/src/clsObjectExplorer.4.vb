@@ -17,6 +17,7 @@ Partial Public Class clsObjectExplorer
             With xNode
                 ' The root node is never loaded on demand.
                 If .Tag = "Root" Then Return
+                Dim ss As GcadVbaLib.GcadSelectionSet = Nothing
                 Try
 
                     Cursor = Cursors.WaitCursor
@@ -27,7 +28,6 @@ Partial Public Class clsObjectExplorer
                         .Nodes.Clear()
                         'Root abgearbeitet, alle Gruppen, Blöcke und andere auswerten, die nicht in Gruppen sind (Kopien)
                         If .Tag = "Model" Then
-                            Dim ss As GcadVbaLib.GcadSelectionSet = Nothing
                             ' The set name is built from the time of day so repeated expansions do
                             ' not reuse a name; the set is deleted on both exit paths below.
                             ss = MyDoc.SelectionSets.Add(TimeOfDay & "Ent")
@@ -49,6 +49,7 @@ Partial Public Class clsObjectExplorer
                             If StopLoad Then
                                 ProgressBar1.Value = 0
                                 ss.Delete()
+                                ss = Nothing
                                 Exit Sub
                             End If
                             'Get AufrufBlöcke die noch nicht in einer Gruppe erfaßt wurden
@@ -59,6 +60,7 @@ Partial Public Class clsObjectExplorer
                             BlockCount = GetContent(xNode, ss)
                             TotalBlocks = TotalBlocks + BlockCount
                             ss.Delete()
+                            ss = Nothing
                             Label1.Text = txTotalBlocks & ": " & TotalBlocks.ToString & " (" & txThereOf & ": " & _
                             TotalBlkGrp.ToString & " )"
                             Label2.Text = txTotalGrp & ": " & TotalGroups.ToString
@@ -104,8 +106,15 @@ Partial Public Class clsObjectExplorer
                     End If
 
                 Catch ex As Exception
+                    MsgBox(ex.Message, MsgBoxStyle.SystemModal)
                 Finally
                     Cursor = Cursors.Default
+                    If ss IsNot Nothing Then
+                        Try
+                            ss.Delete()
+                        Catch
+                        End Try
+                    End If
                 End Try
             End With
         End If
