@@ -188,10 +188,11 @@ Partial Public Class clsObjectExplorer
                             If tx.Contains(";") Then
                                 If tx.IndexOf(";") = 0 Then
                                     tx = tx.Substring(tx.IndexOf(";") + 1)
+                                Else
+                                    rx = tx.Substring(0, tx.IndexOf(";"))
+                                    FilterList.Add(rx)
+                                    tx = tx.Substring(tx.IndexOf(";") + 1)
                                 End If
-                                rx = tx.Substring(0, tx.IndexOf(";"))
-                                FilterList.Add(rx)
-                                tx = tx.Substring(tx.IndexOf(";") + 1)
                             Else
                                 rx = tx
                                 FilterList.Add(rx)
