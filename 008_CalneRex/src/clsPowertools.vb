@@ -196,8 +196,7 @@ Public Class clsPowertools
                     ToolStripComboBoxMsst.Enabled = False
                 End If
             Else
-                ToolStripButtonLa5.Enabled = False
-                ToolStripComboBoxMsst.Enabled = False
+                ChangeComboView()
             End If
 
         Catch ex As GrxCAD.Runtime.Exception
@@ -462,7 +461,7 @@ Public Class clsPowertools
                                 trans.Commit()
                             End Using
                         Catch ex As GrxCAD.Runtime.Exception
-
+                            MsgBox("Error ChangeScale: " & ex.Message, MsgBoxStyle.SystemModal)
                         End Try
                     End If
                 Else
@@ -552,7 +551,16 @@ Public Class clsPowertools
                             trans.Commit()
                         End Using
                     Catch ex As GrxCAD.Runtime.Exception
-
+                        If lockedvalue Then
+                            ToolStripButtonLa5.Image = ImageListLock.Images(3)
+                            ToolStripButtonLa5.Image.Tag = "unlock"
+                            ToolStripComboBoxMsst.Enabled = True
+                        Else
+                            ToolStripButtonLa5.Image = ImageListLock.Images(2)
+                            ToolStripButtonLa5.Image.Tag = "lock"
+                            ToolStripComboBoxMsst.Enabled = False
+                        End If
+                        MsgBox("Error BtLock: " & ex.Message, MsgBoxStyle.SystemModal)
                     End Try
                 End If
             Else
