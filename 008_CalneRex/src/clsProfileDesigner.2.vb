@@ -212,7 +212,9 @@ Partial Public Class clsProfileDesigner
             ' An existing file's path is written back, creating the program key first if it does
             ' not exist yet.
             If File.Exists(xmlDb) Then
-                If Registry.CurrentUser.OpenSubKey("Software\CALDATEC\" & Common.ProgName) IsNot Nothing Then
+                Dim progKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\CALDATEC\" & Common.ProgName)
+                If progKey IsNot Nothing Then
+                    progKey.Close()
                     basRegistry.Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\" & Common.ProgName & "\xmlpath") = xmlDb
                 Else
                     create_Sub_Key(RegistryRoot.CurrentUser, "Software\CALDATEC\" & Common.ProgName)
