@@ -100,14 +100,14 @@ Partial Public Class clsProfileDesigner
                     Dim lng_SelectID As Long = -1
                     Dim lng_IDP As Long
                     If IsNumeric(CDrawing) Then lng_SelectID = CDrawing
-                    ' The ImageList is shared by the whole tree, so clearing it drops the
-                    ' thumbnails of any previously filled drawing node.
-                    ImageListTreeview.Images.Clear()
+                    ' The ImageList is shared by the whole tree, so new images are appended
+                    ' after the thumbnails of any previously filled drawing node.
+                    Dim int_ImageBase As Integer = ImageListTreeview.Images.Count
 
                     'add new nodes
                     a_nde_TreeNode.Nodes.Clear()
-                    ' Index 0 holds the empty placeholder, so each thumbnail lands at row index +
-                    ' 1, which is why ImageIndex below adds 1. This only lines up while every row
+                    ' The base index holds the empty placeholder, so each thumbnail lands at base +
+                    ' row index + 1, which is why ImageIndex below adds 1. This only lines up while every row
                     ' adds exactly one image.
                     ImageListTreeview.Images.Add(My.Resources.btnEmpty)
                     Debug.Print("Dataset loaded: " & Format(Now, "mm:ss:fff"))
@@ -171,8 +171,8 @@ Partial Public Class clsProfileDesigner
                             g.Dispose()
                             Debug.Print("ImgG" & lng_DrawingIndex.ToString & " " & Format(Now, "mm:ss:fff"))
 
-                            aTreeNode.ImageIndex = lng_DrawingIndex + 1
-                            aTreeNode.SelectedImageIndex = lng_DrawingIndex + 1
+                            aTreeNode.ImageIndex = int_ImageBase + lng_DrawingIndex + 1
+                            aTreeNode.SelectedImageIndex = int_ImageBase + lng_DrawingIndex + 1
                         End If
 
                         a_nde_TreeNode.Nodes.Add(aTreeNode)
@@ -185,7 +185,7 @@ Partial Public Class clsProfileDesigner
                 End If
             End If
         Catch ex As gRuntime.Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
         Finally
             ' Restored in Finally so the cursor and tree redraw recover even when loading throws.
             Me.Cursor = Cursors.Default
