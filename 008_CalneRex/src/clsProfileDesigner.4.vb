@@ -148,7 +148,7 @@ Partial Public Class clsProfileDesigner
 
             Dim objWriter As System.IO.FileStream
             Dim TEMPFile As String = Environ("TEMP") & "\" & m_dts_DrawingListDWGBMP.Tables(0).Rows(0)("NameOfDrawing")
-            objWriter = New System.IO.FileStream(TEMPFile, IO.FileMode.OpenOrCreate, IO.FileAccess.Write)
+            objWriter = New System.IO.FileStream(TEMPFile, IO.FileMode.Create, IO.FileAccess.Write)
             objWriter.Write(bytFiles, 0, bytFiles.GetUpperBound(0) + 1)
             objWriter.Close()
             AutoCADini()
