@@ -251,6 +251,7 @@ Partial Public Class clsScrewdesigner
 
             If Options(19) = "brueniert" Then Options(19) = "brüniert"
 
+            If D3.Text = "D3" Then D3.Text = 0
             ' Nut 2 is placed after nut 1, so D5 is added: 2 + 10 + 8 = 20 from P2.
             insertpoint = Common.AcDoc.Utility.PolarPoint(P2, Winkel, CDbl(D3.Text) + CDbl(D4.Text) + CDbl(D5.Text))
             Call Mutter_zeich(Options, insertpoint, Winkel, 6) 'Anzeichnen der Mutter
