@@ -359,7 +359,7 @@ Partial Public Class clsScrewdesigner
                     Polyline3 = AcDoc.Blocks.Item(blo.Name).AddLine(P5h, P6a)
                     Polyline3.Layer = layHI.Name
                     Polyline4 = Polyline3.Mirror(Pt1, Pt2)
-                    st = AcDoc.Blocks.Item(blo.Name).AddLine(st.StartPoint, st.EndPoint)
+                    st = AcDoc.Blocks.Item(blo.Name).AddLine(Polyline4.StartPoint, Polyline4.EndPoint)
                     st.Layer = layHI.Name
                     Polyline8 = AcDoc.Blocks.Item(blo.Name).AddLine(P6a, Polyline4.EndPoint)
                     Polyline8.Layer = layHI.Name
@@ -379,7 +379,7 @@ Partial Public Class clsScrewdesigner
                     Polyline3 = AcDoc.Blocks.Item(blo.Name).AddLine(P5h, P6a)
                     Polyline3.Layer = lay.Name
                     Polyline4 = Polyline3.Mirror(Pt1, Pt2)
-                    st = AcDoc.Blocks.Item(blo.Name).AddLine(st.StartPoint, st.EndPoint)
+                    st = AcDoc.Blocks.Item(blo.Name).AddLine(Polyline4.StartPoint, Polyline4.EndPoint)
                     st.Layer = layA.Name
                     Polyline8 = AcDoc.Blocks.Item(blo.Name).AddLine(P6a, Polyline4.EndPoint)
                     Polyline8.Layer = lay.Name
@@ -517,7 +517,7 @@ Partial Public Class clsScrewdesigner
                 If Check1.CheckState = CheckState.Checked Then
                     AcDoc.ActiveLayer = layHI
                 Else
-                    AcDoc.ActiveLayer = oldlayer
+                    AcDoc.ActiveLayer = layh
                 End If
                 strDINkurz = Blocksource & "DIN 603 4kant.dwg"
                 Sch = AcDoc.Blocks.Item(blo.Name).InsertBlock(pt11, strDINkurz, Matrix(139), Matrix(140), 1, W)
