@@ -168,7 +168,7 @@ Partial Public Class clsScrewdesigner
             link10.Layer = LA.Name
         End If
 
-        If Errnummer < 0 Then
+        If Verd Then
             If Verd Then
                 link1.Layer = LHI.Name
                 link3.Layer = LHI.Name
