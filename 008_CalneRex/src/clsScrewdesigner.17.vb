@@ -103,7 +103,7 @@ Partial Public Class clsScrewdesigner
         ' Matrix(6) above zero takes the stepped layout with the step at pbIp. Zero or blank takes
         ' the layout further down. A negative value takes neither, Tap stays Nothing, and its
         ' first use raises an error.
-        If Matrix(6) > 0 Then
+        If Matrix(6).ToString <> "" AndAlso Matrix(6) > 0 Then
             If Matrix(6).ToString <> "" Then
 
                 pbK = AcDoc.Utility.PolarPoint(Pt1, W, Matrix(18))
@@ -170,23 +170,29 @@ Partial Public Class clsScrewdesigner
                         LBKm1.Layer = Layhi.Name
                         LB.Layer = Layhi.Name
                         LBKm11.Layer = Layhi.Name
-                        LI.Layer = Layhi.Name
-                        Multbohr.Layer = Layhi.Name
+                        If iK < 1 Then
+                            LI.Layer = Layhi.Name
+                            Multbohr.Layer = Layhi.Name
+                        End If
                     Else
                         LBK.Layer = Laya.Name
                         LBKm1.Layer = Laya.Name
                         LB.Layer = Laya.Name
                         LBKm11.Layer = Laya.Name
-                        LI.Layer = Laya.Name
-                        Multbohr.Layer = Laya.Name
+                        If iK < 1 Then
+                            LI.Layer = Laya.Name
+                            Multbohr.Layer = Laya.Name
+                        End If
                     End If
                 Else
                     LBK.Layer = Laya.Name
                     LBKm1.Layer = Laya.Name
                     LB.Layer = Laya.Name
                     LBKm11.Layer = Laya.Name
-                    LI.Layer = Laya.Name
-                    Multbohr.Layer = Laya.Name
+                    If iK < 1 Then
+                        LI.Layer = Laya.Name
+                        Multbohr.Layer = Laya.Name
+                    End If
                 End If
                 If Verd = False Then
                     LWandschraubeK1 = AcDoc.Blocks.Item(Tap.Name).AddLine(pKl, pg)
