@@ -281,11 +281,10 @@ Partial Public Class clsScrewdesigner
                         Test = ""
                         If Test = "" Then If Material_S_u2.Visible Then Test = Material_S_u2.Text
                         If Test = "" Then If MaterialKopf.Visible Then Test = MaterialKopf.Text
-                        ' With no lower washer or head material, the finish follows the material
-                        ' of slot o1. If that starts with neither "A" nor "Stahl", Test stays "".
+                        ' With no lower washer or head material, the material of slot o1 is
+                        ' used as the default.
                         If Test = "" Then
-                            If Mid(Material_S_o1.Text, 1, 1) = "A" Then Test = "ohne Behandlung"
-                            If Mid(Material_S_o1.Text, 1, 5) = "Stahl" Then Test = "verzinkt-blau"
+                            Test = Material_S_o1.Text
                         End If
 
                         For k = 0 To Material_S_o2.Items.Count - 1
