@@ -66,7 +66,7 @@ Partial Public Class clsScrewdesigner
                 ' rather than added a second time under that name.
                 If Blockname = Me.Blockname1.Text Or Blockname = Me.Blockname2.Text Then GoTo BlockVorhanden
 
-                BlockTab = AcDoc.Blocks.Add(Pt2, Blockname)
+                BlockTab = AcDoc.Blocks.Add(Pt1, Blockname)
         End Select
 
         If Scheibe.sOberf = "" Then                         'Oberflächen beh. nicht vorhanden
@@ -75,9 +75,8 @@ Partial Public Class clsScrewdesigner
         End If
         Scheibe.sBN = Matrix(2)
         Scheibe.sD = Matrix(3)
-        ' The text must contain "DIN"; otherwise InStr returns 0, Mid gets start 0 and raises an
-        ' error that lands in ErrorHandler.
-        Scheibe.sDIN = Mid(Scheibe.sTxt, InStr(1, Scheibe.sTxt, "DIN"))
+        ' The text from "DIN" on; without "DIN", the whole text.
+        Scheibe.sDIN = Mid(Scheibe.sTxt, Math.Max(1, InStr(1, Scheibe.sTxt, "DIN")))
         Scheibe.sName = Blockname
         Scheibe.SNR = Nr
         Scheibe.sS = Matrix(23)
@@ -137,26 +136,26 @@ Partial Public Class clsScrewdesigner
                 ' face opposite ways.
                 Scheibe1Block = AcDoc.ModelSpace.InsertBlock(Pt1, BlockTab.Name, 1, 1, 1, W + Math.PI / 2)
                 Kopfvar = Me.Text_S_o1.Text
-                Kopf_T = InStr(1, Kopfvar, "DIN")
+                Kopf_T = Math.Max(1, InStr(1, Kopfvar, "DIN"))
                 Kopfvar = Mid(Kopfvar, Kopf_T)
                 AcDoc.ActiveLayer = kl
             Case 2
                 ' Xa is assigned only for positions 1 and 3, so here it stays 0.
                 Scheibe2Block = AcDoc.ModelSpace.InsertBlock(AcDoc.Utility.PolarPoint(Pt1, W + Math.PI, Xa), BlockTab.Name, 1, 1, 1, W + Math.PI / 2)
                 Kopfvar = Me.Text_S_o2.Text
-                Kopf_T = InStr(1, Kopfvar, "DIN")
+                Kopf_T = Math.Max(1, InStr(1, Kopfvar, "DIN"))
                 Kopfvar = Mid(Kopfvar, Kopf_T)
                 AcDoc.ActiveLayer = kl
             Case 3
                 Scheibe3Block = AcDoc.ModelSpace.InsertBlock(Pt2, BlockTab.Name, 1, 1, 1, -Math.PI / 2 + W)
                 Kopfvar = Me.Text_S_u1.Text
-                Kopf_T = InStr(1, Kopfvar, "DIN")
+                Kopf_T = Math.Max(1, InStr(1, Kopfvar, "DIN"))
                 Kopfvar = Mid(Kopfvar, Kopf_T)
                 AcDoc.ActiveLayer = kl
             Case 4
                 Scheibe4Block = AcDoc.ModelSpace.InsertBlock(AcDoc.Utility.PolarPoint(Pt2, W, Xa), BlockTab.Name, 1, 1, 1, -Math.PI / 2 + W)
                 Kopfvar = Me.Text_S_u2.Text
-                Kopf_T = InStr(1, Kopfvar, "DIN")
+                Kopf_T = Math.Max(1, InStr(1, Kopfvar, "DIN"))
                 Kopfvar = Mid(Kopfvar, Kopf_T)
                 AcDoc.ActiveLayer = kl
         End Select
