@@ -220,7 +220,7 @@ Partial Public Class clsScrewdesigner
 
             ' DataTable.Select treats * as a wildcard. This matches every active catalogue row
             ' whose textl contains the part text.
-            txt = "*" & varAtt(8).TextString & "*"
+            txt = "*" & LikeText(varAtt(8).TextString) & "*"
             wrk = "textl Like '" & txt & "'"
             wrk = wrk & " and aktiv=true"
 
@@ -251,10 +251,9 @@ Partial Public Class clsScrewdesigner
                     strMaterial = "Stahl " & strMaterial
                 End If
                 ' bestehenden Eintrag abfragen
-                If InStr(1, strTempStg, strMaterial) < 1 Then
-                    ' The check searches for a substring in all earlier entries joined together.
-                    ' So an entry that is contained in one already added, such as "Stahl 8" after
-                    ' "Stahl 8.8", is not listed.
+                If Not MaterialKopf.Items.Contains(strMaterial) Then
+                    ' The check looks for an equal entry already in the list, so each material
+                    ' is listed once.
                     MaterialKopf.Items.Add(strMaterial)
                 End If
                 'Material zusammenbauen
@@ -287,7 +286,7 @@ Partial Public Class clsScrewdesigner
             Scheibe1Block = blocks(1)
             '_____________________________________________________________________________________
 
-            txt = "*" & varAtt(8).TextString & "*"
+            txt = "*" & LikeText(varAtt(8).TextString) & "*"
             wrk = "textl Like '" & txt & "'"
             wrk = wrk & " and aktiv=true"
 
@@ -308,7 +307,7 @@ Partial Public Class clsScrewdesigner
                 End If
                 strMaterial = Mid(strMaterial, plLunter + 2, plLoer)
                 ' bestehenden Eintrag abfragen
-                If InStr(1, strTempStg, strMaterial) < 1 Then
+                If Not Material_S_o1.Items.Contains(strMaterial) Then
 
 
                     Material_S_o1.Items.Add(strMaterial)
@@ -364,7 +363,7 @@ Partial Public Class clsScrewdesigner
             'Die Scheibe in unten Kopf
 
 
-            txt = "*" & varAtt(8).TextString & "*"
+            txt = "*" & LikeText(varAtt(8).TextString) & "*"
             wrk = "textl Like '" & txt & "'"
             wrk = wrk & " and aktiv=true"
 
@@ -386,7 +385,7 @@ Partial Public Class clsScrewdesigner
                 End If
                 strMaterial = Mid(strMaterial, plLunter + 2, plLoer)
                 ' bestehenden Eintrag abfragen
-                If InStr(1, strTempStg, strMaterial) < 1 Then
+                If Not Material_S_o2.Items.Contains(strMaterial) Then
                     Material_S_o2.Items.Add(strMaterial)
                 End If
                 'Material zusammenbauen
@@ -439,7 +438,7 @@ Partial Public Class clsScrewdesigner
             'Die Scheibe in unten Mut
 
 
-            txt = "*" & varAtt(8).TextString & "*"
+            txt = "*" & LikeText(varAtt(8).TextString) & "*"
             wrk = " textl Like '" & txt & "'"
             wrk = wrk & " and aktiv=true"
 
@@ -460,7 +459,7 @@ Partial Public Class clsScrewdesigner
                 End If
                 strMaterial = Mid(strMaterial, plLunter + 2, plLoer)
                 ' bestehenden Eintrag abfragen
-                If InStr(1, strTempStg, strMaterial) < 1 Then
+                If Not Material_S_u1.Items.Contains(strMaterial) Then
                     Material_S_u1.Items.Add(strMaterial)
                 End If
                 'Material zusammenbauen
@@ -516,7 +515,7 @@ Partial Public Class clsScrewdesigner
             'Die Scheibe in unten Mut
 
 
-            txt = "*" & varAtt(8).TextString & "*"
+            txt = "*" & LikeText(varAtt(8).TextString) & "*"
             wrk = " textl Like '" & txt & "'"
             wrk = wrk & " and aktiv=true"
 
@@ -538,7 +537,7 @@ Partial Public Class clsScrewdesigner
                 End If
                 strMaterial = Mid(strMaterial, plLunter + 2, plLoer)
                 ' bestehenden Eintrag abfragen
-                If InStr(1, strTempStg, strMaterial) < 1 Then
+                If Not Material_S_u2.Items.Contains(strMaterial) Then
                     Material_S_u2.Items.Add(strMaterial)
                 End If
                 'Material zusammenbauen
@@ -590,7 +589,7 @@ Partial Public Class clsScrewdesigner
             'Die Scheibe in unten Mutter 1
 
 
-            txt = "*" & varAtt(8).TextString & "*"
+            txt = "*" & LikeText(varAtt(8).TextString) & "*"
             wrk = " textl Like '" & txt & "'"
             wrk = wrk & " and aktiv=true"
 
@@ -618,7 +617,7 @@ Partial Public Class clsScrewdesigner
                     strMaterial = "Stahl " & strMaterial
                 End If
 
-                If InStr(1, strTempStg, strMaterial) < 1 Then
+                If Not Material_M_1.Items.Contains(strMaterial) Then
 
                     Material_M_1.Items.Add(strMaterial)
                 End If
@@ -669,7 +668,7 @@ Partial Public Class clsScrewdesigner
             Mutter2Block = blocks(6)
 
 
-            txt = "*" & varAtt(8).TextString & "*"
+            txt = "*" & LikeText(varAtt(8).TextString) & "*"
             wrk = " textl Like '" & txt & "'"
             wrk = wrk & " and aktiv=true"
 
@@ -694,7 +693,7 @@ Partial Public Class clsScrewdesigner
                     strMaterial = "Stahl " & strMaterial
                 End If
 
-                If InStr(1, strTempStg, strMaterial) < 1 Then
+                If Not Material_M_2.Items.Contains(strMaterial) Then
 
                     Material_M_2.Items.Add(strMaterial)
                 End If
@@ -926,24 +925,39 @@ Select Case Err.Number
                 MsgBox("Sie haben kein Objekt ausgewählt!", MsgBoxStyle.OkOnly + MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, txScrewdesigner)
             ' Error 380 ends without any message.
             Case 380
-                ssList.Highlight(False)
+                If ssList IsNot Nothing Then ssList.Highlight(False)
                 Err.Clear()
 
             ' Positive numbers include the subscript, type and unset object errors raised above,
             ' all reported as "not a bolt or damaged".
             Case Is > 0
                 MsgBox("Das gewählte Objekt ist keine Schraube oder beschädigt!", MsgBoxStyle.OkOnly + MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, txScrewdesigner)
-                ssList.Highlight(False)
+                If ssList IsNot Nothing Then ssList.Highlight(False)
 
             Case Is < 0
                 MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, txScrewdesigner)
-                ssList.Highlight(False)
+                If ssList IsNot Nothing Then ssList.Highlight(False)
         End Select
 
         ' Runs on every path that reaches errhand, including normal completion.
-        ssList.Highlight(False)
+        If ssList IsNot Nothing Then ssList.Highlight(False)
 
 
     End Sub
+
+    Private Shared Function LikeText(ByVal s As String) As String
+        Dim sb As New System.Text.StringBuilder()
+        For Each c As Char In s
+            Select Case c
+                Case "["c, "]"c, "*"c, "%"c
+                    sb.Append("[").Append(c).Append("]")
+                Case "'"c
+                    sb.Append("''")
+                Case Else
+                    sb.Append(c)
+            End Select
+        Next
+        Return sb.ToString()
+    End Function
 
 End Class
