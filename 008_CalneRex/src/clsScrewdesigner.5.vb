@@ -33,7 +33,7 @@ Partial Public Class clsScrewdesigner
                         If nenncombo_S_u2.Text <> "Nennmass" Then DWish = nenncombo_S_u2.Text
                     Case "m1" ' im kopf nennmass gewählt
                         If nenncombo_M_1.Text <> "Nennmass" Then DWish = nenncombo_M_1.Text
-                    Case "m3" ' im kopf nennmass gewählt
+                    Case "m2" ' im kopf nennmass gewählt
 
                         If nenncombo_M_2.Text <> "Nennmass" Then DWish = nenncombo_M_2.Text
 
