@@ -216,8 +216,7 @@ ErrorHandler:
         AutoCAD = GetObject(, "GCAD.Application")
         AcDoc = AutoCAD.ActiveDocument
         Dim pStart As New GrxCAD.Geometry.Point3d(0, 0, 0)
-        ' Three slots each, so the rounding below still finds X, Y and Z when a pick fails inside
-        ' the inner Try and the arrays keep their zeros.
+        ' Three slots each, so the arrays hold X, Y and Z as zeros before the picks.
         ReDim P1(2) : ReDim P2(2)
         Dim P2m() As Double
 
@@ -234,9 +233,11 @@ ErrorHandler:
                 P2 = AcDoc.Utility.GetPoint(P2m, txP2)
                 P2 = AcDoc.Utility.TranslateCoordinates(P2, GcadVbaLib.GcCoordinateSystem.gcUCS, GcadVbaLib.GcCoordinateSystem.gcUCS, False)
                 If P2 Is Nothing Then Exit Sub
-            Catch ex As GrxCAD.Runtime.Exception
-                ' After this message the code goes on and rounds whatever P1 and P2 hold.
+            Catch ex As System.Exception
+                ' A failed or cancelled pick leaves both points zeroed: no clamping range.
                 MsgBox("PunkteHolen", vbCritical + vbSystemModal, vbNullString)
+                ReDim P1(2) : ReDim P2(2)
+                Exit Sub
             End Try
 
             ' Rounded to 4 decimals, e.g. 12.345678 becomes 12.3457, before the distance is taken.
