@@ -280,7 +280,7 @@ plausibel1:
             Case "E" ' Kanten
                 Farbe = Farbe + 2
                 Layername = Material & "_Sc_EDGE"
-                Linientyp = "continous"
+                Linientyp = "continuous"
             Case "HI" 'Verdeckte
                 Farbe = Farbe + 4
                 Layername = Material & "_Sc_HIDD"
@@ -386,7 +386,7 @@ plausibelB:
         Me.Warnung.Visible = False
 
         'testen ob kein schaft möglich
-        If strSQL = "Label2" Then
+        If strSQL = "" Or strSQL = "Label2" Then
             SC_Nichtmetrisch = 0
             Exit Function
         End If
