@@ -105,7 +105,7 @@ Partial Public Class clsScrewdesigner
               End If
             Next
           End With
-          If Schaft = True Then
+          If Schaft = True AndAlso System.Text.RegularExpressions.Regex.IsMatch(Mid(nenncombo.Text, 2), "^\d+(\.\d+)?$") Then
             ' Drops the first character of the nominal size and compares the rest unquoted, as a
             ' number.
             a = "[#013#48] = " & Mid(nenncombo.Text, 2)
@@ -162,7 +162,7 @@ fehler:
   End Sub
 
   Sub verbindung_loeschen()
-    ' Any exception ends the sub without a message.
+    ' Any exception ends the sub after a message.
     Try
       Dim ss As String = ToolStripComboBox1.Text
       If MsgBox("Wollen Sie wirklich " & ss & " unwiderruflich löschen?", vbYesNo, txScrewdesigner) = vbYes Then
@@ -175,7 +175,8 @@ fehler:
           GespeicherteSuchen()
         End If
       End If
-    Catch ex As Exception
+    Catch ex As System.Exception
+      MsgBox(ex.Message, vbSystemModal + vbCritical, txScrewdesigner & " - verbindung_loeschen")
       Exit Sub
     End Try
   End Sub
@@ -183,6 +184,7 @@ fehler:
   Sub Verbindung_Speichern()
     On Error GoTo fehler
     Dim ss As String = InputBox("Verbindungsname (Eindeutig)")
+    If ss = "" Then Exit Sub
     Dim ii As Int16
     For ii = 0 To ToolStripComboBox1.Items.Count - 1
       If ss = ToolStripComboBox1.Items(ii) Then
