@@ -74,7 +74,7 @@ Partial Public Class clsScrewdesigner
             nenncombo.Visible = True
             oberflkopf.Text = Dr1(0)("oberflkopf")
             ListViewFill()
-            Text = "*" & Dr1(0)("Text_Kopf") & "*"
+            Text = "*" & LikeText(Dr1(0)("Text_Kopf") & "") & "*"
             tmp = "textl Like '" + Text + "'"
             tmp = tmp & " and aktiv=true"
             ' Material choices come from Hira rows that are flagged aktiv and whose TextL contains
@@ -93,7 +93,7 @@ Partial Public Class clsScrewdesigner
                     x1 = InStr(1, Text1, ",")
                     x2 = InStr(x1 + 1, Text1, ",")
                     If x2 > 0 Then
-                        x3 = x2 - x1 - 2
+                        x3 = Math.Max(x2 - x1 - 2, 0)
                     Else
                         x3 = 10
                     End If
@@ -103,10 +103,8 @@ Partial Public Class clsScrewdesigner
                     ' 8.8". Only the head and the M_ slots add this prefix; the S_ slots list the
                     ' raw text.
                     If Val(Text1) > 0 Then Text1 = "Stahl " & Text1
-                    ' Duplicates are filtered by a substring test on everything added so far. A
-                    ' value contained in an earlier one, or one spanning the join of two earlier
-                    ' values, is therefore skipped as well.
-                    If InStr(1, tmpr, Text1) < 1 Then
+                    ' Duplicates are filtered against the items already in the list.
+                    If Not MaterialKopf.Items.Contains(Text1) Then
                         MaterialKopf.Items.Add(Text1)
                     End If
                     tmpr = tmpr & Text1
@@ -136,7 +134,7 @@ Partial Public Class clsScrewdesigner
             Material_S_o1.Text = Dr1(0)("Material_S_o1")
             Material_S_o1.Visible = True
 
-            Text = "*" & Dr1(0)("Text_S_o1") & "*"
+            Text = "*" & LikeText(Dr1(0)("Text_S_o1") & "") & "*"
             tmp = "TextL Like '" + Text + "'"
             tmp = tmp & " and aktiv=true"
             Dr2 = CurrentDB.Tables("Hira").Select(tmp)
@@ -147,13 +145,13 @@ Partial Public Class clsScrewdesigner
                     x1 = InStr(1, Text1, ",")
                     x2 = InStr(x1 + 1, Text1, ",")
                     If x2 > 0 Then
-                        x3 = x2 - x1 - 2
+                        x3 = Math.Max(x2 - x1 - 2, 0)
                     Else
                         x3 = 10
                     End If
                     Text1 = Mid(Text1, x1 + 2, x3)
 
-                    If InStr(1, tmpr, Text1) < 1 Then
+                    If Not Material_S_o1.Items.Contains(Text1) Then
                         Material_S_o1.Items.Add(Text1)
 
                     End If
@@ -182,7 +180,7 @@ Partial Public Class clsScrewdesigner
             Material_S_o2.Text = Dr1(0)("Material_S_o2")
             Material_S_o2.Visible = True
 
-            Text = "*" & Dr1(0)("Text_S_o2") & "*"
+            Text = "*" & LikeText(Dr1(0)("Text_S_o2") & "") & "*"
 
             tmp = "TextL Like '" + Text + "'"
             tmp = tmp & " and aktiv=true"
@@ -195,12 +193,12 @@ Partial Public Class clsScrewdesigner
                     x1 = InStr(1, Text1, ",")
                     x2 = InStr(x1 + 1, Text1, ",")
                     If x2 > 0 Then
-                        x3 = x2 - x1 - 2
+                        x3 = Math.Max(x2 - x1 - 2, 0)
                     Else
                         x3 = 10
                     End If
                     Text1 = Mid(Text1, x1 + 2, x3)
-                    If InStr(1, tmpr, Text1) < 1 Then
+                    If Not Material_S_o2.Items.Contains(Text1) Then
                         Material_S_o2.Items.Add(Text1)
 
                     End If
@@ -229,7 +227,7 @@ Partial Public Class clsScrewdesigner
             Material_S_u1.Text = Dr1(0)("Material_S_u1")
             Material_S_u1.Visible = True
 
-            Text = "*" & Dr1(0)("Text_S_u1") & "*"
+            Text = "*" & LikeText(Dr1(0)("Text_S_u1") & "") & "*"
 
             tmp = "TextL Like '" + Text + "'"
             tmp = tmp & " and aktiv=true"
@@ -242,12 +240,12 @@ Partial Public Class clsScrewdesigner
                     x1 = InStr(1, Text1, ",")
                     x2 = InStr(x1 + 1, Text1, ",")
                     If x2 > 0 Then
-                        x3 = x2 - x1 - 2
+                        x3 = Math.Max(x2 - x1 - 2, 0)
                     Else
                         x3 = 10
                     End If
                     Text1 = Mid(Text1, x1 + 2, x3)
-                    If InStr(1, tmpr, Text1) < 1 Then
+                    If Not Material_S_u1.Items.Contains(Text1) Then
                         Material_S_u1.Items.Add(Text1)
 
                     End If
@@ -276,7 +274,7 @@ Partial Public Class clsScrewdesigner
             Material_S_u2.Text = Dr1(0)("Material_S_u2")
             Material_S_u2.Visible = True
 
-            Text = "*" & Dr1(0)("Text_S_u2") & "*"
+            Text = "*" & LikeText(Dr1(0)("Text_S_u2") & "") & "*"
             tmp = "TextL Like '" + Text + "'"
             tmp = tmp & " and aktiv=true"
 
@@ -288,12 +286,12 @@ Partial Public Class clsScrewdesigner
                     x1 = InStr(1, Text1, ",")
                     x2 = InStr(x1 + 1, Text1, ",")
                     If x2 > 0 Then
-                        x3 = x2 - x1 - 2
+                        x3 = Math.Max(x2 - x1 - 2, 0)
                     Else
                         x3 = 10
                     End If
                     Text1 = Mid(Text1, x1 + 2, x3)
-                    If InStr(1, tmpr, Text1) < 1 Then
+                    If Not Material_S_u2.Items.Contains(Text1) Then
                         Material_S_u2.Items.Add(Text1)
 
                     End If
@@ -323,7 +321,7 @@ Partial Public Class clsScrewdesigner
             Material_M_1.Text = Dr1(0)("Material_M_1")
             Material_M_1.Visible = True
 
-            Text = "*" & Dr1(0)("Text_M_1") & "*"
+            Text = "*" & LikeText(Dr1(0)("Text_M_1") & "") & "*"
             tmp = "TextL Like '" + Text + "'"
             tmp = tmp & " and aktiv=true"
 
@@ -343,7 +341,7 @@ Partial Public Class clsScrewdesigner
                     End If
                     Text1 = Mid(Text1, x1 + 2, x3)
                     If Val(Text1) > 0 Then Text1 = "Stahl " & Text1
-                    If InStr(1, tmpr, Text1) < 1 Then
+                    If Not Material_M_1.Items.Contains(Text1) Then
                         Material_M_1.Items.Add(Text1)
 
                     End If
@@ -375,7 +373,7 @@ Partial Public Class clsScrewdesigner
             Material_M_2.Text = Dr1(0)("Material_M_2")
             Material_M_2.Visible = True
 
-            Text = "*" & Dr1(0)("Text_M_2") & "*"
+            Text = "*" & LikeText(Dr1(0)("Text_M_2") & "") & "*"
             tmp = "TextL Like '" + Text + "'"
             tmp = tmp & " and aktiv=true"
 
@@ -393,7 +391,7 @@ Partial Public Class clsScrewdesigner
                     End If
                     Text1 = Mid(Text1, x1 + 2, x3)
                     If Val(Text1) > 0 Then Text1 = "Stahl " & Text1
-                    If InStr(1, tmpr, Text1) < 1 Then
+                    If Not Material_M_2.Items.Contains(Text1) Then
                         Material_M_2.Items.Add(Text1)
 
                     End If
