@@ -42,7 +42,7 @@ Partial Public Class clsScrewdesigner
     '//////////////////////////////////////////////////////////////////////////////
 
 
-    Public MsgTitle As String = txScrewdesigner
+    Public MsgTitle As String
     ''' <summary>
     ''' The constant has no type, so it takes the type of its literal (Double). It carries only ten
     ''' digits, so results built on it can differ slightly from ones using Math.PI.
@@ -119,6 +119,7 @@ Partial Public Class clsScrewdesigner
     ''' </summary>
     Public Sub New()
         InitializeComponent()
+        MsgTitle = txScrewdesigner
     End Sub
 
     'Das UserControl überschreibt den Löschvorgang, um die Komponentenliste zu bereinigen.
