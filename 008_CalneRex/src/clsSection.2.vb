@@ -100,10 +100,10 @@ Partial Public Class clsSection
         ' ------------------------------------------------- Sonderelement--- zuerst
         If SL = True Then
             ' Sorted by x (item 13) with SL set, otherwise by y (item 14). Elements sharing a
-            ' coordinate appear once per matching sorted entry, so two at 100 give four entries.
+            ' coordinate are added once each, so two at 100 give two entries.
             For ir = 0 To DimListC - 1
                 For z = 0 To Lx.Count - 1
-                    If Ox.Item(z)(13) = Lx(ir) Then
+                    If Ox.Item(z)(13) = Lx(ir) And Not ObjDimList.Contains(Ox.Item(z)) Then
                         ObjDimList.Add(Ox.Item(z))
                     End If
                 Next
@@ -112,7 +112,7 @@ Partial Public Class clsSection
         Else
             For ir = 0 To DimListC - 1
                 For z = 0 To Lx1.Count - 1
-                    If Ox.Item(z)(14) = Lx1(ir) Then
+                    If Ox.Item(z)(14) = Lx1(ir) And Not ObjDimList.Contains(Ox.Item(z)) Then
                         ObjDimList.Add(Ox.Item(z))
                     End If
                 Next
@@ -287,11 +287,12 @@ Partial Public Class clsSection
                         End If
                     Else
 
-                        ' BlkInsR is not set in this branch, so the element is inserted with the
-                        ' rotation left from an earlier element, or 0 on the first one.
+                        ' Inclined elements in this branch are always inserted at 0, whatever the
+                        ' block position.
                         Dim bx As Double
 
                         bx = bData(10)
+                        BlkInsR = 0
 
                         ' The angle becomes its complement in radians. Angles within 5 degrees of
                         ' 0, 180 and 360 take the lying branch above, so for values from 0 to 360
