@@ -29,6 +29,7 @@ Partial Public Class clsSection
             For in_i = 0 To ABlk.count - 1
 
                 Element = ABlk(in_i)
+                Dim MarkerFound As Boolean = False
                 Blkname = Element.Name
                 Objblk = myDoc.Blocks.Item(Blkname)
                 If Element.HasAttributes Then
@@ -71,6 +72,7 @@ Partial Public Class clsSection
                                 ' point. With 3 attributes, slots 0-2 are texts, 3 is the angle,
                                 ' 4-5 the scales and 6-7 the point.
                                 ReDim varAtt(Attribs.Length - 1 + 5)
+                                MarkerFound = True
                                 Dim I As Integer = 0
 
 
@@ -144,8 +146,8 @@ Partial Public Class clsSection
                     End If
                 Next
 
-                ' Added once per selected element, whether or not a marker was found in it.
-                AllValues.Add(varAtt)
+                ' Added once per selected element in which a marker was found.
+                If MarkerFound Then AllValues.Add(varAtt)
             Next
 
         Catch ex As Exception
@@ -168,9 +170,10 @@ Partial Public Class clsSection
             ' The file is deleted only after insertion.
             Dim byeImage() As Byte = CType(m_dts_DrawingListDWGBMP.Tables(1).Rows(0).Item(3), Byte())
             strDrawingName = CStr(Environ("TEMP") & "\") & m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("NameOfDrawing")
-            Dim myFile As New System.IO.FileStream(strDrawingName, System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.Write)
-            myFile.Write(byeImage, 0, byeImage.GetUpperBound(0) + 1)
-            myFile.Close()
+            Using myFile As New System.IO.FileStream(strDrawingName, System.IO.FileMode.Create, System.IO.FileAccess.Write)
+                myFile.Write(byeImage, 0, byeImage.GetUpperBound(0) + 1)
+                myFile.Close()
+            End Using
             Param1 = CStr(m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("Param1") & "")
             param2 = m_str_Parameters(0, 2)
             ' Param1 values shorter than two characters fall back to "AL". The layer name is
