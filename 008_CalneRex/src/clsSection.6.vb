@@ -71,7 +71,7 @@ Partial Public Class clsSection
         '***********************************
         ' Überklebung oben
         If (Convert.ToDouble(Profil1(10)) >= 230) And (Convert.ToDouble(Profil1(10)) <= 310) Then
-            hB1 = Profil1(13)
+            hB1 = Convert.ToDouble(Replace(Profil1(13), ".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, , , vbBinaryCompare))
             hB1 = Math.Round(hB1, 4)
         End If
 
@@ -94,7 +94,7 @@ Partial Public Class clsSection
         '******************************************
         ' Überklebung unten
         If (Convert.ToDouble(Profil2(10)) >= 50) And (Convert.ToDouble(Profil2(10)) <= 130) Then
-            hB2 = Profil2(13)
+            hB2 = Convert.ToDouble(Replace(Profil2(13), ".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, , , vbBinaryCompare))
             hB2 = Math.Round(hB2, 4)
             ND = True
         End If
