@@ -22,6 +22,7 @@ Partial Public Class clsSection
         Dim v2Xunten As Double
         Dim v2Xoben As Double
         Dim v2Dim1tested As Boolean
+        Dim pL1AWorld As Boolean
         Dim B1 As Double
 
         Dim grp2() As GcadVbaLib.GcadEntity
@@ -1044,6 +1045,7 @@ Partial Public Class clsSection
                             ' pL1A is overwritten with its world position here, and dim2 at the
                             ' end reads this converted value.
                             pL1A = myDoc.Utility.TranslateCoordinates(pL1A, gcCoordinateSystem.gcUCS, gcCoordinateSystem.gcWorld, 0)
+                            pL1AWorld = True
 
                             pA1_1(0) = Math.Round(pA1_1(0), 4)
                             pA1_1(1) = Math.Round(pA1_1(1), 4)
@@ -1066,9 +1068,9 @@ Partial Public Class clsSection
                         allObj.Add(dim1)
 
                     Else
-                        ' The test reads entry ActDim-1, but the point is still taken from entry
+                        ' The test reads entry 1, and the point is taken from entry
                         ' 1: its left edge, column 13 minus half of column 2.
-                        If ObjDimList(ActDim - 1)(10) >= 50 And ObjDimList(ActDim - 1)(10) <= 130 Then
+                        If ObjDimList(1)(10) >= 50 And ObjDimList(1)(10) <= 130 Then
 
                             Dim decP As String = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
                             Dim sPX As String
@@ -1092,6 +1094,7 @@ Partial Public Class clsSection
 
                                 pA1_1 = myDoc.Utility.TranslateCoordinates(pA1_1, gcCoordinateSystem.gcUCS, gcCoordinateSystem.gcWorld, 0)
                                 pL1A = myDoc.Utility.TranslateCoordinates(pL1A, gcCoordinateSystem.gcUCS, gcCoordinateSystem.gcWorld, 0)
+                                pL1AWorld = True
 
                                 pA1_1(0) = Math.Round(pA1_1(0), 4)
                                 pA1_1(1) = Math.Round(pA1_1(1), 4)
@@ -1219,8 +1222,8 @@ Partial Public Class clsSection
                 DimTxtPos(0) = Math.Round(DimTxtPos(0), 4)
                 DimTxtPos(1) = Math.Round(DimTxtPos(1), 4)
 
-                ' In this block pL1A is converted only when there are exactly two entries.
-                If ObjDimList.Count = 2 Then
+                ' In this block pL1A is converted only when there are exactly two entries and it was not converted above.
+                If ObjDimList.Count = 2 And Not pL1AWorld Then
                     pL1A = myDoc.Utility.TranslateCoordinates(pL1A, gcCoordinateSystem.gcUCS, gcCoordinateSystem.gcWorld, 0)
                     pL1A(0) = Math.Round(pL1A(0), 4)
                     pL1A(1) = Math.Round(pL1A(1), 4)
