@@ -44,7 +44,7 @@ Partial Public Class clsSection
 
 		' Above version 17.0 the spacing follows the annotation scale, otherwise DIMSCALE. With
 		' CANNOSCALEVALUE 0.02, msoffs is 50.
-		If myDoc.GetVariable("ACADVER") > "17.0" Then
+		If Val(CStr(myDoc.GetVariable("ACADVER"))) > 17.0 Then
 			msoffs = 1.0 / myDoc.GetVariable("CANNOSCALEVALUE")
 		Else
 			msoffs = 1.0 * myDoc.GetVariable("DIMSCALE")
@@ -74,7 +74,7 @@ Partial Public Class clsSection
 		' Values at index 10 fall into two ranges, 140 to 220 and 320 to 360 or 0 to 40. A value
 		' in neither range leaves P_a, and P_c below, at zero.
 		If System.Convert.ToDouble(Profil1(10)) >= 140 And System.Convert.ToDouble(Profil1(10)) <= 220 Then
-			P_a = Profil1(14)
+			P_a = System.Convert.ToDouble(Replace(Profil1(14), ".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, 1, -1, CompareMethod.Binary))
 		End If
 		If (System.Convert.ToDouble(Profil1(10)) >= 320 And System.Convert.ToDouble(Profil1(10)) <= 360) _
 		Or (System.Convert.ToDouble(Profil1(10)) >= 0 And System.Convert.ToDouble(Profil1(10)) <= 40) Then
@@ -96,7 +96,7 @@ Partial Public Class clsSection
 		' in neither range, it stays False.
 		If (System.Convert.ToDouble(Profil2(10)) >= 320 And System.Convert.ToDouble(Profil2(10)) <= 360) _
 		Or (System.Convert.ToDouble(Profil2(10)) >= 0 And System.Convert.ToDouble(Profil2(10)) <= 40) Then
-			P_c = Profil2(14)
+			P_c = System.Convert.ToDouble(Replace(Profil2(14), ".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, 1, -1, CompareMethod.Binary))
 			oDimYes = True
 		End If
 		If System.Convert.ToDouble(Profil2(10)) >= 140 And System.Convert.ToDouble(Profil2(10)) <= 220 Then
