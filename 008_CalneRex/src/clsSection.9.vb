@@ -141,7 +141,7 @@ Partial Public Class clsSection
         End If
 
         If Convert.ToDouble(Profil1(10)) >= 140 And Convert.ToDouble(Profil1(10)) <= 220 Then
-            pDRichtung = Convert.ToDouble(Profil1(14))
+            pDRichtung = Convert.ToDouble(Replace(Profil1(14), ".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator))
             pDRichtung = Math.Round(pDRichtung, 4)
         End If
 
@@ -252,7 +252,7 @@ Partial Public Class clsSection
 
             P1(0) = Px(0)
             P1(0) = Math.Round(P1(0), 4)
-            P1(1) = Convert.ToDouble(bData(14))
+            P1(1) = _RAutoActivationK
             P1(2) = 0
 
         End If
@@ -393,6 +393,11 @@ Partial Public Class clsSection
                 ' leaves the outer gaps to the end dimensions. Count 6 gives i = 1 to 3, pairs
                 ' (1,2), (2,3), (3,4); Count 3 or less runs no pass.
                 For i = 1 To ObjDimList.Count - 3
+
+                    _Strk12 = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
+                    _RAutoActivationK = Math.Round(Convert.ToDouble(Replace(ObjDimList(i + 1)(14), ".", _Strk12)), 4)
+                    _RAutoActivationK3 = Math.Round(Convert.ToDouble(Replace(ObjDimList(i + 1)(2), ".", _Strk12)), 4)
+                    _RAutoActivationK4 = Math.Round(Convert.ToDouble(Replace(ObjDimList(i)(14), ".", _Strk12)), 4)
 
                     If Convert.ToDouble(ObjDimList(i)(10)) >= 140 And Convert.ToDouble(ObjDimList(i)(10)) <= 220 Then
 
@@ -565,6 +570,12 @@ Partial Public Class clsSection
                                 Pkt2b(0) = Pkt1(0)
                                 Pkt2b(1) = _RAutoActivationK4 - (_RAutoActivationK3 / 2)
                                 Pkt2b(2) = Pkt1(2)
+                                If bksw = False Then
+                                    Pkt1a = myDoc.Utility.TranslateCoordinates(Pkt1a, GcadVbaLib.GcCoordinateSystem.gcUCS, GcadVbaLib.GcCoordinateSystem.gcWorld, 0)
+                                    Pkt2b = myDoc.Utility.TranslateCoordinates(Pkt2b, GcadVbaLib.GcCoordinateSystem.gcUCS, GcadVbaLib.GcCoordinateSystem.gcWorld, 0)
+                                    Pkt1a(0) = Math.Round(Pkt1a(0), 4) : Pkt1a(1) = Math.Round(Pkt1a(1), 4)
+                                    Pkt2b(0) = Math.Round(Pkt2b(0), 4) : Pkt2b(1) = Math.Round(Pkt2b(1), 4)
+                                End If
                                 objDim2 = myDoc.ModelSpace.AddDimRotated(Pkt1a, Pkt2b, Pkt2a, Trigo.DegToRad(90 + BKSWinkel))
                                 objDim2.Layer = BemLayer
                                 DimGroupV.Add(objDim2)
@@ -672,6 +683,12 @@ Partial Public Class clsSection
                                 Pkt2b(0) = Pkt1(0)
                                 Pkt2b(1) = _RAutoActivationK4 + (_RAutoActivationK3 / 2)
                                 Pkt2b(2) = Pkt1(2)
+                                If bksw = False Then
+                                    Pkt1a = myDoc.Utility.TranslateCoordinates(Pkt1a, GcadVbaLib.GcCoordinateSystem.gcUCS, GcadVbaLib.GcCoordinateSystem.gcWorld, 0)
+                                    Pkt2b = myDoc.Utility.TranslateCoordinates(Pkt2b, GcadVbaLib.GcCoordinateSystem.gcUCS, GcadVbaLib.GcCoordinateSystem.gcWorld, 0)
+                                    Pkt1a(0) = Math.Round(Pkt1a(0), 4) : Pkt1a(1) = Math.Round(Pkt1a(1), 4)
+                                    Pkt2b(0) = Math.Round(Pkt2b(0), 4) : Pkt2b(1) = Math.Round(Pkt2b(1), 4)
+                                End If
                                 objDim2 = myDoc.ModelSpace.AddDimRotated(Pkt1a, Pkt2b, Pkt2a, Trigo.DegToRad(90 + BKSWinkel))
                                 objDim2.Layer = BemLayer
                                 DimGroupV.Add(objDim2)
@@ -774,7 +791,7 @@ Partial Public Class clsSection
                         Pkt1b(2) = Pkt1(2)
 
                         If bksw = False Then
-                            ' Pkt2c is converted here and nowhere else, and the end dimension from
+                            ' In this layout Pkt2c is converted only in this Try, and the end dimension from
                             ' Pkt1 below reuses it as converted.
                             Pkt2c = myDoc.Utility.TranslateCoordinates(Pkt2c, GcadVbaLib.GcCoordinateSystem.gcUCS, GcadVbaLib.GcCoordinateSystem.gcWorld, 0)
                             Pkt1b = myDoc.Utility.TranslateCoordinates(Pkt1b, GcadVbaLib.GcCoordinateSystem.gcUCS, GcadVbaLib.GcCoordinateSystem.gcWorld, 0)
@@ -819,7 +836,7 @@ Partial Public Class clsSection
                         DimGroupV.Add(objDim5)
                     End If
 
-                    If ObjDimList(1)(10) >= 320 And ObjDimList(1)(10) <= 360 Or (ObjDimList(1)(10) >= 0 And ObjDimList(1)(10) <= 40) Then
+                    If ObjDimList(k - 1)(10) >= 320 And ObjDimList(k - 1)(10) <= 360 Or (ObjDimList(k - 1)(10) >= 0 And ObjDimList(k - 1)(10) <= 40) Then
 
                         _Strk22 = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
                         _vStrk22 = ObjDimList(k - 1)(14)
@@ -915,6 +932,13 @@ Partial Public Class clsSection
             ' These two dimensions close the chain between Pkt1 and Pkt2c and between P2 and P1.
             ' With fewer than two entries only the overall dimension is drawn.
             If ObjDimList.Count >= 2 Then
+
+                If bksw = False AndAlso Not nummByWhich.Contains(i_aufmass) Then
+                    Pkt2c = myDoc.Utility.TranslateCoordinates(Pkt2c, GcadVbaLib.GcCoordinateSystem.gcUCS, GcadVbaLib.GcCoordinateSystem.gcWorld, 0)
+                    P2 = myDoc.Utility.TranslateCoordinates(P2, GcadVbaLib.GcCoordinateSystem.gcUCS, GcadVbaLib.GcCoordinateSystem.gcWorld, 0)
+                    Pkt2c(0) = Math.Round(Pkt2c(0), 4) : Pkt2c(1) = Math.Round(Pkt2c(1), 4)
+                    P2(0) = Math.Round(P2(0), 4) : P2(1) = Math.Round(P2(1), 4)
+                End If
 
                 objDim1 = myDoc.ModelSpace.AddDimRotated(Pkt1, Pkt2c, Pkt2a, Trigo.DegToRad(90 + BKSWinkel))
                 objDim1.Layer = BemLayer
