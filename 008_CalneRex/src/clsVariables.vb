@@ -59,12 +59,14 @@ Public Class clsVariables
             End If
 
 
-            ' ds2 is replaced before ReadXml, so a read that throws leaves the new DataSet in
-            ' place, and the error is swallowed.
-            ds2 = New DataSet()
-            ds2.ReadXml(xmlFile)
+            ' ds2 is replaced only after ReadXml succeeds, so a read that throws leaves the
+            ' previous table in place and shows an error message.
+            Dim dsNew As New DataSet()
+            dsNew.ReadXml(xmlFile)
+            ds2 = dsNew
 
         Catch ex As Exception
+            MsgBox(txError, MsgBoxStyle.SystemModal)
         End Try
     End Sub
 
