@@ -51,11 +51,13 @@ Public Class ctrlAddNote
     Private Sub ToolStripButtonBold_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripButtonBold.Click
         ' The whole style is replaced by Bold, so italic is dropped and a second click does not
         ' undo it.
+        If RichTextBox1.SelectionFont Is Nothing Then Exit Sub
         Dim BoldFont As New Font(RichTextBox1.SelectionFont, FontStyle.Bold)
         RichTextBox1.SelectionFont() = BoldFont
     End Sub
 
     Private Sub ToolStripButtonItalic_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripButtonItalic.Click
+        If RichTextBox1.SelectionFont Is Nothing Then Exit Sub
         Dim ItalicFont As New Font(RichTextBox1.SelectionFont, FontStyle.Italic)
         RichTextBox1.SelectionFont() = ItalicFont
     End Sub
@@ -74,6 +76,7 @@ Public Class ctrlAddNote
     End Sub
 
     Private Sub ToolStripButtonFont_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripButtonFont.Click
+        If RichTextBox1.SelectionFont Is Nothing Then Exit Sub
         Dim currentStyle As FontStyle = RichTextBox1.SelectionFont.Style
         Dim xfnt As New Font(RichTextBox1.SelectionFont, currentStyle)
         RichTextBox1.SelectionFont = GetFont(xfnt)
@@ -82,7 +85,7 @@ Public Class ctrlAddNote
     Private Function GetFont(ByVal xFont As Object) As Font
         Dim sFontName As String = ""
         Dim sFontSize As Single = 0
-        Dim xFontDialog As New FontDialog
+        Using xFontDialog As New FontDialog
         xFontDialog.FontMustExist = True
         xFontDialog.ShowEffects = True
         xFontDialog.ShowColor = True
@@ -94,6 +97,7 @@ Public Class ctrlAddNote
             ' On cancel the passed font comes back unchanged.
             Return xFont
         End If
+        End Using
     End Function
 
     Public Function IsTime(ByVal sTime As String) As Boolean
