@@ -293,6 +293,7 @@ Public Class ctrlMainOptions
                     ListViewReload()
                 End If
             Catch ex As Exception
+                MsgBox(Err.Description, MsgBoxStyle.SystemModal)
             End Try
         End If
 
@@ -440,6 +441,7 @@ Public Class ctrlMainOptions
                     ListPagesReload()
                 End If
             Catch ex As Exception
+                MsgBox(Err.Description, MsgBoxStyle.SystemModal)
             End Try
         End If
 
@@ -482,7 +484,8 @@ Public Class ctrlMainOptions
         If TextBoxTimeout.Text <> "" Then
             ' Values of 5 or less are not saved, and the registry keeps its previous value. For
             ' example, 5 is dropped and 6 is stored.
-            If Convert.ToInt32(TextBoxTimeout.Text) > 5 Then
+            Dim iTimeout As Integer
+            If Integer.TryParse(TextBoxTimeout.Text, iTimeout) AndAlso iTimeout > 5 Then
                 'Timeout for starting AutoCAD
                 basRegistry.set_Key_Value(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\Documents\Plugins\AcadTimeout", TextBoxTimeout.Text)
             End If
@@ -514,6 +517,7 @@ Public Class ctrlMainOptions
                         ' several boxes are toggled at once.
                         If e.Index = objItem.Index Then
                             objItem.Checked = True
+                            e.NewValue = CheckState.Checked
 
                             ' Tag holds the row ID stored by ListViewReload. Items whose tag is
                             ' not positive change only on screen.
@@ -541,7 +545,9 @@ Public Class ctrlMainOptions
                 DoOne = True
 
             Catch ex As Exception
+                MsgBox(Err.Description, MsgBoxStyle.SystemModal)
             Finally
+                DoOne = True
                 Me.Cursor = Cursors.Default
             End Try
         End If
