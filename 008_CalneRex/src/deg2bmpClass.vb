@@ -209,8 +209,8 @@ Public Class deg2bmpClass
 
     Public WriteOnly Property StringBuffer() As String
         Set(ByVal Value As String)
-            Dim I As Short
-            Dim J As Short
+            Dim I As Integer
+            Dim J As Integer
             Dim Size As Integer
 
             ReDim mvarBuffer(Len(Value) / 2 - 1)
@@ -224,7 +224,7 @@ Public Class deg2bmpClass
             ' a BITMAPINFOHEADER.
             mvarPictureType = 2
             WriteImage()
-            mvarPicture = Image.FromFile(mvarFileName)
+            mvarPicture = Image.FromStream(New MemoryStream(File.ReadAllBytes(mvarFileName)))
             Kill(mvarFileName)
         End Set
     End Property
@@ -240,7 +240,7 @@ Public Class deg2bmpClass
                 mvarBuffer(I) = Value(I)
             Next
             WriteImage()
-            mvarPicture = Image.FromFile(mvarFileName)
+            mvarPicture = Image.FromStream(New MemoryStream(File.ReadAllBytes(mvarFileName)))
             Kill(mvarFileName)
         End Set
     End Property
@@ -278,6 +278,7 @@ Public Class deg2bmpClass
 
             Dim oStruct As Object = _
             Runtime.InteropServices.Marshal.PtrToStructure(gch.AddrOfPinnedObject(), MyType)
+            gch.Free()
             Return oStruct
         Catch ex As Exception
             MsgBox("BuildStr: " & Err.Description, MsgBoxStyle.SystemModal)
@@ -512,13 +513,15 @@ Public Class deg2bmpClass
                     bw = New BinaryWriter(ms)
                     ' The fields are written one by one, so the stream gets exactly 14 header
                     ' bytes. This matches the 54 = 14 + 40 that CreateBitmapHeader counts on.
-                    With My_File_Header
-                        bw.Write(.bfType)
-                        bw.Write(.bfSize)
-                        bw.Write(.bfReserved1)
-                        bw.Write(.bfReserved2)
-                        bw.Write(.bfOffBits)
-                    End With
+                    If mvarPictureType = IVW_PREVIEWBITMAP Then
+                        With My_File_Header
+                            bw.Write(.bfType)
+                            bw.Write(.bfSize)
+                            bw.Write(.bfReserved1)
+                            bw.Write(.bfReserved2)
+                            bw.Write(.bfOffBits)
+                        End With
+                    End If
                     ' Save the info header to the stream.
 
                     bw.Write(mvarBuffer)
@@ -548,8 +551,9 @@ Public Class deg2bmpClass
 
     Private Sub Class_Initialize_Renamed()
 
-        ' A temp file is created here. WriteImage calls GetFileName again and creates another one.
+        ' A temp file is created here and removed again. WriteImage calls GetFileName again and creates another one.
         GetFileName()
+        If Not String.IsNullOrEmpty(mvarFileName) AndAlso File.Exists(mvarFileName) Then File.Delete(mvarFileName)
     End Sub
 
     Public Sub New()
