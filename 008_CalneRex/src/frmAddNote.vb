@@ -105,7 +105,7 @@ Public Class frmAddNote
             Dim InheritParent As String
             Dim NStr As String
             ' Quotes are doubled so the path stays a valid filter literal.
-            DrFolder = clsDbTools.dsFolders.Tables(0).Select("Location like '" & Folder.Replace("'", "''") & "'")
+            DrFolder = clsDbTools.dsFolders.Tables(0).Select("Location = '" & Folder.Replace("'", "''") & "'")
             If DrFolder.Count > 0 Then
                 InheritParent = DrFolder(0)("InheritParent").ToString
                 ' When a folder inherits, its last path segment is dropped and the parent is
@@ -229,7 +229,7 @@ Public Class frmAddNote
             ' else is a document path. EditNote builds the same form.
             If Not ActiveI.IndexOf("@/") <> -1 Then
                 ' Note for documents
-                Rws = Ds.Tables(0).Select("Location like '" & ActiveI.Replace("'", "''") & "'")
+                Rws = Ds.Tables(0).Select("Location = '" & ActiveI.Replace("'", "''") & "'")
 
                 If Rws.Count > 0 Then
                     DocNo = Rws(0)(0)
