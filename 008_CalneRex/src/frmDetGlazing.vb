@@ -61,10 +61,10 @@ Partial Public Class clsGlazing
 
 
 
-        Profil_L = Val(txtprofLinksA.Text)
-        Profil_R = Val(txtRechtsB.Text)
+        Profil_L = ParseLocalDouble(txtprofLinksA.Text)
+        Profil_R = ParseLocalDouble(txtRechtsB.Text)
         ' Total depth is profile height plus outer seal, e.g. 20 + 3 = 23.
-        Profil_T = Val(txtprofhoheC.Text) + Val(txtAussendichtung.Text)
+        Profil_T = ParseLocalDouble(txtprofhoheC.Text) + ParseLocalDouble(txtAussendichtung.Text)
 
         ' Build-up text in pane/gap order, e.g. 4, 16, 4, 0, 0 gives "4;16;4;0;0". CStr follows
         ' the current culture, so 4.5 may appear as "4,5".
@@ -259,6 +259,18 @@ EndSub:
 
         Return objents
 
+    End Function
+
+    ''' <summary>
+    ''' Reads a number in the current culture's format. Text that does not parse that way is read
+    ''' with Val as before.
+    ''' </summary>
+    Private Function ParseLocalDouble(ByVal s As String) As Double
+        Dim d As Double
+        If Double.TryParse(s, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.CurrentCulture, d) Then
+            Return d
+        End If
+        Return Val(s)
     End Function
 
 
