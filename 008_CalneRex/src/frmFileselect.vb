@@ -243,6 +243,13 @@ Public Class frmFileselect
             ' are guarded.
             TextBoxName.Text = tRows(0)("Descr")
             FileExt = tRows(0)("FileExt")
+            Dim tExtIdx As Integer = -1
+            For c As Integer = 0 To ComboBoxExtension.Items.Count - 1
+                Dim cts As String = ComboBoxExtension.Items(c).ToString
+                If cts.IndexOf("|") > 0 AndAlso Mid(cts, 1, cts.IndexOf("|") - 1) = FileExt Then tExtIdx = c
+            Next
+            If tExtIdx = -1 Then tExtIdx = ComboBoxExtension.Items.Add(FileExt & " | " & FileExt & "-" & txFile)
+            ComboBoxExtension.SelectedIndex = tExtIdx
             TextBoxFilePath.Text = tRows(0)("FilePath")
             ComboBoxProfile.Text = tRows(0)("AppProfile")
             If Not IsDBNull(tRows(0)("Usr")) Then TextBoxUser.Text = tRows(0)("Usr")
@@ -270,7 +277,7 @@ Public Class frmFileselect
         'Read profile from db
         Dim tProfile As String = ""
 
-        Dim tFileRows As DataRow() = clsDbTools.dsFiles.Tables(0).Select("Location like '" & Replace(Folder, "'", "''") & "'")
+        Dim tFileRows As DataRow() = clsDbTools.dsFiles.Tables(0).Select("Location = '" & Replace(Folder, "'", "''") & "'")
         If tFileRows.Count = 0 Then
             ComboBoxProfile.Enabled = False
             Debug.Print("Rowcount=0")
@@ -386,7 +393,7 @@ Public Class frmFileselect
         ElseIf Mode = "EditFile" Then
             Dim tProfile As String = ComboBoxProfile.Text
             ' The row is looked up with the old Folder before the rename block below reassigns it.
-            Dim tFileRows As DataRow() = clsDbTools.dsFiles.Tables(0).Select("Location like '" & Replace(Folder, "'", "''") & "'")
+            Dim tFileRows As DataRow() = clsDbTools.dsFiles.Tables(0).Select("Location = '" & Replace(Folder, "'", "''") & "'")
             'Check for new filename to update Location
             Try
                 Dim fInfoOld As IO.FileInfo = New IO.FileInfo(Folder)
@@ -409,7 +416,7 @@ Public Class frmFileselect
                     End If
 
                     If fInfoOld.Extension <> fInfoNew.Extension Then
-                        If MsgBox(txChangedExtension, vbSystemModal & vbYesNo) = vbYes Then
+                        If MsgBox(txChangedExtension, vbSystemModal + vbYesNo) = vbYes Then
                             fInfoOld.MoveTo(fInfoNew.FullName)
                             Folder = fInfoNew.FullName
                         Else
@@ -421,6 +428,7 @@ Public Class frmFileselect
                     End If
                 End If
             Catch ex As Exception
+                MsgBox(ex.Message, vbSystemModal)
                 Return False
             End Try
 
@@ -465,6 +473,7 @@ Public Class frmFileselect
 
             Return True
         Catch ex As Exception
+            MsgBox(txCannotSaveDb, vbSystemModal)
             Return False
         End Try
 
@@ -486,6 +495,17 @@ Public Class frmFileselect
             ' created from the template.
             Dim iParent As Integer = clsDbTools.SearchParentNo(ctsp)
 
+            ' The template is looked up before the database row is saved, so a missing template
+            ' leaves no record.
+            Dim tTemplateFile As String = ""
+            If Mode = "NewFile" Then 'Template to be loaded
+                tTemplateFile = GetTemplateFile()
+                If tTemplateFile = "" Then
+                    MsgBox(txNoTemplate, vbSystemModal)
+                    Return False
+                End If
+            End If
+
             If Not iParent = 0 Then
                 Newrow("Location") = ctsp
                 Newrow("Item") = tName & FileExt
@@ -493,24 +513,16 @@ Public Class frmFileselect
                 Newrow("aProfile") = Profile
                 Newrow("Usr") = TextBoxUser.Text
                 Newrow("ChangeDate") = DateTimePicker1.Value
-                ' CreateDate is also overwritten when an existing file is edited.
-                Newrow("CreateDate") = DateTimePicker1.Value
+                ' CreateDate is only set for a new file.
+                If Mode = "NewFile" Then Newrow("CreateDate") = DateTimePicker1.Value
                 If Mode = "NewFile" Then
                     clsDbTools.dsFiles.Tables(0).Rows.Add(Newrow) 'to be sure
                 End If
                 clsDbTools.UpdateDbChanges()
             End If
 
-            ' The database row is saved before the template is looked up, so a missing template
-            ' leaves a record without a file.
-            If Mode = "NewFile" Then 'Template to be loaded
-                Dim tTemplateFile As String = GetTemplateFile()
-                If tTemplateFile = "" Then
-                    MsgBox(txNoTemplate, vbSystemModal)
-                    Return False
-                Else
-                    StartNewFile(ctsp, Profile, tTemplateFile)
-                End If
+            If Mode = "NewFile" Then
+                StartNewFile(ctsp, Profile, tTemplateFile)
             End If
 
             Return True
@@ -573,7 +585,7 @@ Public Class frmFileselect
         ' "[System]" is the marker set by ButtonSysTemplate. The registry value under
         ' HKCR\<ext>\ShellNew is tried first. Then the ShellNew folder beside the system directory
         ' is searched, e.g. "C:\Windows\System32" gives "C:\Windows\ShellNew\", with a
-        ' case-sensitive extension match. If neither finds a file, the literal "[System]" is
+        ' case-sensitive extension match. If neither finds a file, an empty string is
         ' returned.
         If tTemplatefile = "[System]" Then
             'Get dedicated template file
@@ -590,6 +602,7 @@ Public Class frmFileselect
                     If tSetting.Extension = FileExt Then Return tSetting.FullName
                 Next
             End If
+            Return ""
 
         ElseIf Not tTemplatefile = "" Then
             'replace variables 
