@@ -69,6 +69,8 @@ Public Class frmGirthTable
     Private Sub GetXml(Optional ByRef XmlFile1 As String = "")
         Try
             Me.Cursor = Cursors.WaitCursor
+            Dim oldFile As String = XmlFile
+            Dim oldXml As DataSet = RsXml
             XmlFile = XmlFile1
             If XmlFile = "" Then
                 XmlFile = basRegistry.read_value(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\Girth\xmlpath")
@@ -91,6 +93,11 @@ Public Class frmGirthTable
                         RsXml.ReadXml(XmlFile)
                     Catch ex As Exception
                         MsgBox(txCanNotOpen & ": " & XmlFile, MsgBoxStyle.SystemModal)
+                        If oldXml IsNot RsXml Then
+                            RsXml = oldXml
+                            XmlFile = oldFile
+                            ToolStripStatusLabel1.Text = oldFile
+                        End If
                         ' A file that exists but cannot be read ends here, before the grids are
                         ' rebound; Finally still restores the cursor.
                         Exit Sub
@@ -178,7 +185,7 @@ ShowGrid:
     End Sub
     Private Sub SaveXml()
         Dim fi As New System.IO.FileInfo(XmlFile)
-        If fi.IsReadOnly Then
+        If fi.Exists AndAlso fi.IsReadOnly Then
             MsgBox(txFileWriteProtected, vbSystemModal)
             Exit Sub
         End If
@@ -199,8 +206,13 @@ ShowGrid:
             ' A DBNull cell converts to an empty string and triggers the message.
             If dr.Cells("Name").Value.ToString = "" Or dr.Cells("Material").Value.ToString = "" Then
                 MsgBox(txValueNameMaterial, vbSystemModal)
-                DataGridViewMethods.CurrentCell = DataGridViewMethods.Rows(e.RowIndex).Cells(e.ColumnIndex)
-                DataGridViewMethods.CurrentCell.Selected = True
+                Me.BeginInvoke(New MethodInvoker(Sub()
+                                                     Try
+                                                         DataGridViewMethods.CurrentCell = DataGridViewMethods.Rows(e.RowIndex).Cells(e.ColumnIndex)
+                                                         DataGridViewMethods.CurrentCell.Selected = True
+                                                     Catch ex2 As Exception
+                                                     End Try
+                                                 End Sub))
 
             End If
         Catch ex As Exception
@@ -262,12 +274,14 @@ ShowGrid:
         If FileName = "" Then Exit Sub
         If System.IO.File.Exists(FileName) Then
             Dim ds As DataSet = New DataSet("Test")
-            ds.ReadXml(FileName)
+            Try
+                ds.ReadXml(FileName)
+            Catch ex As Exception
+            End Try
             ' The file is accepted only if its first two tables are Methods and Values, in that
             ' order.
-            If ds.Tables(0).TableName = "Methods" And ds.Tables(1).TableName = "Values" Then
-                XmlFile = FileName
-                RsXml.ReadXml(XmlFile)
+            If ds.Tables.Count > 1 AndAlso ds.Tables(0).TableName = "Methods" AndAlso ds.Tables(1).TableName = "Values" Then
+                GetXml(FileName)
                 ' Remembers the file so the next Load opens it.
                 basRegistry.set_Key_Value(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\Girth\xmlpath", FileName)
             Else
