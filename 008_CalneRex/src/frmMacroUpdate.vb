@@ -206,7 +206,8 @@ Public Class frmMacroUpdate
                     End If
                 Next
             Else
-                ' Returns without setting Fehler.
+                ' Returns with Fehler set.
+                Fehler = True
                 MsgBox(txDbError, MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, txMacromanager)
                 Exit Sub
             End If
