@@ -177,9 +177,11 @@ Partial Public Class clsMacros
         ' always exist in the registry.
         If Category = "" Then Category = "47" '047 allgemein Beleuchtung
         ' The Frame key must exist before the values under it are set.
-        If Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Frame") Is Nothing Then
-            create_Sub_Key(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame")
-        End If
+        Using frameKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\CALDATEC\Frame")
+            If frameKey Is Nothing Then
+                create_Sub_Key(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame")
+            End If
+        End Using
         set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame\Category", Category)
         SubCategory = read_value(RegistryRoot.CurrentUser, "Software\CALDATEC\Frame" & "\SubCategory")
         If SubCategory = "" Then SubCategory = "1144" 'allgemein 
