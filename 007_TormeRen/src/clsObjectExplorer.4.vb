@@ -110,6 +110,7 @@ Partial Public Class clsObjectExplorer
                     Node.EnsureVisible()
                 End If
             Catch ex As Exception
+                MsgBox(ex.Message, MsgBoxStyle.SystemModal)
             Finally
                 Cursor = Cursors.Default
             End Try
