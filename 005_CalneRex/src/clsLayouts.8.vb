@@ -206,6 +206,7 @@ Partial Public Class clsLayouts
             locfrmAddNote.Dispose()
             FillList2()
         Catch ex As Exception
+            MsgBox(Err.Description, MsgBoxStyle.SystemModal, txTitle)
         Finally
             Timer1.Start()
         End Try
