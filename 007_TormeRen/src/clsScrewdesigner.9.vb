@@ -266,7 +266,7 @@ L0:
             Case "E"
                 Farbe = Farbe + 2
                 Lt = Mat & "_Sc_EDGE"
-                LtT = "continous"
+                LtT = "continuous"
             Case "HI"
                 Farbe = Farbe + 4
                 Lt = Mat & "_Sc_HIDD"
@@ -366,9 +366,9 @@ L0:
         Table = Tab_SC.Text
         Warnung.Visible = False
 
-        ' If Tab_SC still reads "Label2", 0 is returned without a warning.
+        ' If Tab_SC is empty or still reads "Label2", 0 is returned without a warning.
         Select Case Table
-            Case "Label2"
+            Case "", "Label2"
                 SC_Nichtmetrisch = 0
                 Exit Function
         End Select
