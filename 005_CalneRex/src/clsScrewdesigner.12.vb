@@ -286,7 +286,7 @@ Fehler:
 
         i = Tab_SC.Text
         Warnung.Visible = False
-        If i = "Label2" Then SC_Nichtmetrisch = 0 : Exit Function
+        If i = "" Or i = "Label2" Then SC_Nichtmetrisch = 0 : Exit Function
         ' These conversions raise out of the function on non-numeric text, because the error
         ' handler is only set further down.
         Dim Klemmlenge As Double = Convert.ToDouble(Klemmlänge.Text)
