@@ -97,7 +97,7 @@ Partial Public Class clsScrewdesigner
                                 If Dr(i).Item("#015#48") > 0 Then Schaft = True       '<<<<<<<<<<<< für M24
                         End Select
                     Next
-                    If Schaft Then ' Suche L nach Nennmass und Anzahl Lagen bei M24
+                    If Schaft AndAlso System.Text.RegularExpressions.Regex.IsMatch(Mid(nenncombo.Text, 2), "^\d+(\.\d+)?$") Then ' Suche L nach Nennmass und Anzahl Lagen bei M24
                         ' Mid drops the first character of the nominal size, so "M24" is compared
                         ' as 24.
                         sqlstr = "[#013#48] = " & Mid(nenncombo.Text, 2)
@@ -178,7 +178,7 @@ GS_FEHLER:
                     GespeicherteSuchen()
                 End If
             End If
-        Catch ex As Runtime.Exception
+        Catch ex As System.Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, txScrewdesigner & " - verbindung_loeschen")
         End Try
     End Sub
