@@ -437,7 +437,7 @@ Fehler:
                     Dr1 = CurrentDB.Tables(i).Select("[#015#48] > 0")
                     ' From here on, errors propagate to the caller.
                     On Error GoTo 0
-                    If Dr1.Count > 0 Then
+                    If Dr1.Count > 0 AndAlso System.Text.RegularExpressions.Regex.IsMatch(Mid(nenncombo.Text, 2), "^\d+(\.\d+)?$") Then
                         Schaft = True
                         ' Mid drops the first character of the size text, so the text must be one
                         ' prefix character followed by the number stored in #013#48.
