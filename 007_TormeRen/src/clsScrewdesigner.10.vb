@@ -90,7 +90,7 @@ Partial Public Class clsScrewdesigner
                             End With
 
                             'Anpassen an den Schaft
-                            If hatSchaft = True Then
+                            If hatSchaft = True AndAlso System.Text.RegularExpressions.Regex.IsMatch(Mid(nenncombo.Text, 2), "^\d+(\.\d+)?$") Then
                                 ' Mid(…, 2) drops the first character of the nominal size, so a
                                 ' name like M8 matches 8 in #013#48.
                                 a = "[#013#48] = " + Mid(nenncombo.Text, 2)
