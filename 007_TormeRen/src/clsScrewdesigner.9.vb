@@ -556,7 +556,7 @@ Fehler:
                     ' caller.
                     On Error GoTo 0
 
-                    If RowsN.Count > 0 Then
+                    If RowsN.Count > 0 AndAlso System.Text.RegularExpressions.Regex.IsMatch(Mid(nenncombo.Text, 2), "^\d+(\.\d+)?$") Then
                         Schaft = True
                         ' The first character of the size is dropped, so "M8" gives 8.
                         expression = "[#013#48] = " & Mid(nenncombo.Text, 2)
