@@ -601,7 +601,7 @@ plausibel1:
 
                     On Error GoTo 0
 
-                    If A.Count > 0 Then
+                    If A.Count > 0 AndAlso System.Text.RegularExpressions.Regex.IsMatch(Mid(nenncombo.Text, 2), "^\d+(\.\d+)?$") Then
                         Schaft = True
                         ' Mid from position 2 drops the first character of the diameter text, e.g.
                         ' "M8" gives 8. The result goes into a numeric comparison, so it must be a
