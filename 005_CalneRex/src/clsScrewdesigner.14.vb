@@ -56,8 +56,9 @@ Partial Public Class clsScrewdesigner
             ' Only the head section calls ListViewFill.
             ListViewFill()
             ' The saved label is wrapped in * on both sides, so every catalog text that contains
-            ' it matches. Quotes are doubled so the label cannot end the filter literal.
-            searchText = "*" & Replace(CStr(rows(0)("Text_Kopf")), "'", "''") & "*"
+            ' it matches. Quotes are doubled so the label cannot end the filter literal, and
+            ' brackets and wildcards are put in brackets so they match as themselves.
+            searchText = "*" & Replace(System.Text.RegularExpressions.Regex.Replace(CStr(rows(0)("Text_Kopf")), "[\[\]*%]", "[$0]"), "'", "''") & "*"
             exText = "textl Like '" & searchText & "'"
             ' Only catalog rows marked aktiv are offered as materials.
             exText += " and aktiv=true"
@@ -70,7 +71,7 @@ Partial Public Class clsScrewdesigner
                     d = InStr(1, dummy, ",")
                     e = InStr(d + 1, dummy, ",")
                     If e > 0 Then
-                        l = e - d - 2
+                        l = Math.Max(e - d - 2, 0)
                     Else
                         ' If there is no second comma, at most 10 characters after the first
                         ' separator are taken.
@@ -117,7 +118,7 @@ Partial Public Class clsScrewdesigner
             ' shown even if the catalog no longer lists it.
             Material_S_o1.Text = rows(0)("Material_S_o1")
             Material_S_o1.Visible = True
-            Dim searchText As String = "*" & Replace(CStr(rows(0)("Text_S_o1")), "'", "''") & "*"
+            Dim searchText As String = "*" & Replace(System.Text.RegularExpressions.Regex.Replace(CStr(rows(0)("Text_S_o1")), "[\[\]*%]", "[$0]"), "'", "''") & "*"
             exText = "TextL Like '" & searchText & "'"
             exText += " and aktiv=true"
             hiraRows = CurrentDB.Tables("Hira").Select(exText)
@@ -127,7 +128,7 @@ Partial Public Class clsScrewdesigner
                     d = InStr(1, dummy, ",")
                     e = InStr(d + 1, dummy, ",")
                     If e > 0 Then
-                        l = e - d - 2
+                        l = Math.Max(e - d - 2, 0)
                     Else
                         l = 10
                     End If
@@ -160,7 +161,7 @@ Partial Public Class clsScrewdesigner
             Text_S_o2.Visible = True
             Material_S_o2.Text = rows(0)("Material_S_o2")
             Material_S_o2.Visible = True
-            Dim searchText As String = "*" & Replace(CStr(rows(0)("Text_S_o2")), "'", "''") & "*"
+            Dim searchText As String = "*" & Replace(System.Text.RegularExpressions.Regex.Replace(CStr(rows(0)("Text_S_o2")), "[\[\]*%]", "[$0]"), "'", "''") & "*"
             exText = "TextL Like '" & searchText & "'"
             exText += " and aktiv=true"
             hiraRows = CurrentDB.Tables("Hira").Select(exText)
@@ -170,7 +171,7 @@ Partial Public Class clsScrewdesigner
                     d = InStr(1, dummy, ",")
                     e = InStr(d + 1, dummy, ",")
                     If e > 0 Then
-                        l = e - d - 2
+                        l = Math.Max(e - d - 2, 0)
                     Else
                         l = 10
                     End If
@@ -200,7 +201,7 @@ Partial Public Class clsScrewdesigner
             Text_S_u1.Visible = True
             Material_S_u1.Text = rows(0)("Material_S_u1")
             Material_S_u1.Visible = True
-            Dim searchText As String = "*" & Replace(CStr(rows(0)("Text_S_u1")), "'", "''") & "*"
+            Dim searchText As String = "*" & Replace(System.Text.RegularExpressions.Regex.Replace(CStr(rows(0)("Text_S_u1")), "[\[\]*%]", "[$0]"), "'", "''") & "*"
             exText = "TextL Like '" & searchText & "'"
             exText += " and aktiv=true"
             hiraRows = CurrentDB.Tables("Hira").Select(exText)
@@ -210,7 +211,7 @@ Partial Public Class clsScrewdesigner
                     d = InStr(1, dummy, ",")
                     e = InStr(d + 1, dummy, ",")
                     If e > 0 Then
-                        l = e - d - 2
+                        l = Math.Max(e - d - 2, 0)
                     Else
                         l = 10
                     End If
@@ -240,7 +241,7 @@ Partial Public Class clsScrewdesigner
             Text_S_u2.Visible = True
             Material_S_u2.Text = rows(0)("Material_S_u2")
             Material_S_u2.Visible = True
-            Dim searchText As String = "*" & Replace(CStr(rows(0)("Text_S_u2")), "'", "''") & "*"
+            Dim searchText As String = "*" & Replace(System.Text.RegularExpressions.Regex.Replace(CStr(rows(0)("Text_S_u2")), "[\[\]*%]", "[$0]"), "'", "''") & "*"
             exText = "TextL Like '" & searchText & "'"
             exText += " and aktiv=true"
             hiraRows = CurrentDB.Tables("Hira").Select(exText)
@@ -250,7 +251,7 @@ Partial Public Class clsScrewdesigner
                     d = InStr(1, dummy, ",")
                     e = InStr(d + 1, dummy, ",")
                     If e > 0 Then
-                        l = e - d - 2
+                        l = Math.Max(e - d - 2, 0)
                     Else
                         l = 10
                     End If
@@ -281,7 +282,7 @@ Partial Public Class clsScrewdesigner
             Text_M_1.Visible = True
             Material_M_1.Text = rows(0)("Material_M_1")
             Material_M_1.Visible = True
-            Dim searchText As String = "*" & Replace(CStr(rows(0)("Text_M_1")), "'", "''") & "*"
+            Dim searchText As String = "*" & Replace(System.Text.RegularExpressions.Regex.Replace(CStr(rows(0)("Text_M_1")), "[\[\]*%]", "[$0]"), "'", "''") & "*"
             exText = "TextL Like '" & searchText & "'"
             exText += " and aktiv=true"
             hiraRows = CurrentDB.Tables("Hira").Select(exText)
@@ -326,7 +327,7 @@ Partial Public Class clsScrewdesigner
             Text_M_2.Visible = True
             Material_M_2.Text = rows(0)("Material_M_2")
             Material_M_2.Visible = True
-            Dim searchText As String = "*" & Replace(CStr(rows(0)("Text_M_2")), "'", "''") & "*"
+            Dim searchText As String = "*" & Replace(System.Text.RegularExpressions.Regex.Replace(CStr(rows(0)("Text_M_2")), "[\[\]*%]", "[$0]"), "'", "''") & "*"
             exText = "TextL Like '" & searchText & "'"
             exText += " and aktiv=true"
             hiraRows = CurrentDB.Tables("Hira").Select(exText)
