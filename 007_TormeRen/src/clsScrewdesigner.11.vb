@@ -52,7 +52,7 @@ Partial Public Class clsScrewdesigner
             oberflkopf.Text = Dr(0).Item("oberflkopf")
             ListViewFill()
             'Material       Kopf
-            help = "*" & Dr(0).Item("Text_Kopf") & "*"
+            help = "*" & System.Text.RegularExpressions.Regex.Replace(Dr(0).Item("Text_Kopf") & "", "[\[\]*%]", "[$0]") & "*"
             ' This lists only active catalogue rows whose TextL contains the head text anywhere.
             help = "textl Like '" & Replace(help, "'", "''") & "'"
 
@@ -69,7 +69,7 @@ Partial Public Class clsScrewdesigner
                     If Ende > 0 Then
                         ' Two commas side by side give Länge=-1. Mid then raises an error, and the
                         ' handler reports it.
-                        Länge = Ende - Spalte - 2
+                        Länge = Math.Max(Ende - Spalte - 2, 0)
                     Else
                         ' With no second comma, up to 10 characters after the first comma are
                         ' taken. With no comma at all, Spalte is 0, so the text from its second
@@ -114,7 +114,7 @@ Partial Public Class clsScrewdesigner
             Text_S_o1.Visible = True
             Material_S_o1.Text = Dr(0).Item("Material_S_o1")
             Material_S_o1.Visible = True
-            help = "*" & Dr(0).Item("Text_S_o1") & "*"
+            help = "*" & System.Text.RegularExpressions.Regex.Replace(Dr(0).Item("Text_S_o1") & "", "[\[\]*%]", "[$0]") & "*"
             help = "TextL Like '" & Replace(help, "'", "''") & "'"
             help = help & " and aktiv=true"
             DrHira = CurrentDB.Tables("Hira").Select(help)
@@ -124,7 +124,7 @@ Partial Public Class clsScrewdesigner
                     Spalte = InStr(1, merke, ",")
                     Ende = InStr(Spalte + 1, merke, ",")
                     If Ende > 0 Then
-                        Länge = Ende - Spalte - 2
+                        Länge = Math.Max(Ende - Spalte - 2, 0)
                     Else
                         Länge = 10
                     End If
@@ -161,7 +161,7 @@ Partial Public Class clsScrewdesigner
             Text_S_o2.Visible = True
             Material_S_o2.Text = Dr(0).Item("Material_S_o2")
             Material_S_o2.Visible = True
-            help = "*" & Dr(0).Item("Text_S_o2") & "*"
+            help = "*" & System.Text.RegularExpressions.Regex.Replace(Dr(0).Item("Text_S_o2") & "", "[\[\]*%]", "[$0]") & "*"
             help = "TextL Like '" & Replace(help, "'", "''") & "'"
             help = help & " and aktiv=true"
             DrHira = CurrentDB.Tables("Hira").Select(help)
@@ -171,7 +171,7 @@ Partial Public Class clsScrewdesigner
                     Spalte = InStr(1, merke, ",")
                     Ende = InStr(Spalte + 1, merke, ",")
                     If Ende > 0 Then
-                        Länge = Ende - Spalte - 2
+                        Länge = Math.Max(Ende - Spalte - 2, 0)
                     Else
                         Länge = 10
                     End If
@@ -204,7 +204,7 @@ Partial Public Class clsScrewdesigner
             Text_S_u1.Visible = True
             Material_S_u1.Text = Dr(0).Item("Material_S_u1")
             Material_S_u1.Visible = True
-            help = "*" & Dr(0).Item("Text_S_u1") & "*"
+            help = "*" & System.Text.RegularExpressions.Regex.Replace(Dr(0).Item("Text_S_u1") & "", "[\[\]*%]", "[$0]") & "*"
             help = "TextL Like '" & Replace(help, "'", "''") & "'"
             help = help & " and aktiv=true"
             DrHira = CurrentDB.Tables("Hira").Select(help)
@@ -214,7 +214,7 @@ Partial Public Class clsScrewdesigner
                     Spalte = InStr(1, merke, ",")
                     Ende = InStr(Spalte + 1, merke, ",")
                     If Ende > 0 Then
-                        Länge = Ende - Spalte - 2
+                        Länge = Math.Max(Ende - Spalte - 2, 0)
                     Else
                         Länge = 10
                     End If
@@ -248,7 +248,7 @@ Partial Public Class clsScrewdesigner
             Text_S_u2.Visible = True
             Material_S_u2.Text = Dr(0).Item("Material_S_u2")
             Material_S_u2.Visible = True
-            help = "*" & Dr(0).Item("Text_S_u2") & "*"
+            help = "*" & System.Text.RegularExpressions.Regex.Replace(Dr(0).Item("Text_S_u2") & "", "[\[\]*%]", "[$0]") & "*"
             help = "TextL Like '" & Replace(help, "'", "''") & "'"
             help = help & " and aktiv=true"
             DrHira = CurrentDB.Tables("Hira").Select(help)
@@ -258,7 +258,7 @@ Partial Public Class clsScrewdesigner
                     Spalte = InStr(1, merke, ",")
                     Ende = InStr(Spalte + 1, merke, ",")
                     If Ende > 0 Then
-                        Länge = Ende - Spalte - 2
+                        Länge = Math.Max(Ende - Spalte - 2, 0)
                     Else
                         Länge = 10
                     End If
@@ -291,7 +291,7 @@ Partial Public Class clsScrewdesigner
             Text_M_1.Visible = True
             Material_M_1.Text = Dr(0).Item("Material_M_1")
             Material_M_1.Visible = True
-            help = "*" & Dr(0).Item("Text_M_1") & "*"
+            help = "*" & System.Text.RegularExpressions.Regex.Replace(Dr(0).Item("Text_M_1") & "", "[\[\]*%]", "[$0]") & "*"
             help = "TextL Like '" & Replace(help, "'", "''") & "'"
             help = help & " and aktiv=true"
             DrHira = CurrentDB.Tables("Hira").Select(help)
@@ -340,7 +340,7 @@ Partial Public Class clsScrewdesigner
             Text_M_2.Visible = True
             Material_M_2.Text = Dr(0).Item("Material_M_2")
             Material_M_2.Visible = True
-            help = "*" & Dr(0).Item("Text_M_2") & "*"
+            help = "*" & System.Text.RegularExpressions.Regex.Replace(Dr(0).Item("Text_M_2") & "", "[\[\]*%]", "[$0]") & "*"
             help = "TextL Like '" & Replace(help, "'", "''") & "'"
             help = help & " and aktiv=true"
             DrHira = CurrentDB.Tables("Hira").Select(help)
