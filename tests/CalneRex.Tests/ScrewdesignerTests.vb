@@ -462,4 +462,32 @@ Public Class ScrewdesignerTests
         Closed()
     End Sub
 
+    <Fact>
+    Public Sub SavedCombinations_DeleteWhoseFileCannotBeWritten_SaysSo()
+        If RanInChild(GetType(ScrewdesignerTests), AddressOf Installed) Then Return
+        Dim ctl As Object = OpenScrew()
+        NewJoint(ctl, "0,0", "40,0")
+        Silently(Sub() CType(C(ctl, "ToolStripComboBox1"), ToolStripComboBox).SelectedItem = "M10 Stahl verzinkt mit 2 Scheiben und Mutter")
+        SetMember(ctl, "dbName_gesp", IO.Path.Combine(Home, "gone", "SCR_MyScrew.xml"))
+        Dim said As List(Of String) = Answered(Sub() Click(C(ctl, "ToolStripButtonDelete")), Sub(f) Press(f, "Yes", "Ja", "OK"))
+        Assert.Equal(2, said.Count)
+        Assert.Contains("verbindung_loeschen", said(1))
+        Closed()
+    End Sub
+
+    <Fact>
+    Public Sub SavedCombinations_Reload_WithACatalogueTextOfTwoAdjacentCommas_LoadsTheSet()
+        If RanInChild(GetType(ScrewdesignerTests), AddressOf Installed) Then Return
+        Dim ctl As Object = OpenScrew()
+        ' A washer row whose material between the commas is left empty.
+        Dim hira As DataTable = CType(C(ctl, "CurrentDB"), DataSet).Tables("Hira")
+        Dim row As DataRow = hira.NewRow()
+        row("Hira") = "\0001\0007\0001\0003" : row("TextL") = "Scheibe - DIN 125 A,, verzinkt" : row("aktiv") = "true"
+        hira.Rows.Add(row)
+        NewJoint(ctl, "0,0", "40,0")
+        Silently(Sub() CType(C(ctl, "ToolStripComboBox1"), ToolStripComboBox).SelectedItem = "M10 Stahl verzinkt mit 2 Scheiben und Mutter")
+        Assert.Equal({"DIN 125 A", "M10", "DIN 934", "M10"}, {C(ctl, "Text_S_u1").Text, C(ctl, "nenncombo_S_u1").Text, C(ctl, "Text_M_1").Text, C(ctl, "nenncombo_M_1").Text})
+        Closed()
+    End Sub
+
 End Class
