@@ -168,7 +168,7 @@ Partial Public Class clsScrewdesigner
         End If
 
         'Aspekte Linien
-        If Aspekt < 0 Then
+        If Verd Then
             If Verd Then
                 Optz.Layer = Layer_HI.Name
                 Optz2.Layer = Layer_HI.Name
