@@ -158,7 +158,7 @@ Partial Public Class clsScrewdesigner
             mirL5.Layer = LayS.Name
         End If
 
-        If findex < 0 Then
+        If Verd Then
             If Verd Then
                 ver1.Layer = LayH.Name
                 mirL1.Layer = LayH.Name
