@@ -164,8 +164,9 @@ Partial Public Class clsScrewdesigner
             ListViewFill()
 
             ' Single quotes are doubled so the name stays inside the string literal of the
-            ' DataTable.Select filter. The stars match the name anywhere in textl.
-            w1 = "*" & Replace(attr(XNBEZ).TextString, "'", "''") & "*"
+            ' DataTable.Select filter, and brackets, * and % are bracketed so they match as
+            ' themselves. The stars match the name anywhere in textl.
+            w1 = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(attr(XNBEZ).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
             w2 = "textl Like '" & w1 & "'"
 
             w2 = w2 & " and aktiv=true"
@@ -217,7 +218,7 @@ Partial Public Class clsScrewdesigner
             AllLoaded2 = True
             Scheibe1Block = SB1block(1)
 
-            w1 = "*" & Replace(attr(XNBEZ).TextString, "'", "''") & "*"
+            w1 = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(attr(XNBEZ).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
             w2 = "textl Like '" & w1 & "'"
 
             w2 = w2 & " and aktiv=true"
@@ -273,7 +274,7 @@ Partial Public Class clsScrewdesigner
             AllLoaded2 = True
             Scheibe2Block = SB1block(2)
 
-            w1 = "*" & Replace(attr(XNBEZ).TextString, "'", "''") & "*"
+            w1 = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(attr(XNBEZ).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
             w2 = "textl Like '" & w1 & "'"
 
             w2 = w2 & " and aktiv=true"
@@ -328,7 +329,7 @@ Partial Public Class clsScrewdesigner
             AllLoaded2 = True
             Scheibe3Block = SB1block(3)
 
-            w1 = "*" & Replace(attr(XNBEZ).TextString, "'", "''") & "*"
+            w1 = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(attr(XNBEZ).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
             w2 = " textl Like '" & w1 & "'"
 
             w2 = w2 & " and aktiv=true"
@@ -383,7 +384,7 @@ Partial Public Class clsScrewdesigner
             AllLoaded2 = True
             Scheibe4Block = SB1block(4)
 
-            w1 = "*" & Replace(attr(XNBEZ).TextString, "'", "''") & "*"
+            w1 = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(attr(XNBEZ).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
             w2 = " textl Like '" & w1 & "'"
 
             w2 = w2 & " and aktiv=true"
@@ -437,7 +438,7 @@ Partial Public Class clsScrewdesigner
             AllLoaded2 = True
             Mutter1Block = SB1block(5)
 
-            w1 = "*" & Replace(attr(XNBEZ).TextString, "'", "''") & "*"
+            w1 = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(attr(XNBEZ).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
             w2 = " textl Like '" & w1 & "'"
 
             w2 = w2 & " and aktiv=true"
@@ -489,7 +490,7 @@ Partial Public Class clsScrewdesigner
             AllLoaded2 = True
             Mutter2Block = SB1block(6)
 
-            w1 = "*" & Replace(attr(XNBEZ).TextString, "'", "''") & "*"
+            w1 = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(attr(XNBEZ).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
             w2 = " textl Like '" & w1 & "'"
 
             w2 = w2 & " and aktiv=true"
@@ -758,20 +759,20 @@ ZA:
                 MsgBox("Sie haben kein Objekt ausgewählt!", vbCritical + vbSystemModal, txScrewdesigner)
 
             Case 380
-                SSet.Highlight(False)
+                If SSet IsNot Nothing Then SSet.Highlight(False)
                 Err.Clear()
 
             Case Is > 0
                 MsgBox("Das gewählte Objekt ist keine Schraube oder beschädigt!", vbCritical + vbSystemModal, txScrewdesigner)
-                SSet.Highlight(False)
+                If SSet IsNot Nothing Then SSet.Highlight(False)
 
             ' Any other negative error number is shown with its raw number and description.
             Case Is < 0    ' Benutzerabbruch
                 MsgBox(Err.Number & " " & Err.Description, vbCritical + vbSystemModal, txScrewdesigner)
-                SSet.Highlight(False)
+                If SSet IsNot Nothing Then SSet.Highlight(False)
 
         End Select
-        SSet.Highlight(False)
+        If SSet IsNot Nothing Then SSet.Highlight(False)
 
     End Sub
 
