@@ -129,8 +129,9 @@ Such:
             Dim positionx As Int16
             Dim Materiall As Object
             ' Doubling single quotes keeps an apostrophe in the text from closing the filter
-            ' literal. The "*" wildcards turn the filter into a contains match.
-            MateriaLst = "*" & Replace(Attr(8).TextString, "'", "''") & "*"
+            ' literal, and brackets, * and % are bracketed so they match as themselves. The "*"
+            ' wildcards turn the filter into a contains match.
+            MateriaLst = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(Attr(8).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
             SQL = "textl Like '" & MateriaLst & "'"
             SQL = SQL & " and aktiv=true"
             MatArr = CurrentDB.Tables("Hira").Select(SQL)
@@ -191,7 +192,7 @@ Such:
             Dim Dim3 As Integer
             Dim positionx As Int16
             Dim Laenge As Object
-            MateriaLst = "*" & Replace(Attr(8).TextString, "'", "''") & "*"
+            MateriaLst = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(Attr(8).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
             SQL = "textl Like '" & MateriaLst & "'"
             SQL = SQL & " and aktiv=true"
             MatArr = CurrentDB.Tables("Hira").Select(SQL)
@@ -250,7 +251,7 @@ Such:
             Dim MatArr() As System.Data.DataRow
             Dim MateriaLst As Object
             Dim Materiall As Object
-            MateriaLst = "*" & Replace(Attr(8).TextString, "'", "''") & "*"
+            MateriaLst = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(Attr(8).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
             SQL = "textl Like '" & MateriaLst & "'"
             SQL = SQL & " and aktiv=true"
             MatArr = CurrentDB.Tables("Hira").Select(SQL)
@@ -310,7 +311,7 @@ Such:
             Dim MatArr() As System.Data.DataRow
             Dim MateriaLst As Object
             Dim Materiall As Object
-            MateriaLst = "*" & Replace(Attr(8).TextString, "'", "''") & "*"
+            MateriaLst = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(Attr(8).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
             SQL = " textl Like '" & MateriaLst & "'"
             SQL = SQL & " and aktiv=true"
             MatArr = CurrentDB.Tables("Hira").Select(SQL)
@@ -368,7 +369,7 @@ Such:
             Dim MatArr() As System.Data.DataRow
             Dim MateriaLst As Object
             Dim Materiall As Object
-            MateriaLst = "*" & Replace(Attr(8).TextString, "'", "''") & "*"
+            MateriaLst = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(Attr(8).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
             SQL = " textl Like '" & MateriaLst & "'"
             SQL = SQL & " and aktiv=true"
             MatArr = CurrentDB.Tables("Hira").Select(SQL)
@@ -426,7 +427,7 @@ Such:
             Dim MatArr() As System.Data.DataRow
             Dim MateriaLst As Object
             Dim Materiall As Object
-            MateriaLst = "*" & Replace(Attr(8).TextString, "'", "''") & "*"
+            MateriaLst = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(Attr(8).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
             SQL = " textl Like '" & MateriaLst & "'"
             SQL = SQL & " and aktiv=true"
             MatArr = CurrentDB.Tables("Hira").Select(SQL)
@@ -487,7 +488,7 @@ Such:
             Dim Laenge As Object
             Dim MateriaLst As Object
             Dim Materiall As Object
-            MateriaLst = "*" & Replace(Attr(8).TextString, "'", "''") & "*"
+            MateriaLst = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(Attr(8).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
             SQL = " textl Like '" & MateriaLst & "'"
             SQL = SQL & " and aktiv=true"
             MatArr = CurrentDB.Tables("Hira").Select(SQL)
@@ -717,16 +718,16 @@ L0:
                 MsgBox("Sie haben kein Objekt ausgewählt!", vbCritical + vbSystemModal, txScrewdesigner)
             ' Error 380 removes the highlight without a message.
             Case Is = 380
-                Auswahl.Highlight(False)
+                If Auswahl IsNot Nothing Then Auswahl.Highlight(False)
                 Err.Clear()
             Case Is > 0
                 MsgBox("Das gewählte Objekt ist keine Schraube oder beschädigt!", vbCritical + vbSystemModal, txScrewdesigner)
-                Auswahl.Highlight(False)
+                If Auswahl IsNot Nothing Then Auswahl.Highlight(False)
             Case Is < 0
                 MsgBox(Err.Number & " " & Err.Description, vbCritical + vbSystemModal, txScrewdesigner)
-                Auswahl.Highlight(False)
+                If Auswahl IsNot Nothing Then Auswahl.Highlight(False)
         End Select
-        Auswahl.Highlight(False)
+        If Auswahl IsNot Nothing Then Auswahl.Highlight(False)
 ' Reached directly on an empty pick, so the selection set is left in place and its highlight is
 ' not turned off here.
 Sonst:
