@@ -33,6 +33,7 @@ Partial Public Class clsSection
             For i As Integer = 0 To ABlk.count - 1
                 aObj = ABlk(i)
                 ReDim arr(1)
+                Dim markerFound As Boolean = False
                 aBlockName = aObj.Name
                 aBlock = myDoc.Blocks.Item(aBlockName)
                 If aObj.HasAttributes Then
@@ -71,6 +72,7 @@ Partial Public Class clsSection
                                 ' attributes give arr(0..7), with the rotation at 3 and the point
                                 ' at 6 and 7.
                                 ReDim arr(o_ii + 5)
+                                markerFound = True
                                 For ii_Code = 0 To AllAttributes.Length - 1
                                     arr(ii_Code) = AllAttributes(ii_Code).TextString
                                 Next
@@ -144,9 +146,8 @@ Partial Public Class clsSection
                         End If
                     End If
                 Next
-                ' One array is added for each selected block. If no marker block was found, it is
-                ' an empty array.
-                AllValues.Add(arr)
+                ' One array is added for each selected block in which a marker block was found.
+                If markerFound Then AllValues.Add(arr)
             Next
         Catch ex As Exception
             Throw
@@ -170,11 +171,9 @@ Partial Public Class clsSection
             Dim arrData As Byte() = m_dts_DrawingListDWGBMP.Tables(1).Rows(0)(3)
             temp = Environ("TEMP") & "\" & m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("NameOfDrawing")
 
-            Dim fs As FileStream
-            fs = New FileStream(temp, FileMode.Create, FileAccess.Write)
-
-            fs.Write(arrData, 0, arrData.GetUpperBound(0) + 1)
-            fs.Close()
+            Using fs As New FileStream(temp, FileMode.Create, FileAccess.Write)
+                fs.Write(arrData, 0, arrData.GetUpperBound(0) + 1)
+            End Using
 
             ' Appending "" turns a DBNull prefix into an empty string, which the next check
             ' replaces with "AL".
