@@ -51,6 +51,7 @@ Partial Public Class clsSection
             For k = 0 To ABlk.count - 1
 
                 Obj = ABlk(k)
+                Dim markerFound As Boolean = False
                 strObj = (Obj.Name)
                 SymLay = myDoc.Blocks.Item(strObj)
                 If Obj.HasAttributes Then
@@ -90,6 +91,7 @@ Partial Public Class clsSection
                                 ' Y. With 3 attributes the array has 8 elements, and the extras
                                 ' are at indexes 3 to 7.
                                 ReDim strVehParams(uBound + 5)
+                                markerFound = True
                                 Dim countPrevN3 As Integer = 0
                                 For countPrevN3 = 0 To varObjArray.Length - 1
                                     strVehParams(countPrevN3) = varObjArray(countPrevN3).TextString
@@ -182,10 +184,8 @@ Partial Public Class clsSection
                         End If
                     End If
                 Next
-                ' One entry is added per selected reference. If a reference has no marker with
-                ' attributes, the array from the previous marker is added again, or the initial
-                ' two-element array if no marker has been found yet.
-                AllValues.Add(strVehParams)
+                ' One entry is added per selected reference that has a marker with attributes.
+                If markerFound Then AllValues.Add(strVehParams)
             Next
         Catch ex As Exception
 
@@ -223,16 +223,15 @@ Partial Public Class clsSection
             ' into a file. To do this, create a new 
             ' FileStream object. Set it to overwrite an     
             ' existing file.
-            Dim streamToWrite As New FileStream _
+            Using streamToWrite As New FileStream _
                 (StrSourceFileName, _
                  FileMode.Create, _
                  FileAccess.Write)
-            ' Write the array into the file. Provide an 
-            ' offset of zero and the complete length of  
-            ' bytContent as parameters.
-            streamToWrite.Write(bytContent, 0, bytContent.GetUpperBound(0) + 1)
-            ' Close the FileStream object.
-            streamToWrite.Close()
+                ' Write the array into the file. Provide an 
+                ' offset of zero and the complete length of  
+                ' bytContent as parameters.
+                streamToWrite.Write(bytContent, 0, bytContent.GetUpperBound(0) + 1)
+            End Using
 
             'Layer on which the block should be inserted
             GlProperty = m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("Param1") & ""
