@@ -112,7 +112,7 @@ Partial Public Class clsSection
         End If
 
         If Convert.ToDouble(Profil1(10)) >= 140 And Convert.ToDouble(Profil1(10)) <= 220 Then
-            bSW = Convert.ToDouble(Profil1(14))
+            bSW = Convert.ToDouble(Replace(Profil1(14), ".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator))
             bSW = Math.Round(bSW, 4)
 
         End If
@@ -227,7 +227,7 @@ Partial Public Class clsSection
             orU(2) = 0
             ori_u(0) = Px(0)
             ori_u(0) = Math.Round(ori_u(0), 4)
-            ori_u(1) = Convert.ToDouble(bData(14))
+            ori_u(1) = s1
             ori_u(2) = 0
         End If
 

@@ -102,7 +102,7 @@ Partial Public Class clsSection
         If System.Convert.ToDouble(Profil1(10)) >= 230 And System.Convert.ToDouble(Profil1(10)) <= 310 Then
 
             'EmpfaengerAbmessung linke Seite
-            LichtMassR = Profil1(13)
+            LichtMassR = System.Convert.ToDouble(Replace(Profil1(13), ".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator))
             LichtMassR = Math.Round(LichtMassR, 4)
         End If
 
@@ -131,7 +131,7 @@ Partial Public Class clsSection
         If System.Convert.ToDouble(Profil2(10)) >= 50 And System.Convert.ToDouble(Profil2(10)) <= 130 Then
 
             'EmpfaengerAbmessung rechte Seite
-            GesMassR = Profil2(13)
+            GesMassR = System.Convert.ToDouble(Replace(Profil2(13), ".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator))
             GesMassR = Math.Round(GesMassR, 4)
             ' DLZ decides how Px3 is placed below. It keeps its default False when Profil2(10) is
             ' in neither range, and GesMassR then stays 0.

@@ -89,7 +89,7 @@ Partial Public Class clsSection
         If Convert.ToDouble(Profil1(10)) >= 140 And Convert.ToDouble(Profil1(10)) <= 220 Then
             ' In the segment case H1 is field 14 alone; the width/height case below adds field
             ' 2.
-            Höhe = Profil1(14)
+            Höhe = Convert.ToDouble(Replace(Profil1(14), ".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator))
         End If
 
         'H1 aus Breite/ Höhe
@@ -118,7 +118,7 @@ Partial Public Class clsSection
 
             ' Änd marks Profil 2 as width/height. If Profil2(10) is in neither range, Änd
             ' stays False and BodenhöheProfil2 stays 0.
-            BodenhöheProfil2 = Profil2(14)
+            BodenhöheProfil2 = Convert.ToDouble(Replace(Profil2(14), ".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator))
             Änd = True
 
         End If
