@@ -99,7 +99,7 @@ Partial Public Class clsSection
 
             ' In the 180 band the reference height is field 14 alone. In the 0 band below it is
             ' field 14 plus the thickness in field 2, e.g. 100 + 12.5 = 112.5.
-            Height = Profil1(14)
+            Height = Convert.ToDouble(Replace(Profil1(14), ".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator))
         End If
         ' VB gives And precedence over Or, so this reads (320..360) Or (0..40): the band around
         ' zero degrees that wraps past 360. Field 10 is tested as an angle in degrees in two
@@ -119,7 +119,7 @@ Partial Public Class clsSection
         ' If Profil2(10) is in neither band, path_height stays 0 and myNewPart stays False, so the
         ' Else branch below computes H1 and BB1.
         If Convert.ToDouble(Profil2(10)) >= 320 And Convert.ToDouble(Profil2(10)) <= 360 Or (Convert.ToDouble(Profil2(10)) >= 0 And Convert.ToDouble(Profil2(10)) <= 40) Then
-            path_height = Profil2(14)
+            path_height = Convert.ToDouble(Replace(Profil2(14), ".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator))
             myNewPart = True
         End If
         If Convert.ToDouble(Profil2(10)) >= 140 And Convert.ToDouble(Profil2(10)) <= 220 Then

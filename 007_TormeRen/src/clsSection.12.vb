@@ -124,7 +124,7 @@ Partial Public Class clsSection
         ' Ermitteln der Position UTrägerR
         If Convert.ToDouble(Profil1(10)) >= 140 And Convert.ToDouble(Profil1(10)) <= 220 Then
             ' Gesamthöhe ermitteln
-            GesH = Convert.ToDouble(Profil1(14))
+            GesH = Convert.ToDouble(Replace(Profil1(14), ".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, 1, -1, CompareMethod.Binary))
             ' For field 10 in 140..220 only field 14 counts. Where the ranges overlap, this
             ' assignment wins because it runs second.
             GesH = Math.Round(GesH, 4)
@@ -231,9 +231,7 @@ Partial Public Class clsSection
 
             P_oben_rechts(0) = Px(0)
             P_oben_rechts(0) = Math.Round(P_oben_rechts(0), 4)
-            ' Parsed with the current culture without the "." replacement used for the same field
-            ' above.
-            P_oben_rechts(1) = Convert.ToDouble((bData(14)))
+            P_oben_rechts(1) = oben_links
             P_oben_rechts(2) = 0
         End If
 

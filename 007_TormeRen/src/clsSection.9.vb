@@ -109,7 +109,7 @@ Partial Public Class clsSection
         ' field 2 in the 230–310 band. BreiteUsOderLs records which band applied and stays False
         ' when neither did.
         If Convert.ToDouble(Profil2(10)) >= 50 And Convert.ToDouble(Profil2(10)) <= 130 Then
-            BreiteLS = Profil2(13)
+            BreiteLS = Convert.ToDouble(Replace(Profil2(13), ".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator))
             BreiteLS = Math.Round(BreiteLS, 4)
             BreiteUsOderLs = True
         End If
