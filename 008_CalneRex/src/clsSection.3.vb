@@ -628,7 +628,7 @@ Partial Public Class clsSection
         ' Newer versions take the scale factor from the annotation scale, older ones from
         ' DIMSCALE. For example, CANNOSCALEVALUE 0.02 (1:50) gives Mup=50 and a default text
         ' height TH=350.
-        If myDoc.GetVariable("ACADVER") > "17.0" Then
+        If Val(CStr(myDoc.GetVariable("ACADVER"))) > 17.0 Then
             Mup = 1 / myDoc.GetVariable("CANNOSCALEVALUE")
         Else
             Mup = 1 * myDoc.GetVariable("DIMSCALE")

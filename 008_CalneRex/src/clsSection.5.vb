@@ -117,7 +117,7 @@ Partial Public Class clsSection
             ObjDimList.AddRange(ObjectList)
         End If
         Dim dscale As Double
-        If myDoc.GetVariable("ACADVER") > "17.0" Then
+        If Val(CStr(myDoc.GetVariable("ACADVER"))) > 17.0 Then
             Dim annoscale As Double = myDoc.GetVariable("CANNOSCALEVALUE")
             ' The annotation scale is inverted, so a CANNOSCALEVALUE of 0.02 gives dscale 50.
             dscale = 1 / annoscale

@@ -118,7 +118,7 @@ Partial Public Class clsSection
         Laenge = hB2 - hB1
 
         'autocadversion
-        If myDoc.GetVariable("ACADVER") > "17.0" Then
+        If Val(CStr(myDoc.GetVariable("ACADVER"))) > 17.0 Then
             hB = 1.0 / myDoc.GetVariable("CANNOSCALEVALUE")
         Else
             hB = 1.0 * myDoc.GetVariable("DIMSCALE")

@@ -48,7 +48,7 @@ Partial Public Class clsSection
         ' Offsets below are multiplied by AutoScale. On the newer branch it is the inverse of the
         ' annotation scale: CANNOSCALEVALUE 0.02 gives 50, so the 42-unit offset becomes 2100
         ' drawing units. Otherwise DIMSCALE is used directly.
-        If myDoc.GetVariable("ACADVER") > "17.0" Then AutoScale = 1 / myDoc.GetVariable("CANNOSCALEVALUE") Else AutoScale = 1 * myDoc.GetVariable("DIMSCALE")
+        If Val(CStr(myDoc.GetVariable("ACADVER"))) > 17.0 Then AutoScale = 1 / myDoc.GetVariable("CANNOSCALEVALUE") Else AutoScale = 1 * myDoc.GetVariable("DIMSCALE")
 
         ' relevante Dimensions eintragen
         ReDim grp2(0)

@@ -88,10 +88,10 @@ Partial Public Class clsSection
 
         Dim _bmLFact As Double
 
-        ' The version is compared as text. On the first branch the factor is the reciprocal of the
+        ' The version is compared as a number. On the first branch the factor is the reciprocal of the
         ' annotation scale: CANNOSCALEVALUE 0.02 (1:50) gives 50. Otherwise DIMSCALE is used as it
         ' is. All X offsets below are multiplied by this factor so they follow the drawing scale.
-        If myDoc.GetVariable("ACADVER") > "17.0" Then
+        If Val(CStr(myDoc.GetVariable("ACADVER"))) > 17.0 Then
             _bmLFact = 1 / myDoc.GetVariable("CANNOSCALEVALUE")
         Else
             _bmLFact = 1 * myDoc.GetVariable("DIMSCALE")
