@@ -48,10 +48,10 @@ Partial Class clsSection
 
         'Einheiten anpassen
         Dim DimScaleLocal As Double
-        ' ACADVER is compared as text here. Newer versions take the factor from the annotation
+        ' ACADVER is compared as a number here. Newer versions take the factor from the annotation
         ' scale, so CANNOSCALEVALUE 0.02 gives DimScaleLocal 50. Older ones use DIMSCALE directly.
         ' The offsets 42 and 7 below are multiplied by this factor.
-        If myDoc.GetVariable("ACADVER") > "17.0" Then
+        If Val(CStr(myDoc.GetVariable("ACADVER"))) > 17.0 Then
             DimScaleLocal = 1.0 / myDoc.GetVariable("CANNOSCALEVALUE")
         Else
             DimScaleLocal = 1.0 * myDoc.GetVariable("DIMSCALE")

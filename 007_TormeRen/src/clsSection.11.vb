@@ -53,7 +53,7 @@ Partial Public Class clsSection
         ' MyFaktor turns the fixed paper offsets (42 and 7 below) into drawing units. Example:
         ' CANNOSCALEVALUE 0.02 gives MyFaktor 50, so the 42 offset becomes 2100.
         Dim MyFaktor As Double
-        If myDoc.GetVariable("ACADVER") > "17.0" Then
+        If Val(CStr(myDoc.GetVariable("ACADVER"))) > 17.0 Then
             MyFaktor = 1 / myDoc.GetVariable("CANNOSCALEVALUE")
         Else
             MyFaktor = 1 * myDoc.GetVariable("DIMSCALE")

@@ -23,7 +23,7 @@ Partial Public Class clsSection
         ' DimScale scales the fixed offsets below. Newer versions take the reciprocal of the
         ' annotation scale, older ones DIMSCALE. Example: CANNOSCALEVALUE 0.05 gives DimScale 20,
         ' so the 42 * DimScale offset becomes 840 drawing units.
-        If myDoc.GetVariable("ACADVER") > "17.0" Then
+        If Val(CStr(myDoc.GetVariable("ACADVER"))) > 17.0 Then
             'BC16
             DimScale = 1.0 / myDoc.GetVariable("CANNOSCALEVALUE")
         Else

@@ -634,10 +634,10 @@ Partial Public Class clsSection
         Dim textfaktor As Double
 
 
-        ' ACADVER is compared as a string. Newer versions scale by the annotation scale, older
+        ' ACADVER is compared as a number. Newer versions scale by the annotation scale, older
         ' ones by DIMSCALE. For example, CANNOSCALEVALUE 0.02 gives fak 50, so the default height
         ' is 7 * 50 = 350.
-        If myDoc.GetVariable("ACADVER") > "17.0" Then
+        If Val(CStr(myDoc.GetVariable("ACADVER"))) > 17.0 Then
             fak = 1.0 / myDoc.GetVariable("CANNOSCALEVALUE")
         Else
             fak = 1.0 * myDoc.GetVariable("DIMSCALE")

@@ -161,7 +161,7 @@ Partial Public Class clsSection
         If ObjDimList.Count = 0 Then ObjDimList.AddRange(ObjectList)
         Dim DimScale As Double
         ' With annotation scale, the reciprocal is used. For example, 0.02 (1:50) gives 50.
-        If myDoc.GetVariable("ACADVER") > "17.0" Then
+        If Val(CStr(myDoc.GetVariable("ACADVER"))) > 17.0 Then
             DimScale = myDoc.GetVariable("CANNOSCALEVALUE")
             DimScale = 1 / DimScale
         Else

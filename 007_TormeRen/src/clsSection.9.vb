@@ -136,10 +136,10 @@ Partial Public Class clsSection
         ' neither band stays 0.
         VisSpan1 = BreiteLS - BreiteUS
 
-        ' PlotWert2 is drawing units per plotted unit. When ACADVER compares above "17.0" as a
-        ' string it is the reciprocal of CANNOSCALEVALUE, otherwise DIMSCALE. With CANNOSCALEVALUE
+        ' PlotWert2 is drawing units per plotted unit. When ACADVER is above 17.0 as a
+        ' number it is the reciprocal of CANNOSCALEVALUE, otherwise DIMSCALE. With CANNOSCALEVALUE
         ' 0.02 it is 50, so the 42-unit offset below becomes 2100 drawing units.
-        If myDoc.GetVariable("ACADVER") > "17.0" Then
+        If Val(CStr(myDoc.GetVariable("ACADVER"))) > 17.0 Then
             PlotWert2 = 1 / myDoc.GetVariable("CANNOSCALEVALUE")
         Else
             PlotWert2 = 1 * myDoc.GetVariable("DIMSCALE")
