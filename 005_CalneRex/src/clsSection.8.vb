@@ -1004,7 +1004,7 @@ Partial Public Class clsSection
                 Try
                     ' bks1 uses element 1's plus side when elements 0 and 1 are both in 230–310,
                     ' or when element 0 is in 50–130 and element 1 is in 230–310. Otherwise it
-                    ' uses the minus side, but only when element myAnz - 1 is in 50–130.
+                    ' uses the minus side, but only when element 1 is in 50–130.
                     If (ZwDimensionen(0)(10) >= 230 And ZwDimensionen(0)(10) <= 310 And ZwDimensionen(1)(10) >= 230 And ZwDimensionen(1)(10) <= 310) Or (ZwDimensionen(0)(10) >= 50 And ZwDimensionen(0)(10) <= 130 And ZwDimensionen(1)(10) >= 230 And ZwDimensionen(1)(10) <= 310) Then
 
                         Dim Ein21 As String
@@ -1043,7 +1043,7 @@ Partial Public Class clsSection
                         DimensionCollection.Add(bks1)
 
                     Else
-                        If ZwDimensionen(myAnz - 1)(10) >= 50 And ZwDimensionen(myAnz - 1)(10) <= 130 Then
+                        If ZwDimensionen(1)(10) >= 50 And ZwDimensionen(1)(10) <= 130 Then
 
                             Dim Ein21 As String
                             Dim Ein31 As String
