@@ -912,9 +912,9 @@ Partial Class clsSection
                         col.Add(DimL)
 
                     Else
-                        ' This fallback only draws when the second-to-last entry lies in 50..130,
-                        ' and it still measures from DL(1).
-                        If DL(Sas - 1)(10) >= 50 And DL(Sas - 1)(10) <= 130 Then
+                        ' This fallback only draws when DL(1) lies in 50..130, and it measures
+                        ' from DL(1).
+                        If DL(1)(10) >= 50 And DL(1)(10) <= 130 Then
                             Txt1A = CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
                             TxtS2 = DL(1)(13)
                             TxtS2 = Replace(TxtS2, ".", Txt1A)
