@@ -294,12 +294,13 @@ Public Class SectionTests
         Assert.Empty(DrawSaying(ctl, "0,0", ""))
         Assert.Empty(InModel("AcDb2dPolyline"))
         Assert.Equal("A", CStr(Member(ctl, "_Text1_1").Text))
-        ' A block without a profile marker on the line.
+        ' A block without a profile marker on the line: no section, only the line.
         Dim blk As ZWCAD.ZcadBlock = Doc().Blocks.Add(Pts(0, 0, 0), "Tuer")
         blk.AddLine(Pts(-10, 0, 0), Pts(10, 0, 0))
         Doc().ModelSpace.InsertBlock(Pts(0, 0, 0), "Tuer", 1, 1, 1, Math.PI / 2)
         Dim said As List(Of String) = DrawSaying(ctl, "-100,0", "100,0", "", "0,-300")
-        Assert.Contains("BtSelect: ", said.Single())
+        Assert.Empty(said)
+        Assert.Empty(Groups("SE"))
         ' A profile whose drawing the library does not hold.
         ClearSections()
         Profile("PR_Sonder", "X99", 1000, 50, "4", 90, Pts(0, 0, 0))
@@ -309,6 +310,21 @@ Public Class SectionTests
         ' The insertion point cancelled.
         said = DrawSaying(ctl, "-100,500", "100,500", "", "ESC")
         Assert.Contains("BtSelect: ", said.Single())
+        Closed()
+    End Sub
+
+    <Fact>
+    Public Sub ABlockWithoutAMarkerOnTheLine_LeavesTheProfilesSectionAsItIs()
+        If RanInChild(GetType(SectionTests), AddressOf Installed) Then Return
+        OfficeLayers()
+        Profile("PR_Pfosten", "P50x50", 1000, 50, "4", 90, Pts(0, 0, 0), Pts(600, 0, 0))
+        Dim blk As ZWCAD.ZcadBlock = Doc().Blocks.Add(Pts(0, 0, 0), "Tuer")
+        blk.AddLine(Pts(-10, 0, 0), Pts(10, 0, 0))
+        Doc().ModelSpace.InsertBlock(Pts(300, 500, 0), "Tuer", 1, 1, 1, Math.PI / 2)
+        Dim ctl As Object = OpenSection()
+        Draw(ctl, "-100,500", "700,500", "", "0,-300")
+        Assert.Equal({"0,-300", "600,-300"}, Placed("P50x50"))
+        Assert.Equal({25.0, 25, 600, 600, 650}, Measured())
         Closed()
     End Sub
 
