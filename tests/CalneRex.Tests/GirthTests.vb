@@ -179,4 +179,20 @@ Public Class GirthTests
         Assert.Empty(Host.Errors)
     End Sub
 
+    <Fact>
+    Public Sub GirthTable_TableFileNotThereYet_IsCreatedWithoutTheWriteProtectedMessage()
+        If RanInChild(GetType(GirthTests), AddressOf Installed) Then Return
+        Dim table As Form = Nothing
+        Dim msgs As List(Of String) = Answered(Sub() Run("MBA_GirthTable"),
+                                               Sub(f)
+                                                   If f.GetType().Name <> "frmGirthTable" Then Press(f, "OK") : Return
+                                                   table = f
+                                                   f.BeginInvoke(New Action(AddressOf f.Close))
+                                               End Sub)
+        table.Dispose()
+        Assert.DoesNotContain(msgs, Function(m) m.Contains("schreibgeschützt"))
+        Assert.True(File.Exists(GirthFile))
+        Assert.Empty(Host.Errors)
+    End Sub
+
 End Class
