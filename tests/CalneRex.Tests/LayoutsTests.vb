@@ -550,6 +550,30 @@ Public Class LayoutsTests
     End Sub
 
     <Fact>
+    Public Sub NewDrawing_WithoutATemplate_IsRefusedOnEveryOk_AndLeavesNoRecord()
+        If RanInChild(GetType(LayoutsTests)) Then Return
+        Dim dir As String = Project("A-100.dwg")
+        Host.OpenDocument(IO.Path.Combine(dir, "A-100.dwg"))
+        Dim ctl As Object = OpenLayouts()
+        Dim refused As New List(Of String)
+        Answering(Sub() Tool(ctl, "ToolStripButtonNewDwg"),
+                  Sub(f)
+                      If f.Name <> "frmFileselect" Then refused.Add(MessageText(f)) : Press(f, "OK") : Return
+                      CType(Member(f, "ComboBoxProfile"), ComboBox).SelectedIndex = 0
+                      CType(Member(f, "TextBoxName"), TextBox).Text = "A-101"
+                      f.BeginInvoke(New Action(Sub()
+                                                   CType(Member(f, "OK_Button"), Button).PerformClick()
+                                                   CType(Member(f, "OK_Button"), Button).PerformClick()
+                                                   CType(Member(f, "Cancel_Button"), Button).PerformClick()
+                                               End Sub))
+                  End Sub)
+        Assert.Equal(2, refused.Count)
+        Assert.False(File.Exists(IO.Path.Combine(dir, "A-101.dwg")))
+        Assert.Empty(ProjectDb(dir).Tables("tbFiles").Select("Item = 'A-101.dwg'"))
+        Assert.Empty(Host.Errors)
+    End Sub
+
+    <Fact>
     Public Sub SettingsPage_ATitleBlockReadFromItsDrawing_AndAFormatFromAPageSetup_MakeTheNextNewLayout()
         If RanInChild(GetType(LayoutsTests), Sub() Registry.SetValue("HKEY_CURRENT_USER\Software\CALDATEC\MBA-Tools\clsLayouts", "SmallMode", "True")) Then Return
         Dim dir As String = Project()
