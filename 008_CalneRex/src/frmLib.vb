@@ -565,6 +565,7 @@ Public Class frmLib
                     memoryStream1.Dispose()
                     m_obj_Image.Dispose()
 
+                    If m_bmp_Preview IsNot Nothing Then m_bmp_Preview.Dispose()
                     m_bmp_Preview = Nothing
                     m_bmp_Preview = CType(m_bmp_Thumbnail1, Bitmap)
                     ' Bitmap für Postview im Datengrid zuweisen
@@ -1100,7 +1101,7 @@ Public Class frmLib
         ' is written either, and the dropped path refers to whatever %TEMP%\template.scr already
         ' holds.
         If DRSubCategory.Length <= 0 Then
-        ElseIf Mid(Trim(CStr(DRSubCategory(0)("remarks"))), 1, 2) = "$2" Then
+        ElseIf Mid(Trim(CStr(DRSubCategory(0)("remarks") & "")), 1, 2) = "$2" Then
             If Dir(Application.StartupPath + "\" + "template2" + ".scr") <> "" Then
                 FileOpen(1, Application.StartupPath + "\" + "template2" + ".scr", OpenMode.Input)
                 FileOpen(2, Environ("TEMP") + "\" + "template" + ".scr", OpenMode.Output)
