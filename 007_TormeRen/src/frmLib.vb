@@ -632,6 +632,7 @@ Public Class frmLib
                     ' Image.FromStream needs objIMS to stay open for as long as the image is used.
                     Dim a_bmp_OriginalImage As Image = Image.FromStream(objIMS)
 
+                    If m_bmp_Preview IsNot Nothing Then m_bmp_Preview.Dispose()
                     m_bmp_Preview = Nothing
                     m_bmp_Preview = resizeImage(a_bmp_OriginalImage, 240)
                     a_bmp_OriginalImage.Dispose()
@@ -1149,7 +1150,7 @@ Public Class frmLib
             Exit Sub
         Else
             '  Welche Template wird herangezogen
-            If Mid(Trim(m_dts1(0)("remarks")), 1, 2) = "$2" Then '
+            If Mid(Trim(m_dts1(0)("remarks") & ""), 1, 2) = "$2" Then '
                 ' 2 richtungen und nicht Spiegelungen
                 If Dir(Application.StartupPath & "\template2.scr") <> "" Then
 
