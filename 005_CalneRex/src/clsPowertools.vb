@@ -160,8 +160,7 @@ Public Class clsPowertools
                     ToolStripComboBoxMsst.Enabled = False
                 End If
             Else
-                ToolStripButtonLa5.Enabled = False
-                ToolStripComboBoxMsst.Enabled = False
+                ChangeComboView()
             End If
 
         Catch ex As ZwSoft.ZwCAD.Runtime.Exception
@@ -362,6 +361,7 @@ Public Class clsPowertools
                                 End Using
                             End Using
                         Catch ex As ZwSoft.ZwCAD.Runtime.Exception
+                            MsgBox("Error ChangeScale: " & ex.Message, vbSystemModal, Nothing)
                         End Try
                     End If
                 Else
