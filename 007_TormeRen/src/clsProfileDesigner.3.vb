@@ -253,7 +253,9 @@ Partial Public Class clsProfileDesigner
             End If
 
             If System.IO.File.Exists(xmlDb) Then
-                If Not Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\CALDATEC\" & ProgName) Is Nothing Then
+                Dim progKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\CALDATEC\" & ProgName)
+                If Not progKey Is Nothing Then
+                    progKey.Close()
                     set_Key_Value(RegistryRoot.CurrentUser, "Software\CALDATEC\" & ProgName + "\xmlpath", xmlDb)
                 Else
                     create_Sub_Key(RegistryRoot.CurrentUser, "Software\CALDATEC\" & ProgName)

@@ -141,7 +141,7 @@ Partial Public Class clsProfileDesigner
 
          'Create File
          Dim File As String = Environ("TEMP") + "\" & m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("NameOfDrawing")
-         Dim BWstream As New FileStream(File, FileMode.OpenOrCreate, FileAccess.Write)
+         Dim BWstream As New FileStream(File, FileMode.Create, FileAccess.Write)
          BWstream.Write(Bmp, 0, Bmp.GetUpperBound(0) + 1)
          BWstream.Close()
 
