@@ -83,10 +83,10 @@ Partial Public Class clsGlazing
         GlasInnen2 = CDbl(nmrInnen2.Value)
 
         'Double Wert
-        ProfilLB = Val(txtprofLinksA.Text)
-        ProfilLB2 = Val(txtRechtsB.Text)
+        ProfilLB = ParseLocalDouble(txtprofLinksA.Text)
+        ProfilLB2 = ParseLocalDouble(txtRechtsB.Text)
         ' Val reads text that doesn't start with a number as 0, so a blank field adds nothing.
-        blown = Val(txtprofhoheC.Text) + Val(txtAussendichtung.Text)
+        blown = ParseLocalDouble(txtprofhoheC.Text) + ParseLocalDouble(txtAussendichtung.Text)
         ' Layer order is outer pane, gap 1, inner pane 1, gap 2, inner pane 2. For example 4, 16,
         ' 4, 16 and 4 give "4;16;4;16;4".
         bmid = teilen & ";" & gfnum & ";" & GlasInnen1 & ";" & gfnum2 & ";" & GlasInnen2
@@ -275,6 +275,17 @@ FEHLER:
                 Err.Clear()
                 Exit Function
         End Select
+    End Function
+    ''' <summary>
+    ''' Reads a number in the current culture's format. Text that does not parse that way is read
+    ''' with Val as before.
+    ''' </summary>
+    Private Function ParseLocalDouble(ByVal s As String) As Double
+        Dim d As Double
+        If Double.TryParse(s, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.CurrentCulture, d) Then
+            Return d
+        End If
+        Return Val(s)
     End Function
     ''' <summary>
     ''' Adds a closed rectangle to objents and returns the same collection. It needs GPL set,

@@ -46,12 +46,11 @@ Partial Public Class clsGlazing
         Dim GlasD2 As Double = CType(nmrInnen1.Value, Double)
         Dim LufZwR2 As Double = CType(nmrLZR2.Value, Double)
         Dim GlasD3 As Double = CType(nmrInnen2.Value, Double)
-        ' Val reads only a leading number and only accepts '.' as decimal point. Empty or
-        ' non-numeric text gives 0, and "12,5" gives 12.
-        Einstandlinks = Val(txtprofLinksA.Text)
-        Einstandrechts = Val(txtRechtsB.Text)
+        ' Empty or non-numeric text gives 0.
+        Einstandlinks = ParseLocalDouble(txtprofLinksA.Text)
+        Einstandrechts = ParseLocalDouble(txtRechtsB.Text)
 
-        LiftHeigh = Val(txtprofhoheC.Text) + Val(txtAussendichtung.Text)
+        LiftHeigh = ParseLocalDouble(txtprofhoheC.Text) + ParseLocalDouble(txtAussendichtung.Text)
         ' Gives, for example, "4;16;4;16;4" for pane, gap, pane, gap, pane. The ';' separator
         ' keeps a culture decimal comma such as 4,5 from splitting a value.
         ZahlNumb = CType(GlasD1, String) + ";" + CType(LufZwR1, String) + ";" + CType(GlasD2, String) + ";" + CType(LufZwR2, String) + ";" + CType(GlasD3, String)
@@ -212,6 +211,18 @@ L0:
         MsgBox(Err.Number & vbLf & Err.Description & vbLf & "Unespected error", MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, txGlazeProg)
         Err.Clear()
         Exit Function
+    End Function
+
+    ''' <summary>
+    ''' Reads a number in the current culture's format. Text that does not parse that way is read
+    ''' with Val as before.
+    ''' </summary>
+    Private Function ParseLocalDouble(ByVal s As String) As Double
+        Dim d As Double
+        If Double.TryParse(s, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.CurrentCulture, d) Then
+            Return d
+        End If
+        Return Val(s)
     End Function
 
 
