@@ -112,6 +112,32 @@ Public Class GlazingTests
     End Sub
 
     <Fact>
+    Public Sub BetweenProfiles_AFractionalTopHeightWithADecimalComma_LiftsTheGlassByTheFraction()
+        If RanInChild(GetType(GlazingTests), AddressOf Installed) Then Return
+        Dim pf As String = IO.Path.Combine(Home, "P50x50.dwg")
+        File.WriteAllText(pf, "ZWCAD-STANDIN-DRAWING 1" & vbLf & "Polyline" & vbTab & "closed=1" & vbTab & "vertices=0,0;50,0;50,50;0,50" & vbLf)
+        Run("-LAYER", "M", "AL_EDGE", "")
+        Dim ms As ZWCAD.ZcadModelSpace = CType(Host.ActiveDocument.ZcadDocument, ZWCAD.ZcadDocument).ModelSpace
+        Dim left As String = ms.InsertBlock(New Double() {0, 0, 0}, pf, 1, 1, 1, 0).Handle
+        Dim right As String = ms.InsertBlock(New Double() {1050, 0, 0}, pf, 1, 1, 1, 0).Handle
+        Dim g As Object = P.Glazing()
+        Try
+            CType(Member(g, "rdbProfile"), RadioButton).Checked = True
+            Host.Input = New StringReader(left & vbLf)
+            Member(g, "btnProfLinks").PerformClick()
+            Host.Input = New StringReader(right & vbLf)
+            Member(g, "btnProfRecht").PerformClick()
+            ' Top 2,5 (German decimal comma) + outer seal 3: the glass starts 5.5 above the profiles' base.
+            Member(g, "txtprofhoheC").Text = "2,5"
+            Assert.Empty(P.Answering(Sub() Member(g, "btnOK").PerformClick(), Sub(f) P.Press(f, "OK")))
+            Assert.Equal({"36,25.5-1064,29.5", "36,5.5-1064,9.5"}, Outlines("GL_CONT"))
+            Assert.Empty(Host.Errors)
+        Finally
+            P.CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ProfileNotInTheLibrary_IsReported_AndTheBuildUpTakesItsDefaults()
         If RanInChild(GetType(GlazingTests), AddressOf Installed) Then Return
         ' A profile drawing (P60x40, 40 high) that the library does not hold.
