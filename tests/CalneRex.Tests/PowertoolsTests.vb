@@ -144,6 +144,23 @@ Public Class PowertoolsTests
         Assert.Empty(Host.Errors)
     End Sub
 
+    <Fact>
+    Public Sub Powertools_ClearedSelection_LeavesScaleAndLockOfTheActiveViewport()
+        If RanInChild(GetType(PowertoolsTests)) Then Return
+        Dim pt As UserControl = OpenPowertools()
+        Dim la5 As ToolStripItem = StripItem(pt, "ToolStripButtonLa5")
+        Assert.True(PumpUntil(Function() Not CBool(ModuleField("Common", "IsStarting"))))
+        Dim vp As ObjectId = MakeViewport(0.02)
+        ' The viewport selected, then the selection cleared (Esc) while the viewport stays active.
+        Application.DocumentManager.MdiActiveDocument.Editor.SetImpliedSelection(New ObjectId() {vp})
+        Application.DocumentManager.MdiActiveDocument.Editor.SetImpliedSelection(New ObjectId() {})
+        Assert.True(la5.Enabled)
+        Assert.True(Combo(pt).Enabled)
+        Assert.Equal("1:50", Combo(pt).Text)
+        ClosePalettes()
+        Assert.Empty(Host.Errors)
+    End Sub
+
     Private Shared Function VarList(v As Control) As ListView
         Return CType(All(v).First(Function(c) c.Name = "ListViewVariables"), ListView)
     End Function
