@@ -233,7 +233,7 @@ Partial Public Class clsGlazing
         Dim SumGlaze As Double
 
         If Not GPL Is Nothing Then
-            SumGlaze = CDbl(nmrAussen.Value + nmrLZR1.Value + nmrInnen1.Value + nmrLZR2.Value + nmrInnen2.Value) + Val(txtprofLinksA.Text) + Val(txtprofrechtsB.Text) + Val(txtprofhoheC.Text)
+            SumGlaze = CDbl(nmrAussen.Value + nmrLZR1.Value + nmrInnen1.Value + nmrLZR2.Value + nmrInnen2.Value) + ParseLocalDouble(txtprofLinksA.Text) + ParseLocalDouble(txtprofrechtsB.Text) + ParseLocalDouble(txtprofhoheC.Text)
             Try
                 SumGlaze = Math.Round(GPL.GesamtProfilHoehe - SumGlaze, 2)
             Catch ex As ZwSoft.ZwCAD.Runtime.Exception
@@ -485,15 +485,15 @@ Partial Public Class clsGlazing
         GPL.GlasDicke2 = CDbl(nmrInnen1.Value)
         GPL.LuftZwischenRaum2 = CDbl(nmrLZR1.Value)
         GPL.GlasDicke3 = CDbl(nmrAussen.Value)
-        GPL.EinstandLinks = Val(txtprofLinksA.Text)
-        GPL.EinstandRechts = Val(txtprofrechtsB.Text)
-        GPL.LappenDicke = Val(txtprofhoheC.Text)
-        GPL.DichtungInnen = Val(txtInnendichtung.Text)
-        GPL.DichtungAusen = Val(txtAussendichtung.Text)
-        GPL.FalzLB = Val(txtProfLFalz.Text)
-        GPL.FalzLH = Val(txtprofhoheC.Text)
-        GPL.FalzRB = Val(txtProfLFalz.Text)
-        GPL.FalzRH = Val(txtprofhoheC.Text)
+        GPL.EinstandLinks = ParseLocalDouble(txtprofLinksA.Text)
+        GPL.EinstandRechts = ParseLocalDouble(txtprofrechtsB.Text)
+        GPL.LappenDicke = ParseLocalDouble(txtprofhoheC.Text)
+        GPL.DichtungInnen = ParseLocalDouble(txtInnendichtung.Text)
+        GPL.DichtungAusen = ParseLocalDouble(txtAussendichtung.Text)
+        GPL.FalzLB = ParseLocalDouble(txtProfLFalz.Text)
+        GPL.FalzLH = ParseLocalDouble(txtprofhoheC.Text)
+        GPL.FalzRB = ParseLocalDouble(txtProfLFalz.Text)
+        GPL.FalzRH = ParseLocalDouble(txtprofhoheC.Text)
     End Sub
 
     Private Sub btnPunkt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPunkt.Click

@@ -29,9 +29,9 @@ Partial Public Class clsGlazing
         ' When either point is missing, GL, AL and AB come from the text boxes and override the
         ' passed values. Val gives 0 for text that does not start with a number.
         If Pp1 Is Nothing Or Pp2 Is Nothing Then
-            GL = Val(txtLinksA.Text)
-            AL = Val(txtRechtsB.Text)
-            AB = Val(txtHöheC.Text)
+            GL = ParseLocalDouble(txtLinksA.Text)
+            AL = ParseLocalDouble(txtRechtsB.Text)
+            AB = ParseLocalDouble(txtHöheC.Text)
         End If
 
         If GlDim = "" Then

@@ -301,9 +301,9 @@ LPT:
             If GPL.ProfilNummerLinks <> "" Then
                 calcTotal()
                 If a_bln_CALLfromE = False Then
-                    txtGlasfalzleiste.Text = CStr(GPL.GesamtProfilHoehe - Val(txtprofhoheC.Text) - Val(txtAussendichtung.Text) - Val(txtTotal.Text) - Val(txtInnendichtung.Text))
+                    txtGlasfalzleiste.Text = CStr(GPL.GesamtProfilHoehe - ParseLocalDouble(txtprofhoheC.Text) - ParseLocalDouble(txtAussendichtung.Text) - ParseLocalDouble(txtTotal.Text) - ParseLocalDouble(txtInnendichtung.Text))
                 ElseIf a_bln_CALLfromE = _bln_CLEANING Then
-                    txtInnendichtung.Text = CStr(GPL.GesamtProfilHoehe - Val(txtprofhoheC.Text) - Val(txtAussendichtung.Text) - Val(txtTotal.Text) - Val(txtGlasfalzleiste.Text))
+                    txtInnendichtung.Text = CStr(GPL.GesamtProfilHoehe - ParseLocalDouble(txtprofhoheC.Text) - ParseLocalDouble(txtAussendichtung.Text) - ParseLocalDouble(txtTotal.Text) - ParseLocalDouble(txtGlasfalzleiste.Text))
                 End If
             End If
         End If
@@ -358,10 +358,10 @@ LPT:
 
         ' Val returns 0 for empty or non-numeric text, so only such fields get the defaults 3 and
         ' 5.
-        If Val(Me.txtAussendichtung.Text) = 0 Then
+        If ParseLocalDouble(Me.txtAussendichtung.Text) = 0 Then
             Me.txtAussendichtung.Text = "3"
         End If
-        If Val(Me.txtInnendichtung.Text) = 0 Then
+        If ParseLocalDouble(Me.txtInnendichtung.Text) = 0 Then
             Me.txtInnendichtung.Text = "5"
         End If
 
@@ -382,7 +382,7 @@ LPT:
             If IIf(IsDBNull(RowLimParameters(0).Item("Param10")), 0, RowLimParameters(0).Item("Param10")) > 0 Then
                 Me.txtprofhoheC.Text = RowLimParameters(0).Item("Param10")
             Else
-                If Val(Me.txtprofhoheC.Text) = 0 Then
+                If ParseLocalDouble(Me.txtprofhoheC.Text) = 0 Then
                     Me.txtprofhoheC.Text = "3"
                 End If
             End If
@@ -394,7 +394,7 @@ LPT:
                 ' its follow-up updates.
                 Call txtprofLinksA_Validated(Nothing, Nothing)
             Else
-                If Val(Me.txtprofLinksA.Text) = 0 Then
+                If ParseLocalDouble(Me.txtprofLinksA.Text) = 0 Then
                     Me.txtprofLinksA.Text = "14"
                     Call txtprofLinksA_Validated(Nothing, Nothing)
                 End If
@@ -406,9 +406,9 @@ LPT:
                 ' later bead calculations use the database height.
                 Me.calcTotal()
                 GPL.GesamtProfilHoehe = RowLimParameters(0).Item("Param5")
-                Me.txtGlasfalzleiste.Text = CStr(GPL.GesamtProfilHoehe - Val(txtprofhoheC.Text) - Val(txtAussendichtung.Text) - Val(txtTotal.Text) - Val(txtInnendichtung.Text))
+                Me.txtGlasfalzleiste.Text = CStr(GPL.GesamtProfilHoehe - ParseLocalDouble(txtprofhoheC.Text) - ParseLocalDouble(txtAussendichtung.Text) - ParseLocalDouble(txtTotal.Text) - ParseLocalDouble(txtInnendichtung.Text))
             Else
-                Me.txtGlasfalzleiste.Text = GPL.GesamtProfilHoehe - Val(txtprofhoheC.Text) - Val(txtAussendichtung.Text) - Val(txtTotal.Text) - Val(txtInnendichtung.Text)
+                Me.txtGlasfalzleiste.Text = GPL.GesamtProfilHoehe - ParseLocalDouble(txtprofhoheC.Text) - ParseLocalDouble(txtAussendichtung.Text) - ParseLocalDouble(txtTotal.Text) - ParseLocalDouble(txtInnendichtung.Text)
             End If
 
             ' Glasfalzbreite Profil
@@ -416,7 +416,7 @@ LPT:
                 Me.txtProfLFalz.Text = RowLimParameters(0).Item("Param18")
                 Call txtProfLFalz_Validated(Nothing, Nothing)
             Else
-                If Val(Me.txtProfLFalz.Text) = 0 Then
+                If ParseLocalDouble(Me.txtProfLFalz.Text) = 0 Then
                     Me.txtProfLFalz.Text = 20
                     Call txtProfLFalz_Validated(Nothing, Nothing)
                 End If
@@ -427,21 +427,21 @@ LPT:
 
         Else ' NO RowLimParameters>0
 
-            If Val(Me.txtProfLFalz.Text) = 0 Then
+            If ParseLocalDouble(Me.txtProfLFalz.Text) = 0 Then
                 Me.txtProfLFalz.Text = 20
                 Call txtProfLFalz_Validated(Nothing, Nothing)
             End If
-            If Val(Me.txtprofhoheC.Text) = 0 Then
+            If ParseLocalDouble(Me.txtprofhoheC.Text) = 0 Then
                 Me.txtprofhoheC.Text = "3"
             End If
-            If Val(Me.txtprofLinksA.Text) = 0 Then
+            If ParseLocalDouble(Me.txtprofLinksA.Text) = 0 Then
                 Me.txtprofLinksA.Text = "14"
                 Call txtprofLinksA_Validated(Nothing, Nothing)
             End If
             Me.calcTotal()
 
             Me.TextBox3.Text = GPL.GesamtProfilHoehe.ToString
-            Me.txtGlasfalzleiste.Text = CStr(GPL.GesamtProfilHoehe - Val(txtprofhoheC.Text) - Val(txtAussendichtung.Text) - Val(txtTotal.Text) - Val(txtInnendichtung.Text))
+            Me.txtGlasfalzleiste.Text = CStr(GPL.GesamtProfilHoehe - ParseLocalDouble(txtprofhoheC.Text) - ParseLocalDouble(txtAussendichtung.Text) - ParseLocalDouble(txtTotal.Text) - ParseLocalDouble(txtInnendichtung.Text))
 
         End If
 #End Region ' Abfragen aus Access nach 2 Zahlen initialisieren Lueftungsspalt Innen

@@ -189,7 +189,7 @@ Partial Public Class clsGlazing
         GlasfalzPoint(1) = DefultPoint(1) + GPL.GesamtProfilHoehe
         GlasfalzPoint(2) = DefultPoint(2)
 
-        ArrayColl = DrawFalz(GlasfalzPoint, Val(txtGlasfalzleiste.Text), ArrayColl)
+        ArrayColl = DrawFalz(GlasfalzPoint, ParseLocalDouble(txtGlasfalzleiste.Text), ArrayColl)
 
         ' The right rebate starts at the far end of the glass line and grows to the right,
         ' mirroring the left one.
@@ -197,18 +197,18 @@ Partial Public Class clsGlazing
         GlasfalzPoint(1) = DefultPoint(1) + GPL.GesamtProfilHoehe
         GlasfalzPoint(2) = DefultPoint(2)
 
-        ArrayColl = DrawFalz(GlasfalzPoint, Val(txtGlasfalzleiste.Text), ArrayColl)
+        ArrayColl = DrawFalz(GlasfalzPoint, ParseLocalDouble(txtGlasfalzleiste.Text), ArrayColl)
 
 
         'der erste FalzOben wird hier gezeichnet
         listpt(0) = DefultPoint(0)
         ' This sits at profile height minus bead depth, level with the bottom edge of both rebate
         ' rectangles.
-        listpt(1) = DefultPoint(1) + (GPL.GesamtProfilHoehe - Val(txtGlasfalzleiste.Text))
+        listpt(1) = DefultPoint(1) + (GPL.GesamtProfilHoehe - ParseLocalDouble(txtGlasfalzleiste.Text))
         listpt(2) = DefultPoint(2)
 
         Glaslappenco2(0) = DefultPoint(0) + GlasLaenge
-        Glaslappenco2(1) = DefultPoint(1) + (GPL.GesamtProfilHoehe - Val(txtGlasfalzleiste.Text))
+        Glaslappenco2(1) = DefultPoint(1) + (GPL.GesamtProfilHoehe - ParseLocalDouble(txtGlasfalzleiste.Text))
         Glaslappenco2(2) = DefultPoint(2)
 
         Ptcoordinate(0) = listpt(0)

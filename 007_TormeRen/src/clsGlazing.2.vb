@@ -264,7 +264,7 @@ Partial Public Class clsGlazing
     Private Function calculateDepth() As Double
         If Not GPL Is Nothing Then
             Dim total As Double = CDbl(nmrAussen.Value + nmrLZR1.Value + nmrInnen1.Value + nmrLZR2.Value + nmrInnen2.Value) _
-                                    + Val(txtprofLinksA.Text) + Val(txtprofrechtsB.Text) + Val(txtprofhoheC.Text)
+                                    + ParseLocalDouble(txtprofLinksA.Text) + ParseLocalDouble(txtprofrechtsB.Text) + ParseLocalDouble(txtprofhoheC.Text)
             Try
                 total = System.Math.Round((GPL.GesamtProfilHoehe - total), 2)
             Catch ex As System.Exception
@@ -521,19 +521,19 @@ Partial Public Class clsGlazing
         GPL.LuftZwischenRaum2 = CDbl(nmrLZR1.Value)
         GPL.GlasDicke3 = CDbl(nmrAussen.Value)     '= GlasDicke1   left side
 
-        GPL.EinstandLinks = Val(txtprofLinksA.Text)
-        GPL.EinstandRechts = Val(txtprofrechtsB.Text)
-        GPL.LappenDicke = Val(txtprofhoheC.Text)
+        GPL.EinstandLinks = ParseLocalDouble(txtprofLinksA.Text)
+        GPL.EinstandRechts = ParseLocalDouble(txtprofrechtsB.Text)
+        GPL.LappenDicke = ParseLocalDouble(txtprofhoheC.Text)
 
-        GPL.DichtungInnen = Val(txtInnendichtung.Text)     'Breite Falz Links
-        GPL.DichtungAusen = Val(txtAussendichtung.Text)
+        GPL.DichtungInnen = ParseLocalDouble(txtInnendichtung.Text)     'Breite Falz Links
+        GPL.DichtungAusen = ParseLocalDouble(txtAussendichtung.Text)
 
-        GPL.FalzLB = Val(txtProfLFalz.Text)               'white border(black) width
+        GPL.FalzLB = ParseLocalDouble(txtProfLFalz.Text)               'white border(black) width
         ' Both Falz heights reuse txtprofhoheC, the same text as LappenDicke, and both Falz widths
         ' come from txtProfLFalz. Val gives 0 for empty or non-numeric text.
-        GPL.FalzLH = Val(txtprofhoheC.Text)               'white border(black) height
-        GPL.FalzRB = Val(txtProfLFalz.Text)
-        GPL.FalzRH = Val(txtprofhoheC.Text)
+        GPL.FalzLH = ParseLocalDouble(txtprofhoheC.Text)               'white border(black) height
+        GPL.FalzRB = ParseLocalDouble(txtProfLFalz.Text)
+        GPL.FalzRH = ParseLocalDouble(txtprofhoheC.Text)
 
     End Sub
 

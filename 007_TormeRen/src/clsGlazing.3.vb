@@ -76,11 +76,11 @@ Partial Public Class clsGlazing
         If varx = True Then
             ' Variablenwerte einlesen
 
-            GL = Val(txtLinksA.Text)
+            GL = ParseLocalDouble(txtLinksA.Text)
             ' Val gives 0 for text that does not start with a number, which switches that margin
             ' off.
-            GR = Val(txtRechtsB.Text)
-            AB = Val(txtHöheC.Text)
+            GR = ParseLocalDouble(txtRechtsB.Text)
+            AB = ParseLocalDouble(txtHöheC.Text)
 
         End If
 

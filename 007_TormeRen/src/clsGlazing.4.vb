@@ -241,10 +241,10 @@ fehler:
 
             calcTotal()
             If a_bln_CALLfromE = False Then
-                txtGlasfalzleiste.Text = CDbl(GPL.GesamtProfilHoehe) - Val(txtprofhoheC.Text) - Val(txtAussendichtung.Text) - Val(txtTotal.Text) - Val(txtInnendichtung.Text)
+                txtGlasfalzleiste.Text = CDbl(GPL.GesamtProfilHoehe) - ParseLocalDouble(txtprofhoheC.Text) - ParseLocalDouble(txtAussendichtung.Text) - ParseLocalDouble(txtTotal.Text) - ParseLocalDouble(txtInnendichtung.Text)
             Else
                 If a_bln_CALLfromE = Calculate_F_BLN Then
-                    txtInnendichtung.Text = CDbl(GPL.GesamtProfilHoehe) - Val(txtprofhoheC.Text) - Val(txtAussendichtung.Text) - Val(txtTotal.Text) - Val(txtGlasfalzleiste.Text)
+                    txtInnendichtung.Text = CDbl(GPL.GesamtProfilHoehe) - ParseLocalDouble(txtprofhoheC.Text) - ParseLocalDouble(txtAussendichtung.Text) - ParseLocalDouble(txtTotal.Text) - ParseLocalDouble(txtGlasfalzleiste.Text)
                 End If
             End If
 
@@ -287,11 +287,11 @@ fehler:
         Else
             ' The defaults of 3 and 5 apply only when the field is empty, zero or non-numeric.
             ' Values the user typed are kept.
-            If Val(txtAussendichtung.Text) = 0 Then
+            If ParseLocalDouble(txtAussendichtung.Text) = 0 Then
                 txtAussendichtung.Text = "3"
             End If
 
-            If Val(txtInnendichtung.Text) = 0 Then
+            If ParseLocalDouble(txtInnendichtung.Text) = 0 Then
                 txtInnendichtung.Text = "5"
             End If
 
@@ -310,7 +310,7 @@ fehler:
                 If IIf(IsDBNull(RowLimParameters(0).Item("Param10")), 0, RowLimParameters(0).Item("Param10")) > 0 Then
                     txtprofhoheC.Text = RowLimParameters(0).Item("Param10")
                 Else
-                    If Val(txtprofhoheC.Text) = 0 Then
+                    If ParseLocalDouble(txtprofhoheC.Text) = 0 Then
                         txtprofhoheC.Text = "3"
                     End If
                 End If
@@ -321,7 +321,7 @@ fehler:
                     ' same way as after a user edit.
                     txtprofLinksA_Validated(Nothing, Nothing)
                 Else
-                    If Val(txtprofLinksA.Text) = 0 Then
+                    If ParseLocalDouble(txtprofLinksA.Text) = 0 Then
                         txtprofLinksA.Text = "14"
                         txtprofLinksA_Validated(Nothing, Nothing)
                     End If
@@ -337,10 +337,10 @@ fehler:
                     '- De totaalhoogte wordt naar de voorgerund geschreven, zodat in de tekening
                     '- beide maten weergegeven kunnen worden VB2003
 
-                    txtGlasfalzleiste.Text = CDbl(GPL.GesamtProfilHoehe) - Val(txtprofhoheC.Text) - Val(txtAussendichtung.Text) - Val(txtTotal.Text) - Val(txtInnendichtung.Text)
+                    txtGlasfalzleiste.Text = CDbl(GPL.GesamtProfilHoehe) - ParseLocalDouble(txtprofhoheC.Text) - ParseLocalDouble(txtAussendichtung.Text) - ParseLocalDouble(txtTotal.Text) - ParseLocalDouble(txtInnendichtung.Text)
 
                 Else
-                    txtGlasfalzleiste.Text = CDbl(GPL.GesamtProfilHoehe) - Val(txtprofhoheC.Text) - Val(txtAussendichtung.Text) - Val(txtTotal.Text) - Val(txtInnendichtung.Text)
+                    txtGlasfalzleiste.Text = CDbl(GPL.GesamtProfilHoehe) - ParseLocalDouble(txtprofhoheC.Text) - ParseLocalDouble(txtAussendichtung.Text) - ParseLocalDouble(txtTotal.Text) - ParseLocalDouble(txtInnendichtung.Text)
 
                 End If
 
@@ -348,7 +348,7 @@ fehler:
                     txtProfLFalz.Text = RowLimParameters(0).Item("Param18")
                     txtProfLFalz_Validated(Nothing, Nothing)
                 Else
-                    If Val(txtProfLFalz.Text) = 0 Then
+                    If ParseLocalDouble(txtProfLFalz.Text) = 0 Then
                         txtProfLFalz.Text = 20
                         txtProfLFalz_Validated(Nothing, Nothing)
                     End If
@@ -361,23 +361,23 @@ fehler:
                 '- bug OLD-VB-backwards and User enters same Profilname and knows Profilwidth
                 '  per occurence in Minimalprofile
 
-                If Val(txtProfLFalz.Text) = 0 Then
+                If ParseLocalDouble(txtProfLFalz.Text) = 0 Then
                     txtProfLFalz.Text = 20
                     txtProfLFalz_Validated(Nothing, Nothing)
                 End If
 
-                If Val(txtprofhoheC.Text) = 0 Then
+                If ParseLocalDouble(txtprofhoheC.Text) = 0 Then
                     txtprofhoheC.Text = "3"
                 End If
 
-                If Val(txtprofLinksA.Text) = 0 Then
+                If ParseLocalDouble(txtprofLinksA.Text) = 0 Then
                     txtprofLinksA.Text = "14"
                     txtprofLinksA_Validated(Nothing, Nothing)
                 End If
 
                 Call calcTotal()
                 TextBox3.Text = CDbl(GPL.GesamtProfilHoehe).ToString
-                txtGlasfalzleiste.Text = CDbl(GPL.GesamtProfilHoehe) - Val(txtprofhoheC.Text) - Val(txtAussendichtung.Text) - Val(txtTotal.Text) - Val(txtInnendichtung.Text)
+                txtGlasfalzleiste.Text = CDbl(GPL.GesamtProfilHoehe) - ParseLocalDouble(txtprofhoheC.Text) - ParseLocalDouble(txtAussendichtung.Text) - ParseLocalDouble(txtTotal.Text) - ParseLocalDouble(txtInnendichtung.Text)
             End If
 
             ' The right profile can only be picked after a left pick returned a profile.

@@ -138,23 +138,23 @@ Partial Public Class clsGlazing
         ProfilInsertPunkt1(0) = DefultPoint(0) - GPL.FalzLB
         ProfilInsertPunkt1(1) = DefultPoint(1) + GPL.GesamtProfilHoehe
         ProfilInsertPunkt1(2) = DefultPoint(2)
-        FalzGlasleiste = Val(txtGlasfalzleiste.Text)
+        FalzGlasleiste = ParseLocalDouble(txtGlasfalzleiste.Text)
         DBObCollect = DrawFalz(ProfilInsertPunkt1, FalzGlasleiste, DBObCollect)
         'FalzdichtungsEinsat
         ProfilInsertPunkt1(0) = DefultPoint(0) + FarzLengthX
         ProfilInsertPunkt1(1) = DefultPoint(1) + GPL.GesamtProfilHoehe
         ProfilInsertPunkt1(2) = DefultPoint(2)
         ' Both beads take their depth from txtGlasfalzleiste and their width from GPL.FalzLB.
-        FalzDichtung = Val(txtGlasfalzleiste.Text)
+        FalzDichtung = ParseLocalDouble(txtGlasfalzleiste.Text)
         DBObCollect = DrawFalz(ProfilInsertPunkt1, FalzDichtung, DBObCollect)
         'Top Einsatz
         PointF1(0) = DefultPoint(0)
         ' This line lies at the lower edge of the beads. A height of 30 with a bead of 20 puts it
         ' at Point1.y + 10.
-        PointF1(1) = DefultPoint(1) + (GPL.GesamtProfilHoehe - Val(txtGlasfalzleiste.Text))
+        PointF1(1) = DefultPoint(1) + (GPL.GesamtProfilHoehe - ParseLocalDouble(txtGlasfalzleiste.Text))
         PointF1(2) = DefultPoint(2)
         PointF2(0) = DefultPoint(0) + FarzLengthX
-        PointF2(1) = DefultPoint(1) + (GPL.GesamtProfilHoehe - Val(txtGlasfalzleiste.Text))
+        PointF2(1) = DefultPoint(1) + (GPL.GesamtProfilHoehe - ParseLocalDouble(txtGlasfalzleiste.Text))
         PointF2(2) = DefultPoint(2)
         PointF(0) = PointF1(0)
         PointF(1) = PointF1(1)

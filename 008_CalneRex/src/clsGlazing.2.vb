@@ -236,7 +236,7 @@ Partial Public Class clsGlazing
     Private Function calculateDepth() As Double
         If Not GPL Is Nothing Then
             Dim Total As Double
-            Total = CDbl(nmrAussen.Value + nmrLZR1.Value + nmrInnen1.Value + nmrLZR2.Value + nmrInnen2.Value) + Val(txtprofLinksA.Text) + Val(txtprofrechtsB.Text) + Val(txtprofhoheC.Text)
+            Total = CDbl(nmrAussen.Value + nmrLZR1.Value + nmrInnen1.Value + nmrLZR2.Value + nmrInnen2.Value) + ParseLocalDouble(txtprofLinksA.Text) + ParseLocalDouble(txtprofrechtsB.Text) + ParseLocalDouble(txtprofhoheC.Text)
             Try
                 Total = Math.Round(GPL.GesamtProfilHoehe - Total, 2)
             Catch ex As GrxCAD.Runtime.Exception
@@ -482,19 +482,19 @@ Partial Public Class clsGlazing
         GPL.LuftZwischenRaum2 = CDbl(nmrLZR1.Value)
         GPL.GlasDicke3 = CDbl(nmrAussen.Value)       'Glas Aussen
         ' Val yields 0 for empty or non-numeric text, so a blank field counts as zero thickness.
-        GPL.EinstandLinks = Val(txtprofLinksA.Text)
-        GPL.EinstandRechts = Val(txtprofrechtsB.Text)
-        GPL.LappenDicke = Val(txtprofhoheC.Text)
+        GPL.EinstandLinks = ParseLocalDouble(txtprofLinksA.Text)
+        GPL.EinstandRechts = ParseLocalDouble(txtprofrechtsB.Text)
+        GPL.LappenDicke = ParseLocalDouble(txtprofhoheC.Text)
 
-        GPL.DichtungInnen = Val(txtInnendichtung.Text)
-        GPL.DichtungAusen = Val(txtAussendichtung.Text)
+        GPL.DichtungInnen = ParseLocalDouble(txtInnendichtung.Text)
+        GPL.DichtungAusen = ParseLocalDouble(txtAussendichtung.Text)
 
         ' Left and right rebates always get the same width and height, and the height is the same
         ' value as LappenDicke.
-        GPL.FalzLB = Val(txtProfLFalz.Text)
-        GPL.FalzLH = Val(txtprofhoheC.Text)
-        GPL.FalzRB = Val(txtProfLFalz.Text)
-        GPL.FalzRH = Val(txtprofhoheC.Text)
+        GPL.FalzLB = ParseLocalDouble(txtProfLFalz.Text)
+        GPL.FalzLH = ParseLocalDouble(txtprofhoheC.Text)
+        GPL.FalzRB = ParseLocalDouble(txtProfLFalz.Text)
+        GPL.FalzRH = ParseLocalDouble(txtprofhoheC.Text)
     End Sub
 
     Private Sub btnPunkt_Click(ByVal sender As Object, ByVal e As EventArgs)

@@ -55,9 +55,9 @@ Partial Public Class clsGlazing
         Dim GR As Double = GL
 
         If Pp1 Is Nothing Or Pp2 Is Nothing Then
-            GL = Val(txtLinksA.Text)
-            GR = Val(txtRechtsB.Text)
-            AB = Val(txtHöheC.Text)
+            GL = ParseLocalDouble(txtLinksA.Text)
+            GR = ParseLocalDouble(txtRechtsB.Text)
+            AB = ParseLocalDouble(txtHöheC.Text)
         End If
 
         If GlDim = "" Then

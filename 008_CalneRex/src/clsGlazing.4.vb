@@ -268,13 +268,13 @@ fehler:
 
                 If Not a_bln_CALLfromE Then
 
-                    txtGlasfalzleiste.Text = GPL.GesamtProfilHoehe - Val(txtprofhoheC.Text) - Val(txtAussendichtung.Text) - Val(txtTotal.Text) - Val(txtInnendichtung.Text)
+                    txtGlasfalzleiste.Text = GPL.GesamtProfilHoehe - ParseLocalDouble(txtprofhoheC.Text) - ParseLocalDouble(txtAussendichtung.Text) - ParseLocalDouble(txtTotal.Text) - ParseLocalDouble(txtInnendichtung.Text)
 
                 Else
 
                     If a_bln_CALLfromE = True Then
 
-                        txtInnendichtung.Text = GPL.GesamtProfilHoehe - Val(txtprofhoheC.Text) - Val(txtAussendichtung.Text) - Val(txtTotal.Text) - Val(txtGlasfalzleiste.Text)
+                        txtInnendichtung.Text = GPL.GesamtProfilHoehe - ParseLocalDouble(txtprofhoheC.Text) - ParseLocalDouble(txtAussendichtung.Text) - ParseLocalDouble(txtTotal.Text) - ParseLocalDouble(txtGlasfalzleiste.Text)
 
                     End If
 
@@ -326,11 +326,11 @@ fehler:
         End If
 
         ' Defaults are only filled in where the field reads 0, so values the user typed are kept.
-        If Val(txtAussendichtung.Text) = 0 Then
+        If ParseLocalDouble(txtAussendichtung.Text) = 0 Then
             txtAussendichtung.Text = "3"
         End If
 
-        If Val(txtInnendichtung.Text) = 0 Then
+        If ParseLocalDouble(txtInnendichtung.Text) = 0 Then
             txtInnendichtung.Text = "5"
         End If
         LimdbSearchParameters(GPL.ProfilNummerLinks)
@@ -345,7 +345,7 @@ fehler:
                 txtprofhoheC.Text = RowLimParameters(0).Item("Param10")
 
             Else
-                If Val(txtprofhoheC.Text) = 0 Then
+                If ParseLocalDouble(txtprofhoheC.Text) = 0 Then
                     txtprofhoheC.Text = "3"
 
                 End If
@@ -356,7 +356,7 @@ fehler:
                 txtprofLinksA.Text = RowLimParameters(0).Item("Param20")
                 txtprofLinksA_Validated(Nothing, Nothing)
             Else
-                If Val(txtprofLinksA.Text) = 0 Then
+                If ParseLocalDouble(txtprofLinksA.Text) = 0 Then
                     txtprofLinksA.Text = "14"
                     txtprofLinksA_Validated(Nothing, Nothing)
                 End If
@@ -369,12 +369,12 @@ fehler:
                 calcTotal()
 
                 GPL.GesamtProfilHoehe = RowLimParameters(0).Item("Param5")
-                txtGlasfalzleiste.Text = GPL.GesamtProfilHoehe - Val(txtprofhoheC.Text) - Val(txtAussendichtung.Text) - Val(txtTotal.Text) - Val(txtInnendichtung.Text)
+                txtGlasfalzleiste.Text = GPL.GesamtProfilHoehe - ParseLocalDouble(txtprofhoheC.Text) - ParseLocalDouble(txtAussendichtung.Text) - ParseLocalDouble(txtTotal.Text) - ParseLocalDouble(txtInnendichtung.Text)
 
             Else
 
                 ' Without Param5, the bead uses the height that came from the pick.
-                txtGlasfalzleiste.Text = GPL.GesamtProfilHoehe - Val(txtprofhoheC.Text) - Val(txtAussendichtung.Text) - Val(txtTotal.Text) - Val(txtInnendichtung.Text)
+                txtGlasfalzleiste.Text = GPL.GesamtProfilHoehe - ParseLocalDouble(txtprofhoheC.Text) - ParseLocalDouble(txtAussendichtung.Text) - ParseLocalDouble(txtTotal.Text) - ParseLocalDouble(txtInnendichtung.Text)
 
             End If
 
@@ -385,7 +385,7 @@ fehler:
                 txtProfLFalz_Validated(Nothing, Nothing)
             Else
 
-                If Val(txtProfLFalz.Text) = 0 Then
+                If ParseLocalDouble(txtProfLFalz.Text) = 0 Then
                     txtProfLFalz.Text = 20
                     txtProfLFalz_Validated(Nothing, Nothing)
 
@@ -398,24 +398,24 @@ fehler:
 
         Else
 
-            If Val(txtProfLFalz.Text) = 0 Then
+            If ParseLocalDouble(txtProfLFalz.Text) = 0 Then
 
                 txtProfLFalz.Text = 20
                 txtProfLFalz_Validated(Nothing, Nothing)
             End If
 
-            If Val(txtprofhoheC.Text) = 0 Then
+            If ParseLocalDouble(txtprofhoheC.Text) = 0 Then
                 txtprofhoheC.Text = "3"
             End If
 
-            If Val(txtprofLinksA.Text) = 0 Then
+            If ParseLocalDouble(txtprofLinksA.Text) = 0 Then
                 txtprofLinksA.Text = "14"
                 txtprofLinksA_Validated(Nothing, Nothing)
             End If
 
             calcTotal()
             TextBox3.Text = GPL.GesamtProfilHoehe.ToString
-            txtGlasfalzleiste.Text = GPL.GesamtProfilHoehe - Val(txtprofhoheC.Text) - Val(txtAussendichtung.Text) - Val(txtTotal.Text) - Val(txtInnendichtung.Text)
+            txtGlasfalzleiste.Text = GPL.GesamtProfilHoehe - ParseLocalDouble(txtprofhoheC.Text) - ParseLocalDouble(txtAussendichtung.Text) - ParseLocalDouble(txtTotal.Text) - ParseLocalDouble(txtInnendichtung.Text)
 
         End If
 
