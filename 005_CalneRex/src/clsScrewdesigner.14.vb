@@ -58,7 +58,7 @@ Partial Public Class clsScrewdesigner
             ' The saved label is wrapped in * on both sides, so every catalog text that contains
             ' it matches. Quotes are doubled so the label cannot end the filter literal, and
             ' brackets and wildcards are put in brackets so they match as themselves.
-            searchText = "*" & Replace(System.Text.RegularExpressions.Regex.Replace(CStr(rows(0)("Text_Kopf")), "[\[\]*%]", "[$0]"), "'", "''") & "*"
+            searchText = "*" & LikeText(CStr(rows(0)("Text_Kopf"))) & "*"
             exText = "textl Like '" & searchText & "'"
             ' Only catalog rows marked aktiv are offered as materials.
             exText += " and aktiv=true"
@@ -118,7 +118,7 @@ Partial Public Class clsScrewdesigner
             ' shown even if the catalog no longer lists it.
             Material_S_o1.Text = rows(0)("Material_S_o1")
             Material_S_o1.Visible = True
-            Dim searchText As String = "*" & Replace(System.Text.RegularExpressions.Regex.Replace(CStr(rows(0)("Text_S_o1")), "[\[\]*%]", "[$0]"), "'", "''") & "*"
+            Dim searchText As String = "*" & LikeText(CStr(rows(0)("Text_S_o1"))) & "*"
             exText = "TextL Like '" & searchText & "'"
             exText += " and aktiv=true"
             hiraRows = CurrentDB.Tables("Hira").Select(exText)
@@ -161,7 +161,7 @@ Partial Public Class clsScrewdesigner
             Text_S_o2.Visible = True
             Material_S_o2.Text = rows(0)("Material_S_o2")
             Material_S_o2.Visible = True
-            Dim searchText As String = "*" & Replace(System.Text.RegularExpressions.Regex.Replace(CStr(rows(0)("Text_S_o2")), "[\[\]*%]", "[$0]"), "'", "''") & "*"
+            Dim searchText As String = "*" & LikeText(CStr(rows(0)("Text_S_o2"))) & "*"
             exText = "TextL Like '" & searchText & "'"
             exText += " and aktiv=true"
             hiraRows = CurrentDB.Tables("Hira").Select(exText)
@@ -201,7 +201,7 @@ Partial Public Class clsScrewdesigner
             Text_S_u1.Visible = True
             Material_S_u1.Text = rows(0)("Material_S_u1")
             Material_S_u1.Visible = True
-            Dim searchText As String = "*" & Replace(System.Text.RegularExpressions.Regex.Replace(CStr(rows(0)("Text_S_u1")), "[\[\]*%]", "[$0]"), "'", "''") & "*"
+            Dim searchText As String = "*" & LikeText(CStr(rows(0)("Text_S_u1"))) & "*"
             exText = "TextL Like '" & searchText & "'"
             exText += " and aktiv=true"
             hiraRows = CurrentDB.Tables("Hira").Select(exText)
@@ -241,7 +241,7 @@ Partial Public Class clsScrewdesigner
             Text_S_u2.Visible = True
             Material_S_u2.Text = rows(0)("Material_S_u2")
             Material_S_u2.Visible = True
-            Dim searchText As String = "*" & Replace(System.Text.RegularExpressions.Regex.Replace(CStr(rows(0)("Text_S_u2")), "[\[\]*%]", "[$0]"), "'", "''") & "*"
+            Dim searchText As String = "*" & LikeText(CStr(rows(0)("Text_S_u2"))) & "*"
             exText = "TextL Like '" & searchText & "'"
             exText += " and aktiv=true"
             hiraRows = CurrentDB.Tables("Hira").Select(exText)
@@ -282,7 +282,7 @@ Partial Public Class clsScrewdesigner
             Text_M_1.Visible = True
             Material_M_1.Text = rows(0)("Material_M_1")
             Material_M_1.Visible = True
-            Dim searchText As String = "*" & Replace(System.Text.RegularExpressions.Regex.Replace(CStr(rows(0)("Text_M_1")), "[\[\]*%]", "[$0]"), "'", "''") & "*"
+            Dim searchText As String = "*" & LikeText(CStr(rows(0)("Text_M_1"))) & "*"
             exText = "TextL Like '" & searchText & "'"
             exText += " and aktiv=true"
             hiraRows = CurrentDB.Tables("Hira").Select(exText)
@@ -327,7 +327,7 @@ Partial Public Class clsScrewdesigner
             Text_M_2.Visible = True
             Material_M_2.Text = rows(0)("Material_M_2")
             Material_M_2.Visible = True
-            Dim searchText As String = "*" & Replace(System.Text.RegularExpressions.Regex.Replace(CStr(rows(0)("Text_M_2")), "[\[\]*%]", "[$0]"), "'", "''") & "*"
+            Dim searchText As String = "*" & LikeText(CStr(rows(0)("Text_M_2"))) & "*"
             exText = "TextL Like '" & searchText & "'"
             exText += " and aktiv=true"
             hiraRows = CurrentDB.Tables("Hira").Select(exText)

@@ -166,7 +166,7 @@ Partial Public Class clsScrewdesigner
             ' Single quotes are doubled so the name stays inside the string literal of the
             ' DataTable.Select filter, and brackets, * and % are bracketed so they match as
             ' themselves. The stars match the name anywhere in textl.
-            w1 = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(attr(XNBEZ).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
+            w1 = "*" & LikeText(attr(XNBEZ).TextString) & "*"
             w2 = "textl Like '" & w1 & "'"
 
             w2 = w2 & " and aktiv=true"
@@ -218,7 +218,7 @@ Partial Public Class clsScrewdesigner
             AllLoaded2 = True
             Scheibe1Block = SB1block(1)
 
-            w1 = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(attr(XNBEZ).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
+            w1 = "*" & LikeText(attr(XNBEZ).TextString) & "*"
             w2 = "textl Like '" & w1 & "'"
 
             w2 = w2 & " and aktiv=true"
@@ -274,7 +274,7 @@ Partial Public Class clsScrewdesigner
             AllLoaded2 = True
             Scheibe2Block = SB1block(2)
 
-            w1 = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(attr(XNBEZ).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
+            w1 = "*" & LikeText(attr(XNBEZ).TextString) & "*"
             w2 = "textl Like '" & w1 & "'"
 
             w2 = w2 & " and aktiv=true"
@@ -329,7 +329,7 @@ Partial Public Class clsScrewdesigner
             AllLoaded2 = True
             Scheibe3Block = SB1block(3)
 
-            w1 = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(attr(XNBEZ).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
+            w1 = "*" & LikeText(attr(XNBEZ).TextString) & "*"
             w2 = " textl Like '" & w1 & "'"
 
             w2 = w2 & " and aktiv=true"
@@ -384,7 +384,7 @@ Partial Public Class clsScrewdesigner
             AllLoaded2 = True
             Scheibe4Block = SB1block(4)
 
-            w1 = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(attr(XNBEZ).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
+            w1 = "*" & LikeText(attr(XNBEZ).TextString) & "*"
             w2 = " textl Like '" & w1 & "'"
 
             w2 = w2 & " and aktiv=true"
@@ -438,7 +438,7 @@ Partial Public Class clsScrewdesigner
             AllLoaded2 = True
             Mutter1Block = SB1block(5)
 
-            w1 = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(attr(XNBEZ).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
+            w1 = "*" & LikeText(attr(XNBEZ).TextString) & "*"
             w2 = " textl Like '" & w1 & "'"
 
             w2 = w2 & " and aktiv=true"
@@ -490,7 +490,7 @@ Partial Public Class clsScrewdesigner
             AllLoaded2 = True
             Mutter2Block = SB1block(6)
 
-            w1 = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(attr(XNBEZ).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
+            w1 = "*" & LikeText(attr(XNBEZ).TextString) & "*"
             w2 = " textl Like '" & w1 & "'"
 
             w2 = w2 & " and aktiv=true"
@@ -775,5 +775,20 @@ ZA:
         If SSet IsNot Nothing Then SSet.Highlight(False)
 
     End Sub
+
+    Private Shared Function LikeText(ByVal s As String) As String
+        Dim sb As New System.Text.StringBuilder()
+        For Each c As Char In s
+            Select Case c
+                Case "["c, "]"c, "*"c, "%"c
+                    sb.Append("[").Append(c).Append("]")
+                Case "'"c
+                    sb.Append("''")
+                Case Else
+                    sb.Append(c)
+            End Select
+        Next
+        Return sb.ToString()
+    End Function
 
 End Class

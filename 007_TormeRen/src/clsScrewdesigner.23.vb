@@ -131,7 +131,7 @@ Such:
             ' Doubling single quotes keeps an apostrophe in the text from closing the filter
             ' literal, and brackets, * and % are bracketed so they match as themselves. The "*"
             ' wildcards turn the filter into a contains match.
-            MateriaLst = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(Attr(8).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
+            MateriaLst = "*" & LikeText(Attr(8).TextString) & "*"
             SQL = "textl Like '" & MateriaLst & "'"
             SQL = SQL & " and aktiv=true"
             MatArr = CurrentDB.Tables("Hira").Select(SQL)
@@ -192,7 +192,7 @@ Such:
             Dim Dim3 As Integer
             Dim positionx As Int16
             Dim Laenge As Object
-            MateriaLst = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(Attr(8).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
+            MateriaLst = "*" & LikeText(Attr(8).TextString) & "*"
             SQL = "textl Like '" & MateriaLst & "'"
             SQL = SQL & " and aktiv=true"
             MatArr = CurrentDB.Tables("Hira").Select(SQL)
@@ -251,7 +251,7 @@ Such:
             Dim MatArr() As System.Data.DataRow
             Dim MateriaLst As Object
             Dim Materiall As Object
-            MateriaLst = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(Attr(8).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
+            MateriaLst = "*" & LikeText(Attr(8).TextString) & "*"
             SQL = "textl Like '" & MateriaLst & "'"
             SQL = SQL & " and aktiv=true"
             MatArr = CurrentDB.Tables("Hira").Select(SQL)
@@ -311,7 +311,7 @@ Such:
             Dim MatArr() As System.Data.DataRow
             Dim MateriaLst As Object
             Dim Materiall As Object
-            MateriaLst = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(Attr(8).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
+            MateriaLst = "*" & LikeText(Attr(8).TextString) & "*"
             SQL = " textl Like '" & MateriaLst & "'"
             SQL = SQL & " and aktiv=true"
             MatArr = CurrentDB.Tables("Hira").Select(SQL)
@@ -369,7 +369,7 @@ Such:
             Dim MatArr() As System.Data.DataRow
             Dim MateriaLst As Object
             Dim Materiall As Object
-            MateriaLst = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(Attr(8).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
+            MateriaLst = "*" & LikeText(Attr(8).TextString) & "*"
             SQL = " textl Like '" & MateriaLst & "'"
             SQL = SQL & " and aktiv=true"
             MatArr = CurrentDB.Tables("Hira").Select(SQL)
@@ -427,7 +427,7 @@ Such:
             Dim MatArr() As System.Data.DataRow
             Dim MateriaLst As Object
             Dim Materiall As Object
-            MateriaLst = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(Attr(8).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
+            MateriaLst = "*" & LikeText(Attr(8).TextString) & "*"
             SQL = " textl Like '" & MateriaLst & "'"
             SQL = SQL & " and aktiv=true"
             MatArr = CurrentDB.Tables("Hira").Select(SQL)
@@ -488,7 +488,7 @@ Such:
             Dim Laenge As Object
             Dim MateriaLst As Object
             Dim Materiall As Object
-            MateriaLst = "*" & System.Text.RegularExpressions.Regex.Replace(Replace(Attr(8).TextString, "'", "''"), "[\[\]*%]", "[$0]") & "*"
+            MateriaLst = "*" & LikeText(Attr(8).TextString) & "*"
             SQL = " textl Like '" & MateriaLst & "'"
             SQL = SQL & " and aktiv=true"
             MatArr = CurrentDB.Tables("Hira").Select(SQL)
@@ -732,5 +732,20 @@ L0:
 ' not turned off here.
 Sonst:
     End Sub
+
+    Private Shared Function LikeText(ByVal s As String) As String
+        Dim sb As New System.Text.StringBuilder()
+        For Each c As Char In s
+            Select Case c
+                Case "["c, "]"c, "*"c, "%"c
+                    sb.Append("[").Append(c).Append("]")
+                Case "'"c
+                    sb.Append("''")
+                Case Else
+                    sb.Append(c)
+            End Select
+        Next
+        Return sb.ToString()
+    End Function
 
 End Class
