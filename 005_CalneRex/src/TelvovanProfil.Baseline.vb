@@ -30,8 +30,8 @@ Partial Module TelvovanProfil
         Common.AcDoc.SendCommand(Chr(27))
         Common.AcDoc.SendCommand(Chr(27))
 
-        Common.AcDoc.SendCommand("_-Insert " & BlkName & vbCr & CStr(Replace(P1(0).ToString(), ",", ".")) & "," & _
-                          CStr(Replace(P1(1).ToString(), ",", ".")) & "," & CStr(Replace(P1(2).ToString(), ",", ".")) & _
+        Common.AcDoc.SendCommand("_-Insert " & BlkName & vbCr & Replace(P1(0).ToString(), ",", ".") & "," & _
+                          Replace(P1(1).ToString(), ",", ".") & "," & Replace(P1(2).ToString(), ",", ".") & _
                           vbCr & Scl & vbCr & Ys & vbCr & An & " ")
         Common.AcDoc.SetVariable("ATTREQ", 1)
         Common.AcDoc.Regen(ZWCAD.ZcRegenType.zcActiveViewport)

@@ -127,7 +127,7 @@ Partial Public Class clsObjectExplorer
             SSet.Select(ZWCAD.ZcSelect.zcSelectionSetAll, , , lGroupCodes, lFilterValues)
             If SSet.Count > 0 Then 'nichts selektiert --> Abbruch
                 For j = 0 To SSet.Count - 1
-                    Dim xEnt As ZWCAD.ZcadEntity = CType(SSet(j), ZWCAD.ZcadEntity)
+                    Dim xEnt As ZWCAD.ZcadEntity = SSet(j)
                     Dim sEntHandle As String = xEnt.Handle
                     EntString = EntString & sEntHandle & ";"
                 Next
@@ -211,7 +211,7 @@ Partial Public Class clsObjectExplorer
             If SSet.Count > 0 Then 'nichts selektiert --> Abbruch
 
                 For i = 0 To SSet.Count - 1
-                    Dim xName As String = CStr(CType(SSet(i), ZWCAD.ZcadBlockReference).Name)
+                    Dim xName As String = CType(SSet(i), ZWCAD.ZcadBlockReference).Name
                     ' Block names are compared without regard to case.
                     If xName.ToLower = BlkName.ToLower Then
                         Dim sNr As String = SSet(i).Handle.ToString

@@ -151,10 +151,10 @@ Partial Public Class clsProfileDesigner
                             _deg2BmpC.GetDrawingPreview(, arr)
                             Debug.Print("ImgB" & lngCounter.ToString & " " & Format(Now, "mm:ss:fff"))
                             bmpPreview = _deg2BmpC.GetPicture
-                            drawingPreviewImage = CType(bmpPreview, Image)
+                            drawingPreviewImage = bmpPreview
                             newBitmap = New Bitmap(34, 34)
                             Debug.Print("ImgC" & lngCounter.ToString & " " & Format(Now, "mm:ss:fff"))
-                            drawingImage = CType(drawingPreviewImage, Image)
+                            drawingImage = drawingPreviewImage
                             g = Graphics.FromImage(newBitmap)
                             Try
                                 Debug.Print("ImgD" & lngCounter.ToString & " " & Format(Now, "mm:ss:fff"))

@@ -285,7 +285,7 @@ Partial Public Class clsProfileDesigner
                 ' Top-level node tags hold the CategoryIDF value. Each node is collapsed before
                 ' the check, and the loop stops once a drawing is found.
                 If TreeViewProfile.Nodes(i).Tag = dtr_DWGBMPData(0)("CategoryIDF") Then
-                    SelectSubCategory(CLng(dtr_DWGBMPData(0)("CategoryIDF")), CType(TreeViewProfile.Nodes(i), TreeNode), lng_SubCategoryID)
+                    SelectSubCategory(CLng(dtr_DWGBMPData(0)("CategoryIDF")), TreeViewProfile.Nodes(i), lng_SubCategoryID)
                 End If
             Next
         End If
