@@ -230,8 +230,7 @@ Partial Module TelvovanProfil
                 Else
                     ' Open polylines get no prompt: the side point is 200 units left of the first
                     ' segment's midpoint.
-                    Dim OffsetPt As Object = GetOPoint(SEnbl, 1, 200)
-                    RetP(1) = OffsetPt
+                    RetP(1) = GetOPoint(SEnbl, 1, 200)
                 End If
 
                 Debug.Print("End_Baseline: " & Now.ToString)
@@ -257,7 +256,6 @@ Partial Module TelvovanProfil
 
         Dim Des As Double
         Dim Pty(), Ptx() As Double
-        Dim Pti As Object
         Dim PtAppo() As Double
 
         PtAppo = Nam.Coordinates
@@ -281,9 +279,7 @@ Partial Module TelvovanProfil
             Des = DistanceBtween2Points(Ptx, Pty)
         End If
 
-        Pti = CalculatePoint(Ptx, Pty, Des, Dist2)
-
-        Return Pti
+        Return CalculatePoint(Ptx, Pty, Des, Dist2)
 
     End Function
 
