@@ -315,7 +315,7 @@ Partial Module MbaProfil
 
             ' THICK is stored in hundredths, so "150" gives 1.5 drawing units. An empty or
             ' non-numeric attribute throws here and ends in the message box.
-            Dim marco As Double = Convert.ToDouble(BeltThick) / 100
+            Dim sheetThick As Double = Convert.ToDouble(BeltThick) / 100
             'imposto le coordinate di Start e End della linea e l'extrusion
             Dim dP() As Double = MbaSheet.Coordinates
 
@@ -335,7 +335,7 @@ Partial Module MbaProfil
             ' The normal is the first segment's direction plus 90°. For a first segment along +X
             ' with a thickness of 1.5, Pt3ex = (x0, y0 + 1.5).
             Dim norm_x As Double = AngleDimTemplate + (Math.PI / 2)
-            Dim Pt3ex() As Double = AcDoc.Utility.PolarPoint(ptst, norm_x, marco)
+            Dim Pt3ex() As Double = AcDoc.Utility.PolarPoint(ptst, norm_x, sheetThick)
             Dim pvi() As Double = pDefine.coordinates
 
             Dim eadist As Double = DistanceBtween2Points(Pt3ex, pvi)
@@ -346,22 +346,22 @@ Partial Module MbaProfil
             ' else flips it to the right side, and addinverso = "1" records the flip in the cut
             ' string.
             If eadist > 0.001 Then
-                marco *= -1
+                sheetThick *= -1
                 addinverso = "1"
             End If
 
             'calcolo la mezzeria
-            offset_ext = TelvovanProfil.Offset(MbaSheet, marco, Nothing)
+            offset_ext = TelvovanProfil.Offset(MbaSheet, sheetThick, Nothing)
             ' Half the thickness, keeping its sign, so the mid-line lies on the same side as
             ' offset_ext.
-            Dim meztick As Double = marco / 2
+            Dim meztick As Double = sheetThick / 2
             offset_int = TelvovanProfil.Offset(MbaSheet, meztick, Nothing)
 
             Dim r_fill As Double = Convert.ToDouble(BeltRad) / 100
             ' This is the fillet radius for the mid-line: the inner radius plus half the
             ' thickness. RAD "200" and THICK "150" give 2.0 + 0.75 = 2.75.
-            Dim r_outfill As Double = r_fill + Math.Abs(marco / 2)
-            Dim r_outfillBis As Double = r_fill + Math.Abs(marco)
+            Dim r_outfill As Double = r_fill + Math.Abs(sheetThick / 2)
+            Dim r_outfillBis As Double = r_fill + Math.Abs(sheetThick)
 
             Dim strCommand3 As String = ""
             Dim offAss As ZWCAD.ZcadLWPolyline = Nothing
@@ -417,17 +417,17 @@ Partial Module MbaProfil
                     Try
                         If selectionSet.Item(i).ObjectName = "AcDbPolyline" Or selectionSet.Item(i).ObjectName = "AcDbLightWeightPolyline" Then
 
-                            Dim strXobj As Object = selectionSet.Item(i)
+                            Dim polyObj As Object = selectionSet.Item(i)
 
-                            strXobj.GetXdata("", regAppName2, xdataList2)
+                            polyObj.GetXdata("", regAppName2, xdataList2)
 
                             If Not (xdataList2 Is Nothing) Then
                                 'Select offset object added by sheet.
                                 If xdataList2(1) = XDataname2 Then
-                                    Dim dPfillCL() As Double = strXobj.Coordinates
+                                    Dim dPfillCL() As Double = polyObj.Coordinates
 
                                     If dPfillCL.Length > indSel Then
-                                        offAss = strXobj
+                                        offAss = polyObj
                                         Exit For
                                     End If
 
@@ -555,18 +555,18 @@ Partial Module MbaProfil
             ioffs2 = 1
             ' The side indices swap when the thickness was flipped to the right, so each call
             ' keeps matching the face it is given.
-            If marco < 0 Then
+            If sheetThick < 0 Then
                 ioffs1 = 1
                 ioffs2 = 0
             End If
 
-            Dim marcoAbs As Double = Math.Abs(marco)
-            Dim nm_off1() As Double = Ltdef_Ble(pssection, pssection(1), ioffs1, pvi, r_fill, marcoAbs)
-            Dim imb1() As Integer = TelvovanHideBl(pssection, pssection, pext, marcoAbs)
+            Dim sheetThickAbs As Double = Math.Abs(sheetThick)
+            Dim nm_off1() As Double = Ltdef_Ble(pssection, pssection(1), ioffs1, pvi, r_fill, sheetThickAbs)
+            Dim imb1() As Integer = TelvovanHideBl(pssection, pssection, pext, sheetThickAbs)
 
-            Dim nm_off2() As Double = Ltdef_Ble(pext, pssection(1), ioffs2, pvi, r_fill, marcoAbs)
+            Dim nm_off2() As Double = Ltdef_Ble(pext, pssection(1), ioffs2, pvi, r_fill, sheetThickAbs)
 
-            Dim imb2() As Integer = TelvovanHideBl(pext, pssection, pext, marcoAbs)
+            Dim imb2() As Integer = TelvovanHideBl(pext, pssection, pext, sheetThickAbs)
 
             For i = 0 To nm_off1.Length - 1
                 nm_off1(i) *= -1

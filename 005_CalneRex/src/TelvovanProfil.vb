@@ -80,7 +80,7 @@ Partial Module TelvovanProfil
             Dim Distx As Double = 0.0
             Dim Atts As Object
             Dim Value As Double
-            Dim Flaeche As Double
+            Dim Breite As Double
             Dim i As Integer
             Dim PP() As Double
             Dim p2() As Double
@@ -90,7 +90,7 @@ Partial Module TelvovanProfil
 
             Dim BE1 As String
             Dim blay As Boolean
-            Dim Admin2 As ZWCAD.ZcadLayer
+            Dim acEdgeLayer As ZWCAD.ZcadLayer
             Dim coll As ArrayList
             Dim ent1 As ZWCAD.ZcadEntity
             Dim ent2 As ZWCAD.ZcadLWPolyline
@@ -155,13 +155,13 @@ Partial Module TelvovanProfil
 
             blay = CheckLayer(LayEdge, AcDoc, False)
             If blay = True Then
-                Admin2 = AcDoc.Layers.Item(LayEdge)
-                Admin2.LayerOn = True
+                acEdgeLayer = AcDoc.Layers.Item(LayEdge)
+                acEdgeLayer.LayerOn = True
             Else
                 With AcDoc.Layers
-                    Admin2 = .Add(LayEdge)
+                    acEdgeLayer = .Add(LayEdge)
 
-                    Admin2.Plottable = True
+                    acEdgeLayer.Plottable = True
 
                 End With
             End If
@@ -225,11 +225,11 @@ Partial Module TelvovanProfil
             p2(0) = px1 + Value
             p2(1) = py2
 
-            Flaeche = px2 - px1
+            Breite = px2 - px1
             ReDim PP(2)
             ' PP is the centre of the bounding box. The point added there is grouped with the
             ' parts.
-            PP(0) = (Flaeche / 2) + px1
+            PP(0) = (Breite / 2) + px1
             PP(1) = ((py2 - py1) / 2) + py1
             PP(2) = 0.0
 

@@ -154,10 +154,10 @@ Partial Public Class clsProfileDesigner
 
                             bm.MakeTransparent(Drawing.Color.White)
                             Dim Handle1 As System.IntPtr = bm.GetHicon
-                            Dim sss As New Cursor(Handle1)
-                            Me.Cursor = sss
+                            Dim dragCursor As New Cursor(Handle1)
+                            Me.Cursor = dragCursor
                             If Not m_DragCursor Is Nothing Then m_DragCursor.Dispose()
-                            m_DragCursor = sss
+                            m_DragCursor = dragCursor
                             grap.Dispose()
                             bm.Dispose()
                         Else
