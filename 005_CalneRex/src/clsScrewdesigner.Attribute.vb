@@ -1,9 +1,10 @@
 Partial Public Class clsScrewdesigner
     Inherits System.Windows.Forms.UserControl
 
-    ' Written from the callers: the drawing routines (clsScrewdesigner.17/.20-.25, _Zuweisen) call
-    ' Attribute_Zuweisen(Scdef, block definition), .18/.25 Attribute_Zuweisen_Sh(SHdef, ...) and
-    ' .19 Attribute_Zuweisen_Sm(NTdef, ...) on the block definition before its reference is
+    ' Written from the callers: the drawing routines (clsScrewdesigner.Metrisch, .Blechschraub*,
+    ' .Senkmetrisch, .Bohr*, _Zuweisen) call Attribute_Zuweisen(Scdef, block definition),
+    ' .Scheibe/.ScheibeHV Attribute_Zuweisen_Sh(SHdef, ...) and
+    ' .MutterZeich Attribute_Zuweisen_Sm(NTdef, ...) on the block definition before its reference is
     ' inserted, so every reference gets the part's data as attributes. SCEdit
     ' (clsScrewdesigner_Event) reads them back: the tag "Nr" gives the part's slot (0 screw, 1-4
     ' washers, 5-6 nuts; it is position 9, which Scheibe and Mutter_zeich rewrite when they insert a
