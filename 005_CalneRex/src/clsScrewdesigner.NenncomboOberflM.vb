@@ -8,8 +8,8 @@ Partial Public Class clsScrewdesigner
         ' The first fill runs with Hiralevel 1 and the Dr left from before. The second runs
         ' with Hiralevel 2 after Dr holds the active hira rows.
         ListViewFill()
-        Const dummy = "aktiv = true"
-        Dr = CurrentDB.Tables("hira").Select(dummy)
+        Const AktivFilter = "aktiv = true"
+        Dr = CurrentDB.Tables("hira").Select(AktivFilter)
         Hiralevel = Hiralevel + 1
         ListViewFill()
 
@@ -28,11 +28,11 @@ L0:
         On Error GoTo L0
         nenncombo_M_1.BackColor = System.Drawing.ColorTranslator.FromOle(Weiss) ' Set to window background
         tb = tab_M1.Text
-        Const dummy = "[#003#48] like '"
+        Const NennFilter = "[#003#48] like '"
         ' Only the first matching row is used. With no match, TempDr(0) raises an error and
         ' the sub jumps to L0 without a message, leaving the length, TestN and the enabling
         ' below undone.
-        TempDr = CurrentDB.Tables.Item(tb).Select(dummy & nenncombo_M_1.Text & "'")
+        TempDr = CurrentDB.Tables.Item(tb).Select(NennFilter & nenncombo_M_1.Text & "'")
         ' Tables with a #015#48 column show that value; other tables fall back to #041#48.
         If TempDr(0).Table.Columns.Contains("#015#48") Then
             D5.Text = TempDr(0)("#015#48")
@@ -70,8 +70,8 @@ L0:
         On Error GoTo L0
         nenncombo_M_2.BackColor = System.Drawing.ColorTranslator.FromOle(Weiss) ' Set to window background
         tb = tab_M2.Text
-        Const dummy = "[#003#48] like '"
-        TempDr = CurrentDB.Tables.Item(tb).Select(dummy & nenncombo_M_2.Text & "'")     'Suchstring  "[#003#48] like 'M 4'"'
+        Const NennFilter = "[#003#48] like '"
+        TempDr = CurrentDB.Tables.Item(tb).Select(NennFilter & nenncombo_M_2.Text & "'")     'Suchstring  "[#003#48] like 'M 4'"'
         If TempDr(0).Table.Columns.Contains("#015#48") Then
             D6.Text = TempDr(0)("#015#48")
         Else

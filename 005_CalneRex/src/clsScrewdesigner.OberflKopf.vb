@@ -14,7 +14,7 @@ Partial Public Class clsScrewdesigner
 'oberfl.Text oberflkopfN
 
         Dim Material As Object
-        Dim stuff As String = ""
+        Dim TeilText As String = ""
         Dim Strung
         Dim Strung2 As String
 
@@ -118,7 +118,7 @@ Partial Public Class clsScrewdesigner
                         Material = Material & ", " & oberflkopf.Text
                     End If
 
-                    stuff = Text_Kopf.Text
+                    TeilText = Text_Kopf.Text
 
                 Case "m1"
 
@@ -142,7 +142,7 @@ Partial Public Class clsScrewdesigner
                         Material = Material & ", " & oberfl_M_1.Text
                     End If
 
-                    stuff = Text_M_1.Text
+                    TeilText = Text_M_1.Text
 
 
                 Case "m2"
@@ -167,7 +167,7 @@ Partial Public Class clsScrewdesigner
                         Material = Material & ", " & oberfl_M_2.Text
                     End If
 
-                    stuff = Text_M_2.Text
+                    TeilText = Text_M_2.Text
 
                 Case "o1"
 
@@ -191,7 +191,7 @@ Partial Public Class clsScrewdesigner
                         Material = Material & ", " & oberfl_S_o1.Text
                     End If
 
-                    stuff = Text_S_o1.Text
+                    TeilText = Text_S_o1.Text
 
                 Case "o2"
 
@@ -215,7 +215,7 @@ Partial Public Class clsScrewdesigner
                         Material = Material & ", " & oberfl_S_o2.Text
                     End If
 
-                    stuff = Text_S_o2.Text
+                    TeilText = Text_S_o2.Text
 
                 Case "u1"
 
@@ -239,7 +239,7 @@ Partial Public Class clsScrewdesigner
                         Material = Material & ", " & oberfl_S_u1.Text
                     End If
 
-                    stuff = Text_S_u1.Text
+                    TeilText = Text_S_u1.Text
 
                 Case "u2"
 
@@ -263,14 +263,14 @@ Partial Public Class clsScrewdesigner
                         Material = Material & ", " & oberfl_S_u2.Text
                     End If
 
-                    stuff = Text_S_u2.Text
+                    TeilText = Text_S_u2.Text
             End Select
 
 
             ' Builds a Like pattern for rows whose textl ends in "<part text>, <material>".
             ' Example: part text "Sechskantmutter" and material "8.8, verzinkt" give
             ' "*Sechskantmutter, 8.8, verzinkt".
-            Strung2 = "*" & stuff & ", " & Material
+            Strung2 = "*" & TeilText & ", " & Material
             Strung = "textl Like '" & Strung2 & "' and aktiv=true"
 
             Dr = CurrentDB.Tables("hira").Select(Strung)

@@ -22,7 +22,7 @@ Partial Public Class clsScrewdesigner
         Dim hiraRows() As DataRow
         Dim exText As String = ""
         Dim materialList As String = ""
-        Dim dummy As String = ""
+        Dim material As String = ""
         Dim w(6) As ZWCAD.ZcadBlockReference
         Dr = Nothing
         ' AllLoaded becomes True only at the end of a complete run. Every early exit and every
@@ -66,10 +66,10 @@ Partial Public Class clsScrewdesigner
             If hiraRows.Count > 0 Then
                 'Suchschleife der gefundenen Zeilen 
                 For i As Integer = 0 To hiraRows.Count - 1
-                    dummy = hiraRows(i)("TextL")
+                    material = hiraRows(i)("TextL")
                     'Suche nach den Datentrennzeichen ","
-                    d = InStr(1, dummy, ",")
-                    e = InStr(d + 1, dummy, ",")
+                    d = InStr(1, material, ",")
+                    e = InStr(d + 1, material, ",")
                     If e > 0 Then
                         l = Math.Max(e - d - 2, 0)
                     Else
@@ -77,17 +77,17 @@ Partial Public Class clsScrewdesigner
                         ' separator are taken.
                         l = 10
                     End If
-                    dummy = Mid(dummy, d + 2, l)
+                    material = Mid(material, d + 2, l)
                     'test ob Zahlen 1. Zeichen ist (4.6, 5.6, 8.8...)
-                    If Val(dummy) > 0 Then dummy = "Stahl " + dummy
+                    If Val(material) > 0 Then material = "Stahl " + material
                     ' A duplicate is found by searching the joined text of all earlier values,
                     ' each enclosed in separators, so only a whole earlier value matches.
-                    If InStr(1, materialList, vbNullChar & dummy & vbNullChar) < 1 Then
-                        MaterialKopf.Items.Add(dummy)
+                    If InStr(1, materialList, vbNullChar & material & vbNullChar) < 1 Then
+                        MaterialKopf.Items.Add(material)
                     End If
                     ' The value is appended even when it was skipped. This does not change the
                     ' result, because only containment is tested.
-                    materialList += vbNullChar & dummy & vbNullChar
+                    materialList += vbNullChar & material & vbNullChar
                 Next
             Else
                 ' If no active catalog entry matches, the method leaves here without a message.
@@ -124,9 +124,9 @@ Partial Public Class clsScrewdesigner
             hiraRows = CurrentDB.Tables("Hira").Select(exText)
             If hiraRows.Count > 0 Then
                 For i As Integer = 0 To hiraRows.Count - 1
-                    dummy = hiraRows(i)("TextL")
-                    d = InStr(1, dummy, ",")
-                    e = InStr(d + 1, dummy, ",")
+                    material = hiraRows(i)("TextL")
+                    d = InStr(1, material, ",")
+                    e = InStr(d + 1, material, ",")
                     If e > 0 Then
                         l = Math.Max(e - d - 2, 0)
                     Else
@@ -134,11 +134,11 @@ Partial Public Class clsScrewdesigner
                     End If
                     ' The washer sections do not add the "Stahl " prefix, so a numeric grade is
                     ' listed as it stands.
-                    dummy = Mid(dummy, d + 2, l)
-                    If InStr(1, materialList, vbNullChar & dummy & vbNullChar) < 1 Then
-                        Material_S_o1.Items.Add(dummy)
+                    material = Mid(material, d + 2, l)
+                    If InStr(1, materialList, vbNullChar & material & vbNullChar) < 1 Then
+                        Material_S_o1.Items.Add(material)
                     End If
-                    materialList += vbNullChar & dummy & vbNullChar
+                    materialList += vbNullChar & material & vbNullChar
                 Next
             Else
                 Exit Sub
@@ -167,19 +167,19 @@ Partial Public Class clsScrewdesigner
             hiraRows = CurrentDB.Tables("Hira").Select(exText)
             If hiraRows.Count > 0 Then
                 For i As Integer = 0 To hiraRows.Count - 1
-                    dummy = hiraRows(i)("TextL")
-                    d = InStr(1, dummy, ",")
-                    e = InStr(d + 1, dummy, ",")
+                    material = hiraRows(i)("TextL")
+                    d = InStr(1, material, ",")
+                    e = InStr(d + 1, material, ",")
                     If e > 0 Then
                         l = Math.Max(e - d - 2, 0)
                     Else
                         l = 10
                     End If
-                    dummy = Mid(dummy, d + 2, l)
-                    If InStr(1, materialList, vbNullChar & dummy & vbNullChar) < 1 Then
-                        Material_S_o2.Items.Add(dummy)
+                    material = Mid(material, d + 2, l)
+                    If InStr(1, materialList, vbNullChar & material & vbNullChar) < 1 Then
+                        Material_S_o2.Items.Add(material)
                     End If
-                    materialList += vbNullChar & dummy & vbNullChar
+                    materialList += vbNullChar & material & vbNullChar
                 Next
             Else
                 Exit Sub
@@ -207,19 +207,19 @@ Partial Public Class clsScrewdesigner
             hiraRows = CurrentDB.Tables("Hira").Select(exText)
             If hiraRows.Count > 0 Then
                 For i As Integer = 0 To hiraRows.Count - 1
-                    dummy = hiraRows(i)("TextL")
-                    d = InStr(1, dummy, ",")
-                    e = InStr(d + 1, dummy, ",")
+                    material = hiraRows(i)("TextL")
+                    d = InStr(1, material, ",")
+                    e = InStr(d + 1, material, ",")
                     If e > 0 Then
                         l = Math.Max(e - d - 2, 0)
                     Else
                         l = 10
                     End If
-                    dummy = Mid(dummy, d + 2, l)
-                    If InStr(1, materialList, vbNullChar & dummy & vbNullChar) < 1 Then
-                        Material_S_u1.Items.Add(dummy)
+                    material = Mid(material, d + 2, l)
+                    If InStr(1, materialList, vbNullChar & material & vbNullChar) < 1 Then
+                        Material_S_u1.Items.Add(material)
                     End If
-                    materialList += vbNullChar & dummy & vbNullChar
+                    materialList += vbNullChar & material & vbNullChar
                 Next
             Else
                 Exit Sub
@@ -247,19 +247,19 @@ Partial Public Class clsScrewdesigner
             hiraRows = CurrentDB.Tables("Hira").Select(exText)
             If hiraRows.Count > 0 Then
                 For i As Integer = 0 To hiraRows.Count - 1
-                    dummy = hiraRows(i)("TextL")
-                    d = InStr(1, dummy, ",")
-                    e = InStr(d + 1, dummy, ",")
+                    material = hiraRows(i)("TextL")
+                    d = InStr(1, material, ",")
+                    e = InStr(d + 1, material, ",")
                     If e > 0 Then
                         l = Math.Max(e - d - 2, 0)
                     Else
                         l = 10
                     End If
-                    dummy = Mid(dummy, d + 2, l)
-                    If InStr(1, materialList, vbNullChar & dummy & vbNullChar) < 1 Then
-                        Material_S_u2.Items.Add(dummy)
+                    material = Mid(material, d + 2, l)
+                    If InStr(1, materialList, vbNullChar & material & vbNullChar) < 1 Then
+                        Material_S_u2.Items.Add(material)
                     End If
-                    materialList += vbNullChar & dummy & vbNullChar
+                    materialList += vbNullChar & material & vbNullChar
                 Next
             Else
                 Exit Sub
@@ -288,24 +288,24 @@ Partial Public Class clsScrewdesigner
             hiraRows = CurrentDB.Tables("Hira").Select(exText)
             If hiraRows.Count > 0 Then
                 For i As Integer = 0 To hiraRows.Count - 1
-                    dummy = hiraRows(i)("TextL")
+                    material = hiraRows(i)("TextL")
                     ' The fastener sections look for ", " with the blank, so a comma without a
                     ' following blank is not taken as the first separator. The washer sections
                     ' look for a plain comma.
-                    d = InStr(1, dummy, ", ")
-                    e = InStr(d + 1, dummy, ",")
+                    d = InStr(1, material, ", ")
+                    e = InStr(d + 1, material, ",")
                     If e > 0 Then
                         l = e - d - 2
                     Else
                         l = 10
                     End If
-                    dummy = Mid(dummy, d + 2, l)
+                    material = Mid(material, d + 2, l)
                     'if text starts with number insert Stahl 
-                    If Val(dummy) > 0 Then dummy = "Stahl " + dummy
-                    If InStr(1, materialList, vbNullChar & dummy & vbNullChar) < 1 Then
-                        Material_M_1.Items.Add(dummy)
+                    If Val(material) > 0 Then material = "Stahl " + material
+                    If InStr(1, materialList, vbNullChar & material & vbNullChar) < 1 Then
+                        Material_M_1.Items.Add(material)
                     End If
-                    materialList += vbNullChar & dummy & vbNullChar
+                    materialList += vbNullChar & material & vbNullChar
                 Next
             Else
                 Exit Sub
@@ -333,21 +333,21 @@ Partial Public Class clsScrewdesigner
             hiraRows = CurrentDB.Tables("Hira").Select(exText)
             If hiraRows.Count > 0 Then
                 For i As Integer = 0 To hiraRows.Count - 1
-                    dummy = hiraRows(i)("TextL")
-                    d = InStr(1, dummy, ", ")
-                    e = InStr(d + 1, dummy, ",")
+                    material = hiraRows(i)("TextL")
+                    d = InStr(1, material, ", ")
+                    e = InStr(d + 1, material, ",")
                     If e > 0 Then
                         l = e - d - 2
                     Else
                         l = 10
                     End If
-                    dummy = Mid(dummy, d + 2, l)
+                    material = Mid(material, d + 2, l)
                     'if text starts with number insert Stahl 
-                    If Val(dummy) > 0 Then dummy = "Stahl " + dummy
-                    If InStr(1, materialList, vbNullChar & dummy & vbNullChar) < 1 Then
-                        Material_M_2.Items.Add(dummy)
+                    If Val(material) > 0 Then material = "Stahl " + material
+                    If InStr(1, materialList, vbNullChar & material & vbNullChar) < 1 Then
+                        Material_M_2.Items.Add(material)
                     End If
-                    materialList += vbNullChar & dummy & vbNullChar
+                    materialList += vbNullChar & material & vbNullChar
                 Next
             Else
                 Exit Sub
