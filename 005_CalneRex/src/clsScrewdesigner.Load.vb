@@ -241,7 +241,7 @@ Partial Public Class clsScrewdesigner
             ' in the list, the part keeps its material.
             If Check_S_o1.CheckState = System.Windows.Forms.CheckState.Checked Then
                 'MaterialKopf vor Mutter
-                For j = 0 To 2 Step CInt(1)
+                For j = 0 To 2 Step 1
                     For i = 0 To Material_S_o1.Items.Count - 1
                         If Material_S_o1.Items.Item(i).ToString = MyS_M(j) Then
                             Material_S_o1.Text = MyS_M(j)
@@ -254,7 +254,7 @@ Partial Public Class clsScrewdesigner
                 Next
             End If
             If Check_S_o2.CheckState = System.Windows.Forms.CheckState.Checked Then
-                For j = 0 To 2 Step CInt(1)
+                For j = 0 To 2 Step 1
                     For i = 0 To Material_S_o2.Items.Count - 1
                         If Material_S_o2.Items.Item(i).ToString = MyS_M(j) Then
                             Material_S_o2.Text = MyS_M(j)
@@ -265,7 +265,7 @@ Partial Public Class clsScrewdesigner
                 Next
             End If
             If Check_S_u1.CheckState = System.Windows.Forms.CheckState.Checked Then
-                For j = 0 To 2 Step CInt(1)
+                For j = 0 To 2 Step 1
                     For i = 0 To Material_S_u1.Items.Count - 1
                         If Material_S_u1.Items.Item(i).ToString = MyS_M(j) Then
                             Material_S_u1.Text = MyS_M(j)
@@ -276,7 +276,7 @@ Partial Public Class clsScrewdesigner
                 Next
             End If
             If Check_S_u2.CheckState = System.Windows.Forms.CheckState.Checked Then
-                For j = 0 To 2 Step CInt(1)
+                For j = 0 To 2 Step 1
                     For i = 0 To Material_S_u2.Items.Count - 1
                         If Material_S_u2.Items.Item(i).ToString = MyS_M(j) Then
                             Material_S_u2.Text = MyS_M(j)
@@ -287,7 +287,7 @@ Partial Public Class clsScrewdesigner
                 Next
             End If
             If Check_M_1.CheckState = System.Windows.Forms.CheckState.Checked Then
-                For j = 0 To 2 Step CInt(1)
+                For j = 0 To 2 Step 1
                     For i = 0 To Material_M_1.Items.Count - 1
                         If Material_M_1.Items.Item(i).ToString = MyS_M(j) Then
                             Material_M_1.Text = MyS_M(j)
@@ -298,7 +298,7 @@ Partial Public Class clsScrewdesigner
                 Next
             End If
             If Check_M_2.CheckState = System.Windows.Forms.CheckState.Checked Then
-                For j = 0 To 2 Step CInt(1)
+                For j = 0 To 2 Step 1
                     For i = 0 To Material_M_2.Items.Count - 1
                         ' The first pass accepts any item that contains a candidate, taking the
                         ' item's full text. The exact-match pass below runs after it and overrides
@@ -310,7 +310,7 @@ Partial Public Class clsScrewdesigner
                         End If
                     Next i
                 Next
-                For j = 0 To 2 Step CInt(1)
+                For j = 0 To 2 Step 1
                     For i = 0 To Material_M_2.Items.Count - 1
                         If Material_M_2.Items.Item(i).ToString = MyS_M(j) Then
                             Material_M_2.Text = MyS_M(j)
