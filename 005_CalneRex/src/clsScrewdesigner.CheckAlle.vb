@@ -142,8 +142,7 @@ err_:
         Hiralevel = 1
 
         PunkteHolen()
-        Dim dist = Abstand(P1, P2)
-        Klemmlänge.Text = dist.ToString()
+        Klemmlänge.Text = Abstand(P1, P2).ToString()
 
 
     End Sub
