@@ -104,7 +104,7 @@ Partial Public Class clsFrame
 
         Dim SS As ZWCAD.ZcadSelectionSet
         Dim entities() As ZWCAD.ZcadEntity
-        Dim old As Object
+        Dim actDoc As Object
         Dim i As Integer
         Dim j As Integer
         Dim Lay As String
@@ -133,11 +133,11 @@ Partial Public Class clsFrame
 
             AcadInit()
 
-            Dim dummyEntity As ZWCAD.ZcadEntity = Nothing
-            old = Common.Acad.ActiveDocument
+            Dim curEntity As ZWCAD.ZcadEntity = Nothing
+            actDoc = Common.Acad.ActiveDocument
             ' The current time is part of the name, so each run adds a selection set under a new
             ' name.
-            SS = old.SelectionSets.Add("Frm" & Now.ToString)
+            SS = actDoc.SelectionSets.Add("Frm" & Now.ToString)
             AcFocus()
             SS.SelectOnScreen()
 
@@ -153,11 +153,11 @@ Partial Public Class clsFrame
 
             For j = 0 To entities.Count - 1
 
-                dummyEntity = entities(j)
+                curEntity = entities(j)
                 ' Only lightweight and classic polylines take profiles. Every other selected
                 ' object is ignored.
-                If dummyEntity.ObjectName = "AcDbLightWeightPolyline" Or dummyEntity.ObjectName = "AcDbPolyline" Then
-                    Lay = dummyEntity.Layer
+                If curEntity.ObjectName = "AcDbLightWeightPolyline" Or curEntity.ObjectName = "AcDbPolyline" Then
+                    Lay = curEntity.Layer
                     IL = -1
                     ' The first layer box that matches wins. A polyline on any other layer keeps
                     ' IL = -1 and is skipped.
@@ -200,7 +200,7 @@ Partial Public Class clsFrame
                         Offv = Replace(Par(P + 15), ",", ".")
                         Offh = Replace(Par(P + 16), ",", ".")
 
-                        TelvovanProfil.TelvovanProfil2(TopName, Top_Param, OLk1, Offs, UMk1, MRk1, MLk1, OMk1, A, B, P1, "0", "0", "0", ORk1, URk1, MMk1, Offv, Offh, Nothing, Nothing, dummyEntity, Nothing, True)
+                        TelvovanProfil.TelvovanProfil2(TopName, Top_Param, OLk1, Offs, UMk1, MRk1, MLk1, OMk1, A, B, P1, "0", "0", "0", ORk1, URk1, MMk1, Offv, Offh, Nothing, Nothing, curEntity, Nothing, True)
 
                     End If
 

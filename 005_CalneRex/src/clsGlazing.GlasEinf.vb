@@ -222,11 +222,11 @@ Partial Public Class clsGlazing
         Dim xy As Vector2d = Pt3d1.GetVectorTo(Pt3d2)   'remove the "-" sign to reverse the direction
         Dim angle1 As Double = xy.Angle
 
-        Dim vartest As String
-        vartest = basCADComDotNET.GetVariable("ZRXVERNUM")
+        Dim strZRXVernum As String
+        strZRXVernum = basCADComDotNET.GetVariable("ZRXVERNUM")
         ' This compares strings, so it holds for any version text that sorts before "2015.00"
         ' character by character.
-        If vartest < "2015.00" Then
+        If strZRXVernum < "2015.00" Then
             angle1 = angle1 - Math.PI
         End If
 
@@ -264,7 +264,7 @@ Partial Public Class clsGlazing
             xy = Pt3d03.GetVectorTo(Pt3d04)   'remove the "-" sign to reverse the direction
             dblaa = xy.Angle
 
-            If vartest < "2015.00" Then
+            If strZRXVernum < "2015.00" Then
                 dblaa = dblaa - Math.PI
             End If
 
@@ -306,7 +306,7 @@ Partial Public Class clsGlazing
             xy = Pt3d05.GetVectorTo(Pt3d06)   'remove the "-" sign to reverse the direction
             dblaa = xy.Angle
 
-            If vartest < "2015.00" Then
+            If strZRXVernum < "2015.00" Then
                 dblaa = dblaa - Math.PI
             End If
 
@@ -542,13 +542,13 @@ Partial Public Class clsGlazing
         Polyline2 = DrawRectangPoint3D(HHHP, "GL_HATCH")
         objCol.Add(Polyline2)
         'Schraffur Abstand Aussen
-        Dim BBBBB As Long
+        Dim HatchOffset As Long
 
         ' Offsets of -1, -2, … up to AbstandA - 1 give hatch lines one unit apart; AbstandA = 4
         ' draws three lines. The Long counter rounds a fractional bound, and AbstandA ≤ 1 draws
         ' none.
-        For BBBBB = 1 To (AbstandA - 1)
-            Offset2 = basCADComDotNET.Offset(Polyline2, BBBBB * -1, "$$")
+        For HatchOffset = 1 To (AbstandA - 1)
+            Offset2 = basCADComDotNET.Offset(Polyline2, HatchOffset * -1, "$$")
             objCol.Add(Offset2)
 
         Next
@@ -567,8 +567,8 @@ Partial Public Class clsGlazing
         Offset2 = Nothing
         'Schraffur Abstand Innen 1
 
-        For BBBBB = 1 To (AbstandC1 - 1)
-            Offset2 = basCADComDotNET.Offset(Polyline3, BBBBB * -1, "$$")
+        For HatchOffset = 1 To (AbstandC1 - 1)
+            Offset2 = basCADComDotNET.Offset(Polyline3, HatchOffset * -1, "$$")
             objCol.Add(Offset2)
 
         Next
@@ -590,8 +590,8 @@ Partial Public Class clsGlazing
             Offset2 = Nothing
             'Schraffur Abstand Innen 2
 
-            For BBBBB = 1 To (AbstandC2 - 1)
-                Offset2 = basCADComDotNET.Offset(Polyline3, BBBBB * -1, "$$")
+            For HatchOffset = 1 To (AbstandC2 - 1)
+                Offset2 = basCADComDotNET.Offset(Polyline3, HatchOffset * -1, "$$")
                 objCol.Add(Offset2)
 
             Next
@@ -664,12 +664,12 @@ Partial Public Class clsGlazing
                 ' ends it as well.
                 If ptInput = Nothing Then Exit Do
 
-                Dim cLayer0001 As String
-                cLayer0001 = CStr(ZwSoft.ZwCAD.ApplicationServices.Application.GetSystemVariable("CLAYER"))
+                Dim curLayer As String
+                curLayer = CStr(ZwSoft.ZwCAD.ApplicationServices.Application.GetSystemVariable("CLAYER"))
 
                 ' A boundary drawn while 018_POINT is current would land on that layer and be
                 ' taken for a failed pick at the layer test below.
-                If cLayer0001 = "018_POINT" Then
+                If curLayer = "018_POINT" Then
                     basLayertools.SetCurrentLayer("0")
                 End If
 

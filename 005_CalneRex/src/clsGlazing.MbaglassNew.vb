@@ -31,11 +31,11 @@ Partial Public Class clsGlazing
         Dim varTwist As Object = Nothing
         Dim undobegin As Object
         Dim undoend As Object
-        Dim gfnum As Double
-        Dim gfnum2 As Double
+        Dim LZR1 As Double
+        Dim LZR2 As Double
         Dim GlasInnen1 As Double
         Dim GlasInnen2 As Double
-        Dim teilen As Double    'Anzahl an Aufteilung
+        Dim GlasAussen As Double
         Dim tempv As Double()     'Temp. Coordinate
         Dim sTime As String
         Dim blohneieiste As Double    'gesamte Lichte Breite ohne Profiel
@@ -76,10 +76,10 @@ Partial Public Class clsGlazing
         Dim Ptcoordinate(3) As Double
 
 
-        teilen = CDbl(nmrAussen.Value)
-        gfnum = CDbl(nmrLZR1.Value)
+        GlasAussen = CDbl(nmrAussen.Value)
+        LZR1 = CDbl(nmrLZR1.Value)
         GlasInnen1 = CDbl(nmrInnen1.Value)
-        gfnum2 = CDbl(nmrLZR2.Value)
+        LZR2 = CDbl(nmrLZR2.Value)
         GlasInnen2 = CDbl(nmrInnen2.Value)
 
         'Double Wert
@@ -89,7 +89,7 @@ Partial Public Class clsGlazing
         blown = ParseLocalDouble(txtprofhoheC.Text) + ParseLocalDouble(txtAussendichtung.Text)
         ' Layer order is outer pane, gap 1, inner pane 1, gap 2, inner pane 2. For example 4, 16,
         ' 4, 16 and 4 give "4;16;4;16;4".
-        bmid = teilen & ";" & gfnum & ";" & GlasInnen1 & ";" & gfnum2 & ";" & GlasInnen2
+        bmid = GlasAussen & ";" & LZR1 & ";" & GlasInnen1 & ";" & LZR2 & ";" & GlasInnen2
 
 
         tempv = New Double(2) {}

@@ -25,7 +25,7 @@ Partial Public Class clsLayers
         Dim X As String
         Dim mLayerTable As LayerTable
         Dim sLMatMode As String
-        Dim unused As ArrayList
+        Dim ListedLayers As ArrayList
         Dim lname As String
         Try
             Cursor = Cursors.WaitCursor
@@ -49,7 +49,7 @@ Partial Public Class clsLayers
             GetLayerXml()
 
             ' --- Die ListView füllen
-            unused = New ArrayList
+            ListedLayers = New ArrayList
 
             mLayerTable = Nothing
             Using tr As Transaction = db.TransactionManager.StartTransaction()
@@ -69,7 +69,7 @@ Partial Public Class clsLayers
                         lname = ltr.Name
                         ' Every drawing layer name goes into this list, so catalog rows with the
                         ' same name are not added a second time.
-                        unused.Add(lname)
+                        ListedLayers.Add(lname)
                         Dim Item As New ListViewItem
                         With Item
                             .Text = lname
@@ -109,7 +109,7 @@ Partial Public Class clsLayers
 
                 ' Catalog layers missing from the drawing are listed in light grey, and each one
                 ' is added only once.
-                If Not unused.Contains(Layername) Then
+                If Not ListedLayers.Contains(Layername) Then
                     Dim itemx As New ListViewItem
                     With itemx
                         .Text = Layername
@@ -123,7 +123,7 @@ Partial Public Class clsLayers
                     End With
                     ListViewLayers.Items.Add(itemx)
                     itemx.SubItems.Add(mylayerRow("Description").ToString)
-                    unused.Add(Layername)
+                    ListedLayers.Add(Layername)
                 End If
 
             Next
