@@ -707,7 +707,7 @@ Partial Public Class clsGlazing
                 Else
 
                     Bound1 = Nothing
-                    If CStr(letzterObj.ToString) = "ZwSoft.ZwCAD.DatabaseServices.Polyline" Then
+                    If letzterObj.ToString = "ZwSoft.ZwCAD.DatabaseServices.Polyline" Then
                         Bound1 = letzterObj
                     End If
 

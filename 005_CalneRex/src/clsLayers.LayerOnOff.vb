@@ -332,7 +332,7 @@ Partial Public Class clsLayers
                                                     OpenMode.ForRead)
                     ' A name missing from the layer table is skipped silently, and the transaction
                     ' still commits.
-                    If CBool(lt.Has(Layname)) = True Then
+                    If lt.Has(Layname) = True Then
                         Dim LayerId As ObjectId = lt(Layname)
                         Dim pLayer As LayerTableRecord = tx.GetObject(LayerId, _
                                                                   OpenMode.ForWrite)
@@ -360,7 +360,7 @@ Partial Public Class clsLayers
                                 ' The current layer cannot be frozen. The name is compared without
                                 ' case against Clayer, and on a match only a message is shown and
                                 ' the layer stays as it is.
-                                If CStr(Clayer).ToLower() = Layname.ToLower() Then
+                                If Clayer.ToLower() = Layname.ToLower() Then
                                     MsgBox(txFreezeCurrent, MsgBoxStyle.SystemModal)
                                 ElseIf pLayer.IsFrozen = False Then
                                     pLayer.IsFrozen = True
