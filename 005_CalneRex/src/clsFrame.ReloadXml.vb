@@ -347,8 +347,7 @@ Partial Public Class clsFrame
             ' The added space separates the prompt from the user's input on the command line.
             objAcadDoc.Utility.GetEntity(objEle, obj, txSelectObject & " ")
 
-            Dim tx = objEle.Layer
-            Return tx
+            Return objEle.Layer
         Catch ex As Exception
             Return ""
         End Try
