@@ -36,7 +36,7 @@ Module basLayertools
             If CheckLayer(LayerName, , False) = True Then
 
                 ' on/thaw layer
-                LayerChange(3, LayerName, False)
+                LayerChange(xLayerChange.LayerOn, LayerName, False)
 
                 Dim db As Database = xDoc.Database
 
@@ -87,7 +87,7 @@ Module basLayertools
         If IsLayerExist(LayerName) = True Then
 
             ' Turn the layer on and unlock it
-            If NoChanges = False Then LayerChange(5, LayerName, False)
+            If NoChanges = False Then LayerChange(xLayerChange.OnOffLocked, LayerName, False)
             Return True
 
         Else
@@ -121,32 +121,32 @@ Module basLayertools
                         If IsDBNull(curRows(0)("Plottable")) Then
                             ' Wenn nichts im Wert steht, hat die änderung in der XML-Datei verzögert gewirkt und der 
                             ' Layer musste plotfähig sein, erst der zweite Aufruf hat den Layer anders eingestellt.
-                            LayerProperty(6, LayerName, "False")
+                            LayerProperty(xLayerProperty.Plottable, LayerName, "False")
                         Else
                             ' Only the exact text "True" keeps the layer plottable. Any other
                             ' value makes it non-plottable.
-                            LayerProperty(6, LayerName, CStr(curRows(0)("Plottable")))
+                            LayerProperty(xLayerProperty.Plottable, LayerName, CStr(curRows(0)("Plottable")))
                         End If
 
                         ' Empty columns leave the new layer's defaults untouched.
-                        If Not IsDBNull(curRows(0)("FrozenViewport")) Then LayerProperty(5, LayerName, CStr(curRows(0)("FrozenViewport")))
-                        If Not IsDBNull(curRows(0)("Description")) Then LayerProperty(3, LayerName, CStr(curRows(0)("Description")))
+                        If Not IsDBNull(curRows(0)("FrozenViewport")) Then LayerProperty(xLayerProperty.FrozenViewport, LayerName, CStr(curRows(0)("FrozenViewport")))
+                        If Not IsDBNull(curRows(0)("Description")) Then LayerProperty(xLayerProperty.Description, LayerName, CStr(curRows(0)("Description")))
 
                         ' Layer status setzen
                         If Not IsDBNull(curRows(0)("Frozen")) Then
                             ' A frozen request is refused with a message when the layer is the
                             ' current one.
-                            If curRows(0)("Frozen") = "True" Then LayerChange(2, LayerName, True) Else LayerChange(2, LayerName, False)
+                            If curRows(0)("Frozen") = "True" Then LayerChange(xLayerChange.Frozen, LayerName, True) Else LayerChange(xLayerChange.Frozen, LayerName, False)
                         End If
 
                         If Not IsDBNull(curRows(0)("LayerOn")) Then
                             ' The column is inverted: LayerOn "True" passes Disable = False, which
                             ' switches the layer on.
-                            If curRows(0)("LayerOn") = "True" Then LayerChange(1, LayerName, False) Else LayerChange(1, LayerName, True)
+                            If curRows(0)("LayerOn") = "True" Then LayerChange(xLayerChange.OnOff, LayerName, False) Else LayerChange(xLayerChange.OnOff, LayerName, True)
                         End If
 
                         If Not IsDBNull(curRows(0)("Locked")) Then
-                            If curRows(0)("Locked") = "True" Then LayerChange(4, LayerName, True) Else LayerChange(4, LayerName, False)
+                            If curRows(0)("Locked") = "True" Then LayerChange(xLayerChange.Locked, LayerName, True) Else LayerChange(xLayerChange.Locked, LayerName, False)
                         End If
 
                     End If
