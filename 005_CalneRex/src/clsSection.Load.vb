@@ -1,7 +1,7 @@
 Partial Public Class clsSection
     Inherits System.Windows.Forms.UserControl
 
-    ' Brought over from 007 (clsSection.2): the library database and its parameter substitutes that
+    ' Brought over from 007 (clsSection.Load): the library database and its parameter substitutes that
     ' fill_parameters reads for every profile of a section.
     Private Sub clsSection_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         'initialisiere DB
