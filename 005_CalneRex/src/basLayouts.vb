@@ -80,10 +80,10 @@ Public Class basLayouts
         If dsFiles.Tables.Count = 0 Then clsLayouts.clsDbTools.GetDataset("tbFiles", clsLayouts.clsDbTools.dsFiles, True)
         If dsDocuments.Tables.Count = 0 Then clsLayouts.clsDbTools.GetDataset("tbDocuments", clsLayouts.clsDbTools.dsDocuments, True)
 
-        Dim myDoc As ZWCAD.ZcadApplication
-        myDoc = GetObject(, "ZWCAD+.Application")
+        Dim myApp As ZWCAD.ZcadApplication
+        myApp = GetObject(, "ZWCAD+.Application")
         Dim myDwg As ZWCAD.ZcadDocument
-        myDwg = myDoc.ActiveDocument
+        myDwg = myApp.ActiveDocument
         Dim bExist As Boolean = False
         Dim lLocations As New ArrayList
         Dim idr As DataRow()
@@ -131,12 +131,12 @@ Public Class basLayouts
     ''' none matches or any call fails.
     ''' </summary>
     Public Function ReadPkAttributes(ByVal BlockName As String) As Array
-        Dim myDoc As ZWCAD.ZcadApplication
-        myDoc = GetObject(, "ZWCAD+.Application")
+        Dim myApp As ZWCAD.ZcadApplication
+        myApp = GetObject(, "ZWCAD+.Application")
         Try
             Dim mydwg As ZWCAD.ZcadDocument
             Dim myblk As ZWCAD.ZcadBlockReference
-            mydwg = myDoc.ActiveDocument
+            mydwg = myApp.ActiveDocument
             Dim acAllAttributes As Array
             For Each myitm As ZWCAD.ZcadObject In mydwg.PaperSpace
                 If myitm.ObjectName = "AcDbBlockReference" Then
@@ -346,10 +346,10 @@ Public Class basLayouts
     ''' Searches only the given layout's block and returns its first reference with this name.
     ''' </summary>
     Public Function GetBlockByName(ByVal BlockName As String, ByVal myLayout As ZWCAD.ZcadLayout) As ZWCAD.ZcadBlockReference
-        Dim myDoc As ZWCAD.ZcadApplication
-        myDoc = GetObject(, "ZWCAD+.Application")
+        Dim myApp As ZWCAD.ZcadApplication
+        myApp = GetObject(, "ZWCAD+.Application")
         Dim mydwg As ZWCAD.ZcadDocument
-        mydwg = myDoc.ActiveDocument
+        mydwg = myApp.ActiveDocument
         Dim myBlock As ZWCAD.ZcadBlockReference = Nothing
         Dim myEnt As ZWCAD.ZcadEntity
         For Each myEnt In myLayout.Block

@@ -17,14 +17,14 @@ Partial Public Class clsLayouts
     Private Sub CopyLayout(FullFilename As String, Document As String)
         Dim dsDwgData As DataSet = clsDbTools.dsPluginData
         Dim iDwgid As Integer = clsDbTools.SearchDocumentId(Document & "@/" & FullFilename)
-        Dim clsLayouts As New basLayouts
-        clsLayouts.dsDocuments = dsDocumentsList
+        Dim bas As New basLayouts
+        bas.dsDocuments = dsDocumentsList
         clsDbTools.GetDataset("tbDocumentsData", clsDbTools.dsDocumentsData, "IDF=" & iDwgid)
-        clsLayouts.dsDocumentsData = clsDbTools.dsDocumentsData
-        clsLayouts.dsFiles = clsDbTools.dsFiles
-        clsLayouts.dsFolderData = clsDbTools.dsFoldersData
-        clsLayouts.dsFolders = clsDbTools.dsFolders
-        clsLayouts.dsOptions = clsDbTools.dsPluginData
+        bas.dsDocumentsData = clsDbTools.dsDocumentsData
+        bas.dsFiles = clsDbTools.dsFiles
+        bas.dsFolderData = clsDbTools.dsFoldersData
+        bas.dsFolders = clsDbTools.dsFolders
+        bas.dsOptions = clsDbTools.dsPluginData
 
         Dim sMessage As String = ""
         Dim sInitials As String = ""
@@ -45,7 +45,7 @@ Partial Public Class clsLayouts
 
             Dim DrawingNo As Integer = 0
             Dim iDrawingId As Integer
-            iDrawingId = clsLayouts.GetDrawingId(FullFilename)
+            iDrawingId = bas.GetDrawingId(FullFilename)
 
             If FullFilename = "" Then Exit Sub
 
@@ -69,7 +69,7 @@ Partial Public Class clsLayouts
 
             cadLayout = cadDoc.Layouts.Item(Document)
             If Not IsNothing(cadLayout) Then
-                nLayout = clsLayouts.GetNewLayoutName(Document, DrawingNo)
+                nLayout = bas.GetNewLayoutName(Document, DrawingNo)
                 If nLayout <> "" Then
                     cadDoc.Layouts.Add(nLayout)
 
@@ -142,13 +142,13 @@ Partial Public Class clsLayouts
                             ' ReadAttribAllocation receives, for example "A-100.dwg  [42]".
                             sFileName = sFileNameAttrib & "  [" & valNumber.ToString & "]"
                         End If
-                        tbAttributes = clsLayouts.ReadAttribAllocation(sFileName)
+                        tbAttributes = bas.ReadAttribAllocation(sFileName)
                         ' Strips the last extension, so "A-100.dwg" becomes "A-100". A name
                         ' without a dot is used whole.
                         Dim iDot As Integer = sFileNameAttrib.LastIndexOf(".")
                         If iDot < 0 Then iDot = sFileNameAttrib.Length
                         sDrawingNo = Mid(sFileNameAttrib, 1, iDot)
-                        Blockreference = clsLayouts.GetBlockByName(sDrawingNo, newLayout)
+                        Blockreference = bas.GetBlockByName(sDrawingNo, newLayout)
                         If Blockreference Is Nothing Then Exit Sub
                         objAttributes = Blockreference.GetAttributes()
                         For ix = 0 To objAttributes.Length - 1
@@ -195,8 +195,8 @@ Partial Public Class clsLayouts
                         drFiles = dsDocumentsList.Tables(0).Select("Location like 'Layoutmanager' and MemberOf=" & iDrawingId & " and Item like '" & Replace(nLayout, "'", "''") & "'")
                         If drFiles.Count > 0 Then
                             Dim lDocumentsId As Integer = drFiles(0).Item("Id")
-                            clsDbTools.GetDataset("tbDocumentsData", clsLayouts.dsDocumentsData, "IDF=" & lDocumentsId)
-                            clsLayouts.SaveAttributesToDb(tbAttributes, objAttributes, lDocumentsId, clsLayouts.dsDocumentsData)
+                            clsDbTools.GetDataset("tbDocumentsData", bas.dsDocumentsData, "IDF=" & lDocumentsId)
+                            bas.SaveAttributesToDb(tbAttributes, objAttributes, lDocumentsId, bas.dsDocumentsData)
                             clsDbTools.UpdateDbChanges()
                         End If
                     End If

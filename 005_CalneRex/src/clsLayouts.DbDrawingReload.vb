@@ -197,8 +197,8 @@ Partial Public Class clsLayouts
             If Prjpath = "" Then Return False
             PrjToolsPath = Prjpath & "ANT_PrjDbTools.dll"
 
-            Dim ThisAssembly = Reflection.Assembly.LoadFrom(PrjToolsPath)
-            clsDbTools = ThisAssembly.CreateInstance("ANT_PrjDbTools.clsDbTools")
+            Dim PrjToolsAssembly = Reflection.Assembly.LoadFrom(PrjToolsPath)
+            clsDbTools = PrjToolsAssembly.CreateInstance("ANT_PrjDbTools.clsDbTools")
             Return True
         Catch ex As System.Exception
             Return False

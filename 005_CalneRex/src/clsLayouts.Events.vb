@@ -32,7 +32,7 @@ Partial Public Class clsLayouts
 #Region "Ribbon &Toolbar"
     Private Sub ToolStripButtonNewLayout_Click(sender As System.Object, e As System.EventArgs) _
         Handles ToolStripButtonNewLayout.Click
-        Dim MyDwgHash As String
+        Dim DwgFullName As String
         Dim MyNewLayout = New frmNewLayout
         ' Keeps the dialog above the CAD main window.
         MyNewLayout.TopMost = True
@@ -46,8 +46,8 @@ Partial Public Class clsLayouts
 
         ' FullName is empty for a drawing that was never saved. A layout cannot be added without a
         ' path.
-        MyDwgHash = Acad.ActiveDocument.FullName.ToString
-        If MyDwgHash = "" Then
+        DwgFullName = Acad.ActiveDocument.FullName.ToString
+        If DwgFullName = "" Then
             MsgBox(txSavefirst, MsgBoxStyle.SystemModal, txTitle)
             Exit Sub
         End If
@@ -57,7 +57,7 @@ Partial Public Class clsLayouts
             ' Finally restarts it, either directly or through ThreadReload.
             Timer1.Stop()
 
-            If MyDwgHash = "" Then Exit Sub
+            If DwgFullName = "" Then Exit Sub
             Cursor = Cursors.WaitCursor
             clsDbTools.UpdateDbChanges()
             MyNewLayout.dsOptions = clsDbTools.dsPluginData
@@ -68,7 +68,7 @@ Partial Public Class clsLayouts
             MyNewLayout.dsDocuments = dsDocumentsList
             MyNewLayout.dsDocumentsData = dsDocumentsDataList
 
-            MyNewLayout.ActiveDwg = MyDwgHash
+            MyNewLayout.ActiveDwg = DwgFullName
             MyNewLayout.DbTools = clsDbTools
             If LiteMode Then MyNewLayout.Smallmode = True
             Cursor = Cursors.Default
@@ -217,15 +217,15 @@ Partial Public Class clsLayouts
     Public Sub DrawingChanged(ByVal sender As System.Object, ByVal e As DocumentCollectionEventArgs) _
         Handles cev.DrawingChanged
 
-        Dim OldDwg As String
+        Dim ActiveDwg As String
 
         ' DwgChanged is raised even when there is no active drawing path. Only the reload is
         ' skipped.
-        OldDwg = GetActiveDwg()
+        ActiveDwg = GetActiveDwg()
 
         RaiseEvent DwgChanged()
 
-        If OldDwg = "" Then Exit Sub
+        If ActiveDwg = "" Then Exit Sub
 
         If Me.Enabled Then
             Reload()

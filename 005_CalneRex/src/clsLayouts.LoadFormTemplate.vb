@@ -278,7 +278,7 @@ Partial Public Class clsLayouts
                 End If
 
                 Dim VisibleLayout As ListViewItem = Nothing
-                Dim clrRed As Color = ColorTranslator.FromHtml("#3399FF")
+                Dim clrSelected As Color = ColorTranslator.FromHtml("#3399FF")
                 For i As Integer = 0 To ListView2.Items.Count - 1
                     ListView2.Items(i).ForeColor = Color.Black
 
@@ -305,7 +305,7 @@ Partial Public Class clsLayouts
                     If ListView2.Items(i).Text = CurrentLayout Then VisibleLayout = ListView2.Items(i) : ListView2.Items(i).ImageIndex = 2
 
                     If selectedLayouts.Contains(ListView2.Items(i).Text.ToString) Then
-                        ListView2.Items(i).BackColor = clrRed
+                        ListView2.Items(i).BackColor = clrSelected
                         ListView2.Items(i).ForeColor = Color.White
                     Else
                         ' The Tag is compared as a lowercase substring against the drawing path. A

@@ -150,11 +150,11 @@ Partial Public Class clsSection
         If ObjDimList.Count = 0 Then ObjDimList.AddRange(ObjectList)
         Dim tmpdimscale As Double = myDoc.GetVariable("DIMSCALE")
         Dim Activestyle As ZWCAD.ZcadDimStyle = myDoc.ActiveDimStyle
-        Dim var As Double = myDoc.GetVariable("DIMDLI")
+        Dim DimDli As Double = myDoc.GetVariable("DIMDLI")
         ' With DIMDLI 3.75 and DIMSCALE 1, s2Base = Round(11.25) = 11 and s2 = Round(7.25) = 7.
         ' Math.Round rounds midpoints to even.
-        Dim s2Base As Short = Round(var * 3 * tmpdimscale, 0)
-        Dim s2 As Short = Round((s2Base - (tmpdimscale * var)), 0)
+        Dim s2Base As Short = Round(DimDli * 3 * tmpdimscale, 0)
+        Dim s2 As Short = Round((s2Base - (tmpdimscale * DimDli)), 0)
         Dim DimStyle As String = Activestyle.Name
         Call CheckLayer(DimStyle, myDoc, False)
         Dim Number As Integer = ObjDimList.Count

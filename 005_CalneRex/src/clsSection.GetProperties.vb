@@ -161,7 +161,7 @@ Partial Public Class clsSection
         Dim aryEnts(0) As ZcadEntity
         Dim LayerPraefix As String = ""
         Dim Layer As String = ""
-        Dim Scal As Double
+        Dim Rotation As Double
         Dim temp As String
         Dim i As Integer
 
@@ -197,11 +197,11 @@ Partial Public Class clsSection
 
             If Not layerFound Then myDoc.Layers.Add(ActLayer)
 
-            Scal = CDbl(DegToRad(Ang))
+            Rotation = CDbl(DegToRad(Ang))
 
             ' Ang becomes the rotation in radians. X and Y are the scale factors, and Z is fixed
             ' at 1.
-            anEnt = myDoc.ModelSpace.InsertBlock(InsPt, temp, X, Y, 1, (Scal))
+            anEnt = myDoc.ModelSpace.InsertBlock(InsPt, temp, X, Y, 1, (Rotation))
 
             anEnt.Layer = ActLayer
 

@@ -106,20 +106,20 @@ Partial Public Class clsSection
                         ptUser2Trans(0) = Math.Round(ptUser2Trans(0), 4)
                         ptUser2Trans(1) = Math.Round(ptUser2Trans(1), 4)
 
-                        Dim asdf As Integer = ViewPointL.Length - 1
-                        ReDim Preserve ViewPointL(asdf + 3)
-                        ViewPointL(asdf + 1) = SP2(0)
-                        ViewPointL(asdf + 2) = SP2(1)
-                        ViewPointL(asdf + 3) = 0
+                        Dim lastIndexL As Integer = ViewPointL.Length - 1
+                        ReDim Preserve ViewPointL(lastIndexL + 3)
+                        ViewPointL(lastIndexL + 1) = SP2(0)
+                        ViewPointL(lastIndexL + 2) = SP2(1)
+                        ViewPointL(lastIndexL + 3) = 0
 
                         ' The next GetPoint rubber-bands from the last picked point.
                         ptUserTrans = ptUser2Trans
 
-                        Dim llk2 As Integer = ViewPointU.Length - 1
-                        ReDim Preserve ViewPointU(llk2 + 3)
-                        ViewPointU(llk2 + 1) = ptUser2Trans(0)
-                        ViewPointU(llk2 + 2) = ptUser2Trans(1)
-                        ViewPointU(llk2 + 3) = 0
+                        Dim lastIndexU As Integer = ViewPointU.Length - 1
+                        ReDim Preserve ViewPointU(lastIndexU + 3)
+                        ViewPointU(lastIndexU + 1) = ptUser2Trans(0)
+                        ViewPointU(lastIndexU + 2) = ptUser2Trans(1)
+                        ViewPointU(lastIndexU + 3) = 0
 
                         ptUserTrans = ptUser2Trans
 
