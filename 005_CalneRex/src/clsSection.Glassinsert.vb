@@ -118,7 +118,7 @@ Partial Public Class clsSection
         If DI4 <> "" Then ds47 = Convert.ToDouble(DI4)
 
         ' bData(13) and bData(14) give the base point, with X shifted by Ipblock(0).
-        GrundPL(0) = CDbl(bData(13)) + CDbl(Ipblock(0))
+        GrundPL(0) = CDbl(bData(13)) + Ipblock(0)
         GrundPL(1) = CDbl(bData(14))
         GrundPL(0) = Math.Round(GrundPL(0), 4)
         GrundPL(1) = Math.Round(GrundPL(1), 4)
