@@ -137,13 +137,11 @@ Public Class basLayouts
             Dim mydwg As ZWCAD.ZcadDocument
             Dim myblk As ZWCAD.ZcadBlockReference
             mydwg = myApp.ActiveDocument
-            Dim acAllAttributes As Array
             For Each myitm As ZWCAD.ZcadObject In mydwg.PaperSpace
                 If myitm.ObjectName = "AcDbBlockReference" Then
                     myblk = myitm
                     If myblk.Name = BlockName And myblk.HasAttributes Then
-                        acAllAttributes = myblk.GetAttributes()
-                        Return acAllAttributes
+                        Return myblk.GetAttributes()
 
                     End If
                 End If

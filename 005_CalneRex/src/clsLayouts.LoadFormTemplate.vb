@@ -272,8 +272,7 @@ Partial Public Class clsLayouts
                 Dim selectedLayouts As New ArrayList
                 If ListView2.SelectedItems.Count > 0 Then
                     For i As Integer = 0 To ListView2.SelectedItems.Count - 1
-                        Dim tmpString As String = ListView2.SelectedItems(i).Text
-                        selectedLayouts.Add(tmpString)
+                        selectedLayouts.Add(ListView2.SelectedItems(i).Text)
                     Next
                 End If
 

@@ -75,8 +75,7 @@ Partial Public Class clsSection
         ' is not reset to False inside the loop.
         For l = 0 To Pa8.Count - 1
             If Pa8(l) = "90" Or Pa8(l) = "91" Or Pa8(l) = "10" Then
-                Dim cntPa8 As Integer = Pa8.Count - 1
-                If Pa8(0) <> Pa8(cntPa8) Then
+                If Pa8(0) <> Pa8(Pa8.Count - 1) Then
                     sect = True
                 End If
             End If

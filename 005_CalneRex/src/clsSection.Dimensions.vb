@@ -168,8 +168,7 @@ Partial Public Class clsSection
 
         ' An empty ObjDimList throws here.
         Profil1 = ObjDimList(0)
-        Dim ObjDimListCount As Integer = ObjDimList.Count - 1
-        Profil2 = ObjDimList(ObjDimListCount)
+        Profil2 = ObjDimList(ObjDimList.Count - 1)
         If SL = True Then
             ' If neither option is checked, nothing is drawn.
             If RadioButton2_Licht.Checked = True Then
