@@ -439,26 +439,25 @@ Partial Public Class clsLayouts
 
     Private Sub ListView2_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles ListView2.KeyDown
 
-        ' Key codes: 113 is F2, 116 is F5, 46 is Delete, 45 is Insert, 13 is Enter, 27 is Esc. The
-        ' handlers are called with Nothing for sender and e, so they must not use them.
-        If e.KeyValue = 113 Then
+        ' The handlers are called with Nothing for sender and e, so they must not use them.
+        If e.KeyValue = Keys.F2 Then
             ToolStripButtonProperties_Click(Nothing, Nothing)
-        ElseIf e.KeyValue = 116 Then '"F5"
+        ElseIf e.KeyValue = Keys.F5 Then
             Timer1.Stop()
             DbDrawingReload()
             Timer1.Start()
-        ElseIf e.KeyValue = 46 Then
+        ElseIf e.KeyValue = Keys.Delete Then
             ToolStripButtonDelLayout_Click(Nothing, Nothing)
-        ElseIf e.KeyValue = 45 Then
+        ElseIf e.KeyValue = Keys.Insert Then
             ToolStripButtonNewLayout_Click(Nothing, Nothing)
-        ElseIf e.KeyValue = 13 Then
+        ElseIf e.KeyValue = Keys.Enter Then
             ListView2_DoubleClick(Nothing, Nothing)
         ElseIf (e.Control And e.KeyCode = Keys.A) Then
             'select all
             For Each liItem As ListViewItem In ListView2.Items
                 liItem.Selected = True
             Next
-        ElseIf (e.KeyValue = 27) Then 'Esc
+        ElseIf (e.KeyValue = Keys.Escape) Then
             For Each liItem As ListViewItem In ListView2.SelectedItems
                 liItem.Selected = False
             Next
