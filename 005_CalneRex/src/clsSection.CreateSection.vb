@@ -366,8 +366,7 @@ Partial Public Class clsSection
                         Dim veralt As Double
                         If LFT16Val <> 0 And LFT17Val <> 0 And LFT18Str = "Z" Then
                             ' And binds tighter than Or, so this reads Ri = 0 Or (Ri = 1 And
-                            ' verwölbt). The same grouping applies to the tests at 326, 351, 595
-                            ' and 614.
+                            ' verwölbt). The same grouping applies to the like tests further down.
                             If Ri = 0 Or Ri = 1 And verwölbt Then
                                 'zuschnittshöhe
                                 ver = LFT16Val + LFT17Val

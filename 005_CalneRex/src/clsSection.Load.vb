@@ -1,8 +1,8 @@
 Partial Public Class clsSection
     Inherits System.Windows.Forms.UserControl
 
-    ' Brought over from 007 (clsSection.Load): the library database and its parameter substitutes that
-    ' fill_parameters reads for every profile of a section.
+    ' Prepares the library database and loads its parameter substitutes, which fill_parameters
+    ' reads for every profile of a section.
     Private Sub clsSection_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         'initialisiere DB
 
