@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Members of clsMacros that no port holds: the palette's state flag, the greyed list items and the message
 ''' texts with their German defaults. The tree, list view and category loading, the macro lock, script
-''' creation and category deletion are 008's clsMacros.2, linked.
+''' creation and category deletion are 008's clsMacros.LoadTree, linked.
 ''' </summary>
 Partial Public Class clsMacros
 
