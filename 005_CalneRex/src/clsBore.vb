@@ -178,7 +178,7 @@ Public Class clsBore
     Private Function CurrentLayerName() As String
         Try
             If myDoc Is Nothing Then AcInit()
-            Return CStr(myDoc.ActiveLayer.Name)
+            Return myDoc.ActiveLayer.Name
         Catch ex As Exception
             Return ""
         End Try

@@ -181,7 +181,7 @@ Public Class clsObjName
     ''' </summary>
     Public Function PosDbFile() As String
         If myDoc Is Nothing Then Return ""
-        Dim Dwg As String = CStr(myDoc.FullName)
+        Dim Dwg As String = myDoc.FullName
         If Dwg = "" Then Return ""
         Return IO.Path.Combine(IO.Path.GetDirectoryName(Dwg), IO.Path.GetFileNameWithoutExtension(Dwg) & "_PosDB.xml")
     End Function
@@ -228,7 +228,7 @@ Public Class clsObjName
                         n += 1
                     End If
                 Next
-                ObjectID = CStr(ObjList(0).Handle)
+                ObjectID = ObjList(0).Handle
                 ReadPosXml(ObjectID, True)
             End If
         End If
@@ -243,24 +243,24 @@ Public Class clsObjName
     Public Function ObjectLabel(ByVal Ent As ZcadEntity) As String
         If Ent Is Nothing Then Return ""
         Try
-            If CStr(Ent.ObjectName) = "AcDbBlockReference" Then
+            If Ent.ObjectName = "AcDbBlockReference" Then
                 Dim BlkRef As ZcadBlockReference = CType(Ent, ZcadBlockReference)
                 Dim Prf As String = AttributeValue(BlkRef, "PRF")
                 If Prf <> "" Then Return Prf
                 Dim Blk As ZcadBlock = myDoc.Blocks.Item(BlkRef.Name)
                 For Each Inner As ZcadEntity In Blk
-                    If CStr(Inner.ObjectName) = "AcDbBlockReference" Then
+                    If Inner.ObjectName = "AcDbBlockReference" Then
                         Dim InnerRef As ZcadBlockReference = CType(Inner, ZcadBlockReference)
-                        Select Case CStr(InnerRef.Name).ToUpper
+                        Select Case InnerRef.Name.ToUpper
                             Case "TELVOVAN_DEF", "TELVOVAN_DEF2", "TELVOVAN_DEF3"
                                 Prf = AttributeValue(InnerRef, "PRF")
                                 If Prf <> "" Then Return Prf
                         End Select
                     End If
                 Next
-                Return CStr(BlkRef.Name)
+                Return BlkRef.Name
             End If
-            Return Replace(CStr(Ent.ObjectName), "AcDb", "")
+            Return Replace(Ent.ObjectName, "AcDb", "")
         Catch ex As Exception
             Return ""
         End Try
@@ -597,7 +597,7 @@ Public Class clsObjName
         Dim Number As String = xmlPositionsNummer
         If Number = "" Then
             Try
-                Number = CStr(myDoc.Utility.GetString(0, txPosNumber))
+                Number = myDoc.Utility.GetString(0, txPosNumber)
             Catch ex As Exception
                 Number = ""
             End Try

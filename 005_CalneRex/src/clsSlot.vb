@@ -140,7 +140,7 @@ Public Class clsSlot
     Private Function CurrentLayerName() As String
         Try
             If myDoc Is Nothing Then AcInit()
-            Return CStr(myDoc.ActiveLayer.Name)
+            Return myDoc.ActiveLayer.Name
         Catch ex As Exception
             Return ""
         End Try

@@ -186,7 +186,7 @@ Public Class clsStair1
                     Case "PRF"
                         Atts(i).TextString = txStair & " " & Risers & " " & txRisers & " " & Math.Round(Rise, 1) & "/" & Math.Round(Going, 1)
                     Case "MAT"
-                        Atts(i).TextString = CStr(Flight.Layer)
+                        Atts(i).TextString = Flight.Layer
                     Case "NAME"
                         Atts(i).TextString = Grp.Name
                 End Select

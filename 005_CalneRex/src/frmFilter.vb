@@ -36,7 +36,7 @@ Public Class frmFilter
             SSet.SelectOnScreen()
             Dim HandleList As New List(Of String)
             For i As Integer = 0 To SSet.Count - 1
-                HandleList.Add(CStr(SSet.Item(i).Handle))
+                HandleList.Add(SSet.Item(i).Handle)
             Next
             If HandleList.Count > 0 Then
                 EntList = HandleList.ToArray

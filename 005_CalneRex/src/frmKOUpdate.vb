@@ -83,7 +83,7 @@ Public Class frmKOUpdate
                 SSet.SelectOnScreen()
                 For i As Integer = 0 To SSet.Count - 1
                     Dim Ent As ZWCAD.ZcadEntity = SSet.Item(i)
-                    If CStr(Ent.ObjectName) = "AcDbBlockReference" Then Marks.Add(CType(Ent, ZWCAD.ZcadBlockReference))
+                    If Ent.ObjectName = "AcDbBlockReference" Then Marks.Add(CType(Ent, ZWCAD.ZcadBlockReference))
                 Next
             Catch ex As Exception
             Finally
@@ -97,7 +97,7 @@ Public Class frmKOUpdate
             End Try
         Else
             For Each Ent As ZWCAD.ZcadEntity In myDoc.ModelSpace
-                If CStr(Ent.ObjectName) = "AcDbBlockReference" Then Marks.Add(CType(Ent, ZWCAD.ZcadBlockReference))
+                If Ent.ObjectName = "AcDbBlockReference" Then Marks.Add(CType(Ent, ZWCAD.ZcadBlockReference))
             Next
         End If
 
