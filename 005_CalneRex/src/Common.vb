@@ -188,8 +188,7 @@ Module Common
 
     Public Function GetScale(ByVal scale As Double) As String
         Dim SFaktor As Double = Math.Round(1 / scale, 2)
-        Dim s As String = "1:" & CStr(SFaktor)
-        Return s
+        Return "1:" & CStr(SFaktor)
     End Function
 
     Public Function GetFactor(ByVal Ctxt As String) As Double

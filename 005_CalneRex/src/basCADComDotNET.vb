@@ -548,11 +548,9 @@ Module basCADComDotNET
         Try
             ' An array of any length other than 2 or 3 returns (0,0,0).
             If Pt.Length = 3 Then
-                Dim _p3d As New Point3d(Pt(0), Pt(1), Pt(2))
-                Return _p3d
+                Return New Point3d(Pt(0), Pt(1), Pt(2))
             ElseIf Pt.Length = 2 Then
-                Dim _p3d As New Point3d(Pt(0), Pt(1), 0)
-                Return _p3d
+                Return New Point3d(Pt(0), Pt(1), 0)
             End If
         Catch ex As ZwSoft.ZwCAD.Runtime.Exception
 
@@ -566,8 +564,7 @@ Module basCADComDotNET
         Try
             ' An array shorter than two throws an IndexOutOfRangeException, which is not caught
             ' here.
-            Dim _p2d As New Point2d(Pt(0), Pt(1))
-            Return _p2d
+            Return New Point2d(Pt(0), Pt(1))
         Catch ex As ZwSoft.ZwCAD.Runtime.Exception
 
         End Try
@@ -577,8 +574,7 @@ Module basCADComDotNET
         'Convert a Point2d to Point3d object.
 
         Try
-            Dim _p3d As New Point3d(Pt.Coordinate(0), Pt.Coordinate(1), 0)
-            Return _p3d
+            Return New Point3d(Pt.Coordinate(0), Pt.Coordinate(1), 0)
         Catch ex As ZwSoft.ZwCAD.Runtime.Exception
 
         End Try
@@ -589,8 +585,7 @@ Module basCADComDotNET
         'Convert a Point3d to Point2d object.
 
         Try
-            Dim _p2d As New Point2d(Pt.Coordinate(0), Pt.Coordinate(1))
-            Return _p2d
+            Return New Point2d(Pt.Coordinate(0), Pt.Coordinate(1))
         Catch ex As ZwSoft.ZwCAD.Runtime.Exception
 
         End Try
@@ -629,8 +624,7 @@ Module basCADComDotNET
         _mx = Matrix3d.AlignCoordinateSystem(Point3d.Origin, Vector3d.XAxis, Vector3d.YAxis, _
                                             Vector3d.ZAxis, _cs3d.Origin, _cs3d.Xaxis, _
                                             _cs3d.Yaxis, _cs3d.Zaxis)
-        Dim pOut As Point3d = pt.TransformBy(_mx)
-        Return pOut
+        Return pt.TransformBy(_mx)
 
     End Function
 
@@ -641,8 +635,7 @@ Module basCADComDotNET
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
 
         ' The inverse of the UCS matrix maps WCS coordinates back to UCS.
-        Dim pOut As Point3d = pt.TransformBy(doc.Editor.CurrentUserCoordinateSystem.Inverse())
-        Return pOut
+        Return pt.TransformBy(doc.Editor.CurrentUserCoordinateSystem.Inverse())
 
     End Function
 
@@ -1204,12 +1197,10 @@ Module basCADComDotNET
                     ' Coordinates are rounded to four places and formatted with the current
                     ' culture. Point2d(1.23456, 2) gives "(1.2346,2)", or "(1,2346,2)" under
                     ' German settings.
-                    Dim _sPoint2d As String = "(" & System.Math.Round(p2d.X, 4) & "," & System.Math.Round(p2d.Y, 4) & ")"
-                    Return _sPoint2d
+                    Return "(" & System.Math.Round(p2d.X, 4) & "," & System.Math.Round(p2d.Y, 4) & ")"
                 ElseIf varValue.GetType() Is GetType(Point3d) Then
                     Dim p3d As Point3d = CType(varValue, Point3d)
-                    Dim _sPoint3d As String = "(" & System.Math.Round(p3d.X, 4) & "," & System.Math.Round(p3d.Y, 4) & "," & System.Math.Round(p3d.Z, 4) & ")"
-                    Return _sPoint3d
+                    Return "(" & System.Math.Round(p3d.X, 4) & "," & System.Math.Round(p3d.Y, 4) & "," & System.Math.Round(p3d.Z, 4) & ")"
 
                 Else
 
@@ -2875,8 +2866,7 @@ Module basCADComDotNET
             dY = pt.Y + dist * Math.Sin(ang)
 
 
-            Dim ptOut As New Point2d(dX, dY)
-            Return ptOut
+            Return New Point2d(dX, dY)
         Catch ex As ZwSoft.ZwCAD.Runtime.Exception
 
             Return New Point2d(0.0, 0.0)

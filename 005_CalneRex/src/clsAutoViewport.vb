@@ -780,8 +780,7 @@ Public Class clsAutoViewport
         TP1(1) = P1.Coordinate(1)
         TP2(0) = P2.Coordinate(0)
         TP2(1) = P2.Coordinate(1)
-        Dim bRc As ArrayList = OrderCoordinates(TP1, TP2)
-        Return bRc
+        Return OrderCoordinates(TP1, TP2)
     End Function
 
     ''' <summary>

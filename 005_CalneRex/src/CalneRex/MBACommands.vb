@@ -422,8 +422,7 @@ Public Class MBACommands
         ' Non-numeric input ends the command silently, including an empty answer from a cancelled
         ' prompt.
         If Not IsNumeric(S) Then Exit Sub
-        Dim adnd As Double = Convert.ToDouble(S)
-        Common.psdimmake(adnd)
+        Common.psdimmake(Convert.ToDouble(S))
     End Sub
 
     '+++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
