@@ -112,9 +112,9 @@ Partial Public Class clsMacros
                     im = New System.IO.MemoryStream
                     ' The picture is stored as JPEG bytes in the Picture column of tbMacro.
                     Img.Save(im, System.Drawing.Imaging.ImageFormat.Jpeg)
-                    Dim imizor As Byte() = im.ToArray()
+                    Dim buf As Byte() = im.ToArray()
                     im.Close()
-                    drMacro(0)("Picture") = imizor
+                    drMacro(0)("Picture") = buf
                     SaveXML()
                 Catch ex As Exception
                     MsgBox("ErrorAddPicture: " & Err.Description, MsgBoxStyle.SystemModal, txMacroManager)
@@ -387,15 +387,15 @@ Partial Public Class clsMacros
     Private Sub SaveBlockToDb(ByVal hBlock As BlockReference, ByVal P1 As Point3d, ByVal MacroId As Integer, ByVal Cat As Integer, ByVal Name As String)
         ' The offset is taken from the picked base point. For example, a block at (150, 40) with
         ' base point (100, 20) stores 50 and 20. Z is ignored.
-        Dim bub As Double = hBlock.Position.X - P1.X
-        Dim bub1 As Double = hBlock.Position.Y - P1.Y
+        Dim x As Double = hBlock.Position.X - P1.X
+        Dim y As Double = hBlock.Position.Y - P1.Y
 
         Dim drNew As DataRow = dsMacro.Tables("tbProfile").NewRow
         drNew(1) = MacroId                          ' Profile
         drNew(2) = Cat                              ' neue Category
         drNew(3) = Name                             ' Datei= Blockname
-        drNew(4) = System.Math.Round(bub, 4)        ' BasisX
-        drNew(5) = System.Math.Round(bub1, 4)       ' BasisY
+        drNew(4) = System.Math.Round(x, 4)          ' BasisX
+        drNew(5) = System.Math.Round(y, 4)          ' BasisY
         ' Scale factors are stored as read, in the same columns that AddRecord fills with 1 or -1.
         drNew(6) = hBlock.ScaleFactors.X            ' Transparent X
         drNew(7) = hBlock.ScaleFactors.Y            ' Transparent Y

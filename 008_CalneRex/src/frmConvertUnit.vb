@@ -181,24 +181,24 @@ Public Class frmConvertUnit
                 ' snap stays 0.
                 Dim intU As Double = 1 / ComboBoxDestination.SelectedItem.Tag
 
-                Dim ddd As Double = 0
+                Dim snap As Double = 0
 
                 If intU >= 1 Then
-                    ddd = 1
+                    snap = 1
                 ElseIf intU >= 0.1 Then
-                    ddd = 0.1
+                    snap = 0.1
                 ElseIf intU >= 0.01 Then
-                    ddd = 0.01
+                    snap = 0.01
                 ElseIf intU >= 0.001 Then
-                    ddd = 0.001
+                    snap = 0.001
                 End If
 
                 ' SNAPUNIT takes an X/Y pair.
-                Dim ddds(1) As Double
-                ddds(0) = ddd
-                ddds(1) = ddd
+                Dim snapUnit(1) As Double
+                snapUnit(0) = snap
+                snapUnit(1) = snap
 
-                doc.SetVariable("SNAPUNIT", ddds)
+                doc.SetVariable("SNAPUNIT", snapUnit)
 
             End If
 
