@@ -1,4 +1,4 @@
-''' <summary>Issue 3: the translation editor transLang.Start(sender), driven as a user works it.</summary>
+''' <summary>The translation editor transLang.Start(sender), driven as a user works it.</summary>
 Public Class EditorTests
 
     <Fact>

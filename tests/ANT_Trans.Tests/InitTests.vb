@@ -1,4 +1,4 @@
-''' <summary>Issue 2: transLang.Init translates a caller's form and adds its missing texts to the XML.</summary>
+''' <summary>transLang.Init translates a caller's form and adds its missing texts to the XML.</summary>
 Public Class InitTests
 
     <Fact>

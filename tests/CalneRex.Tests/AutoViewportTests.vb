@@ -5,7 +5,7 @@ Imports ZwSoft.ZwCAD.Windows
 Imports ZwcadStandin
 
 ''' <summary>
-''' Issue 10, MBP_MVIEW: the Auto-viewport palette (clsAutoViewport) turns windows picked in model space (the second
+''' MBP_MVIEW: the Auto-viewport palette (clsAutoViewport) turns windows picked in model space (the second
 ''' corner dragged as a rectangle) into chained viewports on a layout.
 ''' </summary>
 Public Class AutoViewportTests

@@ -3,7 +3,7 @@ Imports ZwSoft.ZwCAD.Windows
 Imports ZwcadStandin
 
 ''' <summary>
-''' Issues 12 and 14: opens the macro manager, frame designer and glazing palettes the way MBA_Macromanager,
+''' Opens the macro manager, frame designer and glazing palettes the way MBA_Macromanager,
 ''' MBA_Frame and MBA_Glaze do behind their licence check (new control, cev = Common.ce, TranslateForm, the
 ''' basInit palette and control, the palette window shown), and answers the dialogs their buttons open.
 ''' </summary>

@@ -2,7 +2,7 @@ Imports ZwSoft.ZwCAD.DatabaseServices
 Imports ZwcadStandin
 
 ''' <summary>
-''' Issue 18: the dialog commands MBA_CONVERTUNIT (frmConvertUnit), MBA_FU1/2/3 (basFu), MBP_LO (frmLO1), MBA_AN1
+''' The dialog commands MBA_CONVERTUNIT (frmConvertUnit), MBA_FU1/2/3 (basFu), MBP_LO (frmLO1), MBA_AN1
 ''' (frmAN), MBP_FBLE (frmFB), MBA_KO / MBP_KU (frmKOUpdate).
 ''' </summary>
 Public Class DialogCommandTests

@@ -5,7 +5,7 @@ Imports ZwSoft.ZwCAD.Geometry
 Imports ZwcadStandin
 
 ''' <summary>
-''' Helpers of the command and palette tests (issues 7 and 8): a layout viewport, a block to pick, modal dialogs
+''' Helpers of the command and palette tests: a layout viewport, a block to pick, modal dialogs
 ''' and tool strip clicks as a user makes them.
 ''' </summary>
 Public MustInherit Class DrawingDriver

@@ -6,7 +6,7 @@ Imports ZwcadStandin
 Imports P = CalneRex.Tests.DesignerPalettes
 
 ''' <summary>
-''' Issue 14: the frame designer (MBA_Frame / FRAME) on the library database the build makes. Its script calls the
+''' The frame designer (MBA_Frame / FRAME) on the library database the build makes. Its script calls the
 ''' LISP routines mba_prfext2 and MBA_PRFEXT_K, which are not in the tree: the stand-in reports them as not
 ''' available, so the drawing holds the profiles as drawn, with their corners and T-joints not trimmed.
 ''' </summary>

@@ -1,7 +1,7 @@
 Imports Microsoft.Win32
 Imports ZwcadStandin
 
-''' <summary>Issue 17: girth (sheet development) palette MBA_Girth (clsGirth) and its table editor MBA_GirthTable (frmGirthTable).</summary>
+''' <summary>Girth (sheet development) palette MBA_Girth (clsGirth) and its table editor MBA_GirthTable (frmGirthTable).</summary>
 Public Class GirthTests
     Inherits ToolTestBase
 

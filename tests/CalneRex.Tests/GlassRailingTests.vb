@@ -1,7 +1,7 @@
 Imports ZwcadStandin
 
 ''' <summary>
-''' Issue 17: the glass railing palette MBA_GlassRailing (008's clsGlassRailing; glass types from the glazing data set
+''' The glass railing palette MBA_GlassRailing (008's clsGlassRailing; glass types from the glazing data set
 ''' Gls_Standard.xml that the build installs in %ProgramData%\CALDATEC\Database).
 ''' </summary>
 Public Class GlassRailingTests

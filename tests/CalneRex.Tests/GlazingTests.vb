@@ -5,7 +5,7 @@ Imports ZwcadStandin
 Imports P = CalneRex.Tests.DesignerPalettes
 
 ''' <summary>
-''' Issue 14: the glazing palette (MBA_Glaze / GLAZING) on a temporary copy of the shipped glass data
+''' The glazing palette (MBA_Glaze / GLAZING) on a temporary copy of the shipped glass data
 ''' (Gls_Standard.xml, HKCU Glaze\xmlpath) and the library database the build makes.
 ''' </summary>
 Public Class GlazingTests

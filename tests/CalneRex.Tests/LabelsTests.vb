@@ -2,7 +2,7 @@ Imports ZwSoft.ZwCAD.ApplicationServices
 Imports ZwSoft.ZwCAD.Windows
 Imports ZwcadStandin
 
-''' <summary>Issue 11, jobs 2-4: the labels palette (MBA_OBJNAME, clsObjName), the quick labels and the position update.</summary>
+''' <summary>The labels palette (MBA_OBJNAME, clsObjName), the quick labels and the position update.</summary>
 Public Class LabelsTests
 
     Private Shared Function Pt(x As Double, y As Double) As Double()

@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports Microsoft.Win32
 Imports ZwcadStandin
 
-''' <summary>Job 4: MBA_Translate and MBA_Language, on the language file of the installation's prefix.</summary>
+''' <summary>MBA_Translate and MBA_Language, on the language file of the installation's prefix.</summary>
 Public Class LanguageTests
 
     Private Shared ReadOnly Property LangFile As String

@@ -2,7 +2,7 @@ Imports ZwSoft.ZwCAD.ApplicationServices
 Imports ZwSoft.ZwCAD.DatabaseServices
 Imports ZwcadStandin
 
-''' <summary>Job 4: the ungated layer commands, run at the command line of the drawing.</summary>
+''' <summary>The ungated layer commands, run at the command line of the drawing.</summary>
 Public Class LayerTests
 
     <Fact>

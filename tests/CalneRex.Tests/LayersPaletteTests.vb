@@ -5,7 +5,7 @@ Imports ZwSoft.ZwCAD.DatabaseServices
 Imports ZwSoft.ZwCAD.Windows
 Imports ZwcadStandin
 
-''' <summary>Issue 9: the Layers palette (MBA_LAYERS, clsLayers) on the stand-in's drawing.</summary>
+''' <summary>The Layers palette (MBA_LAYERS, clsLayers) on the stand-in's drawing.</summary>
 Public Class LayersPaletteTests
 
     ''' <summary>The palette as MBA_LAYERS builds it behind its licence check (level 3).</summary>

@@ -5,7 +5,7 @@ Imports ZwSoft.ZwCAD.Windows
 Imports ZwcadStandin
 
 ''' <summary>
-''' Issue 10, MBA_LAYOUTS / MBA_LAYOUTMANAGER: the layout manager palette (clsLayouts) in its small mode, on the XML
+''' MBA_LAYOUTS / MBA_LAYOUTMANAGER: the layout manager palette (clsLayouts) in its small mode, on the XML
 ''' project database that it keeps beside the drawings (LayoutmanagerSmall.xml), with the shipped title block.
 ''' </summary>
 Public Class LayoutsTests

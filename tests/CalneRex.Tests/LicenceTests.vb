@@ -1,6 +1,6 @@
 Imports ZwcadStandin
 
-''' <summary>Job 3: a gated command without a licence starts TelreVia.exe (waiting for it) and refuses.</summary>
+''' <summary>A gated command without a licence starts TelreVia.exe (waiting for it) and refuses.</summary>
 Public Class LicenceTests
 
     <Fact>

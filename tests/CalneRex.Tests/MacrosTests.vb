@@ -5,7 +5,7 @@ Imports ZwcadStandin
 Imports P = CalneRex.Tests.DesignerPalettes
 
 ''' <summary>
-''' Issue 12: the macro manager (MBA_Macromanager / MACROMANAGER, MBA_MACROUPDATE) on a temporary Macros.xml (HKCU
+''' The macro manager (MBA_Macromanager / MACROMANAGER, MBA_MACROUPDATE) on a temporary Macros.xml (HKCU
 ''' Macros\xmlpath, macro files in Macros\FileMacPath) and the library database the build makes.
 ''' </summary>
 Public Class MacrosTests

@@ -4,7 +4,7 @@ Imports ZwSoft.ZwCAD.DatabaseServices
 Imports ZwSoft.ZwCAD.Windows
 Imports ZwcadStandin
 
-''' <summary>Issue 11: the object explorer (MBA_OBJEXPLORER), labels and positions.</summary>
+''' <summary>The object explorer (MBA_OBJEXPLORER), labels and positions.</summary>
 Public Class ObjectExplorerTests
     Implements IDisposable
 

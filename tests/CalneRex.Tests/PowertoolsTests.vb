@@ -5,7 +5,7 @@ Imports ZwSoft.ZwCAD.Windows
 Imports ZwcadStandin
 
 ''' <summary>
-''' Issue 8: the Powertools palette (MBA_Powertools / Caldatec-Powertools) and the Variables palette (MBA_VARMAN),
+''' The Powertools palette (MBA_Powertools / Caldatec-Powertools) and the Variables palette (MBA_VARMAN),
 ''' built as MBACommands builds them after its licence check, their buttons clicked on the stand-in's drawing.
 ''' </summary>
 Public Class PowertoolsTests

@@ -3,7 +3,7 @@ Imports ZwSoft.ZwCAD.ApplicationServices
 Imports ZwSoft.ZwCAD.Windows
 Imports ZwcadStandin
 
-''' <summary>Issue 15: the profile designer (MBA_Profile, MBA_Pailings, MBA_FastDraw, MBA_Profile2) and its welding,
+''' <summary>The profile designer (MBA_Profile, MBA_Pailings, MBA_FastDraw, MBA_Profile2) and its welding,
 ''' bore and slot tools on the stand-in's drawing.</summary>
 Public Class ProfileDesignerTests
 

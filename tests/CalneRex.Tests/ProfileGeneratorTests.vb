@@ -39,7 +39,7 @@ Friend Module ProfileDrawing
 
 End Module
 
-''' <summary>Issue 15: the profile generator (MBA_PROFIL3a, MBA_PROFIL3C, MBA_PROFIL4, MBA_Sheet3) on the stand-in's drawing.</summary>
+''' <summary>The profile generator (MBA_PROFIL3a, MBA_PROFIL3C, MBA_PROFIL4, MBA_Sheet3) on the stand-in's drawing.</summary>
 Public Class ProfileGeneratorTests
 
     ''' <summary>The baseline as the user gives it: Enter for a new one, its points, Enter.</summary>

@@ -3,7 +3,7 @@ Imports ZwSoft.ZwCAD.DatabaseServices
 Imports ZwSoft.ZwCAD.Windows
 Imports ZwcadStandin
 
-''' <summary>Issue 13: the screw designer (MBA_Screwdesigner / SCREWDESIGNER, clsScrewdesigner) on the stand-in's drawing.</summary>
+''' <summary>The screw designer (MBA_Screwdesigner / SCREWDESIGNER, clsScrewdesigner) on the stand-in's drawing.</summary>
 Public Class ScrewdesignerTests
 
     ''' <summary>The catalogue folder an installation names in SCR\dbpath (a copy: saving writes SCR_MyScrew.xml).</summary>

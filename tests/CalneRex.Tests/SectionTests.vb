@@ -2,7 +2,7 @@ Imports Microsoft.Win32
 Imports ZwSoft.ZwCAD.Windows
 Imports ZwcadStandin
 
-''' <summary>Issue 16: the section generator (MBA_SECTION, MBA_SBH, MBA_SBV: clsSection) on the stand-in's drawing.</summary>
+''' <summary>The section generator (MBA_SECTION, MBA_SBH, MBA_SBV: clsSection) on the stand-in's drawing.</summary>
 Public Class SectionTests
 
     ''' <summary>The library database an installation names in LIM\dbpath.</summary>

@@ -1,6 +1,6 @@
 Imports ZwcadStandin
 
-''' <summary>Issue 17: the stair palette MBA_Stairs / STAIRS (clsStair1 over 008's clsStairCalc).</summary>
+''' <summary>The stair palette MBA_Stairs / STAIRS (clsStair1 over 008's clsStairCalc).</summary>
 Public Class StairsTests
     Inherits ToolTestBase
 

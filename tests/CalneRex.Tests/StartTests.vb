@@ -3,7 +3,7 @@ Imports Microsoft.Win32
 Imports ZwSoft.ZwCAD.Runtime
 Imports ZwcadStandin
 
-''' <summary>Job 2: the host loads the plug-in (NETLOAD), registers its commands and runs Initialize.</summary>
+''' <summary>The host loads the plug-in (NETLOAD), registers its commands and runs Initialize.</summary>
 Public Class StartTests
 
     <Fact>

@@ -1,7 +1,7 @@
 Imports ZwcadStandin
 
 ''' <summary>
-''' Base of the tests of the drawing tools and dialogs (issues 17, 18): clicks with answers for the prompts
+''' Base of the tests of the drawing tools and dialogs: clicks with answers for the prompts
 ''' (PaletteReach builds a palette as its command does, reaches the plug-in's members and answers the dialogs).
 ''' </summary>
 Public MustInherit Class ToolTestBase

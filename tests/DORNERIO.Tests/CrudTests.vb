@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' Job 2: each manager's add / edit / get / search / delete on its table, through doMD as the
+''' Each manager's add / edit / get / search / delete on its table, through doMD as the
 ''' plug-in holds it, with DATABASE_TYPE Access and SQL Server (every manager has one branch each).
 ''' </summary>
 Public Class CrudTests

@@ -1,6 +1,6 @@
 Imports Xunit
 
-''' <summary>Job 5: bad calls the code checks for give the code's own error, and nothing is written.</summary>
+''' <summary>Bad calls the code checks for give the code's own error, and nothing is written.</summary>
 Public Class ErrorTests
 
     ''' <summary>Runs the call and returns the error number (Err.Number) and message it raises.</summary>

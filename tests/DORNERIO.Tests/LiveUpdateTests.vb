@@ -1,6 +1,6 @@
 Imports Xunit
 
-''' <summary>Job 3: LiveUpdate.addDrawingData applies an update package (drawings, parameters, descriptions).</summary>
+''' <summary>LiveUpdate.addDrawingData applies an update package (drawings, parameters, descriptions).</summary>
 Public Class LiveUpdateTests
 
     Private Shared ReadOnly Day As New Date(2025, 3, 1)

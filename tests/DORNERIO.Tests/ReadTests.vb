@@ -1,7 +1,7 @@
 Imports Xunit
 Imports SubOrder = DORNERIO.doSubCategoryManager.EnumdoSubCategoryOrder
 
-''' <summary>Job 1: the reads the plug-in's profile designer, frame designer and library dialog make.</summary>
+''' <summary>The reads the plug-in's profile designer, frame designer and library dialog make.</summary>
 Public Class ReadTests
 
     Private Shared Function Column(ByVal t As DataTable, ByVal name As String) As List(Of String)

@@ -1,6 +1,6 @@
 Imports Xunit
 
-''' <summary>Job 4: the licence server's registrations (dotbRegistrationmanager) in tbRegistration.</summary>
+''' <summary>The licence server's registrations (dotbRegistrationmanager) in tbRegistration.</summary>
 Public Class RegistrationTests
 
     Friend Shared Function NewRegistration(ByVal m As dotbRegistrationmanager, ByVal product As String) As dotbRegistration

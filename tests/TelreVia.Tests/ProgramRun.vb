@@ -168,7 +168,7 @@ Friend Module ProgramRun
         probe.Stop()
         Dim config As XDocument = XDocument.Load(Path.Combine(install, "TelreVia.exe.config"))
         Dim endpoint As XAttribute = config.Descendants("endpoint").Single().Attribute("address")
-        ' This machine by its name: a proxy is never asked for a loopback address (job 5).
+        ' This machine by its name: a proxy is never asked for a loopback address.
         endpoint.Value = New UriBuilder(endpoint.Value) With {.Host = Net.Dns.GetHostName(), .Port = port}.Uri.ToString()
         ' The program's configuration, also as that of the runner and of the driver that run it in their process.
         For Each exe As String In {"TelreVia.exe", Path.GetFileName(Runner), "LauncherDriver.exe"}

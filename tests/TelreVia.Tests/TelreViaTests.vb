@@ -145,7 +145,7 @@ Public Class TelreViaTests
         End Select
     End Sub
 
-    ''' <summary>Job 2: TelreVia.exe renew, as a process of its own.</summary>
+    ''' <summary>TelreVia.exe renew, as a process of its own.</summary>
     <Fact>
     Public Sub Job2_RenewAsksTheServerAndShowsItsRefusal()
         If RanInChild(GetType(TelreViaTests), phases:=2) Then Return
