@@ -68,7 +68,7 @@ Public Class TelreViaTests
     End Function
 
     <Fact>
-    Public Sub Job1_StartWithoutLicenceOpensTheRegistrationForm()
+    Public Sub StartWithoutLicenceOpensTheRegistrationForm()
         If RanInChild(GetType(TelreViaTests)) Then Return
         Dim state As String = Nothing, prefix As String = Nothing, prefixLocked As Boolean
         Dim ui As New Ui
@@ -92,7 +92,7 @@ Public Class TelreViaTests
 
     ''' <summary>The program's own licence runs 30 days, so a valid licence is always near its end: renewal is offered.</summary>
     <Fact>
-    Public Sub Job1_ValidLicenceOffersRenewalAndIsShownOnTheSplash()
+    Public Sub ValidLicenceOffersRenewalAndIsShownOnTheSplash()
         If RanInChild(GetType(TelreViaTests), phases:=2) Then Return
         If Phase = 1 Then RegisterTrial() : Return
         Dim info As String = Nothing
@@ -111,7 +111,7 @@ Public Class TelreViaTests
     End Sub
 
     <Fact>
-    Public Sub Job1_ChangedLicenceOpensTheFormAndAnExpiredOneIsRenewed()
+    Public Sub ChangedLicenceOpensTheFormAndAnExpiredOneIsRenewed()
         If RanInChild(GetType(TelreViaTests), phases:=3) Then Return
         Dim original As String = Path.Combine(TestDir, "lic_N.xml")
         Select Case Phase
@@ -147,7 +147,7 @@ Public Class TelreViaTests
 
     ''' <summary>TelreVia.exe renew, as a process of its own.</summary>
     <Fact>
-    Public Sub Job2_RenewAsksTheServerAndShowsItsRefusal()
+    Public Sub RenewAsksTheServerAndShowsItsRefusal()
         If RanInChild(GetType(TelreViaTests), phases:=2) Then Return
         If Phase = 1 Then RegisterTrial() : Return
         Assert.Equal({txRefused, txSpezReg}, RunProgramProcess("renew"))
@@ -164,7 +164,7 @@ Public Class TelreViaTests
     End Sub
 
     <Fact>
-    Public Sub Job3_RegisterShowsTheMessageOfEachBadField()
+    Public Sub RegisterShowsTheMessageOfEachBadField()
         If RanInChild(GetType(TelreViaTests)) Then Return
         SetInstallDate(0)
         Dim sn As String = Nothing, pw As String = Nothing
@@ -206,7 +206,7 @@ Public Class TelreViaTests
     End Sub
 
     <Fact>
-    Public Sub Job3_OnlineRegistrationRefusedTheProgramRegistersOffline()
+    Public Sub OnlineRegistrationRefusedTheProgramRegistersOffline()
         If RanInChild(GetType(TelreViaTests)) Then Return
         RegisterTrial()
         Assert.Equal(1, ServerLogged("getnewRegistration: refused"))
@@ -229,7 +229,7 @@ Public Class TelreViaTests
     End Sub
 
     <Fact>
-    Public Sub Job4_TrialSerialButtonAsksTheServerThenTakesTheProgramsTrialSerial()
+    Public Sub TrialSerialButtonAsksTheServerThenTakesTheProgramsTrialSerial()
         If RanInChild(GetType(TelreViaTests)) Then Return
         SetInstallDate(Nothing)
         ' Each try empties the serial, which shows the button again.
@@ -266,7 +266,7 @@ Public Class TelreViaTests
     End Sub
 
     <Fact>
-    Public Sub Job5_ProxySettingsAreStoredAndTheClientGoesThroughTheProxy()
+    Public Sub ProxySettingsAreStoredAndTheClientGoesThroughTheProxy()
         If RanInChild(GetType(TelreViaTests), proxyFile:=True) Then Return
         SetInstallDate(0)
         Dim proxy As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
@@ -320,7 +320,7 @@ Public Class TelreViaTests
     End Sub
 
     <Fact>
-    Public Sub Job6_AddressPickersFollowStateAndCity()
+    Public Sub AddressPickersFollowStateAndCity()
         If RanInChild(GetType(TelreViaTests)) Then Return
         Dim states As String() = Nothing, cities As String() = Nothing, regions As String() = Nothing, zips As String() = Nothing
         Dim firstState As String = Nothing, firstCities As String() = Nothing
@@ -352,7 +352,7 @@ Public Class TelreViaTests
     End Sub
 
     <Fact>
-    Public Sub Job7_LinksAndTheDiskChoice()
+    Public Sub LinksAndTheDiskChoice()
         If RanInChild(GetType(TelreViaTests)) Then Return
         Dim disks As String() = Nothing, chosen As String = Nothing, lockedFirst As Boolean, unlocked As Boolean
         Dim links As String() = Nothing, linksShown As Boolean
@@ -384,7 +384,7 @@ Public Class TelreViaTests
     End Sub
 
     <Fact>
-    Public Sub Job8_ClsCheckRegAcceptsOnlyTheProgramsLicenceForThisMachine()
+    Public Sub ClsCheckRegAcceptsOnlyTheProgramsLicenceForThisMachine()
         If RanInChild(GetType(TelreViaTests)) Then Return
         Assert.Equal("0", Check().GetSerial(LicFile))
         Assert.Equal(Date.MinValue, Check().GetExpiryDate(LicFile))
