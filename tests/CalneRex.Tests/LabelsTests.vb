@@ -36,7 +36,7 @@ Public Class LabelsTests
         Dim l As New List(Of ZWCAD.ZcadBlock)
         Dim bs As ZWCAD.ZcadBlocks = PdDoc().Blocks
         For i As Integer = 0 To bs.Count - 1
-            If CStr(bs.Item(i).Name).StartsWith(prefix) Then l.Add(bs.Item(i))
+            If bs.Item(i).Name.StartsWith(prefix) Then l.Add(bs.Item(i))
         Next
         Return l
     End Function
@@ -58,7 +58,7 @@ Public Class LabelsTests
     Public Sub LabelsPalette_ShowsThePositionData_AndDrawsPositionAndDescriptionLabels()
         If RanInChild(GetType(LabelsTests)) Then Return
         Dim h As String() = ObjectExplorerTests.MakeDrawing("Plan")
-        Dim dwg As String = CStr(PdDoc().FullName)
+        Dim dwg As String = PdDoc().FullName
         WritePosDb(dwg, Row(h(0), "12", "Stütze", "Stütze HEA 100 feuerverzinkt", "S235", "2", "2500"))
         Dim ctl As Object = OpenLabels()
         Assert.Equal("Positionsdatei: Plan_PosDB.xml", CType(Member(ctl, "ToolStripStatusLabelFile"), ToolStripItem).Text)
@@ -77,7 +77,7 @@ Public Class LabelsTests
         Host.Input = New StringReader("10,10" & vbLf & "60,70" & vbLf)
         Click(CType(Member(ctl, "ToolStripButtonPos"), ToolStripItem))
         Dim label As ZWCAD.ZcadBlock = BlocksNamed("$'Pos" & h(0) & "-").Single()
-        Assert.Equal("$'Pos" & h(0) & "-1", CStr(label.Name))
+        Assert.Equal("$'Pos" & h(0) & "-1", label.Name)
         Dim mt As String = CStr(PdEntities(label, "AcDbMText").Single().TextString)
         Assert.StartsWith("\C4;12 \C4; \C3;Stütze\P\C3;-S235\C4; 2\C3;-2500", mt)
         Dim part As Object = PdEntities(label, "AcDbBlockReference").Single()
@@ -86,7 +86,7 @@ Public Class LabelsTests
         Assert.Equal("12", atts("POS. NR."))
         Assert.Equal(h(0), atts("REFERENZ"))
         Assert.Equal("Ja", atts("STÜCKLISTE"))
-        Assert.Single(PdEntities(PdDoc().ModelSpace, "AcDbBlockReference").Where(Function(r) CStr(r.Name) = CStr(label.Name)))
+        Assert.Single(PdEntities(PdDoc().ModelSpace, "AcDbBlockReference").Where(Function(r) CStr(r.Name) = label.Name))
         ' Description label with the long description.
         CType(Member(ctl, "RadioButtonDescrLong"), RadioButton).Checked = True
         Host.Input = New StringReader("300,0" & vbLf & "250,40" & vbLf)
@@ -108,7 +108,7 @@ Public Class LabelsTests
     Public Sub FastTextLeaderAndPos_LabelAPickedObject()
         If RanInChild(GetType(LabelsTests)) Then Return
         Dim h As String() = ObjectExplorerTests.MakeDrawing("Plan")
-        WritePosDb(CStr(PdDoc().FullName), Row(h(0), "12", "Stütze"))
+        WritePosDb(PdDoc().FullName, Row(h(0), "12", "Stütze"))
         ' Each command makes a new clsObjName behind its licence check (level 2), as MBA_FastText/Leader/Pos do.
         Host.Input = New StringReader(h(0) & vbLf & "40,60" & vbLf)
         NewOf("clsObjName").FastText()
@@ -138,7 +138,7 @@ Public Class LabelsTests
     Public Sub PosUpdateLabel_RewritesTheLabelsFromThePositionFile()
         If RanInChild(GetType(LabelsTests)) Then Return
         Dim h As String() = ObjectExplorerTests.MakeDrawing("Plan")
-        Dim dwg As String = CStr(PdDoc().FullName)
+        Dim dwg As String = PdDoc().FullName
         WritePosDb(dwg, Row(h(0), "12", "Stütze", "", "S235", "2", "2500"), Row(h(1), "13", "Riegel", "", "S355", "1", "1800"))
         ' As the object explorer labels objects: its clsObjName on the drawing, the position file read.
         Dim labels As Object = NewOf("clsObjName")
@@ -176,7 +176,7 @@ Public Class LabelsTests
         ' The progress went through every block of the drawing.
         Dim bar As ProgressBar = CType(Member(frm, "ProgressBar1"), ProgressBar)
         Assert.Equal(bar.Maximum, bar.Value)
-        Assert.Equal(CInt(PdDoc().Blocks.Count), bar.Maximum)
+        Assert.Equal(PdDoc().Blocks.Count, bar.Maximum)
         Assert.False(frm.Visible)
         Assert.Empty(Host.Errors)
     End Sub
@@ -185,7 +185,7 @@ Public Class LabelsTests
     Public Sub PosUpdate_LeavesALabelWithoutRecordAlone_AndANewExtraTextKeepsTheQuantity()
         If RanInChild(GetType(LabelsTests)) Then Return
         Dim h As String() = ObjectExplorerTests.MakeDrawing("Plan")
-        Dim dwg As String = CStr(PdDoc().FullName)
+        Dim dwg As String = PdDoc().FullName
         WritePosDb(dwg, Row(h(0), "12", "Stütze"), Row(h(1), "13", "Riegel"))
         Dim labels As Object = NewOf("clsObjName")
         labels.myApp = PdDoc().Application

@@ -50,7 +50,7 @@ Public Class ObjectExplorerTests
         Dim ln As ZWCAD.ZcadLine = ms.AddLine(Pt(0, -50), Pt(100, -50))
         d.Groups.Add("GE-Frame").AppendItems(New Object() {f})
         d.SaveAs(IO.Path.Combine(Home, name & ".dwg"))
-        Return {CStr(p1.Handle), CStr(p2.Handle), CStr(s.Handle), CStr(f.Handle), CStr(ln.Handle)}
+        Return {p1.Handle, p2.Handle, s.Handle, f.Handle, ln.Handle}
     End Function
 
     ''' <summary>The palette as MBA_OBJEXPLORER builds it behind its licence check (level 3).</summary>
@@ -249,7 +249,7 @@ Public Class ObjectExplorerTests
     Public Sub Filter_BlockList_IdenticalBlocks_AndPositionLabels()
         If RanInChild(GetType(ObjectExplorerTests)) Then Return
         Dim h As String() = MakeDrawing("Plan")
-        LabelsTests.WritePosDb(CStr(PdDoc().FullName), LabelsTests.Row(h(0), "12", "Stütze", "", "S235", "2", "2500"))
+        LabelsTests.WritePosDb(PdDoc().FullName, LabelsTests.Row(h(0), "12", "Stütze", "", "S235", "2", "2500"))
         Dim ctl As Object = OpenExplorer()
         Reload(ctl)
         ' The filter dialog: only one kind of object, then only the objects picked in the drawing.

@@ -306,7 +306,7 @@ namespace ZWCAD
         public ZcadUtility Utility { get { return utility; } }
         public ZcadSelectionSets SelectionSets { get { return selectionSets; } }
         public ZcadModelSpace ModelSpace { get { return ComFactory.Wrap<ZcadModelSpace>(Get<BlockTableRecord>(Db.modelSpace)); } }
-        public ZcadPaperSpace PaperSpace { get { return ComFactory.Wrap<ZcadPaperSpace>((DBObject)Db.Get(((BlockTable)Db.Get(Db.BlockTableId))[BlockTableRecord.PaperSpace])); } }
+        public ZcadPaperSpace PaperSpace { get { return ComFactory.Wrap<ZcadPaperSpace>(Db.Get(((BlockTable)Db.Get(Db.BlockTableId))[BlockTableRecord.PaperSpace])); } }
         public ZcadBlocks Blocks { get { return new ZcadBlocks(this); } }
         public ZcadLayers Layers { get { return new ZcadLayers(this); } }
         public ZcadLinetypes Linetypes { get { return new ZcadLinetypes(this); } }
