@@ -110,8 +110,7 @@ namespace ZwcadStandin
 
         private static T CloneRecord<T>(T r) where T : SymbolTableRecord
         {
-            var c = (T)r.Clone();
-            return c;
+            return (T)r.Clone();
         }
 
         private static void CopyTable<T>(SymbolTable dest, SymbolTable src) where T : SymbolTableRecord
