@@ -179,11 +179,11 @@ namespace ZwcadStandin
                 {
                     var pt = aPt ? a.P.P0 : b.P.P0; var seg = aPt ? b : a;
                     double ex = seg.P.P1.X - seg.P.P0.X, ey = seg.P.P1.Y - seg.P.P0.Y;
-                    bool on = aPt && bPt ? pt.DistanceTo(b.P.P0) <= 1e-9 : Math.Abs((pt.X - seg.P.P0.X) * ey - (pt.Y - seg.P.P0.Y) * ex) <= 1e-9 * Math.Max(1, Math.Abs(ex) + Math.Abs(ey)) && InSeg(Param(seg.P, pt), seg);
+                    bool on = aPt && bPt ? pt.DistanceTo(b.P.P0) <= Eps : Math.Abs((pt.X - seg.P.P0.X) * ey - (pt.Y - seg.P.P0.Y) * ex) <= Eps * Math.Max(1, Math.Abs(ex) + Math.Abs(ey)) && InSeg(Param(seg.P, pt), seg);
                     if (on) r.Add(pt);
                     return r;
                 }
-                if (Math.Abs((x2 - x1) * dy1 - (y2 - y1) * dx1) > 1e-9 * Math.Max(1, Math.Abs(dx1) + Math.Abs(dy1))) return r;
+                if (Math.Abs((x2 - x1) * dy1 - (y2 - y1) * dx1) > Eps * Math.Max(1, Math.Abs(dx1) + Math.Abs(dy1))) return r;
                 foreach (var p in new[] { b.P.P0, b.P.P1 }) if (InSeg(Param(a.P, p), a)) r.Add(p);
                 foreach (var p in new[] { a.P.P0, a.P.P1 }) if (InSeg(Param(b.P, p), b)) r.Add(p);
                 return r;
@@ -224,7 +224,7 @@ namespace ZwcadStandin
             var r = new List<Point3d>();
             double dx = b.P.Center.X - a.P.Center.X, dy = b.P.Center.Y - a.P.Center.Y, d = Math.Sqrt(dx * dx + dy * dy);
             double r0 = a.P.Radius, r1 = b.P.Radius;
-            if (d < 1e-12 || d > r0 + r1 + 1e-9 || d < Math.Abs(r0 - r1) - 1e-9) return r;
+            if (d < 1e-12 || d > r0 + r1 + Eps || d < Math.Abs(r0 - r1) - Eps) return r;
             double x = (d * d + r0 * r0 - r1 * r1) / (2 * d);
             double h = Math.Sqrt(Math.Max(0, r0 * r0 - x * x));
             double mx = a.P.Center.X + x * dx / d, my = a.P.Center.Y + x * dy / d;

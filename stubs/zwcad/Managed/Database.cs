@@ -178,7 +178,7 @@ namespace ZwSoft.ZwCAD.DatabaseServices
             var lt = o as LinetypeTableRecord;
             if (lt != null && (lt.Name.Equals("ByLayer", StringComparison.OrdinalIgnoreCase) || lt.Name.Equals("ByBlock", StringComparison.OrdinalIgnoreCase) || lt.Name.Equals("Continuous", StringComparison.OrdinalIgnoreCase))) return true;
             var b = o as BlockTableRecord;
-            if (b != null && b.Name.StartsWith("*Paper_Space", StringComparison.OrdinalIgnoreCase)) return true;
+            if (b != null && b.Name.StartsWith(BlockTableRecord.PaperSpace, StringComparison.OrdinalIgnoreCase)) return true;
             return false;
         }
 

@@ -124,7 +124,7 @@ namespace ZwSoft.ZwCAD.DatabaseServices
         public bool Explodable { get { return explodable; } set { explodable = value; } }
         public string Comments { get { return comments; } set { comments = value ?? ""; } }
         public AnnotativeStates Annotative { get { return AnnotativeStates.False; } set { } }
-        public bool IsLayout { get { return name.StartsWith("*Model_Space", StringComparison.OrdinalIgnoreCase) || name.StartsWith("*Paper_Space", StringComparison.OrdinalIgnoreCase); } }
+        public bool IsLayout { get { return name.StartsWith(ModelSpace, StringComparison.OrdinalIgnoreCase) || name.StartsWith(PaperSpace, StringComparison.OrdinalIgnoreCase); } }
         public ObjectId LayoutId { get { return db == null ? ObjectId.Null : db.Id(layout); } set { layout = value.h; } }
         public bool IsAnonymous { get { return name.StartsWith("*") && !IsLayout; } }
         public bool IsFromExternalReference { get { return false; } }
