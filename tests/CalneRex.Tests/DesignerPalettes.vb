@@ -35,11 +35,11 @@ Friend NotInheritable Class DesignerPalettes
     Shared Function Macros() As Object
         Dim ctl As Object = OpenPalette("clsMacros", "myCtrlMacro", "psMacro", "MBA_Macromanager", "988dd938-c574-44ba-9c24-8d5901f6b0ec")
         Dim Userr1 As Double = Application.GetSystemVariable("USERR1")
-        Dim S As String = Application.GetSystemVariable("USERS5")
-        If Userr1 = 1.1 And S <> "" Then
+        Dim Users5 As String = Application.GetSystemVariable("USERS5")
+        If Userr1 = 1.1 And Users5 <> "" Then
             Member(ctl, "btnExecute").Visible = False
             Member(ctl, "txtInput").Visible = True
-            Member(ctl, "txtInput").Text = S
+            Member(ctl, "txtInput").Text = Users5
             Member(ctl, "btnInputSave").Visible = True
             Member(ctl, "btnInputCancel").Visible = True
         ElseIf Userr1 = 1.2 Then
@@ -67,8 +67,8 @@ Friend NotInheritable Class DesignerPalettes
     Shared Function Frame() As Object
         Dim ctl As Object = OpenPalette("clsFrame", "myCtrlFrame", "psFrame", "MBA_Frame", "224b16eb-d62d-4308-99b6-2c1bed738707")
         Dim Userr1 As Double = Application.GetSystemVariable("USERR1")
-        Dim S As String = Application.GetSystemVariable("USERS5")
-        If Userr1 = 1.2 And S <> "" Then Member(ctl, "txtXmlFile").Text = S
+        Dim Users5 As String = Application.GetSystemVariable("USERS5")
+        If Userr1 = 1.2 And Users5 <> "" Then Member(ctl, "txtXmlFile").Text = Users5
         CType(ModuleField("basInit", "psFrame"), PaletteSet).Visible = True
         Application.SetSystemVariable("USERR1", 0.0)
         Application.SetSystemVariable("USERS5", "")
