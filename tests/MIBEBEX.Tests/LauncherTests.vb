@@ -1,6 +1,6 @@
 Imports Xunit
 
-''' <summary>The launcher's jobs, each run as a user starts MIBEBEX.exe (Main -> MibeBex2.Start).</summary>
+''' <summary>What the launcher does, each part run as a user starts MIBEBEX.exe (Main -> MibeBex2.Start).</summary>
 Public Class LauncherTests
 
     Private Const NoCad As String = "MSG|PWT10|Keine gültige CAD-Version gefunden Vorgang abgebrochen"

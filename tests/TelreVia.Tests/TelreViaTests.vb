@@ -3,7 +3,7 @@ Imports Microsoft.Win32
 Imports Xunit
 
 ''' <summary>
-''' The jobs of the registration program, run as the program runs (its entry point, its forms, its message boxes
+''' What the registration program does, run as the program runs (its entry point, its forms, its message boxes
 ''' answered from a timer; TelreVia.exe renew as a process) against the licence-server stand-in, which always
 ''' refuses. Each test runs in processes of its own (ProgramRun). Every licence here is written by the program's
 ''' own offline registration with the trial serial the program itself hands out.
