@@ -4,7 +4,7 @@
 // Tests use this class to run the plug-in in-process:
 //     Host.Input = New StringReader("answers..."); Host.Output = writer
 //     Dim doc = Host.NewDocument()                ' or Host.OpenDocument(path)
-//     Host.LoadPlugin("path\TELVOVAN-ToolsZW.dll") ' IExtensionApplication.Initialize + commands
+//     Host.LoadPlugin("path\MBA-ToolsZW2015.dll")  ' IExtensionApplication.Initialize + commands
 //     Host.Execute("x_lay")                        ' as typed at the command line
 using System;
 using System.Collections.Generic;
