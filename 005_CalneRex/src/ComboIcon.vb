@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Owner-drawn ComboBox that shows an image from its ImageList in front of each item's text.
-''' Written from its callers (clsLayers.2/.4/.7): New, ImageList, Items.Add(ComboBoxIconItem),
+''' Used by clsLayers (Events, Loading, LayerOnOff): New, ImageList, Items.Add(ComboBoxIconItem),
 ''' SelectedIndex/SelectedItem, DropDownWidth, DropDownStyle, Dock and the ComboBox events.
 ''' </summary>
 Public Class ComboIcon

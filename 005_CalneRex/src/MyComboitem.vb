@@ -1,6 +1,6 @@
 ''' <summary>
-''' Combo box entry that carries an id and values next to its text. Written from its callers:
-''' New(ID, text, ObjDouble, Double1) and .ID (clsObjectExplorer.4/.5: ID is the filter kind or
+''' Combo box entry that carries an id and values next to its text. Its callers use:
+''' New(ID, text, ObjDouble, Double1) and .ID (clsObjectExplorer TreeViewObjectsExpand/UseFilter: ID is the filter kind or
 ''' the index into the search hits), .ObjDouble and .Double1 (008 clsGlassRailing: the pane
 ''' widths of one split and the width of the main pane).
 ''' </summary>

@@ -1,6 +1,6 @@
 ''' <summary>
-''' Bore tool of the profile designer (function "Bore"). Written from its callers and siblings:
-''' clsProfileDesigner.3/.7 create it and use Start (show the preview), CreateBlock (define the
+''' Bore tool of the profile designer (function "Bore"):
+''' clsProfileDesigner (Load, HoleProfile) creates it and use Start (show the preview), CreateBlock (define the
 ''' hole block and hand its name on through SendBlockname to clsBoreOptions.Execute, which places
 ''' it along P1-P2), GetAttrifromBlock (take over the settings of a hole block that
 ''' clsBoreOptions picked) and LoadBmp (preview picture); clsBoreOptions reads the settings from

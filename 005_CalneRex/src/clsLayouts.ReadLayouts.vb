@@ -2,7 +2,7 @@ Partial Public Class clsLayouts
     Inherits System.Windows.Forms.UserControl
 
     ''' <summary>
-    ''' "Read all": imports the selected layouts into the layout database. Written from its caller
+    ''' "Read all": imports the selected layouts into the layout database. Its caller is
     ''' ToolStripButtonReadAll_Click (entries "layout@/drawing path", as FillList2 tags the rows)
     ''' and from what the class keeps for it: the report texts txTotalLayouts, txTotalHeaders,
     ''' txTotalZeroAttrib, txHelpImport, txNoError and txClose, shown in frmReport as frmNewLayout

@@ -2,9 +2,9 @@ Imports ZWCAD
 
 ''' <summary>
 ''' The "Beschriften" palette (MBA_OBJNAME) and the quick labels MBA_FastText, MBA_FastLeader and
-''' MBA_FastPos. Written from its callers: MBACommands (palette with cev, DwgChanged, RestoreMe;
+''' MBA_FastPos. Its callers: MBACommands (palette with cev, DwgChanged, RestoreMe;
 ''' FastText/FastLeader/FastPos on a new instance), basInit (DwgChanged, RestoreMe, Enabled),
-''' clsObjectExplorer.2/.3/.5/.6 and frmObjExBlockList (myApp, myDoc, ReadPosXml(handle, flag),
+''' clsObjectExplorer (Load, FillListviewProperties, UseFilter, LabelPos) and frmObjExBlockList (myApp, myDoc, ReadPosXml(handle, flag),
 ''' the xml* fields, RsXml.Tables(0), txPosition/txDescription/txDescrLong, objname, Pos_Create,
 ''' DrawLeader) and from what frmPosUpdate updates later: a position label is a block named
 ''' "$'Pos" &amp; handle &amp; "-" &amp; n holding a reference of "TELVOVANPosPart3b" with the part-list

@@ -1,7 +1,7 @@
 Partial Public Class clsScrewdesigner
     Inherits System.Windows.Forms.UserControl
 
-    ' Written from the callers: the drawing routines (clsScrewdesigner.Metrisch, .Blechschraub*,
+    ' The drawing routines (clsScrewdesigner.Metrisch, .Blechschraub*,
     ' .Senkmetrisch, .Bohr*, _Zuweisen) call Attribute_Zuweisen(Scdef, block definition),
     ' .Scheibe/.ScheibeHV Attribute_Zuweisen_Sh(SHdef, ...) and
     ' .MutterZeich Attribute_Zuweisen_Sm(NTdef, ...) on the block definition before its reference is

@@ -1,6 +1,6 @@
 ''' <summary>
-''' Slot tool of the profile designer (function "Slot"). Written from its callers, like clsBore:
-''' clsProfileDesigner.3/.7 use Start (preview), CreateBlock (define the slot block and hand its
+''' Slot tool of the profile designer (function "Slot"), like clsBore:
+''' clsProfileDesigner (Load, HoleProfile) uses Start (preview), CreateBlock (define the slot block and hand its
 ''' name on through SendBlockname to clsBoreOptions.Execute, which places it along P1-P2),
 ''' GetAttrifromBlock (settings of a slot block picked by clsBoreOptions, which reads them from
 ''' attribute 7 of a block whose name starts with "SL") and LoadBmp. The settings string is: width;

@@ -1,8 +1,8 @@
 Imports ZwSoft.ZwCAD.Geometry
 
 ''' <summary>
-''' The stair palette (MBA_Stairs / STAIRS). Written from its callers (MBACommands: New, cev, Dock;
-''' basInit: DwgChanged, RestoreMe, Enabled) over 008's clsStairCalc, the stair maths: from the
+''' The stair palette (MBA_Stairs / STAIRS), used by MBACommands (New, cev, Dock)
+''' and basInit (DwgChanged, RestoreMe, Enabled), over 008's clsStairCalc, the stair maths: from the
 ''' floor height, the number of risers (default: floor height / 175 rounded), the going (default
 ''' by the step rule 2h + g = 630) and the slab thickness it computes rise, going, step measure,
 ''' pitch and run, and draws the flight in side view at a picked start point towards a picked

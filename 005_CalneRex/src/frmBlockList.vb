@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Lets the user locate the drawing file of each block that was not found in the library.
-''' Written from its callers (AddMacroFromDwg in clsMacros.AddMacro, 005 and 008): Missed holds the
+''' Its callers (AddMacroFromDwg in clsMacros.AddMacro): Missed holds the
 ''' file names ("name.dwg"); after ShowDialog AllPath holds one path per entry of Missed, in the
 ''' same order, and "" where no file was chosen or the dialog was cancelled.
 ''' </summary>

@@ -1,6 +1,6 @@
 ''' <summary>
-''' Message dialog with an optional entry field and a "do not show again" box. Written from its
-''' callers (008 basDbToolsXml.AddFileToDb, 007 Common.ml_lay): they set LabelMessage.Text and the
+''' Message dialog with an optional entry field and a "do not show again" box. Its
+''' callers (basDbToolsXml.AddFileToDb) set LabelMessage.Text and the
 ''' caption, hide TextBoxEnter and/or btn_Escape_Dialog as needed, rename and move the buttons,
 ''' show it modally and then read DialogResult (OK from Btn_OK_Dialog, Cancel from
 ''' btn_Escape_Dialog) and CheckBoxDisable.Checked.

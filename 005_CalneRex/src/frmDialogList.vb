@@ -1,6 +1,6 @@
 ''' <summary>
-''' Lets the user pick a layer of the active drawing. Written from its callers (the object
-''' explorer's layer row, clsObjectExplorer.3 and its 007/008 copies): LayerName is set to the
+''' Lets the user pick a layer of the active drawing. Its callers (the object
+''' explorer's layer row, clsObjectExplorer.FillListviewProperties): LayerName is set to the
 ''' current layer before ShowDialog and read back after OK; an empty LayerName leaves the object
 ''' on its layer.
 ''' </summary>

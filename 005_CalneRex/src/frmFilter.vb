@@ -1,6 +1,6 @@
 ''' <summary>
-''' Filter dialog of the object explorer. Written from its callers (clsObjectExplorer.2/.6 and
-''' UseFilter in .5): the explorer fills ComboBoxFilter with MyComboitem entries ("kind" = the
+''' Filter dialog of the object explorer. Its callers (clsObjectExplorer Load, LabelPos and
+''' UseFilter): the explorer fills ComboBoxFilter with MyComboitem entries ("kind" = the
 ''' tree image index, 0 = show all), sets myDoc, ImageId, EntList, TextBoxStatus,
 ''' TextBoxFilterName and TextBox1, shows the dialog modeless and on FormClosing with
 ''' DialogResult OK reads them back: ImageId (kind to keep, 0 = all), TextBoxFilterName (keep

@@ -1,7 +1,7 @@
 ''' <summary>
-''' Updates elevation marks ("Koten", MBA_KO / MBP_KU). Only shown by its commands; written from its
-''' name and from what the plug-in knows of elevation marks: the object explorer takes a block
-''' with an attribute tagged "KOTE" as a "Kote". Every such block in model space (or in the
+''' Updates elevation marks ("Koten", MBA_KO / MBP_KU). Only shown by its commands. As in
+''' the object explorer, a block with an attribute tagged "KOTE" is a "Kote".
+''' Every such block in model space (or in the
 ''' selection) gets the level of its insertion point written into that attribute: reference
 ''' level + (Y - reference Y) x unit factor, with the given decimals, a "+" or "-" in front and
 ''' "±" for the reference level itself, e.g. reference Y 0 and level 0, factor 0.001: a mark at

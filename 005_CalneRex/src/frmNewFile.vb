@@ -1,6 +1,6 @@
 ''' <summary>
-''' Asks for the name and type of a new macro file. Written from its callers (clsMacros.AddDocument, 005
-''' and 008): they fill ComboBox1 with the file types and select one, show the dialog, and on
+''' Asks for the name and type of a new macro file. Its callers (clsMacros.AddDocument)
+''' fill ComboBox1 with the file types and select one, show the dialog, and on
 ''' OK take the name from TextBox1 and the type from ComboBox1.SelectedIndex (0 .scr, 1 .lsp).
 ''' </summary>
 Public Class frmNewFile

@@ -215,7 +215,7 @@ L0:
 
     ''' <summary>
     ''' Reads a number in the current culture's format. Text that does not parse that way is read
-    ''' with Val as before.
+    ''' with Val.
     ''' </summary>
     Private Function ParseLocalDouble(ByVal s As String) As Double
         Dim d As Double
