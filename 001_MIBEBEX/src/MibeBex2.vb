@@ -73,8 +73,8 @@ Public Class MibeBex2
             End If
         End If
 
-        Dim f2I As ANT_INI.Files.IniReader
-        f2I = Nothing
+        Dim iniFile As ANT_INI.Files.IniReader
+        iniFile = Nothing
         AppVersion = "PWT10"
 
         Try
@@ -84,10 +84,10 @@ Public Class MibeBex2
                     MsgBox("LIMInfo.ini found: " & Application.StartupPath & "\" & "LIMInfo.ini")
                 End If
 
-                f2I = New ANT_INI.Files.IniReader(Application.StartupPath & "\" & "LIMInfo.ini")
+                iniFile = New ANT_INI.Files.IniReader(Application.StartupPath & "\" & "LIMInfo.ini")
 
-                f2I.Section = "Installation"
-                AppVersion = f2I.ReadString("Prefix")
+                iniFile.Section = "Installation"
+                AppVersion = iniFile.ReadString("Prefix")
                 If diag Then
                     MsgBox("LIMInfo.ini Prefix = " & AppVersion)
                 End If
@@ -95,7 +95,7 @@ Public Class MibeBex2
                 ' If writing the empty Prefix back fails, the launch stops with txIniError.
                 If AppVersion = "" Then
                     Try
-                        f2I.Write("Installation", "Prefix", AppVersion)
+                        iniFile.Write("Installation", "Prefix", AppVersion)
                     Catch ex As Exception
                         MsgBox(txIniError, MsgBoxStyle.Critical)
                         Exit Sub
@@ -356,26 +356,26 @@ Public Class MibeBex2
                 caldatecSearchString = "(command ""_netload"" (findfile ""MBA-ToolsG.dll""))"
             End If
 
-            Dim test As New Caldatec.FileSystem
+            Dim mnlFile As New Caldatec.FileSystem
 
 
             ' SearchString is set again before each Add call on the same .mnl file.
-            test.SearchString = caldatecSearchString
-            test.Add(menu_name & ".mnl")
+            mnlFile.SearchString = caldatecSearchString
+            mnlFile.Add(menu_name & ".mnl")
             If Program = "acad" Then
                 Dim caldatecSearchString2 As String
                 caldatecSearchString2 = "(command ""MBA_LoadPowertoolsCui"")"
-                test.SearchString = caldatecSearchString2
-                test.Add(menu_name & ".mnl")
+                mnlFile.SearchString = caldatecSearchString2
+                mnlFile.Add(menu_name & ".mnl")
             Else
                 Dim caldatecSearchString3 As String
                 caldatecSearchString3 = "(command ""CALDATEC-POWERTOOLS"")"
-                test.SearchString = caldatecSearchString3
-                test.Add(menu_name & ".mnl")
+                mnlFile.SearchString = caldatecSearchString3
+                mnlFile.Add(menu_name & ".mnl")
             End If
 
 
-            test = Nothing
+            mnlFile = Nothing
 
         Else
             Dim matchstr As String = ""
@@ -606,16 +606,16 @@ Public Class MibeBex2
             ' After an error the DataSet is Nothing, so this line fails and goes to the Catch. A
             ' missing file gives an empty DataSet and no language entries.
             If tnAllTrans.Tables.Count > 0 Then
-                Dim drandul() As DataRow = tnAllTrans.Tables(0).Select("Module='Language'")
+                Dim languageRows() As DataRow = tnAllTrans.Tables(0).Select("Module='Language'")
 
-                If drandul.Count > 0 Then
+                If languageRows.Count > 0 Then
                     ' Only columns after the first four hold language names. The column index
                     ' becomes the item's tag and later the Language code, so a column that moves
                     ' changes the code stored for users.
                     For i As Integer = 0 To tnAllTrans.Tables(0).Columns.Count() - 1
                         If i > 3 Then
-                            If Not IsDBNull(drandul(0)(i)) Then
-                                Dim thename As String = CStr(drandul(0)(i))
+                            If Not IsDBNull(languageRows(0)(i)) Then
+                                Dim thename As String = CStr(languageRows(0)(i))
                                 frmSel.ComboBoxLanguage.Items.Add(New CmbItem(thename, i))
                             End If
                         End If

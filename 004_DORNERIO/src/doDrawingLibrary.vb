@@ -39,7 +39,7 @@ Public Class doDrawingLibrary
     Private m_enm_mode As general.EnumColEditMode
     Private m_int_DrawingSize As Integer
     Private m_str_Extra2 As String
-    Private m_lng_sortorder As Double
+    Private m_dbl_SortOrder As Double
     Private m_str_Extra1 As String
     ''' <summary>
     ''' Created in the constructor, so it is not Nothing unless a caller assigns Nothing to this
@@ -96,10 +96,10 @@ Public Class doDrawingLibrary
     ''' </summary>
     Property SortOrder() As Long
         Get
-            Return CLng(m_lng_sortorder)
+            Return CLng(m_dbl_SortOrder)
         End Get
         Set(ByVal Value As Long)
-            m_lng_sortorder = Value
+            m_dbl_SortOrder = Value
         End Set
     End Property
 

@@ -517,13 +517,13 @@ Public Class transLang
         Dim C1 As String = ""
         Try
             If TypeOf Ctrl Is System.Windows.Forms.Form Then
-                Dim str1 As Form = CType(Ctrl, Form)
+                Dim frm As Form = CType(Ctrl, Form)
                 SearchVariants(Ctrl)
-                If Not str1.Name = "" Then
+                If Not frm.Name = "" Then
                     ' A form's own caption is stored under Module "MainForm", not under its type
                     ' name.
-                    Dim str2 As String = EditRow_Text("MainForm", str1.Name, str1.Text)
-                    If str2 <> "" Then str1.Text = str2
+                    Dim str2 As String = EditRow_Text("MainForm", frm.Name, frm.Text)
+                    If str2 <> "" Then frm.Text = str2
                 End If
             End If
 

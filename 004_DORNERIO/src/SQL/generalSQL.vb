@@ -25,17 +25,17 @@ Module generalSQL
 
         On Error GoTo error_
 
-        Dim cmd_test As SqlCommand
+        Dim cmd_Value As SqlCommand
         If m_bln_Transaction Then
-            cmd_test = New SqlCommand(a_str_SQL, m_cn_SQLConnection, m_trn_Transaction)
-            Return cmd_test.ExecuteScalar
+            cmd_Value = New SqlCommand(a_str_SQL, m_cn_SQLConnection, m_trn_Transaction)
+            Return cmd_Value.ExecuteScalar
         End If
 
         m_cn_SQLConnection = New SqlConnection(CONNECTION_STRING)
-        cmd_test = New SqlCommand(a_str_SQL, m_cn_SQLConnection)
+        cmd_Value = New SqlCommand(a_str_SQL, m_cn_SQLConnection)
 
         m_cn_SQLConnection.Open()
-        getValue = cmd_test.ExecuteScalar
+        getValue = cmd_Value.ExecuteScalar
         m_cn_SQLConnection.Close()
 
         Exit Function
