@@ -53,8 +53,8 @@ Public Class LiveUpdate
             Dim SQLcom As New Data.SqlClient.SqlCommand(strSQL, SQL.generalSQL.m_cn_SQLConnection, SQL.generalSQL.m_trn_Transaction)
 
             With a_obj_DrawingLibrary
-                SQLcom.Parameters.AddWithValue("@SubCategoryIDF", CLng(.SubCategoryIDF))
-                SQLcom.Parameters.AddWithValue("@CategoryIDF", CLng(.CategoryIDF))
+                SQLcom.Parameters.AddWithValue("@SubCategoryIDF", .SubCategoryIDF)
+                SQLcom.Parameters.AddWithValue("@CategoryIDF", .CategoryIDF)
                 SQLcom.Parameters.AddWithValue("@NameOfDrawing", .NameOfDrawing & "")
                 SQLcom.Parameters.AddWithValue("@Remarks", .Remarks & "")
                 SQLcom.Parameters.AddWithValue("@Published", .Published)
@@ -77,8 +77,8 @@ Public Class LiveUpdate
             With a_obj_DrawingLibrary
                 ' OleDb binds by position, so these calls must follow the SET list in strSQL: the
                 ' eleven SET values first, with DrawingIDP already placed in the WHERE text.
-                oledbcom.Parameters.AddWithValue("@SubCategoryIDF", CLng(.SubCategoryIDF))
-                oledbcom.Parameters.AddWithValue("@CategoryIDF", CLng(.CategoryIDF))
+                oledbcom.Parameters.AddWithValue("@SubCategoryIDF", .SubCategoryIDF)
+                oledbcom.Parameters.AddWithValue("@CategoryIDF", .CategoryIDF)
                 oledbcom.Parameters.AddWithValue("@NameOfDrawing", .NameOfDrawing & "")
                 oledbcom.Parameters.AddWithValue("@Remarks", .Remarks & "")
                 oledbcom.Parameters.AddWithValue("@Published", .Published)
@@ -139,9 +139,9 @@ ErrHandler:
                     ' OleDb text commands bind parameters by position, not by name. The order of
                     ' these AddWithValue calls must follow the order of the placeholders in
                     ' strSQL.
-                    oledbcom.Parameters.AddWithValue("@DrawingIDP", CDbl(.DrawingIDP))
-                    oledbcom.Parameters.AddWithValue("@SubCategoryIDF", CLng(.SubCategoryIDF))
-                    oledbcom.Parameters.AddWithValue("@CategoryIDF", CLng(.CategoryIDF))
+                    oledbcom.Parameters.AddWithValue("@DrawingIDP", .DrawingIDP)
+                    oledbcom.Parameters.AddWithValue("@SubCategoryIDF", .SubCategoryIDF)
+                    oledbcom.Parameters.AddWithValue("@CategoryIDF", .CategoryIDF)
                     oledbcom.Parameters.AddWithValue("@NameOfDrawing", .NameOfDrawing & "")
                     oledbcom.Parameters.AddWithValue("@Remarks", .Remarks & "")
                     oledbcom.Parameters.AddWithValue("@Published", .Published)
@@ -161,9 +161,9 @@ ErrHandler:
                 With a_obj_DrawingLibrary
                     ' SqlClient matches parameters by name, so each name here must match a
                     ' placeholder in strSQL.
-                    SQLcom.Parameters.AddWithValue("@DrawingIDP", CDbl(.DrawingIDP))
-                    SQLcom.Parameters.AddWithValue("@SubCategoryIDF", CLng(.SubCategoryIDF))
-                    SQLcom.Parameters.AddWithValue("@CategoryIDF", CLng(.CategoryIDF))
+                    SQLcom.Parameters.AddWithValue("@DrawingIDP", .DrawingIDP)
+                    SQLcom.Parameters.AddWithValue("@SubCategoryIDF", .SubCategoryIDF)
+                    SQLcom.Parameters.AddWithValue("@CategoryIDF", .CategoryIDF)
                     SQLcom.Parameters.AddWithValue("@NameOfDrawing", .NameOfDrawing & "")
                     SQLcom.Parameters.AddWithValue("@Remarks", .Remarks & "")
                     SQLcom.Parameters.AddWithValue("@Published", .Published)
