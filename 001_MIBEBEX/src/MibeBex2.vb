@@ -363,14 +363,10 @@ Public Class MibeBex2
             mnlFile.SearchString = caldatecSearchString
             mnlFile.Add(menu_name & ".mnl")
             If Program = "acad" Then
-                Dim caldatecSearchString2 As String
-                caldatecSearchString2 = "(command ""MBA_LoadPowertoolsCui"")"
-                mnlFile.SearchString = caldatecSearchString2
+                mnlFile.SearchString = "(command ""MBA_LoadPowertoolsCui"")"
                 mnlFile.Add(menu_name & ".mnl")
             Else
-                Dim caldatecSearchString3 As String
-                caldatecSearchString3 = "(command ""CALDATEC-POWERTOOLS"")"
-                mnlFile.SearchString = caldatecSearchString3
+                mnlFile.SearchString = "(command ""CALDATEC-POWERTOOLS"")"
                 mnlFile.Add(menu_name & ".mnl")
             End If
 
@@ -641,8 +637,7 @@ Public Class MibeBex2
                     ' The items start at column 4, so the list index is Language minus 4; the
                     ' default 3 also selects the first entry. An index at or beyond the item
                     ' count throws, and the Catch below turns that into an error.
-                    Dim root As Integer = Math.Max(Language - 4, 0)
-                    frmSel.ComboBoxLanguage.SelectedIndex = root
+                    frmSel.ComboBoxLanguage.SelectedIndex = Math.Max(Language - 4, 0)
                 End If
 
                 frmSel.ShowDialog()

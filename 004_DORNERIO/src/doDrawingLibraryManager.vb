@@ -713,17 +713,12 @@ errhandler:
                 l_str_SubCategory_IN = ""
 
                 ' To get all the sunbcategories
-                Dim phrase As String
-
-
-                phrase = "SELECT tbSubCategory.SubCategoryIDP " & _
+                l_str_Select = "SELECT tbSubCategory.SubCategoryIDP " & _
                          "FROM tbSubCategory AS tbSubCategory_1 INNER JOIN (tbCategory INNER JOIN tbSubCategory ON " & _
                          "tbCategory.CategoryIDP = tbSubCategory.CategoryIDF) ON tbSubCategory_1.SubCategoryIDP = " & _
                          "tbSubCategory.SubCategoryIDF WHERE(((tbCategory.CategoryIDP) = " & a_lng_CategoryID & ") " & _
                          "And((tbSubCategory_1.SubCategoryIDP) = " & a_lng_SubCategoryID & ") AND tbDrawingLibrary.CategoryIDF<>1) " & _
                          "ORDER BY tbSubCategory.SubCategoryIDP"
-
-                l_str_Select = phrase
 
                 Select Case DATABASE_NAME
                     Case DATABASENAME.OleDB
@@ -1559,8 +1554,7 @@ errhandler:
                 Case DATABASENAME.OleDB
 
                     If IsDBNull(generalOLEDB.getValue(l_str_Select)) Then
-                        Dim l_date_last As New DateTime(1900, 1, 1, 0, 0, 0)
-                        Return l_date_last
+                        Return New DateTime(1900, 1, 1, 0, 0, 0)
 
                     Else
                         Return CDate(generalOLEDB.getValue(l_str_Select))
@@ -1569,8 +1563,7 @@ errhandler:
                 Case DATABASENAME.SQL
 
                     If IsDBNull(generalSQL.getValue(l_str_Select)) Then
-                        Dim l_date_last As New DateTime(1900, 1, 1, 0, 0, 0)
-                        Return l_date_last
+                        Return New DateTime(1900, 1, 1, 0, 0, 0)
 
                     Else
                         Return CDate(generalSQL.getValue(l_str_Select))

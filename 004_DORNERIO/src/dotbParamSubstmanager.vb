@@ -386,8 +386,7 @@ errHandler:
 
 
     Public Function getNewdotbParamSubst() As dotbParamSubst
-        Dim generaldotbParamSubst As New dotbParamSubst
-        Return generaldotbParamSubst
+        Return New dotbParamSubst
     End Function
 
     ''' <summary>
