@@ -34,7 +34,7 @@ Module generalOLEDB
         Exit Function
 errhandler:
         If m_bln_Transaction Then m_trn_Transaction.Rollback() : m_bln_Transaction = False
-        If m_cn_OLEDBConnection.State = 1 Then m_cn_OLEDBConnection.Close()
+        If m_cn_OLEDBConnection.State = ConnectionState.Open Then m_cn_OLEDBConnection.Close()
         Err.Raise(Err.Number, "getValue", Err.Description)
 
     End Function
@@ -80,7 +80,7 @@ errhandler:
 
 errhandler:
         If m_bln_Transaction Then m_trn_Transaction.Rollback() : m_bln_Transaction = False
-        If m_cn_OLEDBConnection.State = 1 Then m_cn_OLEDBConnection.Close()
+        If m_cn_OLEDBConnection.State = ConnectionState.Open Then m_cn_OLEDBConnection.Close()
         Err.Raise(Err.Number, "GetNextKey", Err.Description)
 
     End Function
@@ -114,7 +114,7 @@ errhandler:
 
 errhandler:
         If m_bln_Transaction Then m_trn_Transaction.Rollback() : m_bln_Transaction = False
-        If m_cn_OLEDBConnection.State = 1 Then m_cn_OLEDBConnection.Close()
+        If m_cn_OLEDBConnection.State = ConnectionState.Open Then m_cn_OLEDBConnection.Close()
         Err.Raise(Err.Number, "IsRecordExist", Err.Description)
 
     End Function
@@ -155,7 +155,7 @@ errhandler:
 
 errhandler:
         If m_bln_Transaction Then m_trn_Transaction.Rollback() : m_bln_Transaction = False
-        If m_cn_OLEDBConnection.State = 1 Then m_cn_OLEDBConnection.Close()
+        If m_cn_OLEDBConnection.State = ConnectionState.Open Then m_cn_OLEDBConnection.Close()
         Err.Raise(Err.Number, "GetNextKey", Err.Description)
     End Function
 
@@ -233,7 +233,7 @@ errhandler:
 
 errhandler:
         If m_bln_Transaction Then m_trn_Transaction.Rollback() : m_bln_Transaction = False
-        If m_cn_OLEDBConnection.State = 1 Then m_cn_OLEDBConnection.Close()
+        If m_cn_OLEDBConnection.State = ConnectionState.Open Then m_cn_OLEDBConnection.Close()
         Err.Raise(Err.Number, "Execute", Err.Description)
     End Sub
     Public Function TruncatString() As String
@@ -269,7 +269,7 @@ errhandler:
         Exit Function
 errhandler:
         If m_bln_Transaction Then m_trn_Transaction.Rollback() : m_bln_Transaction = False
-        If m_cn_OLEDBConnection.State = 1 Then m_cn_OLEDBConnection.Close()
+        If m_cn_OLEDBConnection.State = ConnectionState.Open Then m_cn_OLEDBConnection.Close()
         Err.Raise(Err.Number, "IsTableExist", Err.Description)
         Return False
     End Function
@@ -292,7 +292,7 @@ errhandler:
         Exit Function
 errhandler:
         If m_bln_Transaction Then m_trn_Transaction.Rollback() : m_bln_Transaction = False
-        If m_cn_OLEDBConnection.State = 1 Then m_cn_OLEDBConnection.Close()
+        If m_cn_OLEDBConnection.State = ConnectionState.Open Then m_cn_OLEDBConnection.Close()
         Err.Raise(Err.Number, "MakeTable", Err.Description)
     End Function
 
