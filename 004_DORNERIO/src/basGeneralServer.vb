@@ -24,7 +24,7 @@ Module basGeneralServer
         errPrintAuthorixationFailed = 10022
         errInvalidLoginNameORPassword = 10023
 
-        'PJ3264Catergory Project
+        'Category Module Errors
         err_Cate_NameNullNotAllowed = 10075
         err_Cate_NameNullOnlyNumNotAllowed = 10076
         err_Cate_RemarksOnlyNumNotAllowed = 10077
