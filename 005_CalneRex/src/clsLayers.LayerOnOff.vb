@@ -401,7 +401,7 @@ Partial Public Class clsLayers
             If S1.Count > 0 Then
                 Try
 
-                    Dim LayerName As String = ""
+                    Dim LayerNames As New List(Of String)
 
                     Using mytransaction As ZwSoft.ZwCAD.DatabaseServices.Transaction = _
                            actDb.TransactionManager.StartTransaction()
@@ -411,18 +411,17 @@ Partial Public Class clsLayers
                             Dim tEnt As ZwSoft.ZwCAD.DatabaseServices.Entity = _
                             mytransaction.GetObject(tEntId, _
                             ZwSoft.ZwCAD.DatabaseServices.OpenMode.ForRead)
-                            ' LayerName is overwritten on each pass, so only the layer of the last
-                            ' entity in the set is switched.
-                            LayerName = tEnt.Layer
+                            ' Each layer is switched once, however many of the objects lie on it.
+                            If Not LayerNames.Contains(tEnt.Layer) Then LayerNames.Add(tEnt.Layer)
                         Next
                         mytransaction.Dispose()
                     End Using
 
-                    If LayerName <> "" Then
+                    For Each LayerName As String In LayerNames
                         LayerOnOff(Tag, LayerName)
 
 
-                    End If
+                    Next
 
 
                 Catch ex As Exception

@@ -372,7 +372,7 @@ Partial Public Class clsLayers
     End Sub
 
     Private Sub OnOffObjectLayers(ByVal Tag As String)
-        Dim Lname As String
+        Dim Lnames As New List(Of String)
         Try
             Dim MyDocument As Document = GrxCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument
             Dim ThisDrawing As Editor = MyDocument.Editor
@@ -393,18 +393,18 @@ Partial Public Class clsLayers
             If MyPickSet.Count > 0 Then
 
                 Try
-                    Lname = ""
                     Using Tx As Transaction = MyDataBase.TransactionManager.StartTransaction
-                        ' Lname is overwritten on every pass, so only the layer of the last
-                        ' selected object is passed on.
+                        ' Each layer is passed on once, however many of the objects lie on it.
                         For i = 0 To MyPickSet.Count - 1
                             Dim Entry As GrxCAD.DatabaseServices.Entity = Tx.GetObject(MyPickSet(i).ObjectId, OpenMode.ForRead)
-                            Lname = Entry.Layer
+                            If Not Lnames.Contains(Entry.Layer) Then Lnames.Add(Entry.Layer)
                         Next
                         ' The transaction only reads, so it ends without a commit.
                         Tx.Dispose()
                     End Using
-                    If Lname <> "" Then LayerOnOff(Tag, Lname)
+                    For Each Lname As String In Lnames
+                        LayerOnOff(Tag, Lname)
+                    Next
 
                 Catch ex As GrxCAD.Runtime.Exception
                 End Try

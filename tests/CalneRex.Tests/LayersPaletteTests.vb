@@ -333,6 +333,18 @@ Public Class LayersPaletteTests
     End Sub
 
     <Fact>
+    Public Sub PickFirstObjectsOnTwoLayers_AButtonSwitchesBothLayers()
+        If RanInChild(GetType(LayersPaletteTests)) Then Return
+        Dim lines As String() = {AddLine("ST_EDGE"), AddLine("AL_HIDD"), AddLine("ST_EDGE")}
+        Dim ctl As Object = OpenLayers()
+        Application.DocumentManager.MdiActiveDocument.Editor.SetImpliedSelection(lines.Select(Function(h) Db.GetObjectId(False, New Handle(Convert.ToInt64(h, 16)), 0)).ToArray())
+        Click(CType(Member(ctl, "ToolStripButtonLayOffL"), ToolStripItem))
+        Assert.True(Layer("ST_EDGE").IsOff)
+        Assert.True(Layer("AL_HIDD").IsOff)
+        Assert.Empty(Host.Errors)
+    End Sub
+
+    <Fact>
     Public Sub List_FollowsTheDrawing_TheSelection_AndTheCurrentLayer()
         If RanInChild(GetType(LayersPaletteTests)) Then Return
         Dim h As String = AddLine("AL_HIDD")
