@@ -188,10 +188,10 @@ Partial Public Class clsSection
                 If markerFound Then AllValues.Add(strVehParams)
             Next
         Catch ex As Exception
-
+            Throw
         End Try
-        ' Any error ends the loop with no message. The return value is the array of the last
-        ' marker that was read.
+        ' An error ends the loop and goes on to the caller, which shows it. The return value is
+        ' the array of the last marker that was read.
         Return strVehParams
 
     End Function

@@ -151,8 +151,9 @@ Partial Public Class clsSection
             Next
 
         Catch ex As Exception
+            Throw
         End Try
-        ' Returns only the last array. Exceptions are swallowed, so the result may be partial.
+        ' Returns only the last array. An exception goes on to the caller, which shows it.
         Return varAtt
     End Function
 
