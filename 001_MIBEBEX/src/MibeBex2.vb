@@ -92,9 +92,11 @@ Public Class MibeBex2
                     MsgBox("LIMInfo.ini Prefix = " & AppVersion)
                 End If
 
-                ' If writing the empty Prefix back fails, the launch stops with txIniError.
+                ' An empty Prefix takes the default, which is written back; if that fails, the
+                ' launch stops with txIniError.
                 If AppVersion = "" Then
                     Try
+                        AppVersion = "PWT10"
                         iniFile.Write("Installation", "Prefix", AppVersion)
                     Catch ex As Exception
                         MsgBox(txIniError, MsgBoxStyle.Critical)

@@ -36,6 +36,15 @@ Public Class LauncherTests
     End Sub
 
     <Fact>
+    Public Sub Prefix_EmptyInLimInfoIni_TakesTheDefaultAndWritesItBack()
+        Using s As New LauncherSetup("", storedXmlPath:=False)
+            Dim o As List(Of String) = s.Run(dump:="HKCU\Software\CALDATEC\PWT10|xmlPath")
+            Assert.EndsWith("\CALDATEC\PWT10\LanguageM10.xml", o.Last)
+            Assert.Contains("Prefix=PWT10", IO.File.ReadAllLines(IO.Path.Combine(s.StartupDir, "LIMInfo.ini")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Translation_AddsTheLaunchersMissingTextsToTheXml()
         Using s As New LauncherSetup()
             s.WriteLanguages({"English"})
