@@ -354,4 +354,25 @@ Public Class EditorTests
         Assert.Equal(damaged, File.ReadAllText(own))
     End Sub
 
+    <Fact>
+    Sub A_list_views_column_order_is_restored_and_a_list_view_never_saved_keeps_its_own()
+        If RanInChild(GetType(EditorTests)) Then Return
+        Dim common As Type = GetType(transLang).Assembly.GetType("BribeRel.Common")
+        Dim newList = Function()
+                          Dim lv As New ListView With {.Name = "lvColumns", .View = View.Details}
+                          For Each n As String In {"colA", "colB", "colC"}
+                              lv.Columns.Add(New ColumnHeader With {.Name = n, .Text = n})
+                          Next
+                          Return lv
+                      End Function
+        Dim fresh As ListView = newList()
+        common.GetMethod("ReadControls").Invoke(Nothing, {fresh})
+        Assert.Equal({0, 1, 2}, fresh.Columns.Cast(Of ColumnHeader)().Select(Function(c) c.DisplayIndex).ToArray())
+        fresh.Columns("colC").DisplayIndex = 0
+        common.GetMethod("SaveControls").Invoke(Nothing, {fresh})
+        Dim restored As ListView = newList()
+        common.GetMethod("ReadControls").Invoke(Nothing, {restored})
+        Assert.Equal({1, 2, 0}, restored.Columns.Cast(Of ColumnHeader)().Select(Function(c) c.DisplayIndex).ToArray())
+    End Sub
+
 End Class

@@ -260,6 +260,7 @@ Module Common
             SqlDs.Tables.Add(SqlDtbl)
 
             IDCol = New System.Data.DataColumn("Id")
+            IDCol.DataType = System.Type.GetType("System.Int16")
             NameCol = New System.Data.DataColumn("Name")
             SqlDs.Tables(0).Columns.Add(IDCol)
             SqlDs.Tables(0).Columns.Add(NameCol)
@@ -267,7 +268,8 @@ Module Common
             For x As Int32 = 0 To LV.Columns.Count - 1
                 Dim SqlNewRow As System.Data.DataRow = SqlDs.Tables(0).NewRow
                 SqlNewRow.Item(1) = LV.Columns(x).Name
-                SqlNewRow.Item(0) = ReadKey(LV.Name, LV.Columns(x).Name + "I")
+                Value = ReadKey(LV.Name, LV.Columns(x).Name + "I")
+                If Value <> "" Then SqlNewRow.Item(0) = Value
                 SqlDs.Tables(0).Rows.Add(SqlNewRow)
             Next
             Value = ReadKey(LV.Name, "Index")
@@ -278,8 +280,7 @@ Module Common
                 Value = ReadKey(LV.Name, LV.Columns(x).Name + "W")
                 If Value <> "" Then LV.Columns(x).Width = Convert.ToDouble(Value)
             Next
-            ' Only the DataGridView branch types Id as Int16. Here Id stays a String column, so
-            ' sorting follows text order rather than numeric order.
+            ' Id is Int16 as in the DataGridView branch, so the sort is numeric and unsaved columns drop out.
             Dim rows() As DataRow = SqlDs.Tables(0).Select("Id>-1", "Id")
             For x As Int32 = 0 To rows.Count - 1
                 Dim ColName As String = rows(x).Item(1) 'Name der Spalte aus der Row mit Index x
