@@ -57,7 +57,7 @@ Public Class doDrawingLibrary
     Public Sub changeMode(ByVal smode As doDrawingLibrary.MMode)
         Select Case smode
             Case MMode.Add
-
+                m_enm_mode = general.EnumColEditMode.Add
 
             Case MMode.Edit
                 m_enm_mode = general.EnumColEditMode.Edit
@@ -68,7 +68,7 @@ Public Class doDrawingLibrary
 
 
             Case MMode.None
-
+                m_enm_mode = general.EnumColEditMode.None
         End Select
     End Sub
 

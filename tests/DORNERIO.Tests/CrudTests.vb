@@ -138,6 +138,30 @@ Public Class CrudTests
     <Theory>
     <InlineData(doMD.DataBase.MSACCESS)>
     <InlineData(doMD.DataBase.SQLSERVER)>
+    Public Sub DrawingModeSetFromOutsideDecidesWhatSaveDataDoes(ByVal type As doMD.DataBase)
+        Using db As New DbLIM(type)
+            Dim m As doDrawingLibraryManager = db.MD.DrawingLIBManager
+            Dim kept As doDrawingLibrary = m.getdoDrawingLibrary(101)
+            kept.changeMode(doDrawingLibrary.MMode.Delete)
+            kept.changeMode(doDrawingLibrary.MMode.None)
+            Dim copy As doDrawingLibrary = m.getdoDrawingLibrary(102)
+            copy.DrawingIDP = 107
+            copy.NameOfDrawing = "Kopie.dwg"
+            copy.DWG = Bytes("DWG Kopie.dwg")
+            copy.BMP = Bytes("BMP Kopie.dwg")
+            copy.changeMode(doDrawingLibrary.MMode.Add)
+            Dim batch As New Drawings
+            batch.Add(kept)
+            batch.Add(copy)
+            m.SaveData(batch)
+            Assert.Equal(0L, CLng(db.Scalar("SELECT Deleted FROM tbDrawingLibrary WHERE DrawingIDP=101")))
+            Assert.NotNull(m.searchdoDrawingLibrary("NameOfDrawing='Kopie.dwg'"))
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData(doMD.DataBase.MSACCESS)>
+    <InlineData(doMD.DataBase.SQLSERVER)>
     Public Sub DrawingBlobArrivesInANewBlobTable(ByVal type As doMD.DataBase)
         Using db As New DbLIM(type)
             Dim m As doDrawingLibraryManager = db.MD.DrawingLIBManager
