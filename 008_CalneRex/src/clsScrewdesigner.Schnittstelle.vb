@@ -182,7 +182,7 @@ Partial Public Class clsScrewdesigner
                 End If
             Next J
             If Options(19) = "brueniert" Then Options(19) = "brüniert"
-            If Text_S_o1.Text.IndexOf("HV") > -1 Then
+            If Text_S_u1.Text.IndexOf("HV") > -1 Then
                 Call ScheibeHV(P1, P2, Winkel, 3, Options)
             Else
                 Call Scheibe(P1, P2, Winkel, 3, Options)
