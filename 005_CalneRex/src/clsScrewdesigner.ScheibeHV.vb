@@ -29,9 +29,15 @@ Partial Public Class clsScrewdesigner
             Case 1
                 Tab = tab_So1.Text
                 dist = 0
+            Case 2
+                Tab = tab_So2.Text
+                dist = CDbl(D1.Text)
             Case 3
                 Tab = tab_Su1.Text
                 dist = 0
+            Case 4
+                Tab = tab_Su2.Text
+                dist = CDbl(D3.Text)
         End Select
 
         'Einfügepunkte
@@ -46,6 +52,13 @@ Partial Public Class clsScrewdesigner
                 If Muttertest(Blockname) Then GoTo L0
                 Block = AcDoc.Blocks.Add(Pt1, Blockname)
                 Sh.sTxt = Text_S_o1.Text
+            Case 2
+                Blockname = "SC_SH_" & Text_S_o2.Text & "_" & Matrix(3) & "_" & Sh.sMat & "_" & Matrix(20) & "_" & Nummer
+                Blockname2.Text = Blockname
+                Sh.sTxt = Text_S_o2.Text
+                If Muttertest(Blockname) Then GoTo L0
+                If Blockname = Blockname1.Text Then GoTo L0
+                Block = AcDoc.Blocks.Add(Pt1, Blockname)
             Case 3
                 Blockname = "SC_SH_" & Text_S_u1.Text & "_" & Matrix(3) & "_" & Sh.sMat & "_" & Matrix(20) & "_" & Nummer
                 Sh.sTxt = Text_S_u1.Text
@@ -54,6 +67,13 @@ Partial Public Class clsScrewdesigner
                 ' For the bottom washer, a name equal to a top washer's block name means that
                 ' block was already built in this run, so it is only inserted.
                 If Blockname = Blockname1.Text Or Blockname = Blockname2.Text Then GoTo L0
+                Block = AcDoc.Blocks.Add(Pt1, Blockname)
+            Case 4
+                Blockname = "SC_SH_" & Text_S_u2.Text & "_" & Matrix(3) & "_" & Sh.sMat & "_" & Matrix(20) & "_" & Nummer
+                Sh.sTxt = Text_S_u2.Text
+                Blockname4.Text = Blockname
+                If Muttertest(Blockname) Then GoTo L0
+                If Blockname = Blockname1.Text Or Blockname = Blockname2.Text Or Blockname = Blockname3.Text Then GoTo L0
                 Block = AcDoc.Blocks.Add(Pt1, Blockname)
         End Select
 

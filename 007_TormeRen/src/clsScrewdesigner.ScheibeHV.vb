@@ -50,9 +50,15 @@ Partial Public Class clsScrewdesigner
             Case 0
                 Tab = tab_So1.Text
                 Winkel = 0
+            Case 1
+                Tab = tab_So2.Text
+                Winkel = CDbl(D1.Text)
             Case = 2
                 Tab = tab_Su1.Text
                 Winkel = 0
+            Case 3
+                Tab = tab_Su2.Text
+                Winkel = CDbl(D3.Text)
         End Select
 
 
@@ -68,6 +74,13 @@ Partial Public Class clsScrewdesigner
                 If Muttertest(Blockname) = True Then GoTo label_M
                 Blockobjekt = AcDoc.Blocks.Add(Pt1, Blockname)
                 SH.sTxt = Text_S_o1.Text
+            Case 1
+                Blockname = "SC_SH_" & Text_S_o2.Text & "_" & Matrix(3) & "_" & SH.sMat & "_" & Matrix(20) & "_" & Nummer
+                Blockname2.Text = Blockname
+                SH.sTxt = Text_S_o2.Text
+                If Muttertest(Blockname) = True Then GoTo label_M
+                If Blockname = Blockname1.Text Then GoTo label_M
+                Blockobjekt = AcDoc.Blocks.Add(Pt1, Blockname)
             Case = 2
                 Blockname = "SC_SH_" & Text_S_u1.Text & "_" & Matrix(3) & "_" & SH.sMat & "_" & Matrix(20) & "_" & Nummer
                 SH.sTxt = Text_S_u1.Text
@@ -76,6 +89,13 @@ Partial Public Class clsScrewdesigner
                 ' When the lower washer's name equals an upper one, the upper washer's definition
                 ' is reused. This only works if Nr 1 ran first and stored its name in Blockname1.
                 If Blockname = Blockname1.Text Or Blockname = Blockname2.Text Then GoTo label_M
+                Blockobjekt = AcDoc.Blocks.Add(Pt1, Blockname)
+            Case 3
+                Blockname = "SC_SH_" & Text_S_u2.Text & "_" & Matrix(3) & "_" & SH.sMat & "_" & Matrix(20) & "_" & Nummer
+                SH.sTxt = Text_S_u2.Text
+                Blockname4.Text = Blockname
+                If Muttertest(Blockname) = True Then GoTo label_M
+                If Blockname = Blockname1.Text Or Blockname = Blockname2.Text Or Blockname = Blockname3.Text Then GoTo label_M
                 Blockobjekt = AcDoc.Blocks.Add(Pt1, Blockname)
         End Select
 
@@ -172,7 +192,6 @@ Partial Public Class clsScrewdesigner
                 NT = Mid(NT, Pos)
                 AcDoc.ActiveLayer = SL
             Case 1
-                ' Winkel is 0 for every Nr here, so the polar point coincides with Pt1.
                 Scheibe2Block = AcDoc.ModelSpace.InsertBlock(AcDoc.Utility.PolarPoint(Pt1, W + Math.PI, Winkel), Blockobjekt.Name, 1, 1, 1, W + (Math.PI / 2))
                 Dim NT As String = Text_S_o2.Text
                 Pos = Math.Max(1, InStr(1, NT, "DIN", vbBinaryCompare))

@@ -39,9 +39,15 @@ Partial Public Class clsScrewdesigner
             Case 1
                 Tab = Me.tab_So1.Text
                 Xa = 0
+            Case 2
+                Tab = Me.tab_So2.Text
+                Xa = CDbl(Me.D1.Text)
             Case 3
                 Tab = Me.tab_Su1.Text
                 Xa = 0
+            Case 4
+                Tab = Me.tab_Su2.Text
+                Xa = CDbl(Me.D3.Text)
         End Select
 
         Scheibe.sMat = "Stahl 10.9"                                          'Material
@@ -57,6 +63,13 @@ Partial Public Class clsScrewdesigner
                 BlockTab = AcDoc.Blocks.Add(Pt1, Blockname)
 
                 Scheibe.sTxt = Me.Text_S_o1.Text
+            Case 2
+                Blockname = "SC_SH_" & Me.Text_S_o2.Text & "_" & Matrix(3) & "_" & Scheibe.sMat & "_" & Matrix(20) & "_" & Nummer
+                Me.Blockname2.Text = Blockname
+                Scheibe.sTxt = Me.Text_S_o2.Text
+                If Muttertest(Blockname) Then GoTo BlockVorhanden
+                If Blockname = Me.Blockname1.Text Then GoTo BlockVorhanden
+                BlockTab = AcDoc.Blocks.Add(Pt1, Blockname)
             Case 3
                 Blockname = "SC_SH_" & Me.Text_S_u1.Text & "_" & Matrix(3) & "_" & Scheibe.sMat & "_" & Matrix(20) & "_" & Nummer
                 Scheibe.sTxt = Me.Text_S_u1.Text
@@ -66,6 +79,13 @@ Partial Public Class clsScrewdesigner
                 ' rather than added a second time under that name.
                 If Blockname = Me.Blockname1.Text Or Blockname = Me.Blockname2.Text Then GoTo BlockVorhanden
 
+                BlockTab = AcDoc.Blocks.Add(Pt1, Blockname)
+            Case 4
+                Blockname = "SC_SH_" & Me.Text_S_u2.Text & "_" & Matrix(3) & "_" & Scheibe.sMat & "_" & Matrix(20) & "_" & Nummer
+                Scheibe.sTxt = Me.Text_S_u2.Text
+                Me.Blockname4.Text = Blockname
+                If Muttertest(Blockname) Then GoTo BlockVorhanden
+                If Blockname = Me.Blockname1.Text Or Blockname = Me.Blockname2.Text Or Blockname = Me.Blockname3.Text Then GoTo BlockVorhanden
                 BlockTab = AcDoc.Blocks.Add(Pt1, Blockname)
         End Select
 
@@ -140,7 +160,6 @@ Partial Public Class clsScrewdesigner
                 Kopfvar = Mid(Kopfvar, Kopf_T)
                 AcDoc.ActiveLayer = kl
             Case 2
-                ' Xa is assigned only for positions 1 and 3, so here it stays 0.
                 Scheibe2Block = AcDoc.ModelSpace.InsertBlock(AcDoc.Utility.PolarPoint(Pt1, W + Math.PI, Xa), BlockTab.Name, 1, 1, 1, W + Math.PI / 2)
                 Kopfvar = Me.Text_S_o2.Text
                 Kopf_T = Math.Max(1, InStr(1, Kopfvar, "DIN"))

@@ -490,4 +490,21 @@ Public Class ScrewdesignerTests
         Closed()
     End Sub
 
+    <Fact>
+    Public Sub HVWasher_AtTheSecondUpperPosition_IsDrawnBehindTheFirst()
+        If RanInChild(GetType(ScrewdesignerTests), AddressOf Installed) Then Return
+        Dim ctl As Object = OpenScrew()
+        Assembly(ctl, "0,0", "30,0")
+        C(ctl, "Text_S_o2").Text = "DIN 6916 HV"
+        ' An M8 HV washer's row: bore 8,4, outer 16, thickness 1,6.
+        Dim m(320) As Object
+        m(2) = "HV 8" : m(3) = "M8" : m(20) = "verzinkt" : m(21) = 8.4 : m(22) = 16.0 : m(23) = 1.6
+        Silently(Sub() CallMember(ctl, "ScheibeHV", Member(ctl, "P1"), Member(ctl, "P2"), 0.0, CShort(2), m))
+        Dim hv As List(Of ZWCAD.ZcadBlockReference) = Refs("SC_SH_DIN 6916 HV_M8_Stahl 10.9_verzinkt_")
+        Assert.Single(hv)
+        ' Behind the first washer, by its thickness D1 (1,6).
+        Assert.Equal({"-1.6,0", "2"}, {Pt(hv(0).InsertionPoint), Att(hv(0), "NR")})
+        Closed()
+    End Sub
+
 End Class
