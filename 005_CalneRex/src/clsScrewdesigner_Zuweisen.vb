@@ -139,8 +139,8 @@ Partial Public Class clsScrewdesigner
             Lin5.Layer = Layer7.Name
         End If
 
-        Dim Vorzeichen As Object = Nothing
-        If Vorzeichen < 0 Then
+        ' A concealed screw is hidden to its tip when it ends inside the parts (negative overhang).
+        If Ueberstand < 0 Then
             If Verd Then
                 Lin11.Layer = Layer7.Name
                 Lin1.Layer = Layer7.Name

@@ -192,7 +192,8 @@ Partial Public Class clsScrewdesigner
             line_55.Layer = ve.Name
         End If
 
-        If Sckopf < 0 Then
+        ' A concealed screw is hidden to its tip when it ends inside the parts (negative overhang).
+        If Ueberstand < 0 Then
             If Verd = True Then
                 line_1.Layer = hi.Name
                 line_11.Layer = hi.Name

@@ -174,7 +174,8 @@ Partial Public Class clsScrewdesigner
             LRPlink5.Layer = ConstrLayer.Name
             LRPlink5m.Layer = ConstrLayer.Name
         End If
-        If Pt2a < 0 Then
+        ' A concealed screw is hidden to its tip when it ends inside the parts (negative overhang).
+        If Ueberstand < 0 Then
             If Verd Then
                 LRPlink1.Layer = GrundungsLayer.Name
                 LRPlink1m.Layer = GrundungsLayer.Name

@@ -507,4 +507,23 @@ Public Class ScrewdesignerTests
         Closed()
     End Sub
 
+    <Fact>
+    Public Sub FacadeScrew_ConcealedAndEndingInsideTheParts_IsDrawnHiddenToItsTip()
+        If RanInChild(GetType(ScrewdesignerTests), AddressOf Installed) Then Return
+        Doc().Linetypes.Load("CENTER", IO.Path.Combine(InstallDir, "zwcad", "Support", "acadiso.lin"))
+        Dim ctl As Object = OpenScrew()
+        NewJoint(ctl, "100,50", "100,20")
+        PickPart(ctl, "Fassadenschrauben.bmp", "Fass Spitz.bmp", "Fassadenschrauben mit Spitze mit mont. Dichtscheibe")
+        CType(C(ctl, "nenncombo"), ComboBox).SelectedItem = "8"
+        ' Clamp 30 less 5: the screw (25) ends inside the parts, none of it shows.
+        C(ctl, "Ueberstand").Text = "-5"
+        Raise(C(ctl, "Ueberstand"), "OnLeave", EventArgs.Empty)
+        CType(C(ctl, "Check1"), CheckBox).Checked = True
+        Silently(Sub() Click(C(ctl, "ButtonDraw")))
+        Dim layers As List(Of String) = Inside(Refs("SC_SC_DIN FaSpDi_8_25_")(0).Name, "AcDbLine").Select(Function(l) CStr(l.Layer)).ToList()
+        Assert.Contains("Cn_Sc_HIDD", layers)
+        Assert.DoesNotContain("Cn_Sc_EDGE", layers)
+        Closed()
+    End Sub
+
 End Class
