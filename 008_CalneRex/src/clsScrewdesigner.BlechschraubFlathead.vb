@@ -169,7 +169,8 @@ Partial Public Class clsScrewdesigner
         End If
 
         'Schaftlayer
-        If HatchYN < 0 Then
+        ' A concealed screw's shank is hidden, as in the other ports' copies of this routine.
+        If Verd OrElse HatchYN < 0 Then
             If Verd = True Then
                 LineLeft.Layer = HilfsLinienlayer.Name
                 BaseLine.Layer = HilfsLinienlayer.Name
