@@ -526,4 +526,20 @@ Public Class ScrewdesignerTests
         Closed()
     End Sub
 
+    <Fact>
+    Public Sub HVWasher_BelowAPlainOne_IsDrawnAsHVWasherOnTheClampingEnd()
+        If RanInChild(GetType(ScrewdesignerTests), AddressOf Installed) Then Return
+        Dim ctl As Object = OpenScrew()
+        Assembly(ctl, "0,0", "30,0")
+        C(ctl, "Text_S_u1").Text = "DIN 6916 HV"
+        Silently(Sub() Click(C(ctl, "ButtonDraw")))
+        Dim hv As List(Of ZWCAD.ZcadBlockReference) = Refs("SC_SH_DIN 6916 HV_")
+        Assert.Single(hv)
+        Dim lo As Object = Nothing, hi As Object = Nothing
+        hv(0).GetBoundingBox(lo, hi)
+        ' The HV form (steel 10.9), lying on the clamping range's end: 1,6 thick, 16 across.
+        Assert.Equal({"SC_SH_DIN 6916 HV_M8_Stahl 10.9_verzinkt_0", "30,0", "30,-8", "31.6,8"}, {hv(0).Name, Pt(hv(0).InsertionPoint), Pt(lo), Pt(hi)})
+        Closed()
+    End Sub
+
 End Class
