@@ -573,6 +573,7 @@ L0:
             If xrest = 0.0 Then
                 Anzahl1 = Anzahl1 - 1
                 xrest = Laenge - xAbstand1 * Anzahl1
+                XDim = xrest - (Abstand + Abstand1)
             End If
             If XDim > 0 Then
                 Anzahl1 = Anzahl1 + 1

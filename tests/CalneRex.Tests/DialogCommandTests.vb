@@ -287,6 +287,23 @@ Public Class DialogCommandTests
         Assert.Empty(Host.Errors)
     End Sub
 
+    <Fact>
+    Public Sub BoreOptions_RemainderLeft_ZeroMarginsAndAnExactFit_PlaceTheLastHoleAtTheLineEnd()
+        If RanInChild(GetType(DialogCommandTests)) Then Return
+        AcDoc.Blocks.Add(Pt(0, 0), "BO_T").AddCircle(Pt(0, 0), 5)
+        Dim opts As Object = NewOf("clsBoreOptions")
+        CType(Member(opts, "CBBemassung"), CheckBox).Checked = False
+        ' "Restmass links", both margins 0 (the left one typed, the right one follows it), spacing 200.
+        CType(Member(opts, "ComboBox1"), ComboBox).SelectedIndex = 1
+        Member(opts, "Text1").Text = "0"
+        ' The line of 1000 picked afterwards: 5 full spacings, no remainder.
+        Host.Input = New StringReader("0,0" & vbLf & "1000,0" & vbLf)
+        opts.Execute("BO_T")
+        Click(Member(opts, "BtnDraw"))
+        Assert.Equal({"0;0", "200;0", "400;0", "600;0", "800;0", "1000;0"}, Inserts("BO_T").Select(AddressOf Xy))
+        Assert.Empty(Host.Errors)
+    End Sub
+
     ''' <summary>An elevation mark: block KT2 with the attribute KOTE (as the object explorer knows marks), at x, y.</summary>
     Private Shared Function Mark(x As Double, y As Double) As ZWCAD.ZcadBlockReference
         If Not AcDoc.Blocks.Cast(Of ZWCAD.ZcadBlock)().Any(Function(b) b.Name = "KT2") Then
