@@ -605,7 +605,7 @@ L0:
                 If inbearb = 3 Then
                     ' Cancels the hole added for the split remainder at the end of this method, so
                     ' a typed count is not raised by one.
-                    If comboselect = 3 And Abstand + Abstand1 > 0 Then Anzahl1 = Anzahl1 - 1
+                    If comboselect = 3 And XDim > 0 Then Anzahl1 = Anzahl1 - 1
 
 
                     Anzahl1 = Fix(Anzahl1)
@@ -629,10 +629,10 @@ L0:
                 End If
             End If
         End If
-        ' In "Restmass links und rechts" mode with any margin, the remainder is split over both
+        ' In "Restmass links und rechts" mode with a remainder, the remainder is split over both
         ' ends. That adds one gap and so one hole. The inbearb = 3 branch subtracts the same hole
         ' first, so a typed count stays as entered.
-        If comboselect = 3 And Abstand + Abstand1 > 0 Then Anzahl1 = Anzahl1 + 1
+        If comboselect = 3 And XDim > 0 Then Anzahl1 = Anzahl1 + 1
         Act = False
         Text1.Text = Math.Round(Abstand, 2)
         Text2.Text = Math.Round(Abstand1, 2)
