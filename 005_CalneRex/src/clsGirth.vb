@@ -23,8 +23,9 @@ Public Class clsGirth
             If Not System.IO.File.Exists(XmlFile) Then
                 Dim StandardXml As String = AppPath & "\Girth_Standard.xml"
                 If System.IO.File.Exists(StandardXml) Then
-                    ' Copy throws if the target folder does not exist. The message below is then
-                    ' shown and the remaining setup is skipped.
+                    ' On a first start the target folder may not exist yet, so it is created
+                    ' before the copy.
+                    System.IO.Directory.CreateDirectory(System.IO.Path.GetDirectoryName(XmlFile))
                     System.IO.File.Copy(StandardXml, XmlFile)
                 End If
             End If

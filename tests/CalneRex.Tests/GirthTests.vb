@@ -195,4 +195,21 @@ Public Class GirthTests
         Assert.Empty(Host.Errors)
     End Sub
 
+    <Fact>
+    Public Sub Girth_FirstStartWithoutTheDataFolder_CopiesTheTemplateThereAndListsTheMethods()
+        ' The table file named in Girth\xmlpath, its folder not made yet.
+        If RanInChild(GetType(GirthTests), Sub() Registry.SetValue("HKEY_CURRENT_USER\Software\CALDATEC\Girth", "xmlpath", GirthFile)) Then Return
+        Dim ctl As Object = Nothing
+        Dim msgs As New List(Of String)
+        Answered(Sub() ctl = OpenGirth(), Sub(f)
+                                              If f.Modal Then msgs.Add(DialogText(f)) : f.Close()
+                                          End Sub, 20)
+        Assert.Empty(msgs)
+        Assert.True(File.Exists(GirthFile))
+        Dim grid As DataGridView = CType(Member(ctl, "DataGridViewMethods"), DataGridView)
+        Assert.Equal(3, grid.Rows.Cast(Of DataGridViewRow)().Count(Function(r) Not r.IsNewRow))
+        Assert.True(CType(Member(ctl, "ToolStripButtonSelect"), ToolStripButton).Enabled)
+        Assert.Empty(Host.Errors)
+    End Sub
+
 End Class
