@@ -707,7 +707,7 @@ Module basCADComDotNET
     End Function
 
 
-    Public Function GetPointUser(Prompt As String, Optional PStart As Point3d = Nothing) As Point3d
+    Public Function GetPointUser(Prompt As String, Optional PStart As Point3d = Nothing, Optional ByRef Picked As Boolean = False) As Point3d
         'Asks the user to enter a point
 
         Try
@@ -731,8 +731,9 @@ Module basCADComDotNET
 
             Dim _ed As Editor = doc.Editor
             Dim ppr As PromptPointResult = _ed.GetPoint(_ppo)
-            ' On cancel or an empty answer the function falls through and returns (0,0,0), which
-            ' callers cannot tell apart from a real pick at the origin.
+            ' On cancel or an empty answer the function falls through and returns (0,0,0); Picked
+            ' tells that apart from a real pick at the origin.
+            Picked = (ppr.Status = PromptStatus.OK)
             If ppr.Status = PromptStatus.OK Then Return ppr.Value
 
         Catch ex As ZwSoft.ZwCAD.Runtime.Exception
@@ -762,7 +763,7 @@ Module basCADComDotNET
 
     End Function
 
-    Public Function GetCornerUCS(Prompt As String, PStart As Point3d) As Point3d
+    Public Function GetCornerUCS(Prompt As String, PStart As Point3d, Optional ByRef Picked As Boolean = False) As Point3d
         'Asks the user for a rectangle. Returns the second corner of the rectangle
 
         Dim _ORTHOMODE As Integer = 0
@@ -819,10 +820,10 @@ Module basCADComDotNET
 
             ' The temporary reference is erased right after the stretch. Only the point returned
             ' by StretchBlock survives.
-            Dim Pm As Point3d = StretchBlock(br)
+            Dim Pm As Point3d = StretchBlock(br, Nothing, Picked)
             Delete(br)
-            ' A cancelled stretch gives the origin, which is passed on unconverted.
-            If Pm = Nothing Then Return Nothing
+            ' A cancelled stretch returns the origin, unconverted.
+            If Not Picked Then Return Nothing
 
             Dim Pret As Point3d = TranslatePoint3DToUCS(Pm)
 
@@ -2950,7 +2951,7 @@ Module basCADComDotNET
         End If
     End Sub
 
-    Public Function StretchBlock(Optional blk As BlockReference = Nothing, Optional ask As String = Nothing) As Point3d
+    Public Function StretchBlock(Optional blk As BlockReference = Nothing, Optional ask As String = Nothing, Optional ByRef Stretched As Boolean = False) As Point3d
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = doc.Editor
 
@@ -2985,6 +2986,7 @@ Module basCADComDotNET
 
                     Try
                         Dim bStretch As Boolean = StretchBlk.Stretch(Block)
+                        Stretched = bStretch
                         ' Commit keeps the stretch only when StretchBlk reports success. Otherwise
                         ' the transaction is aborted and (0,0,0) is returned.
                         If bStretch Then

@@ -822,12 +822,13 @@ Public Class clsAutoViewport
     End Function
     Private Function GetPt(ByVal txQ As String, Optional ByVal PtFrom As Zwg.Point3d = Nothing) As Double()
         Dim pr As Zwg.Point3d
+        Dim picked As Boolean
         If PtFrom = Nothing Then
-            pr = basCADComDotNET.GetPointUser(txQ, Nothing)
+            pr = basCADComDotNET.GetPointUser(txQ, Nothing, picked)
         Else
-            pr = basCADComDotNET.GetPointUser(txQ, PtFrom)
+            pr = basCADComDotNET.GetPointUser(txQ, PtFrom, picked)
         End If
-        If pr <> Nothing Then
+        If picked Then
             Dim bRc(2) As Double
             bRc(0) = pr.Coordinate(0)
             bRc(1) = pr.Coordinate(1)
@@ -841,8 +842,9 @@ Public Class clsAutoViewport
     Private Function GetCorner(ByVal txQ As String, ByVal PtFrom As Zwg.Point3d) As Double()
         Try
             Dim pr As Zwg.Point3d
-            pr = basCADComDotNET.GetCornerUCS(txQ, PtFrom)
-            If pr = Nothing Then
+            Dim picked As Boolean
+            pr = basCADComDotNET.GetCornerUCS(txQ, PtFrom, picked)
+            If Not picked Then
                 Return Nothing
             Else
                 Dim bRc(2) As Double

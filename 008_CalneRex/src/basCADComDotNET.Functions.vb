@@ -659,7 +659,7 @@ Partial Module basCADComDotNET
     ''' <para>Siehe auch</para> <seealso cref="GetCornerUcs "/> 
     ''' <seealso cref="GetCornerUser"/></remarks>
     ''' 
-    Public Function GetPointUser(ByVal Prompt As String, Optional ByVal PStart As Point3d = Nothing) As Point3d
+    Public Function GetPointUser(ByVal Prompt As String, Optional ByVal PStart As Point3d = Nothing, Optional ByRef Picked As Boolean = False) As Point3d
 
         Try
             Dim ACDoc As Document = Application.DocumentManager.MdiActiveDocument
@@ -679,7 +679,9 @@ Partial Module basCADComDotNET
             Dim AcPtRes As PromptPointResult = AcEd.GetPoint(PtRes)
 
             ' AllowNone lets the user press Enter. That status is not OK, so, like Escape, it
-            ' falls through to the end and the default point (0,0,0) is returned.
+            ' falls through to the end and the default point (0,0,0) is returned; Picked tells
+            ' that apart from a pick at the origin.
+            Picked = (AcPtRes.Status = PromptStatus.OK)
             If AcPtRes.Status = PromptStatus.OK Then
                 Dim AcPt3d As Point3d = AcPtRes.Value
                 Return AcPt3d
@@ -719,7 +721,7 @@ Partial Module basCADComDotNET
     ''' <remarks>Mandatory: MBS.Common.AcDoc Abhängigkeiten: keine
     ''' <para>Siehe auch</para> <seealso cref=" GetPointUser"/> <seealso cref="GetCornerUser"/></remarks>
     ''' 
-    Public Function GetCornerUCS(ByVal Prompt As String, ByVal PStart As Point3d) As Point3d
+    Public Function GetCornerUCS(ByVal Prompt As String, ByVal PStart As Point3d, Optional ByRef Picked As Boolean = False) As Point3d
         ' Lets the user drag a 2 × 2 helper block, inserted at PStart and turned to the UCS, with
         ' StretchBlock. The block is then deleted and the chosen point is returned in UCS
         ' coordinates.
@@ -779,7 +781,7 @@ Partial Module basCADComDotNET
 
             ' StretchBlock returns TmpPoint, which it resets before the stretch; the result is
             ' converted back to UCS below.
-            Pout3d = StretchBlock(Blk)
+            Pout3d = StretchBlock(Blk, Nothing, Picked)
             Delete(Blk)
 
             Dim Pout As Point3d = TranslatePoint3DToUCS(Pout3d)
@@ -2898,7 +2900,7 @@ Partial Module basCADComDotNET
     ''' <param name="blk">Blockreferenz Optional</param>
     ''' <param name="ask">Abfrage in Befehlszeile</param>
     ''' <returns>Typ Geometrie.Point. Platzierungspunkt</returns>
-    Public Function StretchBlock(Optional ByVal blk As BlockReference = Nothing, Optional ByVal ask As String = Nothing) As Point3d
+    Public Function StretchBlock(Optional ByVal blk As BlockReference = Nothing, Optional ByVal ask As String = Nothing, Optional ByRef Stretched As Boolean = False) As Point3d
         Dim ACDoc As Document = Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = ACDoc.Editor
         Dim AcCurDb As Database = ACDoc.Database
@@ -2922,7 +2924,7 @@ Partial Module basCADComDotNET
                 End If
                 If Not BlkRef Is Nothing Then
                     Try
-                        StretchBlk.Stretch(BlkRef)
+                        Stretched = StretchBlk.Stretch(BlkRef)
                         ' Commit is reached only when Stretch does not throw. Otherwise the
                         ' transaction is disposed, the block stays as it was, and (0,0,0) is
                         ' returned.

@@ -1008,20 +1008,21 @@ Public Class clsAutoViewport
     End Function
 
     ''' <summary>
-    ''' Returns Nothing when GetPointUser returns the default point. ButtonOk_Click treats that as
-    ''' the end of picking.
+    ''' Returns Nothing when GetPointUser reports no pick (cancel or Enter). ButtonOk_Click treats
+    ''' that as the end of picking.
     ''' </summary>
     Private Function GetPt(ByVal txQ As String, Optional ByVal PtFrom As Point3d = Nothing) As Double()
         'MsgBox "frägt nach Punkte mit Namen der Frage txQ"
         Dim myPtTo As Point3d
+        Dim picked As Boolean
 
         If PtFrom = Nothing Then
-            myPtTo = GetPointUser(txQ, Nothing)
+            myPtTo = GetPointUser(txQ, Nothing, picked)
         Else
-            myPtTo = GetPointUser(txQ, PtFrom)
+            myPtTo = GetPointUser(txQ, PtFrom, picked)
         End If
 
-        If myPtTo <> Nothing Then
+        If picked Then
             Dim myPto(2) As Double
             'sendet als Result eine Verzeichnis die Germertern des PunktTo 
             myPto(0) = myPtTo.Coordinate(0)
@@ -1038,12 +1039,13 @@ Public Class clsAutoViewport
     ''' </summary>
     Private Function GetCorner(ByVal txQ As String, ByVal PtFrom As Point3d) As Double()
         Dim PtTo As Point3d
+        Dim picked As Boolean
         'Versucht für Punkte die nicht in direkter Reihenfolge sind
         Try
             'get the End Point
-            PtTo = GetCornerUCS(txQ, PtFrom)
+            PtTo = GetCornerUCS(txQ, PtFrom, picked)
             'die Punkte sind valide
-            If PtTo = Nothing Then
+            If Not picked Then
                 Return Nothing
             Else
                 Dim Pto(2) As Double

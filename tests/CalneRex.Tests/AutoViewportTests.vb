@@ -153,4 +153,22 @@ Public Class AutoViewportTests
         Assert.Empty(Host.Errors)
     End Sub
 
+    <Fact>
+    Public Sub Mview_StartPointAndWindowCornersPickedAtTheOrigin_AreTakenAsPicks()
+        If RanInChild(GetType(AutoViewportTests)) Then Return
+        Dim ctl As Object = OpenAutoViewport()
+        Dim scale As ComboBox = CType(Member(ctl, "ComboBoxMst"), ComboBox)
+        scale.SelectedIndex = scale.FindStringExact("1:25")
+        ' The start point at the layout's origin.
+        Host.Input = New StringReader("0,0" & vbLf)
+        CType(Member(ctl, "Button1"), Button).PerformClick()
+        Assert.Equal({"0", "0"}, {CType(Member(ctl, "TextBox1"), TextBox).Text, CType(Member(ctl, "TextBox2"), TextBox).Text})
+        ' A window whose first corner is the origin, then one whose dragged corner is.
+        Create(ctl, "0,0", "1000,500", "-800,-500", "0,0", "")
+        Dim vps As List(Of Viewport) = Entities(Of Viewport)("Layout1").OrderBy(Function(v) v.CenterPoint.X).ToList()
+        Assert.Equal(2, vps.Count)
+        Assert.Equal(New Point2d(500, 250), vps(0).ViewCenter)
+        Assert.Empty(Host.Errors)
+    End Sub
+
 End Class
