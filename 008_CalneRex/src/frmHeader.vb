@@ -395,9 +395,14 @@ NextAttribute:
             End If
 
             'read the parentID
-            filter = dsOptions.Tables(0).Select("Allocation like 'PK' and Plugin like 'Layoutmanager' and ValChar like '" & Replace(TextBoxDwgFile.Text, "'", "''") & "'")
-            ' In edit mode this finds the existing row by its path. Returning False keeps the
-            ' dialog open, because OK closes only on True.
+            ' A new row is found by its path, an edited one by its ID (ActiveItem.Tag), as LoadValues
+            ' reads it: the text box shows its path with the folder tokens expanded. Returning False
+            ' keeps the dialog open, because OK closes only on True.
+            If ModeNew Then
+                filter = dsOptions.Tables(0).Select("Allocation like 'PK' and Plugin like 'Layoutmanager' and ValChar like '" & Replace(TextBoxDwgFile.Text, "'", "''") & "'")
+            Else
+                filter = dsOptions.Tables(0).Select("ID=" & ActiveItem.Tag)
+            End If
             If filter.Count > 0 Then
                 PK_ID = filter(0)("Id")
                 filter(0)("Item") = TextBoxDescription.Text

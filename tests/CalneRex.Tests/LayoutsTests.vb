@@ -660,4 +660,43 @@ Public Class LayoutsTests
         Assert.Empty(Host.Errors)
     End Sub
 
+    <Fact>
+    Public Sub SettingsPage_TheShippedTitleBlocksProperties_SaveTheirRemark()
+        If RanInChild(GetType(LayoutsTests), Sub() Registry.SetValue("HKEY_CURRENT_USER\Software\CALDATEC\MBA-Tools\clsLayouts", "SmallMode", "True")) Then Return
+        Dim dir As String = Project("A-100.dwg")
+        Host.OpenDocument(IO.Path.Combine(dir, "A-100.dwg"))
+        Dim ctl As Object = OpenLayouts()
+        ' The shipped title block, stored under %programdata%: its properties opened, a remark given, OK.
+        Dim result As DialogResult = DialogResult.None
+        Answering(Sub() Tool(ctl, "ToolStripButtonSettings"),
+                  Sub(f)
+                      If f.Name = "frmLayoutOptions" Then
+                          f.BeginInvoke(New Action(
+                              Sub()
+                                  Dim tabs As TabControl = CType(Member(f, "TabControl1"), TabControl)
+                                  tabs.SelectedIndex = 1
+                                  Dim opt As Control = tabs.TabPages(1).Controls(0)
+                                  Dim headers As ListView = CType(Member(opt, "ListViewHeaders"), ListView)
+                                  Dim h As IntPtr = headers.Handle
+                                  headers.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = "PK_CaldatecStandard.dwg").Selected = True
+                                  Click(CType(Member(opt, "ToolStripButtonHeaderProperties"), ToolStripItem))
+                                  CType(Member(f, "btnOK"), Button).PerformClick()
+                              End Sub))
+                      ElseIf f.Name = "frmHeader" Then
+                          f.BeginInvoke(New Action(
+                              Sub()
+                                  CType(Member(f, "TextBoxRemark"), TextBox).Text = "Kunde A"
+                                  CType(Member(f, "OK_Button"), Button).PerformClick()
+                                  result = f.DialogResult
+                                  If result <> DialogResult.OK Then CType(Member(f, "Cancel_Button"), Button).PerformClick()
+                              End Sub))
+                      Else
+                          f.Close()
+                      End If
+                  End Sub)
+        Assert.Equal(DialogResult.OK, result)
+        Assert.Equal("Kunde A", ProjectDb(dir).Tables("tbPluginData").Select("Allocation = 'PK' and Item = 'PK_CaldatecStandard.dwg'").Single()("ValMemo"))
+        Assert.Empty(Host.Errors)
+    End Sub
+
 End Class
