@@ -266,6 +266,8 @@ Partial Public Class frmSN
 				Exit Do
 			End Try
 		Loop
+		' A single point makes no line, so input ended after it aborts like a cancelled first pick.
+		If y < 2 Then Return Nothing
 		If AcDoc.ActiveSpace = ZcActiveSpace.zcModelSpace Then
 			AcPoly = AcDoc.ModelSpace.AddPolyline(PointArray)
 		Else

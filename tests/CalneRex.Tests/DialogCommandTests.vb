@@ -382,4 +382,14 @@ Public Class DialogCommandTests
         Return AcDoc.Groups.Cast(Of ZWCAD.ZcadGroup)().ToList()
     End Function
 
+    <Fact>
+    Public Sub Sn_SectionLineEndedAfterItsFirstPoint_DrawsNothingAndOpensNoDialog()
+        If RanInChild(GetType(DialogCommandTests)) Then Return
+        ' The section marks' line (frmSN, horizontal): one point picked, then input ended.
+        Host.Input = New StringReader("0,0" & vbLf & vbLf)
+        Assert.Empty(Answered(Sub() CallMember(NewOf("frmSN"), "Main", "h"), Sub(f) f.Close(), 20))
+        Assert.Empty(AcDoc.ModelSpace.Cast(Of ZWCAD.ZcadEntity)())
+        Assert.Empty(Host.Errors)
+    End Sub
+
 End Class
