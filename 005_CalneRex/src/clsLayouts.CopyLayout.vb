@@ -31,8 +31,7 @@ Partial Public Class clsLayouts
 
         Try
             ' The Finally block restarts the timer on every exit path, including the early Exit
-            ' Sub and a caught ZWCAD exception. Other exceptions still propagate after the
-            ' restart.
+            ' Sub and a caught exception, whose message is shown.
             Timer1.Stop()
             sInitials = basRegistry.read_value(basRegistry.RegistryRoot.CurrentUser, "Software\CALDATEC\Documents\Plugins\Initials")
             ' Initials from the registry take priority. If they are empty, the upper-cased Windows
@@ -205,7 +204,7 @@ Partial Public Class clsLayouts
                 End If
             End If
 
-        Catch ex As ZwSoft.ZwCAD.Runtime.Exception
+        Catch ex As System.Exception
             WW.MessageBox.Show(ex.Message)
         Finally
             Timer1.Start()

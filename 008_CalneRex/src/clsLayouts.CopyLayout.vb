@@ -211,7 +211,8 @@ Partial Public Class clsLayouts
                     End If
                 End If
             End If
-        Catch ex As Exception
+        Catch ex As System.Exception
+            MsgBox(Err.Description, MsgBoxStyle.SystemModal, txTitle)
         Finally
             Me.Timer1.Start()
         End Try

@@ -699,4 +699,23 @@ Public Class LayoutsTests
         Assert.Empty(Host.Errors)
     End Sub
 
+    <Fact>
+    Public Sub Copy_OfALayoutGoneFromTheDrawing_SaysWhyNothingWasCopied()
+        If RanInChild(GetType(LayoutsTests)) Then Return
+        Dim dir As String = Project("A-100.dwg")
+        Dim dwg As String = IO.Path.Combine(dir, "A-100.dwg")
+        Host.OpenDocument(dwg)
+        Dim ctl As Object = OpenLayouts()
+        NewLayout(ctl, "001", "A3 PDF", New Dictionary(Of String, String))
+        LayoutManager.Current.DeleteLayout("001")
+        ctl.Reload()
+        ' The layout, marked missing in the list, copied: its error is shown, and nothing is made.
+        Pick(ctl, "001")
+        Dim said As List(Of String) = Answered(Sub() Tool(ctl, "ToolStripButtonCopy"), Sub(f) Press(f, "OK"))
+        Assert.Contains("001", said.Single())
+        Assert.False(LayoutManager.Current.LayoutExists("001(2)"))
+        Assert.Empty(ProjectDb(dir).Tables("tbDocuments").Select("Item = '001(2)'"))
+        Assert.Empty(Host.Errors)
+    End Sub
+
 End Class
