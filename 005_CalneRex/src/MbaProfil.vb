@@ -459,22 +459,23 @@ Partial Module MbaProfil
             Dim rc As Integer = refbelArr.Length / 2
 
             ' The format is the segment count of the original outline, then ";x,y" per vertex,
-            ' rounded to 4 decimals. A two-segment outline gives "2;0,0;10,0;10,5". The header
-            ' stays rb - 1 even though the filleted face has more vertices.
+            ' rounded to 4 decimals with a decimal point in any culture, as the comma parts x from
+            ' y. A two-segment outline gives "2;0,0;10,0;10,5". The header stays rb - 1 even though
+            ' the filleted face has more vertices.
             Dim strCamber As String = (rb - 1).ToString
             For I = 0 To rc - 1
-                strCamber += ";" & Math.Round(refbelArr(I * 2), 4).ToString & "," & Math.Round(refbelArr(I * 2 + 1), 4).ToString
+                strCamber += ";" & Math.Round(refbelArr(I * 2), 4).ToString(Globalization.CultureInfo.InvariantCulture) & "," & Math.Round(refbelArr(I * 2 + 1), 4).ToString(Globalization.CultureInfo.InvariantCulture)
             Next I
             Dim rd As Integer = kblk.Length / 2
             Dim strbelt As String = (rb - 1).ToString
             For I = 0 To rd - 1
-                strbelt += ";" & Math.Round(kblk(I * 2), 4).ToString & "," & Math.Round(kblk(I * 2 + 1), 4).ToString
+                strbelt += ";" & Math.Round(kblk(I * 2), 4).ToString(Globalization.CultureInfo.InvariantCulture) & "," & Math.Round(kblk(I * 2 + 1), 4).ToString(Globalization.CultureInfo.InvariantCulture)
             Next I
 
             '---------------------
             Dim strxax As String = BeltThick & "," & addinverso   ' addinverso va a 1 dovrebbe star aconterdi esterno
             For I = 0 To rb - 1
-                strxax += ";" & Math.Round(mbaBlockC(I * 2), 4).ToString & "," & Math.Round(mbaBlockC(I * 2 + 1), 4).ToString
+                strxax += ";" & Math.Round(mbaBlockC(I * 2), 4).ToString(Globalization.CultureInfo.InvariantCulture) & "," & Math.Round(mbaBlockC(I * 2 + 1), 4).ToString(Globalization.CultureInfo.InvariantCulture)
             Next I
 
             ' These three strings go to CutP together with the side lines.

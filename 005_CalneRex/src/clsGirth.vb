@@ -1333,10 +1333,11 @@ Public Class clsGirth
                     coord = sub1
                 End If
                 ' After the last coordinate no ";" is left and sub1 stays unchanged. Any parse
-                ' error leaves the remaining values at 0, because the Catch is empty.
+                ' error leaves the remaining values at 0, because the Catch is empty. Val reads the
+                ' decimal point that the sheet tool writes in any culture.
                 sub1 = Mid(sub1, sub1.IndexOf(";") + 2)
-                PointList(o) = CDbl(Mid(coord, 1, coord.IndexOf(",")))
-                PointList(o + 1) = CDbl(Mid(coord, coord.IndexOf(",") + 2))
+                PointList(o) = Val(Mid(coord, 1, coord.IndexOf(",")))
+                PointList(o + 1) = Val(Mid(coord, coord.IndexOf(",") + 2))
             Next
 
         Catch

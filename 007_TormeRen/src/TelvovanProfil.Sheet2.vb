@@ -357,12 +357,12 @@ Partial Module TelvovanProfil
             linepoints1 = CInt(Obj0.Length / 2)
             LinePoints2 = CInt(OBJneg.Length / 2)
             ' Every string starts with the segment count of the base line, then "x,y" pairs
-            ' rounded to 4 places and joined by ";". For example, 3 base vertices give
-            ' "2;0,0;10,0;10,5".
+            ' rounded to 4 places (a decimal point in any culture, as the comma parts x from y)
+            ' and joined by ";". For example, 3 base vertices give "2;0,0;10,0;10,5".
             Dim Stringa1l As String = (linepoints1 - 1).ToString
             ' leggo le coordinate per costruire la linea piana 
             For kh As Integer = 0 To LinePoints2 - 1           ' coordinate x e y
-                Stringa1l = Stringa1l & ";" & Math.Round(OBJneg(kh * 2), 4).ToString & "," & Math.Round(OBJneg(kh * 2 + 1), 4).ToString
+                Stringa1l = Stringa1l & ";" & Math.Round(OBJneg(kh * 2), 4).ToString(Globalization.CultureInfo.InvariantCulture) & "," & Math.Round(OBJneg(kh * 2 + 1), 4).ToString(Globalization.CultureInfo.InvariantCulture)
             Next
             ' carico poly1
             Dim linepoints1OBJ As Integer
@@ -371,7 +371,7 @@ Partial Module TelvovanProfil
             Dim Stringa1OBJ As String = (linepoints1 - 1).ToString
             ' leggo le coordinate per costruire la linea piana 
             For ky As Integer = 0 To linepoints1OBJ - 1           ' coordinate x e y
-                Stringa1OBJ = Stringa1OBJ & ";" & Math.Round(OBJpoint(ky * 2), 4).ToString & "," & Math.Round(OBJpoint(ky * 2 + 1), 4).ToString
+                Stringa1OBJ = Stringa1OBJ & ";" & Math.Round(OBJpoint(ky * 2), 4).ToString(Globalization.CultureInfo.InvariantCulture) & "," & Math.Round(OBJpoint(ky * 2 + 1), 4).ToString(Globalization.CultureInfo.InvariantCulture)
 
             Next
             ' carico poly 1
@@ -379,7 +379,7 @@ Partial Module TelvovanProfil
             Dim Stringa0 As String = ObjM & "," & mBoffset2
 
             For gk As Integer = 0 To linepoints1 - 1           ' coordinate x e y
-                Stringa0 = Stringa0 & ";" & Math.Round(Obj0(gk * 2), 4).ToString & "," & Math.Round(Obj0(gk * 2 + 1), 4).ToString
+                Stringa0 = Stringa0 & ";" & Math.Round(Obj0(gk * 2), 4).ToString(Globalization.CultureInfo.InvariantCulture) & "," & Math.Round(Obj0(gk * 2 + 1), 4).ToString(Globalization.CultureInfo.InvariantCulture)
             Next
 
             Dim Poly1 As String = Stringa0

@@ -265,13 +265,14 @@ Partial Module TelvovanProfil
             Dim anzPoint3 As Integer = pointcoord4.Length / 2
 
             ' Each point string starts with the segment count of the picked outline, followed
-            ' by ";x,y" pairs rounded to 4 places. Three vertices give "2;0,0;10,0;10,5".
+            ' by ";x,y" pairs rounded to 4 places, with a decimal point in any culture as the
+            ' comma parts x from y. Three vertices give "2;0,0;10,0;10,5".
             Dim st5 As String = (anzPoint - 1).ToString
 
             For i = 0 To anzPoint3 - 1
 
-                st5 = st5 & ";" & Math.Round(pointcoord4(i * 2), 4).ToString _
-                    & "," & Math.Round(pointcoord4(i * 2 + 1), 4).ToString
+                st5 = st5 & ";" & Math.Round(pointcoord4(i * 2), 4).ToString(Globalization.CultureInfo.InvariantCulture) _
+                    & "," & Math.Round(pointcoord4(i * 2 + 1), 4).ToString(Globalization.CultureInfo.InvariantCulture)
 
             Next
 
@@ -281,8 +282,8 @@ Partial Module TelvovanProfil
 
             For i = 0 To anzPoint2 - 1
 
-                st4 = st4 & ";" & Math.Round(pointcoord5(i * 2), 4).ToString _
-                   & "," & Math.Round(pointcoord5(i * 2 + 1), 4).ToString
+                st4 = st4 & ";" & Math.Round(pointcoord5(i * 2), 4).ToString(Globalization.CultureInfo.InvariantCulture) _
+                   & "," & Math.Round(pointcoord5(i * 2 + 1), 4).ToString(Globalization.CultureInfo.InvariantCulture)
 
             Next
             Dim st3 As String
@@ -293,8 +294,8 @@ Partial Module TelvovanProfil
 
             For i = 0 To anzPoint - 1
 
-                st3 = st3 & ";" & Math.Round(pointcoordPline(i * 2), 4).ToString _
-                    & "," & Math.Round(pointcoordPline(i * 2 + 1), 4).ToString
+                st3 = st3 & ";" & Math.Round(pointcoordPline(i * 2), 4).ToString(Globalization.CultureInfo.InvariantCulture) _
+                    & "," & Math.Round(pointcoordPline(i * 2 + 1), 4).ToString(Globalization.CultureInfo.InvariantCulture)
 
             Next
 

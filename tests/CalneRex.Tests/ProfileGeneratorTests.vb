@@ -145,9 +145,26 @@ Public Class ProfileGeneratorTests
         Assert.Equal({"BL-W100", "ST_EDGE", "200"}, {att("PRF"), att("MAT"), att("RAD")})
         Assert.Equal("150,0;0,0;100,0;100,50", att("AXIS"))
         Assert.StartsWith("2;0,0;", att("ATT1"))
-        Assert.StartsWith("2;0,1,5;", att("ATT2"))
+        Assert.StartsWith("2;0,1.5;", att("ATT2"))
         ' The section, its point and data stay; the fillet's helper lines are gone.
         Assert.Single(PdEntities(PdDoc().ModelSpace, "AcDbPolyline"))
+        Assert.Empty(Host.Errors)
+    End Sub
+
+    <Fact>
+    Public Sub Sheet3_FaceStringsKeepEachPointsXAndYApart_AsTheGirthReadsThem()
+        If RanInChild(GetType(ProfileGeneratorTests)) Then Return
+        Sheet()
+        Host.Input = New StringReader("50,0" & vbLf & vbLf & "0,-300" & vbLf & "500,-300" & vbLf & vbLf)
+        Host.Execute("MBA_Sheet3")
+        Assert.True(PumpUntil(Function() PdRefs("BL_").Count = 1))
+        Dim blk As Object = PdDoc().Blocks.Item(CStr(PdRefs("BL_").Single().Name))
+        Dim att As Dictionary(Of String, String) = PdAttributes(PdEntities(blk, "AcDbBlockReference").Single())
+        ' The inner face filleted with radius 2: its fillet ends at 96,5 and 3,5, written with a decimal point (the
+        ' plug-in runs in German culture, whose decimal comma would run into the comma between x and y).
+        Assert.Equal("2;0,0;96.5,0;100,3.5;100,50", att("ATT1"))
+        ' The girth palette reads the two segments' points back from it.
+        Assert.Equal({0.0, 0, 96.5, 0, 100, 3.5, 100, 50}, CType(CallMember(NewOf("clsGirth"), "CreatePointList", att("ATT1"), 2), Double()))
         Assert.Empty(Host.Errors)
     End Sub
 
