@@ -37,6 +37,7 @@ Module Common
 
     Public Function DrawBoundaryCom() As Object
         Dim PickedPoint As ZwSoft.ZwCAD.Geometry.Point3d
+        Dim picked As Boolean
         Dim sset As ZWCAD.ZcadSelectionSet = Nothing
         Dim returnPoly As Object = Nothing
         AcInit()
@@ -47,8 +48,8 @@ Module Common
         zeropoint(1) = 0.0
         zeropoint(2) = 0.0
         Try
-            PickedPoint = GetPointUser(txSelectPoint, Nothing)
-            If PickedPoint <> Nothing Then
+            PickedPoint = GetPointUser(txSelectPoint, Nothing, picked)
+            If picked Then
                 Dim OldLayer As String = ZwSoft.ZwCAD.ApplicationServices.Application.GetSystemVariable("CLAYER")
                 If OldLayer = "018_POINT" Then SetCurrentLayer("0")
                 If CheckLayer("018_POINT", Nothing, False) = False Then Return Nothing

@@ -710,6 +710,7 @@ Module basCADComDotNET
     Public Function GetPointUser(Prompt As String, Optional PStart As Point3d = Nothing, Optional ByRef Picked As Boolean = False) As Point3d
         'Asks the user to enter a point
 
+        Picked = False
         Try
 
             Dim doc As Document = Application.DocumentManager.MdiActiveDocument

@@ -15,6 +15,7 @@ Partial Public Class clsGlazing
     Public Function GlasEinf(Optional ByVal Pp1() As Double = Nothing, Optional ByVal Pp2() As Double = Nothing, Optional ByVal GlDim As String = "", Optional ByVal GL As Double = 0, Optional ByVal AB As Double = 0) As DBObjectCollection
 
         Dim ct As Point3d
+        Dim picked As Boolean
 
         Dim AbstandA As Double = 0 'Abstand Aussen
         Dim BreiteB1 As Double = 0 'Breite LZR1
@@ -135,15 +136,14 @@ Partial Public Class clsGlazing
             If Pp1 Is Nothing Or Pp2 Is Nothing Then
 
                 Try
-                    ' A returned point equal to the default (origin) is taken as a cancelled pick,
-                    ' so picking exactly the origin also aborts.
-                    ept1 = basCADComDotNET.GetPointUser(txFirstPoint, ct)
-                    If ept1 = ct Then
+                    ' A cancelled pick (Escape or Enter) aborts; a pick at the origin is a pick.
+                    ept1 = basCADComDotNET.GetPointUser(txFirstPoint, ct, picked)
+                    If Not picked Then
                         Return Nothing
                     End If
 
-                    ept2 = basCADComDotNET.GetPointUser(txSecondPoint, ept1)
-                    If ept2 = ct Then
+                    ept2 = basCADComDotNET.GetPointUser(txSecondPoint, ept1, picked)
+                    If Not picked Then
                         Return Nothing
                     End If
 
@@ -659,10 +659,10 @@ Partial Public Class clsGlazing
                 intI += 1
 
                 Dim ptInput As Point3d
-                ptInput = basCADComDotNET.GetPointUser(txBoundSelect, Nothing)
-                ' An empty pick returns the default point and ends the loop; picking the origin
-                ' ends it as well.
-                If ptInput = Nothing Then Exit Do
+                Dim picked As Boolean
+                ptInput = basCADComDotNET.GetPointUser(txBoundSelect, Nothing, picked)
+                ' An empty pick ends the loop; a pick at the origin does not.
+                If Not picked Then Exit Do
 
                 Dim curLayer As String
                 curLayer = CStr(ZwSoft.ZwCAD.ApplicationServices.Application.GetSystemVariable("CLAYER"))

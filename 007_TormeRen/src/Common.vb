@@ -55,6 +55,7 @@ Module Common
     Public Function DrawBoundaryCom()
         Dim pucs As Point3d
         Dim res As Point3d = pucs
+        Dim picked As Boolean
         Dim DxfBoundary As BricscadDb.AcadEntity = Nothing
         Dim DxfSel As BricscadApp.AcadSelectionSet = Nothing
         Dim PointId As DBPoint = Nothing
@@ -68,8 +69,8 @@ Module Common
         PointPu(2) = 0.0
 
         Try
-            res = GetPointUser(txSelectPoint, pucs)
-            If Not res = pucs Then
+            res = GetPointUser(txSelectPoint, pucs, picked)
+            If picked Then
                 Dim LayName As String = CStr(Bricscad.ApplicationServices.Application.GetSystemVariable("CLAYER"))
                 If LayName = "018_POINT" Then SetCurrentLayer("0")
 

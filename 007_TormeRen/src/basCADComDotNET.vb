@@ -860,14 +860,15 @@ Module basCADComDotNET
 #Region "Userinput"
     ''' <summary>
     ''' Returns the picked point in UCS coordinates, or Nothing (the origin) on Enter, Esc or
-    ''' without a document. A PStart at exactly the origin equals Nothing and so gives no base point
-    ''' or rubber band.
+    ''' without a document; Picked tells those apart from a pick at the origin. A PStart at exactly
+    ''' the origin equals Nothing and so gives no base point or rubber band.
     ''' </summary>
-    Public Function GetPointUser(ByVal Prompt As String, Optional ByVal PStart As Point3d = Nothing) As Point3d
+    Public Function GetPointUser(ByVal Prompt As String, Optional ByVal PStart As Point3d = Nothing, Optional ByRef Picked As Boolean = False) As Point3d
         Dim Doc As Document
         Dim ed As Editor
         Dim pointoptions As PromptPointOptions
         Dim PntRes As PromptPointResult
+        Picked = False
         Try
             Doc = Application.DocumentManager.MdiActiveDocument
 
@@ -888,6 +889,7 @@ Module basCADComDotNET
 
             PntRes = ed.GetPoint(pointoptions)
 
+            Picked = (PntRes.Status = PromptStatus.OK)
             If PntRes.Status = PromptStatus.OK Then
 
                 Dim Pt As Point3d = PntRes.Value

@@ -22,6 +22,7 @@ Partial Public Class clsGlazing
 
         Dim GLTemp As Integer
         Dim GLZeit As String = Format(Now, "yyMMddHHmmss")
+        Dim picked As Boolean
 
         Dim BMeter As Long = 0
 
@@ -185,15 +186,15 @@ Partial Public Class clsGlazing
 
                 Try
 
-                    ept1 = basCADComDotNET.GetPointUser(txFirstPoint, Nothing)
+                    ept1 = basCADComDotNET.GetPointUser(txFirstPoint, Nothing, picked)
                     ' A cancelled pick returns Nothing with nothing drawn. The layers already
                     ' exist by then and USERi1 is already incremented.
-                    If ept1 = Nothing Then
+                    If Not picked Then
                         Return Nothing
                     End If
 
-                    ept2 = basCADComDotNET.GetPointUser(txSecondPoint, ept1)
-                    If ept2 = Nothing Then
+                    ept2 = basCADComDotNET.GetPointUser(txSecondPoint, ept1, picked)
+                    If Not picked Then
                         Return Nothing
                     End If
 
@@ -727,6 +728,7 @@ Partial Public Class clsGlazing
 
         Dim Rect1 As Teigha.DatabaseServices.Polyline
         Dim BoundSelPt As Teigha.Geometry.Point3d
+        Dim picked As Boolean
 
         Dim MndstLinks As String
         Dim MndstRechts As String
@@ -755,9 +757,9 @@ Partial Public Class clsGlazing
 
                 ' Picks repeat until the user cancels. Boundaries are only collected here, and the
                 ' views are drawn after the loop.
-                BoundSelPt = basCADComDotNET.GetPointUser(txBoundSelect, Nothing)
+                BoundSelPt = basCADComDotNET.GetPointUser(txBoundSelect, Nothing, picked)
 
-                If BoundSelPt = Nothing Then
+                If Not picked Then
                     Exit Do
                 End If
 

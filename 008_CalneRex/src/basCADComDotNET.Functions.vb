@@ -661,6 +661,7 @@ Partial Module basCADComDotNET
     ''' 
     Public Function GetPointUser(ByVal Prompt As String, Optional ByVal PStart As Point3d = Nothing, Optional ByRef Picked As Boolean = False) As Point3d
 
+        Picked = False
         Try
             Dim ACDoc As Document = Application.DocumentManager.MdiActiveDocument
             If ACDoc Is Nothing Then Return Nothing

@@ -15,6 +15,7 @@ Partial Public Class clsGlazing
                          Optional ByVal GL As Double = Nothing, Optional ByVal AB As Double = Nothing) As DBObjectCollection
 
         Dim noPoint As Point3d
+        Dim picked As Boolean
 
         Dim wd As Double
         Dim l As Double
@@ -144,12 +145,12 @@ Partial Public Class clsGlazing
         Else
             If Pp1 Is Nothing Or Pp2 Is Nothing Then
                 Try
-                    ept1 = GetPointUser(txFirstPoint, noPoint)
-                    ' A returned point equal to the default Point3d means the pick was cancelled.
-                    ' Nothing is drawn, but the counter has already been raised.
-                    If ept1 = noPoint Then Return Nothing
-                    ept2 = GetPointUser(txSecondPoint, ept1)
-                    If ept2 = noPoint Then Return Nothing
+                    ept1 = GetPointUser(txFirstPoint, noPoint, picked)
+                    ' A cancelled pick (not a pick at the origin) draws nothing, but the counter
+                    ' has already been raised.
+                    If Not picked Then Return Nothing
+                    ept2 = GetPointUser(txSecondPoint, ept1, picked)
+                    If Not picked Then Return Nothing
                 Catch ex As GrxCAD.Runtime.Exception
                     MsgBox(txAcadSlow, MsgBoxStyle.Critical Or MsgBoxStyle.SystemModal, txGlazeProg)
                     Return Nothing

@@ -226,6 +226,20 @@ Public Class GlazingTests
     End Sub
 
     <Fact>
+    Public Sub PointInsert_AFirstPointPickedAtTheOrigin_IsTakenAsAPick()
+        If RanInChild(GetType(GlazingTests), AddressOf Installed) Then Return
+        Dim g As Object = P.Glazing()
+        Try
+            Host.Input = New StringReader("0,0" & vbLf & "800,0" & vbLf)
+            Assert.Empty(P.Answering(Sub() Member(g, "btnPunkt").PerformClick(), Sub(f) P.Press(f, "OK")))
+            Assert.Equal({"-14,25-814,29", "-14,5-814,9"}, Outlines("GL_CONT"))
+            Assert.Empty(Host.Errors)
+        Finally
+            P.CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Back_DrawsTheLastPaneAgainAtItsPoints_InAGroupOfItsOwn()
         If RanInChild(GetType(GlazingTests), AddressOf Installed) Then Return
         Dim g As Object = P.Glazing()
