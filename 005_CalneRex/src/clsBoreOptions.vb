@@ -561,6 +561,8 @@ L0:
         xAbstand1 = Val(Text4.Text)
         Text5.Text = Strings.Format(L1.ToString, "")
         Laenge = Val(Text5.Text)
+        ' A typed count leaves no remainder, so none is kept from the previous calculation.
+        XDim = 0.0
         If inbearb = 0 Then
 
             ' Full spacings between the margins; the leftover beyond them becomes XDim and costs

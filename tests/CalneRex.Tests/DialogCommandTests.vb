@@ -320,6 +320,23 @@ Public Class DialogCommandTests
         Assert.Empty(Host.Errors)
     End Sub
 
+    <Fact>
+    Public Sub BoreOptions_RemainderLeft_ATypedCount_SpacesTheHolesEvenlyWithNoOldRemainder()
+        If RanInChild(GetType(DialogCommandTests)) Then Return
+        AcDoc.Blocks.Add(Pt(0, 0), "BO_T").AddCircle(Pt(0, 0), 5)
+        Dim opts As Object = NewOf("clsBoreOptions")
+        CType(Member(opts, "CBBemassung"), CheckBox).Checked = False
+        ' "Restmass links", margins 20, spacing 200 over 1000: a remainder of 160; then 5 holes typed.
+        CType(Member(opts, "ComboBox1"), ComboBox).SelectedIndex = 1
+        Member(opts, "Text1").Text = "20"
+        Host.Input = New StringReader("0,0" & vbLf & "1000,0" & vbLf)
+        opts.Execute("BO_T")
+        Member(opts, "Text3").Text = "5"
+        Click(Member(opts, "BtnDraw"))
+        Assert.Equal({"20;0", "260;0", "500;0", "740;0", "980;0"}, Inserts("BO_T").Select(AddressOf Xy))
+        Assert.Empty(Host.Errors)
+    End Sub
+
     ''' <summary>An elevation mark: block KT2 with the attribute KOTE (as the object explorer knows marks), at x, y.</summary>
     Private Shared Function Mark(x As Double, y As Double) As ZWCAD.ZcadBlockReference
         If Not AcDoc.Blocks.Cast(Of ZWCAD.ZcadBlock)().Any(Function(b) b.Name = "KT2") Then
