@@ -605,11 +605,6 @@ L0:
                 Anzahl1 = Anzahl1 + 1
             Else
                 If inbearb = 3 Then
-                    ' Cancels the hole added for the split remainder at the end of this method, so
-                    ' a typed count is not raised by one.
-                    If comboselect = 3 And XDim > 0 Then Anzahl1 = Anzahl1 - 1
-
-
                     Anzahl1 = Fix(Anzahl1)
 
                     ' Spacing from a typed count; needs a count of at least 2.
@@ -632,8 +627,8 @@ L0:
             End If
         End If
         ' In "Restmass links und rechts" mode with a remainder, the remainder is split over both
-        ' ends. That adds one gap and so one hole. The inbearb = 3 branch subtracts the same hole
-        ' first, so a typed count stays as entered.
+        ' ends. That adds one gap and so one hole. A typed count leaves no remainder, so it stays
+        ' as entered.
         If comboselect = 3 And XDim > 0 Then Anzahl1 = Anzahl1 + 1
         Act = False
         Text1.Text = Math.Round(Abstand, 2)
