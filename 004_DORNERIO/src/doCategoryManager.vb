@@ -41,7 +41,7 @@ Public Class doCategoryManager
                         & "INNER JOIN tbParameterDescriptionLang ON tbDrawingParameters.DrawingParametersIDP = tbParameterDescriptionLang.drawingparameterIDF) " _
                         & "INNER JOIN tbDrawingLibrary_PDF ON tbDrawingLibrary.DrawingIDP = tbDrawingLibrary_PDF.DrawingLibraryIDF) " _
                         & "INNER JOIN tbSubCategory ON tbDrawingLibrary.DrawingIDP = tbSubCategory.CategoryIDF where tbDrawingLibrary.CategoryIDF=" _
-                        & CStr(CLng(a_dts_CategoryList.Tables(0).Rows(CInt(l_int_counter)).Item("CategoryIDF")))
+                        & CStr(CLng(a_dts_CategoryList.Tables(0).Rows(CInt(l_int_counter)).Item("CategoryIDP")))
                     If l_bol_Flag Then
                         SQL.generalSQL.Execute(l_str_SQL)
                     Else
