@@ -36,17 +36,25 @@ Public Class doCategoryManager
             For l_int_counter = 0 To a_dts_CategoryList.Tables(0).Rows.Count - 1
 
                 If FixNullLong(a_dts_CategoryList.Tables(0).Rows(CInt(l_int_counter)).Item("Deleted"), 0) = 1 Then
-                    l_str_SQL = "DELETE tbParameterDescriptionLang.*, tbDrawingParameters.*, tbDrawingLibrary_PDF.*, tbDrawingLibrary.*, tbSubCategory.*, tbcategory.* " _
-                        & "FROM (((tbDrawingLibrary INNER JOIN tbDrawingParameters ON tbDrawingLibrary.DrawingIDP = tbDrawingParameters.DrawingLibraryIDF) " _
-                        & "INNER JOIN tbParameterDescriptionLang ON tbDrawingParameters.DrawingParametersIDP = tbParameterDescriptionLang.drawingparameterIDF) " _
-                        & "INNER JOIN tbDrawingLibrary_PDF ON tbDrawingLibrary.DrawingIDP = tbDrawingLibrary_PDF.DrawingLibraryIDF) " _
-                        & "INNER JOIN tbSubCategory ON tbDrawingLibrary.DrawingIDP = tbSubCategory.CategoryIDF where tbDrawingLibrary.CategoryIDF=" _
+                    l_str_SQL = "DELETE tbParameterDescriptionLang.*, tbDrawingParameters.*, tbDrawingLibrary_PDF.*, tbDrawingLibrary.*, tbSubCategory.* " _
+                        & "FROM (((tbDrawingLibrary LEFT JOIN tbDrawingParameters ON tbDrawingLibrary.DrawingIDP = tbDrawingParameters.DrawingLibraryIDF) " _
+                        & "LEFT JOIN tbParameterDescriptionLang ON tbDrawingParameters.DrawingParametersIDP = tbParameterDescriptionLang.drawingparameterIDF) " _
+                        & "LEFT JOIN tbDrawingLibrary_PDF ON tbDrawingLibrary.DrawingIDP = tbDrawingLibrary_PDF.DrawingLibraryIDF) " _
+                        & "LEFT JOIN tbSubCategory ON tbDrawingLibrary.CategoryIDF = tbSubCategory.CategoryIDF where tbDrawingLibrary.CategoryIDF=" _
                         & CStr(CLng(a_dts_CategoryList.Tables(0).Rows(CInt(l_int_counter)).Item("CategoryIDP")))
                     If l_bol_Flag Then
-                        SQL.generalSQL.Execute(l_str_SQL)
+                        l_str_SQL = "DELETE FROM tbParameterDescriptionLang WHERE drawingparameterIDF IN (SELECT tbDrawingParameters.DrawingParametersIDP FROM tbDrawingParameters INNER JOIN tbDrawingLibrary ON tbDrawingParameters.DrawingLibraryIDF = tbDrawingLibrary.DrawingIDP WHERE tbDrawingLibrary.CategoryIDF=@CategoryIDP); " & _
+                                    "DELETE FROM tbDrawingParameters WHERE DrawingLibraryIDF IN (SELECT DrawingIDP FROM tbDrawingLibrary WHERE CategoryIDF=@CategoryIDP); " & _
+                                    "DELETE FROM tbDrawingLibrary_PDF WHERE DrawingLibraryIDF IN (SELECT DrawingIDP FROM tbDrawingLibrary WHERE CategoryIDF=@CategoryIDP); " & _
+                                    "DELETE FROM tbDrawingLibrary WHERE CategoryIDF=@CategoryIDP; " & _
+                                    "DELETE FROM tbSubCategory WHERE CategoryIDF=@CategoryIDP"
+                        Dim l_cmd_Delete As New SqlCommand(l_str_SQL, SQL.generalSQL.m_cn_SQLConnection, SQL.generalSQL.m_trn_Transaction)
+                        l_cmd_Delete.Parameters.AddWithValue("@CategoryIDP", CLng(a_dts_CategoryList.Tables(0).Rows(CInt(l_int_counter)).Item("CategoryIDP")))
+                        l_cmd_Delete.ExecuteNonQuery()
                     Else
                         OleDb.generalOLEDB.Execute(l_str_SQL)
                     End If
+                    deletedoCategory(CLng(a_dts_CategoryList.Tables(0).Rows(CInt(l_int_counter)).Item("CategoryIDP")))
                 Else
                     l_obj_doCategory = getdoCategory(CLng(a_dts_CategoryList.Tables(0).Rows(CInt(l_int_counter)).Item("CategoryIDP")))
 

@@ -167,4 +167,66 @@ Public Class LiveUpdateTests
         End Using
     End Sub
 
+    ''' <summary>A category package: the rows as the server's getCategory_LiveUpdate sends them (Select * from tbCategory).</summary>
+    Private Shared Function NewCategoryPackage() As DataSet
+        Dim ds As New DataSet("Package")
+        Dim t As DataTable = ds.Tables.Add("tbCategory")
+        For Each c As String In {"CategoryIDP", "CategoryName", "Remarks"}
+            t.Columns.Add(c)
+        Next
+        t.Columns.Add("ICON", GetType(Byte()))
+        For Each c As String In {"Deleted", "Published", "LastUpdateDate"}
+            t.Columns.Add(c)
+        Next
+        Return ds
+    End Function
+
+    <Theory>
+    <InlineData(doMD.DataBase.MSACCESS)>
+    <InlineData(doMD.DataBase.SQLSERVER)>
+    Public Sub CategoryPackageDeletesTheCategory(ByVal type As doMD.DataBase)
+        Using db As New DbLIM(type)
+            Dim ds As DataSet = NewCategoryPackage()
+            ds.Tables(0).Rows.Add(2, "Stahlprofile", "warmgewalzte Profile", DBNull.Value, 1, 1, Day)
+            db.MD.CategoryManager.addLiveUpdateCategory(ds)
+
+            ' Category 2 is marked deleted; its subcategories and all its drawings go, with or without a PDF page.
+            Assert.Equal(1L, db.Scalar("SELECT Deleted FROM tbCategory WHERE CategoryIDP=2"))
+            Assert.Equal(0L, db.Scalar("SELECT COUNT(*) FROM tbSubCategory WHERE CategoryIDF=2"))
+            Assert.Equal(0L, db.Scalar("SELECT COUNT(*) FROM tbDrawingLibrary WHERE CategoryIDF=2"))
+            Assert.Equal(0L, db.Scalar("SELECT COUNT(*) FROM tbDrawingParameters WHERE DrawingLibraryIDF BETWEEN 101 AND 105"))
+            Assert.Equal(0L, db.Scalar("SELECT COUNT(*) FROM tbParameterDescriptionLang WHERE drawingparameterIDF BETWEEN 1101 AND 1105"))
+            Assert.Equal(0L, db.Scalar("SELECT COUNT(*) FROM tbDrawingLibrary_PDF"))
+            ' The other categories keep theirs.
+            Assert.Equal(0L, db.Scalar("SELECT Deleted FROM tbCategory WHERE CategoryIDP=3"))
+            Assert.Equal(5L, db.Scalar("SELECT COUNT(*) FROM tbDrawingLibrary"))
+            Assert.Equal(5L, db.Scalar("SELECT COUNT(*) FROM tbSubCategory"))
+            Assert.Equal(5L, db.Scalar("SELECT COUNT(*) FROM tbDrawingParameters"))
+            Assert.Equal(5L, db.Scalar("SELECT COUNT(*) FROM tbParameterDescriptionLang"))
+            Assert.Empty(db.Dialogs)
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData(doMD.DataBase.MSACCESS)>
+    <InlineData(doMD.DataBase.SQLSERVER)>
+    Public Sub SubCategoryPackageDeletesDrawingsWithoutPdfPage(ByVal type As doMD.DataBase)
+        Using db As New DbLIM(type)
+            Dim ds As New DataSet("Package")
+            Dim t As DataTable = ds.Tables.Add("tbSubCategory")
+            For Each c As String In {"SubCategoryIDP", "Name", "Remarks", "CategoryIDF", "SubCategoryIDF", "Deleted", "Published", "LastUpdateDate"}
+                t.Columns.Add(c)
+            Next
+            t.Rows.Add(21, "HEA", "", 2, 20, 1, 1, Day)
+            db.MD.SubCategoryManager.addLiveUpdateSubCategory(ds)
+
+            ' Drawing 104 has no PDF page and goes with 101 and 102.
+            Assert.Equal(0L, db.Scalar("SELECT COUNT(*) FROM tbDrawingLibrary WHERE SubCategoryIDF=21"))
+            Assert.Equal(0L, db.Scalar("SELECT COUNT(*) FROM tbDrawingParameters WHERE DrawingParametersIDP=1104"))
+            Assert.Equal(0L, db.Scalar("SELECT COUNT(*) FROM tbParameterDescriptionLang WHERE descriptionIDP=5104"))
+            Assert.Equal(7L, db.Scalar("SELECT COUNT(*) FROM tbDrawingLibrary"))
+            Assert.Empty(db.Dialogs)
+        End Using
+    End Sub
+
 End Class
