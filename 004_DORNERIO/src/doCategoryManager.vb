@@ -66,7 +66,7 @@ Public Class doCategoryManager
                             .Deleted = CByte(IIf(IsDBNull(a_dts_CategoryList.Tables(0).Rows(CInt(l_int_counter)).Item("Deleted")), 0, a_dts_CategoryList.Tables(0).Rows(CInt(l_int_counter)).Item("Deleted")))
                             .ICON = CType(IIf(IsDBNull(a_dts_CategoryList.Tables(0).Rows(CInt(l_int_counter)).Item("ICON")), Nothing, a_dts_CategoryList.Tables(0).Rows(CInt(l_int_counter)).Item("ICON")), Byte())
                             .Name = a_dts_CategoryList.Tables(0).Rows(CInt(l_int_counter)).Item("CategoryName") & ""
-                            .Published = CByte(IIf(IsDBNull(a_dts_CategoryList.Tables(0).Rows(CInt(l_int_counter)).Item("Published")), 0, 1))
+                            .Published = CByte(FixNullLong(a_dts_CategoryList.Tables(0).Rows(CInt(l_int_counter)).Item("Published"), 0))
                             .Remarks = a_dts_CategoryList.Tables(0).Rows(CInt(l_int_counter)).Item("Remarks") & ""
                             .LastUpdateDate = CDate(a_dts_CategoryList.Tables(0).Rows(CInt(l_int_counter)).Item("LastUpdateDate"))
                         End With
@@ -78,7 +78,7 @@ Public Class doCategoryManager
                             .Deleted = CByte(IIf(IsDBNull(a_dts_CategoryList.Tables(0).Rows(CInt(l_int_counter)).Item("Deleted")), 0, a_dts_CategoryList.Tables(0).Rows(CInt(l_int_counter)).Item("Deleted")))
                             .ICON = CType(IIf(IsDBNull(a_dts_CategoryList.Tables(0).Rows(CInt(l_int_counter)).Item("ICON")), Nothing, a_dts_CategoryList.Tables(0).Rows(CInt(l_int_counter)).Item("ICON")), Byte())
                             .Name = a_dts_CategoryList.Tables(0).Rows(CInt(l_int_counter)).Item("CategoryName") & ""
-                            .Published = CByte(IIf(IsDBNull(a_dts_CategoryList.Tables(0).Rows(CInt(l_int_counter)).Item("Published")), 0, 1))
+                            .Published = CByte(FixNullLong(a_dts_CategoryList.Tables(0).Rows(CInt(l_int_counter)).Item("Published"), 0))
                             .Remarks = a_dts_CategoryList.Tables(0).Rows(CInt(l_int_counter)).Item("Remarks") & ""
 
                             .LastUpdateDate = CDate(a_dts_CategoryList.Tables(0).Rows(CInt(l_int_counter)).Item("LastUpdateDate"))

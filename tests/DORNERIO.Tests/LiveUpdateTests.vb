@@ -229,4 +229,22 @@ Public Class LiveUpdateTests
         End Using
     End Sub
 
+    <Theory>
+    <InlineData(doMD.DataBase.MSACCESS)>
+    <InlineData(doMD.DataBase.SQLSERVER)>
+    Public Sub CategoryPackageKeepsPublishedAsSent(ByVal type As doMD.DataBase)
+        Using db As New DbLIM(type)
+            Dim ds As DataSet = NewCategoryPackage()
+            ds.Tables(0).Rows.Add(3, "Aluminiumprofile", "Fassadenprofile", DBNull.Value, 0, 0, Day)
+            ds.Tables(0).Rows.Add(6, "Glas", "", DBNull.Value, 0, 0, Day)
+            ds.Tables(0).Rows.Add(7, "Holz", "", DBNull.Value, 0, 1, Day)
+            db.MD.CategoryManager.addLiveUpdateCategory(ds)
+
+            Assert.Equal(CByte(0), db.MD.CategoryManager.getdoCategory(3).Published)
+            Assert.Equal(CByte(0), db.MD.CategoryManager.getdoCategory(6).Published)
+            Assert.Equal(CByte(1), db.MD.CategoryManager.getdoCategory(7).Published)
+            Assert.Empty(db.Dialogs)
+        End Using
+    End Sub
+
 End Class
