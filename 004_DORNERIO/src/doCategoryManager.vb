@@ -198,7 +198,11 @@ ErrHandler:
 
 ErrHandler:
         If l_lng_TransactionID > 0 Then
-            OleDb.generalOLEDB.RollBackTransaction(l_lng_TransactionID)
+            If DATABASE_NAME = DATABASENAME.SQLServerDB Then
+                SQL.generalSQL.RollBackTransaction(l_lng_TransactionID)
+            Else
+                OleDb.generalOLEDB.RollBackTransaction(l_lng_TransactionID)
+            End If
         End If
         adddoCategory = Nothing
         a_obj_doCategory = Nothing

@@ -392,4 +392,27 @@ Public Class CrudTests
         End Using
     End Sub
 
+    <Theory>
+    <InlineData(doMD.DataBase.MSACCESS)>
+    <InlineData(doMD.DataBase.SQLSERVER)>
+    Public Sub CategoryAddAfterAFailedAddIsStored(ByVal type As doMD.DataBase)
+        Using db As New DbLIM(type)
+            Dim m As doCategoryManager = db.MD.CategoryManager
+            ' A new name under an ID that exists already: the insert itself fails.
+            Dim c As doCategory = m.getNewdoCategory()
+            c.CategoryIDP = 2
+            c.Name = "Glas"
+            c.LastUpdateDate = Day
+            Assert.ThrowsAny(Of Exception)(Sub() m.adddoCategory(c))
+
+            c = m.getNewdoCategory()
+            c.CategoryIDP = 5
+            c.Name = "Glas"
+            c.LastUpdateDate = Day
+            m.adddoCategory(c)
+            Assert.Equal(1L, db.Scalar("SELECT COUNT(*) FROM tbCategory WHERE CategoryIDP=5"))
+            Assert.Equal("Stahlprofile", db.Scalar("SELECT CategoryName FROM tbCategory WHERE CategoryIDP=2"))
+        End Using
+    End Sub
+
 End Class
