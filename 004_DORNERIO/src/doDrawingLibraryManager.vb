@@ -717,7 +717,7 @@ errhandler:
                          "FROM tbSubCategory AS tbSubCategory_1 INNER JOIN (tbCategory INNER JOIN tbSubCategory ON " & _
                          "tbCategory.CategoryIDP = tbSubCategory.CategoryIDF) ON tbSubCategory_1.SubCategoryIDP = " & _
                          "tbSubCategory.SubCategoryIDF WHERE(((tbCategory.CategoryIDP) = " & a_lng_CategoryID & ") " & _
-                         "And((tbSubCategory_1.SubCategoryIDP) = " & a_lng_SubCategoryID & ") AND tbDrawingLibrary.CategoryIDF<>1) " & _
+                         "And((tbSubCategory_1.SubCategoryIDP) = " & a_lng_SubCategoryID & ") AND tbCategory.CategoryIDP<>1) " & _
                          "ORDER BY tbSubCategory.SubCategoryIDP"
 
                 Select Case DATABASE_NAME

@@ -57,4 +57,17 @@ Public Class ReadTests
         End Using
     End Sub
 
+    <Theory>
+    <InlineData(doMD.DataBase.MSACCESS)>
+    <InlineData(doMD.DataBase.SQLSERVER)>
+    Public Sub SearchInASubCategoryTakesItsChildren(ByVal type As doMD.DataBase)
+        Using db As New DbLIM(type)
+            ' Subcategory 20 (Träger) holds HEA (21) and IPE (22); the unpublished HEA 140 stays out.
+            Dim found As DataSet = db.MD.DrawingLIBManager.getDrawingListFromSearch("tbDrawingParameters.Param1='ST'", 2, 20)
+            Assert.Equal({"101", "102", "103"}, Column(found.Tables("DrawingList"), "DrawingIDP"))
+            Assert.Equal({"101", "102", "103"}, Column(found.Tables("DWG"), "DrawingID"))
+            Assert.Empty(db.Dialogs)
+        End Using
+    End Sub
+
 End Class
