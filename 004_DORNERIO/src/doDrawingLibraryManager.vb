@@ -1798,6 +1798,16 @@ errhandler:
         Exit Sub
 
 errhandler:
+        Select Case DATABASE_NAME
+            Case DATABASENAME.OleDB
+                If l_lng_TransactionID > 0 Then
+                    generalOLEDB.RollBackTransaction(l_lng_TransactionID)
+                End If
+            Case DATABASENAME.SQL
+                If l_lng_TransactionID > 0 Then
+                    generalSQL.RollBackTransaction(l_lng_TransactionID)
+                End If
+        End Select
         Err.Raise(Err.Number, Err.Source, Err.Description, Nothing, Nothing)
 
     End Sub

@@ -70,4 +70,28 @@ Public Class ErrorTests
         End Using
     End Sub
 
+    <Theory>
+    <InlineData(doMD.DataBase.MSACCESS)>
+    <InlineData(doMD.DataBase.SQLSERVER)>
+    Public Sub FailedSingleDrawingUpdateRollsBack(ByVal type As doMD.DataBase)
+        Using db As New DbLIM(type)
+            Dim ds As DataSet = LiveUpdateTests.NewPackage()
+            LiveUpdateTests.AddDrawing(ds, 106, 2, 22, "IPE120.dwg", "neu")
+            LiveUpdateTests.AddDrawing(ds, 107, 2, 22, "IPE140.dwg", "neu")
+            ' The first drawing's parameter row has the id of HEA 100's.
+            ds.Tables(1).Rows.Add(1101, 106, "ST")
+            ds.Tables(1).Rows.Add(1107, 107, "ST")
+            Dim blobs As New DataSet
+            blobs.Tables.Add().Columns.AddRange({New DataColumn("DrawingID"), New DataColumn("CategoryID"), New DataColumn("SubCategoryID"), New DataColumn("Blob", GetType(Byte()))})
+            blobs.Tables(0).Rows.Add(107, 2, 22, New Byte() {1})
+            Dim m As doDrawingLibraryManager = db.MD.DrawingLIBManager
+            Raised(Sub() m.addDrawingLiveUpdate_New(ds.Tables(0).Rows(0), ds.Tables(1).Rows(0), New DataSet))
+            ' The failed drawing is rolled back, and the next one is written and committed.
+            m.addDrawingLiveUpdate_New(ds.Tables(0).Rows(1), ds.Tables(1).Rows(1), blobs)
+            Assert.Equal(0L, db.Scalar("SELECT COUNT(*) FROM tbDrawingLibrary WHERE DrawingIDP=106"))
+            Assert.Equal(1L, db.Scalar("SELECT Published FROM tbDrawingLibrary WHERE DrawingIDP=107"))
+            Assert.Equal(1L, db.Scalar("SELECT COUNT(*) FROM [2|22D] WHERE DrawingID=107"))
+        End Using
+    End Sub
+
 End Class
