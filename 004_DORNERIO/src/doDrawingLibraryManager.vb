@@ -1275,14 +1275,18 @@ errhandler:
                                 If l_lng_Counter = 0 Then
                                     l_ds_DWG = generalOLEDB.FetchData(l_str_Select)
                                 Else
+                                    ' Row i is drawing i's; a drawing without a DWG row gets an empty one.
+                                    If l_ds_DWG.Tables(0).Rows.Count = 0 Then l_ds_DWG.Tables(0).Rows.Add(New Object() {})
                                     l_ds_DWG.Tables(0).Rows.Add(New Object() {})
                                     Dim l_lng_count As Integer = 0
 
                                     Dim l_ds_DrawingList1 As DataSet
                                     l_ds_DrawingList1 = generalOLEDB.FetchData(l_str_Select)
-                                    For l_lng_count = 0 To l_ds_DrawingList1.Tables(0).Rows(0).ItemArray.Length - 1
-                                        l_ds_DWG.Tables(0).Rows(l_lng_Counter).Item(l_lng_count) = l_ds_DrawingList1.Tables(0).Rows(0).Item(l_lng_count)
-                                    Next
+                                    If l_ds_DrawingList1.Tables(0).Rows.Count > 0 Then
+                                        For l_lng_count = 0 To l_ds_DrawingList1.Tables(0).Rows(0).ItemArray.Length - 1
+                                            l_ds_DWG.Tables(0).Rows(l_lng_Counter).Item(l_lng_count) = l_ds_DrawingList1.Tables(0).Rows(0).Item(l_lng_count)
+                                        Next
+                                    End If
                                 End If
                             Next
 
@@ -1310,14 +1314,18 @@ errhandler:
                                 If l_lng_Counter = 0 Then
                                     l_ds_DWG = generalSQL.FetchData(l_str_Select)
                                 Else
+                                    ' Row i is drawing i's; a drawing without a DWG row gets an empty one.
+                                    If l_ds_DWG.Tables(0).Rows.Count = 0 Then l_ds_DWG.Tables(0).Rows.Add(New Object() {})
                                     l_ds_DWG.Tables(0).Rows.Add(New Object() {})
                                     Dim l_lng_count As Integer = 0
 
                                     Dim l_ds_DrawingList1 As DataSet
                                     l_ds_DrawingList1 = generalSQL.FetchData(l_str_Select)
-                                    For l_lng_count = 0 To l_ds_DrawingList1.Tables(0).Rows(0).ItemArray.Length - 1
-                                        l_ds_DWG.Tables(0).Rows(l_lng_Counter).Item(l_lng_count) = l_ds_DrawingList1.Tables(0).Rows(0).Item(l_lng_count)
-                                    Next
+                                    If l_ds_DrawingList1.Tables(0).Rows.Count > 0 Then
+                                        For l_lng_count = 0 To l_ds_DrawingList1.Tables(0).Rows(0).ItemArray.Length - 1
+                                            l_ds_DWG.Tables(0).Rows(l_lng_Counter).Item(l_lng_count) = l_ds_DrawingList1.Tables(0).Rows(0).Item(l_lng_count)
+                                        Next
+                                    End If
                                 End If
                             Next
 

@@ -70,4 +70,35 @@ Public Class ReadTests
         End Using
     End Sub
 
+    <Theory>
+    <InlineData(doMD.DataBase.MSACCESS)>
+    <InlineData(doMD.DataBase.SQLSERVER)>
+    Public Sub DrawingsSharingANameKeepTheirOwnDwgRows(ByVal type As doMD.DataBase)
+        Using db As New DbLIM(type)
+            ' An update makes drawing 101 a second P50x50.dwg in IPE and 202 a second IPE100.dwg in HEA;
+            ' their DWG rows stay in their old tables, so neither has one in its new table.
+            Dim ds As DataSet = LiveUpdateTests.NewPackage()
+            LiveUpdateTests.AddDrawing(ds, 101, 2, 22, "P50x50.dwg", "")
+            LiveUpdateTests.AddDrawing(ds, 202, 2, 21, "IPE100.dwg", "")
+            db.MD.LiveUpdateManager.addDrawingData(ds)
+
+            For Each name As String In {"P50x50.dwg", "IPE100.dwg"}
+                Dim got As DataSet = db.MD.DrawingLIBManager.getDrawingList_PD(name)
+                Dim ids As List(Of String) = Column(got.Tables(0), "DrawingIDP")
+                Assert.Equal(2, ids.Count)
+                ' Row i of the DWG table is drawing i's, empty for a drawing without one.
+                Assert.Equal(2, got.Tables(1).Rows.Count)
+                For i As Integer = 0 To 1
+                    Dim dwg As Object = got.Tables(1).Rows(i)(3)
+                    If ids(i) = "101" OrElse ids(i) = "202" Then
+                        Assert.IsType(Of DBNull)(dwg)
+                    Else
+                        Assert.Contains("DWG " & name, Text(dwg))
+                    End If
+                Next
+            Next
+            Assert.Empty(db.Dialogs)
+        End Using
+    End Sub
+
 End Class
