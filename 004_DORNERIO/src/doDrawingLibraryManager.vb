@@ -1543,8 +1543,8 @@ errhandler:
                         End If
                 End Select
             Next
-            l_ds_DrawingList.Tables.Add(l_ds_DWG.Tables(0).Copy)
-            l_ds_DrawingList.Tables.Add(l_ds_BMP.Tables(0).Copy)
+            If l_ds_DWG.Tables.Count > 0 Then l_ds_DrawingList.Tables.Add(l_ds_DWG.Tables(0).Copy)
+            If l_ds_BMP.Tables.Count > 0 Then l_ds_DrawingList.Tables.Add(l_ds_BMP.Tables(0).Copy)
         End If
 
 
