@@ -480,12 +480,12 @@ L0:
         Dim xra As Double = 0.0#
         Dim xrest As Double = 0.0#
         Dim Laenge As Double
-        Anzahl = Val(Text1.Text)
-        Ra1 = Val(Text2.Text)
-        xAnzahl = Val(Text3.Text)
-        xra = Val(Text4.Text)
+        Anzahl = ParseLocalDouble(Text1.Text)
+        Ra1 = ParseLocalDouble(Text2.Text)
+        xAnzahl = ParseLocalDouble(Text3.Text)
+        xra = ParseLocalDouble(Text4.Text)
         Text5.Text = Strings.Format(L1.ToString, "")
-        Laenge = Val(Text5.Text)
+        Laenge = ParseLocalDouble(Text5.Text)
         XDim = 0.0
         If inbearb = 0 Then
             ' Whole spacings that fit, plus one for the closing hole; the rest is split into equal
@@ -555,12 +555,12 @@ L0:
         Dim xrest As Double = 0.0#
         Dim xra As Double = 0.0#
         Dim Laenge As Double
-        Abstand = Val(Text1.Text)
-        Abstand1 = Val(Text2.Text)
-        Anzahl1 = Val(Text3.Text)
-        xAbstand1 = Val(Text4.Text)
+        Abstand = ParseLocalDouble(Text1.Text)
+        Abstand1 = ParseLocalDouble(Text2.Text)
+        Anzahl1 = ParseLocalDouble(Text3.Text)
+        xAbstand1 = ParseLocalDouble(Text4.Text)
         Text5.Text = Strings.Format(L1.ToString, "")
-        Laenge = Val(Text5.Text)
+        Laenge = ParseLocalDouble(Text5.Text)
         ' A typed count leaves no remainder, so none is kept from the previous calculation.
         XDim = 0.0
         If inbearb = 0 Then
@@ -662,13 +662,24 @@ L0:
         ' empty or non-numeric text throws here.
         L1 = Convert.ToDouble(Text5.Text)
     End Sub
+    ''' <summary>
+    ''' Reads a number in the current culture's format. Text that does not parse that way is read
+    ''' with Val.
+    ''' </summary>
+    Private Function ParseLocalDouble(ByVal s As String) As Double
+        Dim d As Double
+        If Double.TryParse(s, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.CurrentCulture, d) Then
+            Return d
+        End If
+        Return Val(s)
+    End Function
     Private Sub BtnSpace_Click(sender As Object, e As EventArgs)
         Dim begsumme As Double
         Dim endsumme As Double
         Dim wert As String
         Act = False
-        begsumme = Val(Text1.Text)
-        endsumme = Val(Text2.Text)
+        begsumme = ParseLocalDouble(Text1.Text)
+        endsumme = ParseLocalDouble(Text2.Text)
 
         Dim zwischensumme As Double
         ' Example: margins 20 and 30 become 25 on both sides. Act is false while both boxes are
@@ -746,7 +757,7 @@ L0:
             strWinkel = txtWinkel.Text
             ' The typed block rotation is in degrees; the line angle W is added later by Rotate
             ' about P1.
-            W2 = DegToRad(Val(strWinkel))
+            W2 = DegToRad(ParseLocalDouble(strWinkel))
 
 
             Dim ForwardWert As Double = 0.0
@@ -869,17 +880,17 @@ L0:
 
         Dim StartHoledim As Double
 
-        Dim deby As Double = Val(Text1.Text)
-        Dim deby2 As Double = Val(Text2.Text)
+        Dim deby As Double = ParseLocalDouble(Text1.Text)
+        Dim deby2 As Double = ParseLocalDouble(Text2.Text)
 
-        Dim bremsW1 As Double = Val(Text3.Text)
-
-
-        Dim bremsO1 As Double = Val(Text4.Text)
-        Dim LUL As Double = Val(Text5.Text)    'Länge
+        Dim bremsW1 As Double = ParseLocalDouble(Text3.Text)
 
 
-        Dim Hohlkante As Double = Val(Text6.Text)
+        Dim bremsO1 As Double = ParseLocalDouble(Text4.Text)
+        Dim LUL As Double = ParseLocalDouble(Text5.Text)    'Länge
+
+
+        Dim Hohlkante As Double = ParseLocalDouble(Text6.Text)
 
         Dim scaledouble As Double
         Dim rGB As Integer

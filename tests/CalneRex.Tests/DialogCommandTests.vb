@@ -409,4 +409,22 @@ Public Class DialogCommandTests
         Assert.Empty(Host.Errors)
     End Sub
 
+    <Fact>
+    Public Sub BoreOptions_Distribute_AFractionalLengthAndATypedMargin_KeepTheirDecimalCommaFractions()
+        If RanInChild(GetType(DialogCommandTests)) Then Return
+        AcDoc.Blocks.Add(Pt(0, 0), "BO_T").AddCircle(Pt(0, 0), 5)
+        Dim opts As Object = NewOf("clsBoreOptions")
+        CType(Member(opts, "CBBemassung"), CheckBox).Checked = False
+        ' "Verteilen", spacing 200, over 1050.5 (shown as 1050,5): 6 holes, margins of 25,25.
+        CType(Member(opts, "ComboBox1"), ComboBox).SelectedIndex = 0
+        Host.Input = New StringReader("0,0" & vbLf & "1050.5,0" & vbLf)
+        opts.Execute("BO_T")
+        Assert.Equal({"25,25", "25,25", "6", "200"}, {Member(opts, "Text1").Text, Member(opts, "Text2").Text, Member(opts, "Text3").Text, Member(opts, "Text4").Text})
+        ' A left margin of 50,5 typed: the right one follows it, the 6 holes spread over the 949,5 between.
+        Member(opts, "Text1").Text = "50,5"
+        Click(Member(opts, "BtnDraw"))
+        Assert.Equal({"50,5;0", "240,4;0", "430,3;0", "620,2;0", "810,1;0", "1000;0"}, Inserts("BO_T").Select(AddressOf Xy))
+        Assert.Empty(Host.Errors)
+    End Sub
+
 End Class
