@@ -1197,9 +1197,9 @@ L0:
         If result = Windows.Forms.DialogResult.OK Then
             Try
                 theSaveToDir = openFileDlg.FileName
-                ' The file name with its extension becomes the block name for InsertBlock, while
-                ' Label8 shows the full path.
-                strName = openFileDlg.SafeFileName
+                ' InsertBlock gets the full path, so a file outside the search path is found; the
+                ' block takes the file's name.
+                strName = openFileDlg.FileName
                 BlkName01 = strName
                 OtherBlockname = BlkName01
                 OtherBlock = 1

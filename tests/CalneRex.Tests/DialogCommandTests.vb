@@ -427,4 +427,28 @@ Public Class DialogCommandTests
         Assert.Empty(Host.Errors)
     End Sub
 
+    <Fact>
+    Public Sub BoreOptions_ADrawingFileChosenOutsideTheSearchPath_IsInsertedAtEachHole()
+        If RanInChild(GetType(DialogCommandTests)) Then Return
+        ' A drawing of its own in a folder of the user's that no search path names.
+        Dim dir As String = IO.Path.Combine(Home, "Bohrbilder")
+        IO.Directory.CreateDirectory(dir)
+        Dim dwg As String = IO.Path.Combine(dir, "Marke.dwg")
+        File.WriteAllText(dwg, "ZWCAD-STANDIN-DRAWING 1" & vbLf & "Line" & vbTab & "start=-5,0,0" & vbTab & "end=5,0,0" & vbLf)
+        Dim opts As Object = NewOf("clsBoreOptions")
+        CType(Member(opts, "CBBemassung"), CheckBox).Checked = False
+        Answering(Sub() Click(Member(opts, "Command3")),
+                  Sub(f)
+                      All(f).OfType(Of ComboBox)().First(Function(c) c.DropDownStyle <> ComboBoxStyle.DropDownList).Text = dwg
+                      All(f).OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
+                  End Sub)
+        ' "Verteilen", spacing 200, over 1000: 5 holes, margins of 100.
+        CType(Member(opts, "ComboBox1"), ComboBox).SelectedIndex = 0
+        Host.Input = New StringReader("0,0" & vbLf & "1000,0" & vbLf)
+        opts.Execute("BO_T")
+        Assert.Empty(Answered(Sub() Click(Member(opts, "BtnDraw")), Sub(f) Press(f, "OK"), 20))
+        Assert.Equal({"100;0", "300;0", "500;0", "700;0", "900;0"}, Inserts("Marke").Select(AddressOf Xy))
+        Assert.Empty(Host.Errors)
+    End Sub
+
 End Class
