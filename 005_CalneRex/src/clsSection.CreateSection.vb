@@ -202,13 +202,16 @@ Partial Public Class clsSection
                 Dim TD_ar() As Integer = {0, 10, 11, 20, 21, 30, 32, 33, 41, 51, 80, 90, 91}
                 Call GetAtt()
                 Dim MBAPX(2) As Double
-                ' Only the first non-glass element converts Px from world to UCS. bwd rises on
-                ' every such element, so later elements take Px unconverted. MBAPX is declared
-                ' inside the loop and is rebuilt on each pass.
-                If bwd = 1 Then
+                ' Unless bksw is set, Px is turned from world to UCS once, while bwd is 1, and kept
+                ' in Px, as Glassinsert and Dimensions keep it, so later elements take it as it
+                ' is. bwd rises on every non-glass element. MBAPX is declared inside the loop and
+                ' is rebuilt on each pass.
+                If bwd = 1 And Not bksw Then
                     MBAPX = myDoc.Utility.TranslateCoordinates(Px, ZcCoordinateSystem.zcWorld, ZcCoordinateSystem.zcUCS, 0)
                     MBAPX(0) = System.Math.Round(MBAPX(0), 4)
                     MBAPX(1) = System.Math.Round(MBAPX(1), 4)
+                    Px(0) = MBAPX(0)
+                    Px(1) = MBAPX(1)
                 Else
                     MBAPX(0) = System.Math.Round(Px(0), 4)
                     MBAPX(1) = System.Math.Round(Px(1), 4)

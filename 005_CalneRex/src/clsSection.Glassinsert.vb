@@ -54,10 +54,12 @@ Partial Public Class clsSection
         Dim DG3 As Double = 0
         Dim DG4 As Double = 0
         Dim DG5 As Double = 0
-        If Not bksw Then
+        If Not bksw And bwd = 1 Then
             Dim ptx(2) As Double
             ' PX is an array, so ByVal still shares it: writing PX(0) and PX(1) leaves the
-            ' caller's point in UCS values. When bksw is True, PX is used as given.
+            ' caller's point in UCS values, and bwd rises so that no later element turns it
+            ' again. When bksw is True, or an element before turned it, PX is used as given.
+            bwd = bwd + 1
             ptx = myDoc.Utility.TranslateCoordinates(PX, ZWCAD.ZcCoordinateSystem.zcWorld, ZWCAD.ZcCoordinateSystem.zcUCS, 0)
             ptx(0) = Math.Round(ptx(0), 4)
             ptx(1) = Math.Round(ptx(1), 4)

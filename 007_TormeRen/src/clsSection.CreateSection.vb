@@ -220,13 +220,15 @@ Partial Public Class clsSection
 
         Dim InsPoint(2) As Double
 
-        ' Only the first non-glass block (bwd = 1) converts Px from world to UCS. Later blocks
-        ' take Px as it is.
-        If bwd = 1 Then
+        ' Unless bksw is set, Px is turned from world to UCS once, while bwd is 1, and kept in
+        ' Px, as Glassinsert and Dimensions keep it, so later blocks take Px as it is.
+        If bwd = 1 And Not bksw Then
 
           InsPoint = myDoc.Utility.TranslateCoordinates(Px, BricscadDb.AcCoordinateSystem.acWorld, BricscadDb.AcCoordinateSystem.acUCS, 0)
           InsPoint(0) = Math.Round(InsPoint(0), 4)
           InsPoint(1) = Math.Round(InsPoint(1), 4)
+          Px(0) = InsPoint(0)
+          Px(1) = InsPoint(1)
 
         Else
 

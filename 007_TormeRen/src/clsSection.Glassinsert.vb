@@ -53,7 +53,9 @@ Partial Public Class clsSection
         Dim zfo As Double = 0.0
         Dim zfu As Double = 0.0
 
-        If bksw = False Then
+        ' Only an element that finds PX not yet turned (bwd 1) turns it to UCS, and bwd rises.
+        If bksw = False And bwd = 1 Then
+            bwd = bwd + 1
             Dim pz(2) As Double
             pz = myDoc.Utility.TranslateCoordinates(PX, AcCoordinateSystem.acWorld, AcCoordinateSystem.acUCS, 0)
             pz(0) = Math.Round(pz(0), 4)

@@ -217,15 +217,18 @@ Partial Public Class clsSection
 
                 Dim Einfg(2) As Double
 
-                If bwd = 1 Then
+                If bwd = 1 And Not bksw Then
 
-                    ' Only the element seen while bwd is 1 converts the picked point from world to
-                    ' UCS. bwd grows with every non-glass element, so later ones take Px as given.
+                    ' Unless bksw is set, the element seen while bwd is 1 converts the picked point
+                    ' from world to UCS and keeps it in Px, as Glassinsert and Dimensions keep it.
+                    ' bwd grows with every non-glass element, so later ones take Px as given.
                     ' The last argument 0 treats the array as a point, not a displacement.
                     Einfg = myDoc.Utility.TranslateCoordinates(Px, GcadVbaLib.GcCoordinateSystem.gcWorld, GcadVbaLib.GcCoordinateSystem.gcUCS, 0)
 
                     Einfg(0) = Math.Round(Einfg(0), 4)
                     Einfg(1) = Math.Round(Einfg(1), 4)
+                    Px(0) = Einfg(0)
+                    Px(1) = Einfg(1)
 
                 Else
 

@@ -50,11 +50,13 @@ Partial Public Class clsSection
         Dim B3 As Double
         Dim glassinfo As String
         Dim glassrest As String
-        If bksw = False Then
+        If bksw = False And bwd = 1 Then
 
             ' When bksw is False, PX is converted into the current UCS and written back into the
-            ' caller's array, because array elements are shared even ByVal. All offsets below are
-            ' in UCS and are turned back into world coordinates before insertion.
+            ' caller's array, because array elements are shared even ByVal, and bwd rises so that
+            ' no later element converts it again. All offsets below are in UCS and are turned back
+            ' into world coordinates before insertion.
+            bwd = bwd + 1
             Dim PX2() As Double
             ReDim PX2(2)
             PX2 = myDoc.Utility.TranslateCoordinates(PX, GcCoordinateSystem.gcWorld, GcCoordinateSystem.gcUCS, 0)

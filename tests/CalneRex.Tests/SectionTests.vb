@@ -328,4 +328,20 @@ Public Class SectionTests
         Closed()
     End Sub
 
+    <Fact>
+    Public Sub CreateSection_InATurnedUcs_SetsTheSectionsOfSeveralProfilesAtThePickedPointsHeight()
+        If RanInChild(GetType(SectionTests), AddressOf Installed) Then Return
+        OfficeLayers()
+        ' A UCS turned by 30 degrees, and two mullions 600 apart standing upright in it (turned by 120 degrees in the world).
+        Host.ActiveDocument.Editor.CurrentUserCoordinateSystem = ZwSoft.ZwCAD.Geometry.Matrix3d.Rotation(Math.PI / 6, ZwSoft.ZwCAD.Geometry.Vector3d.ZAxis, ZwSoft.ZwCAD.Geometry.Point3d.Origin)
+        Dim toWorld = Function(x As Double, y As Double) CType(Doc().Utility.TranslateCoordinates(Pts(x, y, 0), ZWCAD.ZcCoordinateSystem.zcUCS, ZWCAD.ZcCoordinateSystem.zcWorld, 0), Double())
+        Profile("PR_Pfosten", "P50x50", 1000, 50, "4", 120, toWorld(0, 0), toWorld(600, 0))
+        Dim ctl As Object = OpenSection()
+        Draw(ctl, "-500,500", "1500,500", "", "0,-300")
+        ' Both sections sit on one line of the UCS, half a profile below the picked point (centred).
+        Dim heights As Double() = InModel("AcDbBlockReference").Where(Function(b) CStr(b.Name) = "P50x50").Select(Function(b) Math.Round(CType(Doc().Utility.TranslateCoordinates(b.InsertionPoint, ZWCAD.ZcCoordinateSystem.zcWorld, ZWCAD.ZcCoordinateSystem.zcUCS, 0), Double())(1), 3)).ToArray()
+        Assert.Equal({-325.0, -325}, heights)
+        Closed()
+    End Sub
+
 End Class
