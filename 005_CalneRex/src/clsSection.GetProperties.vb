@@ -28,6 +28,9 @@ Partial Public Class clsSection
         EffName = ""
 
         myDoc = Acad.ActiveDocument
+        ' bksw as the cut set it (False in a UCS other than world); each marked block starts
+        ' from it.
+        Dim bkswCut As Boolean = bksw
 
         Try
             For i As Integer = 0 To ABlk.count - 1
@@ -99,9 +102,10 @@ Partial Public Class clsSection
 
                                 Dim bPt() As Double = aObj.InsertionPoint
 
-                                ' Once set, bksw stays True for all later blocks. The shown code
-                                ' never resets it. It is set when the rotation is within 5 degrees
-                                ' of 0, 90, 180, 270 or 360.
+                                ' bksw is set for this block when its rotation is within 5 degrees
+                                ' of 0, 90, 180, 270 or 360. The next marked block starts again from
+                                ' the cut's value, and the last one's value is what stays.
+                                bksw = bkswCut
                                 If Not bksw Then
                                     If ((CDbl(arr(ii_Code)) >= 265 And CDbl(arr(ii_Code)) <= 275) Or (CDbl(arr(ii_Code)) >= 355 And CDbl(arr(ii_Code)) <= 360) Or (CDbl(arr(ii_Code)) >= 0 And CDbl(arr(ii_Code)) <= 5) Or (CDbl(arr(ii_Code)) >= 85 And CDbl(arr(ii_Code)) <= 95) Or (CDbl(arr(ii_Code)) >= 175 And CDbl(arr(ii_Code)) <= 185)) Then bksw = True
                                 End If

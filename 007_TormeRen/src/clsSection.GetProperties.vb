@@ -33,6 +33,8 @@ Partial Public Class clsSection
         strBlkEffName = ""
 
         myDoc = Acad.ActiveDocument
+        ' bksw as the cut set it (False in a UCS other than world); each marker starts from it.
+        Dim bkswCut As Boolean = bksw
 
         Dim SymLay As Object
         Dim objVehPoly As Object
@@ -117,11 +119,12 @@ Partial Public Class clsSection
 
                                 ' Insertion Point of Block Reference in World Coordinates
                                 ' -------------------------------------------------------
+                                bksw = bkswCut
                                 If Not bksw Then
-                                    ' bksw is a field that this code only ever sets to True. Once
-                                    ' one marker lies within 5 degrees of 0, 90, 180 or 270 (355
-                                    ' to 360 counts as near 0), every later marker keeps its
-                                    ' insertion point in world coordinates.
+                                    ' bksw is set when this reference lies within 5 degrees of 0,
+                                    ' 90, 180 or 270 (355 to 360 counts as near 0), and its marker
+                                    ' keeps its insertion point in world coordinates. The next
+                                    ' marker starts again from the cut's value.
                                     If (strVehParams(countPrevN3) >= 265 And strVehParams(countPrevN3) <= 275) _
                                        Or (strVehParams(countPrevN3) >= 355 And strVehParams(countPrevN3) <= 360) _
                                        Or (strVehParams(countPrevN3) >= 0 And strVehParams(countPrevN3) <= 5) _

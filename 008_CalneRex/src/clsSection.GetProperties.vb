@@ -23,6 +23,9 @@ Partial Public Class clsSection
         Blkname = ""
 
         myDoc = Acad.ActiveDocument
+        ' bksw as the cut set it (False in a UCS other than world); each marked element starts
+        ' from it.
+        Dim bkswCut As Boolean = bksw
         Try
             Dim in_i As Integer = 0
 
@@ -96,6 +99,7 @@ Partial Public Class clsSection
                                 varAtt(I + 2) = Element.YScaleFactor.ToString
 
                                 Dim InsPt As Double() = Element.InsertionPoint
+                                bksw = bkswCut
                                 If bksw = False Then ' nur bei neuem Element prüfen in welchem rechtem Winkel es liegen muss
                                     ' These ranges are within 5 degrees of 0, 90, 180, 270 or 360.
                                     ' The string slot is turned back into a number for each

@@ -344,4 +344,22 @@ Public Class SectionTests
         Closed()
     End Sub
 
+    <Fact>
+    Public Sub SectionLine_InATurnedUcs_ReadsEachProfileAtThePointItsOwnTurnAsks()
+        If RanInChild(GetType(SectionTests), AddressOf Installed) Then Return
+        OfficeLayers()
+        Host.ActiveDocument.Editor.CurrentUserCoordinateSystem = ZwSoft.ZwCAD.Geometry.Matrix3d.Rotation(Math.PI / 6, ZwSoft.ZwCAD.Geometry.Vector3d.ZAxis, ZwSoft.ZwCAD.Geometry.Point3d.Origin)
+        Dim toWorld = Function(x As Double, y As Double) CType(Doc().Utility.TranslateCoordinates(Pts(x, y, 0), ZWCAD.ZcCoordinateSystem.zcUCS, ZWCAD.ZcCoordinateSystem.zcWorld, 0), Double())
+        ' In a UCS turned by 30 degrees: a mullion straight in the world, then one upright in the UCS (120 degrees in the world).
+        Profile("PR_Pfosten", "P50x50", 1000, 50, "4", 90, Pts(0, 0, 0))
+        Profile("PR_Schraeg", "P50x50", 1000, 50, "4", 120, toWorld(600, 0))
+        Dim ctl As Object = OpenSection()
+        Draw(ctl, "-500,500", "1500,500", "", "0,-300")
+        Dim read As List(Of String()) = CType(Member(ctl, "ObjectList"), ArrayList).Cast(Of String())().ToList()
+        ' The straight one is read at its world point, the turned one after it at its UCS point.
+        Assert.Equal({"PR_Pfosten", "0", "0"}, {read(0)(1), read(0)(13), read(0)(14)})
+        Assert.Equal({"PR_Schraeg", "600", "0"}, {read(1)(1), read(1)(13), read(1)(14)})
+        Closed()
+    End Sub
+
 End Class
