@@ -452,10 +452,10 @@ Partial Public Class clsSection
 
         ' Edge points outside the listed Winkel values come from ZwDimensionen(1) and
         ' ZwDimensionen(Count - 2). Each uses field 13 minus half of field 2 if its field 10 lies
-        ' in 50–130, and plus half otherwise. Element 1 is indexed here with no guard and outside
-        ' any Try, so ObjDimList must hold at least two items or the call throws. Example: field
+        ' in 50–130, and plus half otherwise. A single part has no element 1 and draws no edge
+        ' dimension, so it takes the branch below, which reads element 0 only. Example: field
         ' 13 = 300, field 2 = 20, field 10 = 90 gives X = 290.
-        If Not verschobeneWinkel.Contains(Winkel) Then
+        If Not verschobeneWinkel.Contains(Winkel) And ZwDimensionen.Count >= 2 Then
 
             If Convert.ToDouble(ZwDimensionen(1)(10)) >= 50 And Convert.ToDouble(ZwDimensionen(1)(10)) <= 130 Then
                 Dim Ein21 As String

@@ -301,12 +301,12 @@ Partial Public Class clsSection
             End If
         End If
 
-        If Not arNotPosSymbols.Contains(SymbolNr) Then
+        If Not arNotPosSymbols.Contains(SymbolNr) And dimList.Count >= 2 Then
 
             ' Rows 1 and Count - 2 give the outer edges in this layout; row 0 and the last row are
             ' not read. An angle in 140..220 takes the axis position minus half of column 2, any
-            ' other angle plus half. At least two rows are required: otherwise dimList(1) raises
-            ' outside any Try, and nothing is drawn or grouped.
+            ' other angle plus half. A single row has no row 1 and draws no end dimension, so it
+            ' takes the branch below, which reads row 0 only.
             If Convert.ToDouble(dimList(1)(10)) >= 140 And Convert.ToDouble(dimList(1)(10)) <= 220 Then
                 oru1(0) = ori_u(0)
                 oru1(1) = Convert.ToDouble(dimList(1)(bL)) - Convert.ToDouble(dimList(1)(2) / 2)

@@ -366,11 +366,11 @@ Partial Class clsSection
         End If
 
         '--------------------------------------------------------------------------------------
-        If Not SecTy.Contains(Typ) Then
+        If Not SecTy.Contains(Typ) And DL.Count >= 2 Then
             ' Outside SecTy the end points come from the second and the second-to-last entries of
-            ' DL, so DL needs at least two entries. Field 10 in 50..130 takes field 13 minus half
-            ' of field 2; otherwise it takes field 13 plus half. For 300 and 20 that gives 290 or
-            ' 310.
+            ' DL; a single entry draws no end dimension and takes the branch below, which reads
+            ' entry 0 only. Field 10 in 50..130 takes field 13 minus half of field 2; otherwise it
+            ' takes field 13 plus half. For 300 and 20 that gives 290 or 310.
             If Convert.ToDouble(DL(1)(10)) >= 50 And Convert.ToDouble(DL(1)(10)) <= 130 Then
 
                 Txt1A = CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator

@@ -300,9 +300,9 @@ Partial Public Class clsSection
         End If
 
         ' Non-mirrored case: the inner ends are taken from fmlist(1) and fmlist(Count - 2), offset
-        ' by half of their field 2. The sign depends on whether field 10 lies in 140..220. This
-        ' block is outside any Try, so fmlist needs at least two entries here.
-        If Not arrFct.Contains(Fct) Then
+        ' by half of their field 2. The sign depends on whether field 10 lies in 140..220. A
+        ' single entry draws no end dimension and takes the branch below, which reads entry 0 only.
+        If Not arrFct.Contains(Fct) And fmlist.Count >= 2 Then
 
             If (Convert.ToDouble(fmlist(1)(10)) >= 140 And Convert.ToDouble(fmlist(1)(10)) <= 220) Then
 

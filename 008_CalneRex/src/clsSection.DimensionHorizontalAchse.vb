@@ -425,8 +425,9 @@ Partial Public Class clsSection
 
         ' Non-block-chain mode. pL1A is taken from entry 1 and pBMA from entry Count-2. Entries in
         ' 50–130 use their left edge (column 13 minus half of column 2), others their right edge.
-        ' Example: 1000 and 200 give 900 or 1100. ObjDimList needs at least 2 entries here.
-        If Not array.Contains(istdim) Then
+        ' Example: 1000 and 200 give 900 or 1100. A single entry draws no end dimension and takes
+        ' the branch below, which reads entry 0 only.
+        If Not array.Contains(istdim) And ObjDimList.Count >= 2 Then
             If Convert.ToDouble(ObjDimList(1)(10)) >= 50 And Convert.ToDouble(ObjDimList(1)(10)) <= 130 Then
 
                 Dim dec4 As String = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator

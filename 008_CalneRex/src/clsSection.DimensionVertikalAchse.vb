@@ -318,10 +318,10 @@ Partial Public Class clsSection
 
         End If
 
-        ' This branch runs outside any Try, so ObjDimList must hold at least two entries here. P2
-        ' comes from entry 1 and Pkt2c from entry Count - 2, each at its bL position shifted by
-        ' half its thickness.
-        If Not nummByWhich.Contains(i_aufmass) Then
+        ' With at least two entries in ObjDimList, P2 comes from entry 1 and Pkt2c from entry
+        ' Count - 2, each at its bL position shifted by half its thickness. A single entry draws
+        ' no end dimension and takes the branch below, which reads entry 0 only.
+        If Not nummByWhich.Contains(i_aufmass) And ObjDimList.Count >= 2 Then
 
             ' An entry whose field 10 is in 140 to 220 takes position minus half thickness; any
             ' other takes plus. For example, position 2.0 and thickness 0.3 give 1.85 or 2.15.

@@ -362,4 +362,37 @@ Public Class SectionTests
         Closed()
     End Sub
 
+    <Fact>
+    Public Sub Dimensions_OfASingleDimensionedProfile_WithATypeOutsideTheShiftedOnes_AreDrawn()
+        If RanInChild(GetType(SectionTests), Sub()
+                                                 ' The library's mullion of type 20 (dimensioned) and its tube of type 40 (neither inserted nor dimensioned).
+                                                 Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "dbLIM.mdb")
+                                                 IO.File.Copy(IO.Path.Combine(InstallDir, "Database", "dbLIM.mdb"), file, True)
+                                                 Dim cn As Object = Activator.CreateInstance(Type.GetType("Mono.Data.Sqlite.SqliteConnection, Mono.Data.Sqlite, Version=4.0.0.0, Culture=neutral, PublicKeyToken=0738eb9f132ed756"), "Data Source=" & file)
+                                                 cn.Open()
+                                                 Dim cmd As Object = cn.CreateCommand()
+                                                 cmd.CommandText = "UPDATE tbDrawingParameters SET Param8 = '20' WHERE DrawingLibraryIDF = 201; UPDATE tbDrawingParameters SET Param8 = '40' WHERE DrawingLibraryIDF = 202"
+                                                 cmd.ExecuteNonQuery()
+                                                 cn.Close()
+                                                 Registry.SetValue("HKEY_CURRENT_USER\Software\CALDATEC\LIM", "dbpath", file)
+                                             End Sub) Then Return
+        OfficeLayers()
+        ' A horizontal section across the mullion and then the tube: the mullion's section is dimensioned alone.
+        Profile("PR_Pfosten", "P50x50", 1000, 50, "4", 90, Pts(0, 0, 0))
+        Profile("PR_Rohr", "RR60x40", 1000, 60, "4", 90, Pts(600, 0, 0))
+        Dim ctl As Object = OpenSection()
+        Draw(ctl, "-100,500", "700,500", "", "0,-300")
+        Assert.Equal({"0,-325"}, Placed("P50x50"))
+        Assert.Equal({50.0}, Measured())
+        Assert.Equal({"B", "B"}, {CStr(Member(ctl, "_Text1_1").Text), CStr(Member(ctl, "_Text2_1").Text)})
+        ' The same across the two lying as transoms, in a vertical section.
+        ClearSections()
+        Profile("PR_Riegel", "P50x50", 600, 50, "4", 0, Pts(0, 0, 0))
+        Profile("PR_RohrLiegend", "RR60x40", 600, 60, "4", 0, Pts(0, 1000, 0))
+        Draw(ctl, "300,1100", "300,-100", "", "-400,0")
+        Assert.Equal({"-425,0"}, Placed("P50x50"))
+        Assert.Equal({50.0}, Measured())
+        Closed()
+    End Sub
+
 End Class
