@@ -417,6 +417,11 @@ NextAttribute:
                 numAttr = numAttr + 1
                 itm = ListViewPKAttributes.Items(i)
                 attributevalue = itm.SubItems(1).Text
+                ' A row of this tag under another number, or under any number once its mapping
+                ' is cleared, is removed, so a changed or cleared mapping does not stay.
+                For Each oldRow As DataRow In dsOptions.Tables(0).Select("IDF=" & PK_ID & " and ValChar='" & Replace(itm.Text, "'", "''") & "'")
+                    If Not attributevalue.StartsWith(oldRow("ValNumber") & "'") Then oldRow.Delete()
+                Next
                 If attributevalue <> "" Then 'save only attributes which where selected
                     ' The number before the apostrophe is the position of the entry in the combo
                     ' list. "12' Title" has the apostrophe at index 2, so Mid(s, 1, 2) gives "12".
@@ -425,8 +430,7 @@ NextAttribute:
                     attNumber = Convert.ToInt16(Mid(attributevalue, 1, attributevalue.IndexOf("'")))
 
                     ' An existing row with the same parent and number is reused, so saving again
-                    ' updates it instead of adding a duplicate. Clearing a mapping leaves an
-                    ' earlier saved row as it is.
+                    ' updates it instead of adding a duplicate.
                     attribFilter = dsOptions.Tables(0).Select("IDF=" & PK_ID & " and ValNumber=" & attNumber) 'Add or modify the position
                     If attribFilter.Count > 0 Then
                         nRowAtt = attribFilter(0)

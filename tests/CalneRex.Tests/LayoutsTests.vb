@@ -718,4 +718,49 @@ Public Class LayoutsTests
         Assert.Empty(Host.Errors)
     End Sub
 
+    <Fact>
+    Public Sub SettingsPage_AFieldMovedOrClearedInTheTitleBlocksProperties_LeavesNoOldAssignment()
+        If RanInChild(GetType(LayoutsTests), Sub() Registry.SetValue("HKEY_CURRENT_USER\Software\CALDATEC\MBA-Tools\clsLayouts", "SmallMode", "True")) Then Return
+        Dim dir As String = Project("A-100.dwg")
+        Host.OpenDocument(IO.Path.Combine(dir, "A-100.dwg"))
+        Dim ctl As Object = OpenLayouts()
+        ' The shipped title block's properties: BEZ3 cleared, BEZ2 moved to the field BEZ3 had (7), LOS cleared, OK.
+        Answering(Sub() Tool(ctl, "ToolStripButtonSettings"),
+                  Sub(f)
+                      If f.Name = "frmLayoutOptions" Then
+                          f.BeginInvoke(New Action(
+                              Sub()
+                                  Dim tabs As TabControl = CType(Member(f, "TabControl1"), TabControl)
+                                  tabs.SelectedIndex = 1
+                                  Dim opt As Control = tabs.TabPages(1).Controls(0)
+                                  Dim headers As ListView = CType(Member(opt, "ListViewHeaders"), ListView)
+                                  Dim h As IntPtr = headers.Handle
+                                  headers.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = "PK_CaldatecStandard.dwg").Selected = True
+                                  Click(CType(Member(opt, "ToolStripButtonHeaderProperties"), ToolStripItem))
+                                  CType(Member(f, "btnOK"), Button).PerformClick()
+                              End Sub))
+                      ElseIf f.Name = "frmHeader" Then
+                          f.BeginInvoke(New Action(
+                              Sub()
+                                  Dim fields As ComboBox = CType(Member(f, "cbListViewCombo"), ComboBox)
+                                  For Each i As ListViewItem In CType(Member(f, "ListViewPKAttributes"), ListView).Items
+                                      If i.Text = "BEZ3" OrElse i.Text = "LOS" Then i.SubItems(1).Text = ""
+                                      If i.Text = "BEZ2" Then i.SubItems(1).Text = CStr(fields.Items(7))
+                                  Next
+                                  CType(Member(f, "OK_Button"), Button).PerformClick()
+                              End Sub))
+                      Else
+                          f.Close()
+                      End If
+                  End Sub)
+        Dim options As DataTable = ProjectDb(dir).Tables("tbPluginData")
+        Dim pk As DataRow = options.Select("Allocation = 'PK' and Item = 'PK_CaldatecStandard.dwg'").Single()
+        Dim rows As DataRow() = options.Select("IDF = " & pk("ID").ToString())
+        Assert.Equal({"7"}, rows.Where(Function(r) CStr(r("ValChar")) = "BEZ2").Select(Function(r) r("ValNumber").ToString()))
+        Assert.DoesNotContain(rows, Function(r) {"BEZ3", "LOS"}.Contains(CStr(r("ValChar"))))
+        Assert.DoesNotContain(rows, Function(r) {6, 9}.Contains(CInt(r("ValNumber"))))
+        Assert.Equal(26, rows.Length)
+        Assert.Empty(Host.Errors)
+    End Sub
+
 End Class
