@@ -1672,7 +1672,8 @@ Start1:
                 BigNum = BigNum - 100000000
             End If
         Next
-        CreateUKey = Hex(Format(Now, "yyMMddHHmmss") & BigNum.ToString)
+        ' The time stamp and BigNum can pass 64 bits; the key wraps there (Hex takes 64 bits at most).
+        CreateUKey = Hex(CULng(CDec(Format(Now, "yyMMddHHmmss") & BigNum.ToString) Mod 18446744073709551616D))
     End Function
 
     Public Function AutoNumChar(ByVal num As String) As String

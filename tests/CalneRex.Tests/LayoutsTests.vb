@@ -763,4 +763,18 @@ Public Class LayoutsTests
         Assert.Empty(Host.Errors)
     End Sub
 
+    <Fact>
+    Public Sub NewLayout_NamedInLowercase_IsMadeAndStoredWithItsKey()
+        If RanInChild(GetType(LayoutsTests)) Then Return
+        Dim dir As String = Project("A-100.dwg")
+        Host.OpenDocument(IO.Path.Combine(dir, "A-100.dwg"))
+        Dim ctl As Object = OpenLayouts()
+        ' "plan": the codes of "pla" (112, 108, 97) give the row key eight digits, past 64 bits behind the time stamp.
+        NewLayout(ctl, "plan", "A3 PDF", New Dictionary(Of String, String))
+        Assert.True(LayoutManager.Current.LayoutExists("plan"))
+        Dim doc As DataRow = ProjectDb(dir).Tables("tbDocuments").Select("Item = 'plan'").Single()
+        Assert.Matches("^[0-9A-F]+$", CStr(doc("ukey")))
+        Assert.Empty(Host.Errors)
+    End Sub
+
 End Class
