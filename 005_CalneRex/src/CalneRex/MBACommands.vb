@@ -1162,11 +1162,12 @@ Public Class MBACommands
         Dim doc As Document = ZwSoft.ZwCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument
 
         Try
-            ' Forces sheet mode in MBA_Profile, which checks the licence again. USERI5 stays 1
-            ' afterwards, so a later MBA_Profile call also opens in sheet mode. Exceptions are
+            ' Forces sheet mode in MBA_Profile, which checks the licence again. USERI5 is set back
+            ' to 0 afterwards, so a later MBA_Profile call opens in frame mode. Exceptions are
             ' swallowed.
             Application.SetSystemVariable("USERI5", 1)
             MBA_Profile()
+            Application.SetSystemVariable("USERI5", 0)
         Catch ex As Exception
         End Try
 

@@ -1166,9 +1166,11 @@ Namespace CalneRex
 
             Try
                 ' USERI5 = 1 makes TELVOVAN_Profile open in its restricted mode. The licence is
-                ' checked again there at the same level.
+                ' checked again there at the same level. USERI5 is set back to 0 afterwards, so a
+                ' later TELVOVAN_Profile opens unrestricted.
                 Application.SetSystemVariable("USERI5", 1)
                 TELVOVAN_Profile()
+                Application.SetSystemVariable("USERI5", 0)
             Catch ex As System.Exception
 
             End Try
