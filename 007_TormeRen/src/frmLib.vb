@@ -1134,7 +1134,9 @@ Public Class frmLib
            ByVal H As String, ByVal V As String, ByVal R As String)
         Dim temp = TreeNode
 
-        Dim m_dts1 As Object = m_dts_SubCategory.Tables(0).Select("SubcategoryIDP=" & SSubCategory)
+        ' The template follows the subcategory of the dragged drawing, which may not be the one
+        ' the dialog opened with.
+        Dim m_dts1 As Object = m_dts_SubCategory.Tables(0).Select("SubcategoryIDP=" & m_dts_DrawingListDWGBMP.Tables(0).Rows(0).Item("SubCategoryIDP"))
 
         Dim BRXData() As Byte
 
@@ -1145,7 +1147,7 @@ Public Class frmLib
         myFile.Close()
         Dim SCRFILE As String
         Dim BVar As String
-        ' With no row for SSubCategory, the drawing file is written but no script.
+        ' With no row for that subcategory, the drawing file is written but no script.
         If m_dts1.Length <= 0 Then
             Exit Sub
         Else

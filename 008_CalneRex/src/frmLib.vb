@@ -1080,7 +1080,9 @@ Public Class frmLib
     Public Sub ItemDrag(ByVal TreeNode As TreeNode, ByVal m_str_Parameters As System.Array, ByVal H As String, ByVal V As String, ByVal R As String)
 
         Dim TPnode As TreeNode = TreeNode
-        Dim DRSubCategory() As DataRow = m_dts_SubCategory.Tables(0).Select("SubcategoryIDP=" + SSubCategory)
+        ' The template follows the subcategory of the dragged drawing, which may not be the one
+        ' the dialog opened with.
+        Dim DRSubCategory() As DataRow = m_dts_SubCategory.Tables(0).Select("SubcategoryIDP=" + CStr(m_dts_DrawingListDWGBMP.Tables(0).Rows(0)("SubCategoryIDP")))
 
         Dim temp() As Byte
         temp = CType(m_dts_DrawingListDWGBMP.Tables(1).Rows(0).Item(3), Byte())
