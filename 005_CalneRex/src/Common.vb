@@ -1461,6 +1461,18 @@ Module Common
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Reads a number in the current culture's format. Text that does not parse that way is read
+    ''' with Val.
+    ''' </summary>
+    Public Function ParseLocalDouble(ByVal s As String) As Double
+        Dim d As Double
+        If Double.TryParse(s, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.CurrentCulture, d) Then
+            Return d
+        End If
+        Return Val(s)
+    End Function
+
     Public Function CreateUKey(ByVal Adds As String) As String
         If Adds.Length < 5 Then Adds = Adds & "XXXXX"
         Dim absat As String = ""

@@ -662,17 +662,6 @@ L0:
         ' empty or non-numeric text throws here.
         L1 = Convert.ToDouble(Text5.Text)
     End Sub
-    ''' <summary>
-    ''' Reads a number in the current culture's format. Text that does not parse that way is read
-    ''' with Val.
-    ''' </summary>
-    Private Function ParseLocalDouble(ByVal s As String) As Double
-        Dim d As Double
-        If Double.TryParse(s, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.CurrentCulture, d) Then
-            Return d
-        End If
-        Return Val(s)
-    End Function
     Private Sub BtnSpace_Click(sender As Object, e As EventArgs)
         Dim begsumme As Double
         Dim endsumme As Double

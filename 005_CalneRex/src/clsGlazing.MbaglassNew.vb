@@ -277,17 +277,6 @@ FEHLER:
         End Select
     End Function
     ''' <summary>
-    ''' Reads a number in the current culture's format. Text that does not parse that way is read
-    ''' with Val.
-    ''' </summary>
-    Private Function ParseLocalDouble(ByVal s As String) As Double
-        Dim d As Double
-        If Double.TryParse(s, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.CurrentCulture, d) Then
-            Return d
-        End If
-        Return Val(s)
-    End Function
-    ''' <summary>
     ''' Adds a closed rectangle to objents and returns the same collection. It needs GPL set,
     ''' because the width comes from GPL.FalzLB. Corners are passed as x, y, z triples in the order
     ''' A1, A2, A3, A4.

@@ -213,18 +213,6 @@ L0:
         Exit Function
     End Function
 
-    ''' <summary>
-    ''' Reads a number in the current culture's format. Text that does not parse that way is read
-    ''' with Val.
-    ''' </summary>
-    Private Function ParseLocalDouble(ByVal s As String) As Double
-        Dim d As Double
-        If Double.TryParse(s, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.CurrentCulture, d) Then
-            Return d
-        End If
-        Return Val(s)
-    End Function
-
 
     ''' <summary>
     ''' Adds a closed rectangle FalzLB wide to objents, hanging Tiefe downward from FirstPunkt, and

@@ -261,18 +261,6 @@ EndSub:
 
     End Function
 
-    ''' <summary>
-    ''' Reads a number in the current culture's format. Text that does not parse that way is read
-    ''' with Val.
-    ''' </summary>
-    Private Function ParseLocalDouble(ByVal s As String) As Double
-        Dim d As Double
-        If Double.TryParse(s, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.CurrentCulture, d) Then
-            Return d
-        End If
-        Return Val(s)
-    End Function
-
 
 #Region "cmbBox_IndexChanged"
 
